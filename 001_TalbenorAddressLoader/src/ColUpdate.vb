@@ -1,0 +1,41 @@
+''' <summary>
+''' One requested change to a column. Name and rename are held in upper case, so later comparisons
+''' must use upper case too.
+''' </summary>
+Public Class ColUpdate
+    Dim _columnName As String
+    Dim _action As String
+    Dim _columnRename As String
+
+    Public Sub New(columnName As String, columnAction As String, columnRename As String)
+        _columnName = columnName.ToUpper
+        ' Set through the property so the action is checked and upper-cased. An unknown action
+        ' makes the constructor throw.
+        action = columnAction
+        ' The rename is optional and stays Nothing when not given.
+        If Not IsNothing(columnRename) Then _columnRename = columnRename.ToUpper
+    End Sub
+
+    Public ReadOnly Property columnName As String
+        Get
+            Return _columnName
+        End Get
+    End Property
+    Public Property action As String
+        Get
+            Return _action
+        End Get
+        Set(value As String)
+            _action = value.ToUpper
+            ' Only NEW, DELETE and RENAME are accepted, in any case.
+            If _action <> "NEW" And _action <> "DELETE" And _action <> "RENAME" Then
+                Throw New Exception(String.Format("Unrecognised update action: {0}", value))
+            End If
+        End Set
+    End Property
+    Public ReadOnly Property columnRename As String
+        Get
+            Return _columnRename
+        End Get
+    End Property
+End Class

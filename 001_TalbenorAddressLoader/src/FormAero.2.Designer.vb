@@ -1,0 +1,51 @@
+Partial Class FormAero
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Wizard1 As AeroWizard.WizardControl
+    Friend WithEvents WizardPage1 As AeroWizard.WizardPage
+    Friend WithEvents WizardPage2 As AeroWizard.WizardPage
+    Friend WithEvents WizardPageSelectDatabase As AeroWizard.WizardPage
+    Friend WithEvents WizardPagePostgisLogin As AeroWizard.WizardPage
+    Friend WithEvents WizardPagePremiumSchema As AeroWizard.WizardPage
+    Friend WithEvents FinishPage1 As AeroWizard.WizardPage
+    Friend WithEvents WizardPageOracleLogin As AeroWizard.WizardPage
+    Friend WithEvents WizardPageSqlServerLogin As AeroWizard.WizardPage
+    Friend WithEvents WizardPageSelectSpatialTable As AeroWizard.WizardPage
+    Friend WithEvents GroupBoxWorkspace As System.Windows.Forms.GroupBox
+    Friend WithEvents ButtonBrowseForWorkspace As System.Windows.Forms.Button
+    Friend WithEvents TextBoxWorkspaceFolder As System.Windows.Forms.TextBox
+    Friend WithEvents RadioButtonWorkspaceOther As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButtonWorkspaceAppData As System.Windows.Forms.RadioButton
+    Friend WithEvents TextBoxZipFile As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents ButtonBrowseZip As System.Windows.Forms.Button
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents LabelAddessType As System.Windows.Forms.Label
+    Friend WithEvents CheckedListBoxCsvFiles As System.Windows.Forms.CheckedListBox
+    Friend WithEvents RadioButtonLoadSelected As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButtonLoadAll As System.Windows.Forms.RadioButton
+    Friend WithEvents GroupBoxDatabaseDescription As System.Windows.Forms.GroupBox
+    Friend WithEvents TextBoxDatabaseDescription As System.Windows.Forms.TextBox
+    Friend WithEvents LabelDatabaseDescription As System.Windows.Forms.Label
+    Friend WithEvents ListViewDatabase As System.Windows.Forms.ListView
+    Friend WithEvents ImageListDatabases As System.Windows.Forms.ImageList
+    Friend WithEvents LabelPostgisHost As System.Windows.Forms.Label
+    Friend WithEvents LabelPostGisTransactionSize As System.Windows.Forms.Label
+    Friend WithEvents TextBoxPostgisHost As System.Windows.Forms.TextBox
+    Friend WithEvents ComboBoxPostGisTransactionSize As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBoxPostgisPort As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBoxPostgisSavePassword As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelPostgisPort As System.Windows.Forms.Label
+    Friend WithEvents LabelPostgisPassword As System.Windows.Forms.Label
+    Friend WithEvents TextBoxPostgisDatabase As System.Windows.Forms.TextBox
+    Friend WithEvents TextBoxPostgisPassword As System.Windows.Forms.TextBox
+    Friend WithEvents LabelPostgisDatabase As System.Windows.Forms.Label
+    Friend WithEvents LabelPostgisUsername As System.Windows.Forms.Label
+    Friend WithEvents TextBoxPostgisUsername As System.Windows.Forms.TextBox
+    Friend WithEvents PanelPostGisTransactionSize As System.Windows.Forms.Panel
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents CheckBoxTruncatePremium As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelPremium1 As System.Windows.Forms.Label
+    Friend WithEvents ButtonCreatePremiumInterfaceTableOptions As System.Windows.Forms.Button
+End Class

@@ -1,0 +1,56 @@
+Partial Class FormAero
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ListBoxPremiumSchema As System.Windows.Forms.ListBox
+    Friend WithEvents CheckBoxCreatePremiumInterfaceTable As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxRecreateIndexesPremium As System.Windows.Forms.CheckBox
+    Friend WithEvents TextBoxPremiumViewNameLPI As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBoxCreatePremiumViewPAF As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBoxCreatePremiumViewLPI As System.Windows.Forms.CheckBox
+    Friend WithEvents TextBoxPremiumViewNamePAF As System.Windows.Forms.TextBox
+    Friend WithEvents TextBoxTablePrefix As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBoxTablePrefix As System.Windows.Forms.CheckBox
+    Friend WithEvents PanelFinishPageInfo As System.Windows.Forms.Panel
+    Friend WithEvents LabelFinishPageInfoText As System.Windows.Forms.Label
+    Friend WithEvents LabelFinishPageInfoIcon As System.Windows.Forms.Label
+    Friend WithEvents ListBoxLog As System.Windows.Forms.ListBox
+    Friend WithEvents LabelProgress As System.Windows.Forms.Label
+    Friend WithEvents LabelFileNo As System.Windows.Forms.Label
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents TextBoxOracleUser As System.Windows.Forms.TextBox
+    Friend WithEvents LabelOracleTransactionSize As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxOracleTransactionSize As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBoxOraclePassword As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBoxOracleSavePassword As System.Windows.Forms.CheckBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents TextBoxOracleServer As System.Windows.Forms.TextBox
+    Friend WithEvents PanelOracleTransactionSize As System.Windows.Forms.Panel
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents CheckBoxBulkCopy As System.Windows.Forms.CheckBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents CheckBoxSqlSavePassword As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelSqlServerTransactionSize As System.Windows.Forms.Label
+    Friend WithEvents TextBoxSqlUsername As System.Windows.Forms.TextBox
+    Friend WithEvents ComboBoxSqlServerTransactionSize As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBoxSqlUserPassword As System.Windows.Forms.TextBox
+    Friend WithEvents ButtonRefresh As System.Windows.Forms.Button
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxSqlServer As System.Windows.Forms.ComboBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents RadioButtonWindowsAuthentication As System.Windows.Forms.RadioButton
+    Friend WithEvents ComboBoxSqlCatalog As System.Windows.Forms.ComboBox
+    Friend WithEvents RadioButtonSqlLogin As System.Windows.Forms.RadioButton
+    Friend WithEvents CheckBoxTruncate As System.Windows.Forms.CheckBox
+    Friend WithEvents TextBoxGazetteerViewName As System.Windows.Forms.TextBox
+    Friend WithEvents ComboBoxSpatialTables As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBoxGazetteerView As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelSpatialTable1 As System.Windows.Forms.Label
+    Friend WithEvents CheckBoxRecreateIndexes As System.Windows.Forms.CheckBox
+    Friend WithEvents LabelSpatialTable2 As System.Windows.Forms.Label
+    Friend WithEvents LabelSpatialTable3 As System.Windows.Forms.Label
+    Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
+End Class

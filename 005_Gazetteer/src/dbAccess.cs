@@ -1,0 +1,353 @@
+namespace Gazetteer
+{
+    using System;
+    using System.Collections.Generic;
+    using System.Data;
+    using System.Data.Common;
+    using System.Data.OleDb;
+    using System.Linq;
+    using System.Text;
+    using System.Text.RegularExpressions;
+
+    public class dbAccess : Database
+    {
+        public dbAccess()
+        {
+        }
+
+        public dbAccess(string DatabaseFile)
+        {
+            this.Source = DatabaseFile;
+        }
+
+        public override string DatabaseType
+        {
+            get
+            {
+                return "Microsoft Access";
+            }
+        }
+
+        internal override bool CaseSensitiveByDefault()
+        {
+            return false;
+        }
+
+        public override DbConnection Connection()
+        {
+            if (this._connection == null)
+            {
+                this.sourceAccessible = true;
+                try
+                {
+                    string connectionString = string.Format("Provider=Microsoft.ACE.OLEDB.12.0;Data Source={0};", this.Source);
+                    this._connection = new OleDbConnection(connectionString);
+                    this._connection.Open();
+                    this._connection.Close();
+                }
+                catch (Exception)
+                {
+                    try
+                    {
+                        string connectionString = string.Format("Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0};", this.Source);
+                        this._connection = new OleDbConnection(connectionString);
+                        this._connection.Open();
+                        this._connection.Close();
+                    }
+                    catch (Exception ex)
+                    {
+                        this._connection = null;
+                        this.sourceAccessible = !ex.Message.StartsWith("Cannot open database");
+                    }
+                }
+            }
+            return this._connection;
+        }
+
+        public override DataAdapter DataApapter()
+        {
+            return new OleDbDataAdapter();
+        }
+
+        public override DataTable TableList()
+        {
+            if (this.Connection().State == ConnectionState.Closed)
+            {
+                this.Connection().Open();
+            }
+            DataTable dataTable1;
+            string[] restrictions = new string[4];
+            restrictions[3] = "TABLE";
+            DataTable tablesSchema = this._connection.GetSchema("Tables", restrictions);
+            DataTable viewsSchema = this._connection.GetSchema("Tables");
+            this.Connection().Close();
+            DataTable dataTable2 = new DataTable();
+            dataTable2.Merge(tablesSchema);
+            dataTable2.Merge(viewsSchema);
+            dataTable1 = new DataTable();
+            dataTable1.Columns.Add("Owner", typeof(string));
+            dataTable1.Columns.Add("Table Name", typeof(string));
+            foreach (DataRow row in dataTable2.Rows)
+            {
+                dataTable1.Rows.Add((object)null, row.ItemArray[2].ToString());
+            }
+            return dataTable1;
+        }
+
+        public override List<GazetteerField> TableColumnsAsGazetteerFields(string schemaName, string tableName)
+        {
+            List<GazetteerField> gazetteerFieldList = new List<GazetteerField>();
+            if (this.Connection().State == ConnectionState.Closed)
+            {
+                this.Connection().Open();
+            }
+            DataTable columnsSchema = this._connection.GetSchema("Columns");
+            this.Connection().Close();
+            foreach (DataRow row in columnsSchema.Rows)
+            {
+                if (Regex.IsMatch(tableName, "^" + row.ItemArray[2].ToString() + "$", RegexOptions.IgnoreCase))
+                {
+                    GazetteerField gazetteerField = new GazetteerField(row.ItemArray[3].ToString(), dataTypeFromID((int)row.ItemArray[11]));
+                    gazetteerFieldList.Add(gazetteerField);
+                }
+            }
+            return gazetteerFieldList;
+        }
+
+        private string dataTypeFromID(int id)
+        {
+            string str = (string)null;
+            switch (id)
+            {
+                case 2:
+                    str = "Short integer";
+                    break;
+                case 3:
+                    str = "Long integer";
+                    break;
+                case 4:
+                    str = "Single";
+                    break;
+                case 5:
+                    str = "Double";
+                    break;
+                case 7:
+                    str = "Date/Time";
+                    break;
+                case 11:
+                    str = "Boolean";
+                    break;
+                case 17:
+                    str = "Auto-increment";
+                    break;
+                case 72:
+                    str = "Long integer";
+                    break;
+                case 128:
+                    str = "Long binary";
+                    break;
+                case 130:
+                    str = "Text";
+                    break;
+                case 131:
+                    str = "Exact decimal";
+                    break;
+                default:
+                    str = "unknown type";
+                    break;
+            }
+            return str;
+        }
+
+        public override string GetWhereClause(
+          Gazetteer gaz,
+          List<GazetteerSearchField> searchCriteria,
+          string searchAll,
+          string searchOption,
+          bool forceUpperCaseInDatabase)
+        {
+            string str1 = (string)null;
+            string defaultPostcodeField1 = (string)null;
+            if (gaz.PostcodeField != null && gaz.PostcodeField.IsString())
+            {
+                defaultPostcodeField1 = gaz.PostcodeField.Name;
+            }
+            StringBuilder stringBuilder = new StringBuilder("(");
+            string replacement = (string)null;
+            if (!string.IsNullOrWhiteSpace(searchAll))
+            {
+                replacement = searchAll.Replace("\"", "").Replace("'", "''");
+            }
+            bool flag1 = false;
+            int num = 0;
+            foreach (GazetteerSearchField searchCriterion in searchCriteria)
+            {
+                string str2 = replacement;
+                if (replacement == null && !string.IsNullOrWhiteSpace(searchCriterion.SearchFor))
+                {
+                    str2 = searchCriterion.SearchFor.Replace("\"", "").Replace("'", "''");
+                }
+                if (str2 != null)
+                {
+                    bool flag2 = true;
+                    if (searchCriterion.Field.IsInteger() && !Regex.IsMatch(str2, "^[0-9]+$"))
+                    {
+                        flag2 = false;
+                    }
+                    if (flag2 && searchCriterion.Field.IsDecimal())
+                    {
+                        double result = -1.0;
+                        if (!double.TryParse(str2, out result))
+                        {
+                            flag2 = false;
+                        }
+                    }
+                    if (flag2)
+                    {
+                        if (num > 0)
+                        {
+                            if (replacement == null)
+                            {
+                                stringBuilder.Append(" AND ");
+                            }
+                            else
+                            {
+                                stringBuilder.Append(" OR ");
+                            }
+                        }
+                        ++num;
+                        if (searchCriterion.Field.IsDecimal() || searchCriterion.Field.IsInteger())
+                        {
+                            stringBuilder.AppendFormat("{0} = {1}", (object)searchCriterion.Field.Name, (object)str2);
+                        }
+                        else if (searchCriterion.Field.IsString())
+                        {
+                            if (searchCriterion.Field.Name == defaultPostcodeField1)
+                            {
+                                stringBuilder.AppendFormat("{0}", (object)this.BuildPostCodeCondition(defaultPostcodeField1, str2, false));
+                                flag1 = true;
+                            }
+                            string str3 = searchOption.ToUpper().Substring(0, 4);
+                            if (!(str3 == "TERM"))
+                            {
+                                if (!(str3 == "STAR"))
+                                {
+                                    if (!(str3 == "EXAC"))
+                                    {
+                                        if (!(str3 == "PART"))
+                                        {
+                                            throw new Exception(string.Format("Unknown or Unsupported search option \"{0}\"", (object)searchOption));
+                                        }
+                                        stringBuilder.AppendFormat("{0} LIKE '%{1}%'", (object)searchCriterion.Field.Name, (object)str2);
+                                    }
+                                    else
+                                    {
+                                        stringBuilder.AppendFormat("{0} = '{1}'", (object)searchCriterion.Field.Name, (object)str2);
+                                    }
+                                }
+                                else
+                                {
+                                    stringBuilder.AppendFormat("{0} LIKE '{1}%'", (object)searchCriterion.Field.Name, (object)str2);
+                                }
+                            }
+                            else
+                            {
+                                stringBuilder.AppendFormat("{0} LIKE '%{1}'", (object)searchCriterion.Field.Name, (object)str2);
+                            }
+                            if (searchCriterion.Field.Name == defaultPostcodeField1)
+                            {
+                                stringBuilder.Append(")");
+                            }
+                        }
+                        else
+                        {
+                            throw new Exception(string.Format("Unknown or Unsupported DataType \"{0}\"", (object)searchCriterion.Field.DataType));
+                        }
+                    }
+                }
+            }
+            if (replacement != null && defaultPostcodeField1 != null && !flag1)
+            {
+                if (num > 0)
+                {
+                    stringBuilder.Append(" AND ");
+                }
+                else
+                {
+                    stringBuilder.Append(" OR ");
+                }
+                stringBuilder.Append(this.BuildPostCodeCondition(defaultPostcodeField1, replacement, false));
+            }
+            if (stringBuilder.ToString() != "(")
+            {
+                str1 = stringBuilder.ToString() + ")";
+            }
+            return str1;
+        }
+
+        internal override string BuildPostCodeCondition(
+          string defaultPostcodeField,
+          string searchFor,
+          bool UpCaseSearchTerm = false)
+        {
+            string pattern = (string)null;
+            string input = searchFor.Replace(" ", string.Empty);
+            if (input.Length <= 8 && !Regex.IsMatch(input, "[0-9]+"))
+            {
+                if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
+                {
+                    Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
+                    StringBuilder stringBuilder = new StringBuilder();
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 2), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2)));
+                    pattern = stringBuilder.ToString();
+                }
+                else if (Regex.IsMatch(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
+                {
+                    Match match = Regex.Match(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
+                    StringBuilder stringBuilder = new StringBuilder();
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 1), (object)input.Substring(match.Index + 1, input.Length - match.Index - 1)));
+                    pattern = stringBuilder.ToString();
+                }
+                else if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$"))
+                {
+                    Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$");
+                    StringBuilder stringBuilder = new StringBuilder();
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 2), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2)));
+                    pattern = stringBuilder.ToString();
+                }
+            }
+            if (pattern == null)
+            {
+                StringBuilder stringBuilder = new StringBuilder();
+                stringBuilder.Append(string.Format("{0} LIKE '{1}'", (object)defaultPostcodeField, (object)searchFor));
+                pattern = stringBuilder.ToString();
+            }
+            return pattern;
+        }
+
+        public override DataTable FindAddresses(
+          Gazetteer gaz,
+          List<GazetteerSearchField> searchCriteria,
+          string searchAll,
+          string searchOption,
+          bool forceUpperCaseInDatabase)
+        {
+            StringBuilder stringBuilder = new StringBuilder("SELECT ");
+            stringBuilder.AppendFormat("({0}/1000) AS x, ({1}/1000) AS y", (object)gaz.EastingField.Name, (object)gaz.NorthingField.Name);
+            for (int index = 0; index < gaz.ResultFields.Count; ++index)
+            {
+                if (gaz.ResultFields[index].DisplayName.Contains(" "))
+                {
+                    stringBuilder.AppendFormat(", {0} AS [{1}]", (object)gaz.ResultFields[index].Name, (object)gaz.ResultFields[index].DisplayName);
+                }
+                else
+                {
+                    stringBuilder.AppendFormat(", {0} AS {1}", (object)gaz.ResultFields[index].Name, (object)gaz.ResultFields[index].DisplayName);
+                }
+            }
+            stringBuilder.AppendFormat(" FROM {0}", (object)this.QualifiedTableName());
+            stringBuilder.Append(this.GetWhereClause(gaz, searchCriteria, searchAll, searchOption, forceUpperCaseInDatabase));
+            return this.ExecuteQuery(stringBuilder.ToString());
+        }
+    }
+}

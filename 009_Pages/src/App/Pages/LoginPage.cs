@@ -1,0 +1,72 @@
+using System.Windows;
+using System.Windows.Controls;
+
+namespace App.Pages
+{
+  public sealed partial class LoginPage : Page
+  {
+    private SettingsStore settings;
+
+    public LoginPage()
+    {
+      this.InitializeComponent();
+      this.settings = (SettingsStore) Application.Current.Properties[(object) "HistoryFile"];
+      // Each box is filled from a stored setting; the port box defaults to 5432 when nothing is
+      // saved.
+      this.UserNameBox.Text = this.settings.gs("ServerAddress", string.Empty);
+      this.HostBox.Text = this.settings.gs("PortNumber", "5432");
+      this.DatabaseBox.Text = this.settings.gs("Username", string.Empty);
+      this.PathBox.Text = this.settings.gs("Database", string.Empty);
+    }
+
+    private void BackButton_Click(object sender, RoutedEventArgs e) => this.NavigationService.GoBack();
+
+    private void ExitButton_Click(object sender, RoutedEventArgs e)
+    {
+      Application.Current.ShutdownMode = ShutdownMode.OnExplicitShutdown;
+      Application.Current.Shutdown();
+    }
+
+    private void Field_Changed(object sender, RoutedEventArgs e)
+    {
+      // Next is enabled only when all five fields, password included, are non-empty; any edit
+      // re-evaluates it.
+      if (this.UserNameBox.Text.Length > 0 && this.DatabaseBox.Text.Length > 0 && this.PathBox.Text.Length > 0 && this.HostBox.Text.Length > 0 && this.PasswordBox.Password.Length > 0)
+        this.NextButton.IsEnabled = true;
+      else
+        this.NextButton.IsEnabled = false;
+    }
+
+    private void NextButton_Click(object sender, RoutedEventArgs e)
+    {
+      DatabaseInstaller installer = new DatabaseInstaller(this.UserNameBox.Text, this.HostBox.Text, this.DatabaseBox.Text, this.PathBox.Text, this.PasswordBox.Password);
+      // A failed connection test leaves the user on this page with no message.
+      if (!installer.TestConnection())
+        return;
+      // Only the database name is saved; it is written before the objects below are created, so it
+      // persists even if that step fails.
+      this.settings.cy("Database", this.PathBox.Text);
+      LogWriter logger = (LogWriter) Application.Current.Properties[(object) "SchemaFile"];
+      // One LogWriter is shared across pages under the "SchemaFile" key; it is created here only
+      // if no page has made one yet.
+      if (logger == null)
+      {
+        logger = new LogWriter();
+        Application.Current.Properties[(object) "SchemaFile"] = (object) logger;
+      }
+      DatabaseInstaller backupDefinition = (DatabaseInstaller) Application.Current.Properties[(object) "BackupDefinition"];
+      backupDefinition.SetLogger(logger);
+      installer.SetLogger(logger);
+      // Both installers must share the logger first, so the failure text read from it below covers
+      // this call.
+      if (installer.CreateDatabaseObjects(backupDefinition.GetUserName()))
+      {
+        this.NavigationService.Navigate(new System.Uri("relationshipOptions.xaml", System.UriKind.Relative));
+      }
+      else
+      {
+        MessageBox.Show(string.Format("Error in Connection String: {0}", (object) logger.gu()), (string) Application.Current.Properties[(object) "AppName"], MessageBoxButton.OK, MessageBoxImage.Hand);
+      }
+    }
+  }
+}

@@ -1,0 +1,71 @@
+using System;
+using System.Windows;
+using System.Windows.Controls;
+using System.Windows.Navigation;
+
+namespace App.Pages
+{
+	public sealed partial class SettingsPage : Page
+	{
+		private SettingsStore cache;
+
+		public SettingsPage( )
+		{
+			this.InitializeComponent( );
+
+			this.cache = (SettingsStore)Application.Current.Properties[@"Cache"];
+			this.UserNameBox.Text = this.cache.GetValue( @"host", string.Empty );
+			this.HostBox.Text = this.cache.GetValue( @"port", @"5432" );
+			this.DomainBox.Text = this.cache.GetValue( @"username", string.Empty );
+			this.ReferenceBox.Text = this.cache.GetValue( @"database", string.Empty );
+		}
+
+		private void OnBackClick( object sender, RoutedEventArgs e )
+		{
+			// go back
+			this.NavigationService.GoBack( );
+		}
+
+		private void OnExitClick( object sender, RoutedEventArgs e )
+		{
+			// exit
+			Application.Current.ShutdownMode = ShutdownMode.OnExplicitShutdown;
+			Application.Current.Shutdown( );
+		}
+
+		private void OnFieldChanged( object sender, RoutedEventArgs e )
+		{
+			if ( this.UserNameBox.Text.Length > 0 &&
+				 this.DomainBox.Text.Length > 0 &&
+				 this.ReferenceBox.Text.Length > 0 &&
+				 this.HostBox.Text.Length > 0 &&
+				 this.PasswordInput.Password.Length > 0 )
+			{
+				this.SaveButton.IsEnabled = true;
+			}
+			else
+			{
+				this.SaveButton.IsEnabled = false;
+			}
+		}
+
+		private void OnSaveClick( object sender, RoutedEventArgs e )
+		{
+			DatabaseInstaller installer = new DatabaseInstaller( this.UserNameBox.Text, this.HostBox.Text, this.DomainBox.Text, this.ReferenceBox.Text, this.PasswordInput.Password );
+			if ( installer.TestConnection( ) )
+			{
+				// cache the values
+				Application.Current.Properties[@"options"] = installer;
+				this.cache.Write( @"host", this.UserNameBox.Text );
+				this.cache.Write( @"port", this.HostBox.Text );
+				this.cache.Write( @"username", this.DomainBox.Text );
+				this.cache.Write( @"database", this.ReferenceBox.Text );
+
+				if ( installer.VerifySchema( ) )
+					this.NavigationService.Navigate( new Uri( @"/a/s/ia.xaml", UriKind.Relative ) );
+				else
+					this.NavigationService.Navigate( new Uri( @"/a/s/I1Il.xaml", UriKind.Relative ) );
+			}
+		}
+	}
+}

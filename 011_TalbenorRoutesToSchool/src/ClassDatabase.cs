@@ -1,0 +1,61 @@
+using System;
+using System.Data.Common;
+using System.Data;
+using System.Windows.Forms;
+using Talbenor.SIS.GisLink.Library;
+
+namespace Talbenor.RoutesToSchool
+{
+    public abstract class ClassDatabase
+    {
+        #region Abstract Methods and Properties
+
+        public abstract DbDataAdapter DataAdapter();
+        public abstract bool CaseSensitive { get; }
+        public abstract DbConnection Connection { get; }
+
+        #endregion
+
+        #region Public Methods
+
+        public ClassDatabase()
+        {
+        }
+
+        /// <summary>
+        /// Runs a SELECT and returns its rows. Any failure is swallowed and gives an empty or
+        /// partly filled table, so callers cannot tell an error from no results.
+        /// </summary>
+        public DataTable RunQuery(string sqlStmt)
+        {
+            DataTable dt1 = new DataTable();
+            DbCommand myCmd = this.Connection.CreateCommand();
+            // Two minutes, allowing for slow queries against a file database.
+            myCmd.CommandTimeout = 120;
+            myCmd.CommandText = sqlStmt;
+            DbDataAdapter da = this.DataAdapter();
+            da.SelectCommand = myCmd;
+            try
+            {
+                this.Connection.Open();
+                da.Fill(dt1);
+                this.Connection.Close();
+            }
+            catch (Exception)
+            {
+
+            }
+            finally
+            {
+                // Closes the connection if Fill threw after it was opened.
+                if (this.Connection.State == ConnectionState.Open)
+                {
+                    this.Connection.Close();
+                }
+            }
+            return dt1;
+
+        }
+        #endregion
+    }
+}

@@ -1,0 +1,286 @@
+Imports Newtonsoft.Json
+Imports Talbenor.SIS.GisLink.Library
+
+Public Class FormMeasure
+    Private m_Sis As Desktop
+
+    Public Sub New(ByVal Sis As Desktop)
+
+        Me.InitializeComponent()
+
+        'init members etc.
+        m_Sis = Sis
+        ' This is cleared at construction so that a cancelled or failed measure leaves no cost
+        ' message from an earlier run.
+        Loader.RouteCostMessage = String.Empty
+
+    End Sub
+
+    Private Sub FormRouting_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+
+        RoutingHelpers.InitialiseRoutingPanel(m_Sis, RoutingCommand.MeasureSection, Me)
+
+        Dim lPhysicalDataKey As Integer = m_Sis.GetInt(4, 0, "PhysicalDataKey")
+        Dim lMaxTreeLevel As Integer = 0
+        If lPhysicalDataKey <> -1 Then lMaxTreeLevel = m_Sis.GetInt(5, lPhysicalDataKey, "RoutingTreeLevel")
+
+        ' Without a physical data key (-1) or a tree level of at least 3, the temporary overlay
+        ' option is unavailable. Unchecking it first runs its handler, which stores the false
+        ' profile value.
+        If lPhysicalDataKey = -1 Or lMaxTreeLevel < 3 Then
+            If TemporaryOverlayCheck.Checked Then TemporaryOverlayCheck.Checked = False
+            TemporaryOverlayCheck.Enabled = False
+        End If
+
+    End Sub
+
+    Private Sub FormRouting_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        ExpressionTree.Focus()
+
+    End Sub
+
+    Private Sub buttonClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CancelButton.Click
+
+        'close screen
+        Me.Close()
+
+    End Sub
+
+    Private Sub ButtonMeasure_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MeasureButton.Click
+
+        Dim dRouteMsmt As Double
+        Dim dCalibratedMsmt As Double
+        Dim iRouteOverlay As Short
+        Dim lshortNetkey As Integer
+
+        Dim strSelectedTopoExpression As String = String.Empty
+        Dim strTopoCostExpression As String
+        Dim strTMLookup As String = String.Empty
+        strTopoCostExpression = String.Empty
+        Dim strRouteCostExpression As String = String.Empty
+        Dim strMeasureCostExpression As String = String.Empty
+
+        'get any helper routine and package
+        If RoutingExpressions.GetSelectedRoutingExpression(OptionTabs, strSelectedTopoExpression, strTMLookup, strTopoCostExpression, strRouteCostExpression) = False Then
+            m_Sis.ShowUI("Error", "Invalid routing expression.")
+            Exit Sub
+        End If
+
+        If RoutingHelpers.ValidateSpatialFilter(m_Sis, ExpressionCombo, strMeasureCostExpression) = False Then Exit Sub
+
+        ' For the "Routing" tree, the overlay text must resolve to a list index. -1 means no
+        ' match.
+        If strSelectedTopoExpression = "Routing" And RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text) = -1 Then
+            m_Sis.ShowUI("Error", "You can only specify a restriction expression for the Routing tree.")
+            Exit Sub
+        End If
+
+        ' The form is hidden so the user can pick both points on the map.
+        Me.Visible = False
+
+        'set the snap type for the initial route point to none
+        With m_Sis
+            .SetStr(2, 0, "RoutePtSnapType", "None")
+            .SetInt(2, 0, "RoutePtNumeric1", 0)
+        End With
+
+        Dim xs, ys, zs As Double
+        'acquire the first point
+        While True
+            ' GetPosEx is called until it returns 3 (a point was picked) or 0 (the pick was
+            ' abandoned). Any other value asks for the point again.
+            lshortNetkey = m_Sis.GetPosEx(xs, ys, zs)
+            If lshortNetkey = 3 Then Exit While
+            ' On abandon, the snap settings are reset before closing so that later map picks are
+            ' not left snapping as route points.
+            If lshortNetkey = 0 Then
+                m_Sis.SetStr(2, 0, "RoutePtSnapType", String.Empty)
+                m_Sis.SetInt(2, 0, "RoutePtNumeric1", 0)
+                Me.Close()
+                Exit Sub
+            End If
+        End While
+
+        'set the snap type for the last route point relative to the first one
+        m_Sis.SetStr(2, 0, "RoutePtPosition", CStr(xs) & "," & CStr(ys) & "," & CStr(zs))
+        m_Sis.SetInt(2, 0, "RoutePtNumeric1", 1)
+        m_Sis.SetStr(2, 0, "RoutePtSnapType", "Min Cost Point")
+
+        Dim xe, ye, ze As Double
+        'acquire the last point
+        While True
+            lshortNetkey = m_Sis.GetPosEx(xe, ye, ze)
+            If lshortNetkey = 3 Then Exit While
+            If lshortNetkey = 0 Then
+                m_Sis.SetStr(2, 0, "RoutePtSnapType", String.Empty)
+                m_Sis.SetInt(2, 0, "RoutePtNumeric1", 0)
+                Me.Close()
+                Exit Sub
+            End If
+        End While
+
+        ' Both points are now held, so the snap settings are cleared before the search. This
+        ' applies whether the search succeeds or fails.
+        m_Sis.SetStr(2, 0, "RoutePtSnapType", String.Empty)
+        m_Sis.SetInt(2, 0, "RoutePtNumeric1", 0)
+
+        Cursor = Cursors.WaitCursor
+        ' This is read even when the internal overlay is unchecked. RemoveOverlay only uses it
+        ' when the box is checked.
+        iRouteOverlay = CShort(m_Sis.GetInt(4, 0, "RoutingOverlay"))
+        ' The internal overlay is created before FindRoute so the route can be drawn onto it. It
+        ' is removed again on "No Route Found" and on any exception, so it only survives a
+        ' successful search.
+        If InternalOverlayCheck.Checked Then
+            m_Sis.CreateInternalOverlay(RouteMsmtOverlay, iRouteOverlay)
+            m_Sis.SetInt(4, 0, "PhysicalDataKey", iRouteOverlay)
+            m_Sis.SetInt(5, iRouteOverlay, "RoutingMapNo", 0)
+            m_Sis.SetStr(5, iRouteOverlay, "RoutingMapDef", RoutingHelpers.DefaultProfileName)
+        End If
+
+        Try
+            Dim strResult As String = m_Sis.FindRoute(xs, ys, zs, xe, ye, ze, _
+                                              strTopoCostExpression, _
+                                              RoutingHelpers.BuildSegmentLabel(strSelectedTopoExpression, TemporaryOverlayCheck.Checked Or InternalOverlayCheck.Checked, _
+                                                                  RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text), strMeasureCostExpression))
+
+            If RoutingHelpers.TryReadRouteSummary(strSelectedTopoExpression, strResult, dRouteMsmt, dCalibratedMsmt) Then
+
+                'store measured distance for later dialog display
+                Loader.RouteCostMessage = RoutingHelpers.FormatMeasurement(m_Sis, strTopoCostExpression, strRouteCostExpression, dRouteMsmt, dCalibratedMsmt)
+                ' The map item attributes are written only when one of the overlay options is
+                ' checked.
+                If TemporaryOverlayCheck.Checked Or InternalOverlayCheck.Checked Then
+                    m_Sis.SetStr(0, 0, "RoutingMapDef", RoutingHelpers.DefaultProfileName)
+
+                    ' Every " @ " is removed from the title, so "a @ b" becomes "ab".
+                    m_Sis.SetStr(0, 0, "RoutingMapTitleCostType", Loader.RouteCostMessage.Replace(" @ ", String.Empty))
+
+                    'set the measured distances
+                    m_Sis.SetFlt(0, 0, "RoutingDistanceAlongPath", dRouteMsmt)
+                    m_Sis.SetFlt(0, 0, "RoutingCalibratedDistanceAlongPath", dCalibratedMsmt)
+
+                    m_Sis.UpdateItem()
+                End If
+            Else
+                Cursor = Cursors.Default
+                m_Sis.ShowUI("Error", "No Route Found")
+
+                If InternalOverlayCheck.Checked Then
+                    m_Sis.RemoveOverlay(iRouteOverlay)
+                End If
+
+            End If
+        Catch ex As Exception
+            Cursor = Cursors.Default
+            ' "GISLINKERR:" is stripped from the GisLink message, and " @ " fills the {0} prefix.
+            m_Sis.ShowUI("Error", String.Format("{0} execution failed : {1}", " @ ", ex.Message.Replace("GISLINKERR:", "")))
+
+            If InternalOverlayCheck.Checked Then
+                m_Sis.RemoveOverlay(iRouteOverlay)
+            End If
+
+        End Try
+
+        Cursor = Cursors.Default
+
+        ' These profile writes come after the Try, so they run on success, on no route and on an
+        ' exception alike. Only the earlier validation failures and abandoned picks skip them.
+        m_Sis.SetProfileStr(ProfileKeys.RoutingNetworkKey, strSelectedTopoExpression)
+        m_Sis.SetProfileStr(ProfileKeys.RoutingTURNKey, strTMLookup)
+
+        Me.Close()
+
+    End Sub
+
+    Private Sub CheckBoxCreateResultMap_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TemporaryOverlayCheck.CheckedChanged
+        Dim strSaveRouteAsItem As String = SaveRouteOnMapFalse
+        If TemporaryOverlayCheck.Checked Then
+            strSaveRouteAsItem = SaveRouteOnMapTrue
+        End If
+
+        m_Sis.SetProfileStr(ProfileKeys.CreateRouteMap, strSaveRouteAsItem)
+
+        ' The two overlay checks are mutually exclusive. Clearing the other one fires its own
+        ' handler, which writes its profile value too.
+        If TemporaryOverlayCheck.Checked Then
+            InternalOverlayCheck.Checked = False
+            m_Sis.SetProfileStr("Create Route Map Item on Overlay for Measure Point to Point", SaveRouteOnMapFalse)
+        End If
+    End Sub
+
+    Private Sub CheckBoxSaveOnMap_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InternalOverlayCheck.CheckedChanged
+
+        If InternalOverlayCheck.Checked = True Then
+            m_Sis.SetProfileStr("Create Route Map Item on Overlay for Measure Point to Point", SaveRouteOnMapTrue)
+        Else
+            m_Sis.SetProfileStr("Create Route Map Item on Overlay for Measure Point to Point", SaveRouteOnMapFalse)
+        End If
+
+        If InternalOverlayCheck.Checked Then
+            TemporaryOverlayCheck.Checked = False
+            m_Sis.GetProfileStr(ProfileKeys.CreateRouteMap, SaveRouteOnMapFalse)
+        End If
+    End Sub
+
+    Private Sub TabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OptionTabs.SelectedIndexChanged
+        ' This compares with ExpressionTab's Tag, "Routing".
+        If OptionTabs.SelectedTab.Tag = "Routing" Then ExpressionTree.Focus()
+    End Sub
+
+    Private Sub ComboBoxTopoCostExpr_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ExpressionCombo.SelectedIndexChanged
+        Dim strCostAttr As String = String.Empty
+
+        ' Index 0 is treated as no cost attribute and is stored as an empty string.
+        If ExpressionCombo.SelectedIndex > 0 Then
+            strCostAttr = ExpressionCombo.SelectedItem.ToString
+        End If
+
+        m_Sis.SetProfileStr(ProfileKeys.RouteCost, strCostAttr)
+    End Sub
+
+    Private Sub TreeView_DrawNode(ByVal sender As Object, ByVal e As DrawTreeNodeEventArgs) Handles ExpressionTree.DrawNode
+
+        'draw selected node in blue when focus lost
+        If (e.State And TreeNodeStates.Selected) <> 0 And Not ExpressionTree.Focused Then
+            e.Node.ForeColor = System.Drawing.Color.Blue
+        Else
+            e.DrawDefault = True
+        End If
+
+    End Sub
+
+    Private Sub TreeView_BeforeSelect(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles ExpressionTree.BeforeSelect
+
+        'reset forecolor of previously selected node
+        If Not IsNothing(ExpressionTree.SelectedNode) Then ExpressionTree.SelectedNode.ForeColor = System.Drawing.Color.Black
+
+        'draw selected node in blue
+        e.Node.ForeColor = System.Drawing.Color.Blue
+
+    End Sub
+
+    Private Sub ButtonRestrictionPick_Click(sender As Object, e As EventArgs) Handles PickOverlayButton.Click
+        ' Any failure, such as a pick response that cannot be parsed, leaves the text box and the
+        ' stored profile unchanged.
+        Try
+
+            Dim iTopo As Integer = RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text)
+
+            Dim strWhereClause As String = "Routing"
+            ' When the text resolves to a network index, the pick is limited to that network.
+            ' Otherwise the plain "Routing" filter is used.
+            If iTopo <> -1 Then strWhereClause = String.Format("Routing Turn Network = '{0}' ", iTopo)
+
+            Dim response As RoutingHelpers.PickResponse = JsonConvert.DeserializeObject(Of RoutingHelpers.PickResponse)(m_Sis.ShowUI("OverlayPickCommand", strWhereClause))
+
+            Dim pickedOverlay As Integer = Convert.ToInt32(response.PickedOverlay)
+
+            OverlayTextBox.Text = m_Sis.GetStr(5, pickedOverlay, "RoutingTurnNetwork")
+            m_Sis.SetProfileStr("RoutingTurnNetwork", OverlayTextBox.Text)
+        Catch
+
+        End Try
+    End Sub
+
+End Class

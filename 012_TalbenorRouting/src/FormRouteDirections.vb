@@ -1,0 +1,202 @@
+Imports Talbenor.SIS.GisLink.Library
+Imports Newtonsoft.Json
+
+''' <summary>
+''' This form enables the user to find a route and display it to the user
+''' </summary>
+''' <remarks></remarks>
+Public Class FormRouteDirections
+  Private zw As Desktop
+  ' Constructors
+  ' ============
+  Public Sub New(ByVal Sis As Desktop)
+    'This call is required by the
+    'Windows Form Designer
+    InitializeComponent()
+
+    zw = Sis
+    'Normally, we would just set this in the sub that shows the form
+    'because of the form load event is triggered first. 
+    'But this sometimes causes the SetProfile function to throw an error.
+    Loader.ShowDirections = False
+  End Sub
+  ' TreeView Code
+  ' =============
+  Private Sub OnViewDirections_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Call RoutingHelpers.InitialiseRoutingPanel(zw, RoutingCommand.RouteDirections, Me)
+  End Sub 'OnViewDirections_Load
+  Private Sub OnViewDirections_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    DirectionsTree.Focus()
+  End Sub 'OnViewDirections_Shown
+  Private Sub OnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
+    Close()
+  End Sub 'OnClose_Click
+  Private Sub OnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RouteButton.Click
+    Dim strRouteValue As String = String.Empty
+    Dim strProfile As String = String.Empty
+    Dim strCost As String = String.Empty
+    Dim strCostUnits As String = String.Empty
+    Dim strRouteExpression As String = String.Empty
+    If RoutingExpressions.GetSelectedRoutingExpression(MainTabs, strRouteValue, strProfile, strCostUnits, strCost) Then
+      If Not RoutingHelpers.ValidateSpatialFilter(zw, ExpressionCombo, strRouteExpression) Then
+        Exit Sub
+      End If
+      ' In route mode a start point is required.
+      If strRouteValue = "RouteMode" And RoutingHelpers.FindListIndexByName(zw, OverlayNameBox.Text) = -1 Then
+        ' strRouteValue is compared with the same "RouteMode" text used as the DirectionsTab tag.
+        zw.ShowUI(DesktopWindow.Error, "Start point not set!")
+        Exit Sub
+      End If
+    Else
+      zw.ShowUI(DesktopWindow.Error, "Select Routing Mode from properties list")
+      Exit Sub
+    End If
+    ' The dialog is hidden so the user can click the map for both positions.
+    Visible = False
+    Dim pos As New RoutingOverlay.SetPos
+    Dim intResult As Integer
+    zw.SetStr(2, 0, pos.Key, "Set Present Position")
+    zw.SetInt(2, 0, pos.Key_int, 0)
+    ' GetPosEx is polled until it returns 3, which accepts the point. A return of 0 cancels: the
+    ' pending position keys are cleared and the dialog closes without creating an overlay or
+    ' saving the profile. Any other value asks again.
+    Do
+      intResult = zw.GetPosEx(pos.x, pos.y, pos.text)
+      If intResult = 3 Then Exit Do
+      If intResult = 0 Then
+        zw.SetStr(2, 0, pos.Key, String.Empty)
+        zw.SetInt(2, 0, pos.Key_int, 0)
+        Close()
+        Exit Sub
+      End If
+    Loop
+    zw.SetStr(2, 0, pos.Key, pos.x & pos.Separator & pos.y & pos.Separator & pos.text)
+    zw.SetInt(2, 0, pos.Key_int, 1)
+    zw.SetStr(2, 0, pos.Key, pos.Described)
+    Do
+      intResult = zw.GetPosEx(pos.x_last, pos.y_last, pos.text_last)
+      If intResult = 3 Then Exit Do
+      If intResult = 0 Then
+        zw.SetStr(2, 0, pos.Key, String.Empty)
+        zw.SetInt(2, 0, pos.Key_int, 0)
+        Close()
+        Exit Sub
+      End If
+    Loop
+    ' Both position keys are cleared after the end point is taken, so no pick prompt stays
+    ' pending.
+    zw.SetStr(2, 0, pos.Key, String.Empty)
+    zw.SetInt(2, 0, pos.Key_int, 0)
+    Cursor = Cursors.WaitCursor
+    ' CShort throws OverflowException for values outside -32768 to 32767. This happens before the
+    ' Try block, so such a value is not caught here.
+    Dim routeRowid As Short = CShort(zw.GetInt(4, 0, Tables.RouteTable))
+    ' The overlay is created before the Try block so that both the "No route found" path and the
+    ' exception path can remove it through routeRowid.
+    zw.CreateInternalOverlay(RoutingOverlay.Name, routeRowid)
+    zw.SetInt(4, 0, OverlaySettingsKey.CurrentOverlay, routeRowid)
+    zw.SetInt(5, routeRowid, OverlaySettingsKey.IgnoreOnRead, 0)
+    zw.SetStr(5, routeRowid, OverlaySettingsKey.Tables, RoutingHelpers.DefaultProfileName)
+    Try
+      ' Call the geometry processor to plot the route path.
+      Dim mcsJSONReturned As String = zw.FindRoute(pos.x, pos.y, pos.text, pos.x_last, pos.y_last, pos.text_last, strCostUnits, RoutingHelpers.BuildSegmentLabel(strRouteValue, True, RoutingHelpers.FindListIndexByName(zw, OverlayNameBox.Text), strRouteExpression))
+      ' If there is no error then we have data to use for visualising the route.
+      Dim travelTime As Double
+      Dim travelDistance As Double
+      If RoutingHelpers.TryReadRouteSummary(strRouteValue, mcsJSONReturned, travelTime, travelDistance) Then
+        ' travelTime has been bound to the ByRef variable
+        Loader.RouteCostMessage = RoutingHelpers.FormatMeasurement(zw, strCostUnits, strCost, travelTime, travelDistance)
+        zw.SetStr(0, 0, OverlaySettingsKey.Tables, RoutingHelpers.DefaultProfileName)
+        ' We set the route directions text
+        zw.SetStr(0, 0, OverlaySettingsKey.SetData, Loader.RouteCostMessage.Replace(Chr(9), vbCrLf))
+        zw.SetFlt(0, 0, OverlaySettingsKey.RouteEstimatedTravelTime, travelTime)
+        zw.SetFlt(0, 0, OverlaySettingsKey.RouteEstimatedTravelDistance, travelDistance)
+        zw.UpdateItem()
+        ' Set the show directions boolean to true
+        Loader.ShowDirections = True
+        zw.DeselectAll()
+        zw.SelectItem()
+      Else
+        Cursor = Cursors.Default
+        zw.ShowUI(DesktopWindow.Error, "No route found")
+        zw.RemoveOverlay(routeRowid)
+      End If
+    Catch ex As Exception
+      Cursor = Cursors.Default
+      zw.ShowUI(DesktopWindow.Error, String.Format("Error calling geometry processor 6-1-0 using parameters, '{0}'", Chr(9), ex.Message.Replace(Chr(13) & Chr(10), "  ")))
+      zw.RemoveOverlay(routeRowid)
+    End Try
+    ' The mode and expression are saved after both success and failure. An early exit on
+    ' validation or a cancelled pick skips this.
+    Cursor = Cursors.Default
+    zw.SetProfileStr(Loader.ProfileSelectedRoutingMode, strRouteValue)
+    zw.SetProfileStr(Loader.ProfileLastRouteExpression, strProfile)
+    Close()
+  End Sub 'OnOK_Click
+
+  ' Sets the focus on the treeview of items
+  Private Sub tabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainTabs.SelectedIndexChanged
+    If MainTabs.SelectedTab.Tag = "RouteMode" Then
+      DirectionsTree.Focus()
+    End If
+  End Sub ' tabControl1_SelectedIndexChanged
+
+  Private Sub OnComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExpressionCombo.SelectedIndexChanged
+    Dim sRouteExpr As String = String.Empty
+    ' Index 0 is treated as no expression, so an empty string is saved.
+    If ExpressionCombo.SelectedIndex > 0 Then
+      sRouteExpr = ExpressionCombo.SelectedItem.ToString
+    End If
+    zw.SetProfileStr(Loader.ProfileLastRouteExpression, sRouteExpr)
+  End Sub ' OnComboBox_SelectedIndexChanged
+
+  ''' <summary>
+  ''' Overridden drawing procedure to show a selected node in blue for routing icons
+  ''' </summary>
+  ''' <param name="sender"></param>
+  ''' <param name="e"></param>
+  Private Sub treeRouteDirectioons_DrawNode(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawTreeNodeEventArgs) Handles DirectionsTree.DrawNode
+    ' When the tree is not focused, the selected node is given a blue fore colour. All other
+    ' states use default drawing.
+    If (e.State And TreeNodeStates.Selected) <> 0 And Not DirectionsTree.Focused Then
+      e.Node.ForeColor = Color.Blue
+    Else
+      e.DrawDefault = True
+    End If
+  End Sub
+
+  ''' <summary>
+  ''' Overridden drawing procedure to show a selected node before the selection changes
+  ''' </summary>
+  ''' <param name="sender"></param>
+  ''' <param name="e"></param>
+  Private Sub treeRouteDirectioons_nodeSelected(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles DirectionsTree.BeforeSelect
+    ' The previous node is reset to black first, so only one node is blue at a time.
+    If Not IsNothing(DirectionsTree.SelectedNode) Then DirectionsTree.SelectedNode.ForeColor = Color.Black
+    e.Node.ForeColor = Color.Blue
+  End Sub
+
+  ''' <summary>
+  ''' Lets the user pick the start location of the route
+  ''' </summary>
+  ''' <param name="sender"></param>
+  ''' <param name="e"></param>
+  Private Sub btntxtRouteDirectionsOverlapState_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PickButton.Click
+    ' Any failure is swallowed and leaves the text box unchanged. This includes an unparseable
+    ' response or a non-numeric PickedOverlay.
+    Try
+      Dim ItemID As Integer = RoutingHelpers.FindListIndexByName(zw, OverlayNameBox.Text)
+      Dim prompt As String = "QUOTE(Select the location of the start of the route.)"
+      ' A FindListIndexByName result of -1 means no item matches, so the plain prompt is kept.
+      ' Otherwise the existing item is preselected.
+      If ItemID <> -1 Then prompt = String.Format("SELECT({0})", ItemID)
+      Dim msg As String = zw.ShowUI(DesktopWindow.Pos, prompt)
+      Dim pickedItems As RoutingHelpers.PickResponse = JsonConvert.DeserializeObject(Of RoutingHelpers.PickResponse)(msg)
+      Dim TextRow As Integer = Convert.ToInt32(pickedItems.PickedOverlay)
+      OverlayNameBox.Text = zw.GetStr(5, TextRow, "Text")
+      ' The start point is saved to the profile straight away, even if OK is never clicked.
+      zw.SetProfileStr(Loader.ProfileStartPoint, OverlayNameBox.Text)
+    Catch
+    End Try
+  End Sub
+End Class 'FormRouteDirections

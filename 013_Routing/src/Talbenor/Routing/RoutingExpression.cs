@@ -1,0 +1,165 @@
+using Talbenor.SIS.GisLink.Library;
+using Newtonsoft.Json;
+using System;
+using System.IO;
+
+namespace Talbenor.Routing {
+    public class RoutingExpression {
+        // full expression name is startswith ExpressionNol and In the form of ExpressionNol\Node1\Node2\ExpName
+        public RoutingExpression() {
+        }
+
+        public string FullName { get; set; }
+        public string Description { get; set; }
+        public string Title { get; set; }
+        public string Expression { get; set; }
+        public string Nol { get; set; }
+        public string Units { get; set; }
+        public string NodeName {
+            get {
+                var i = FullName.LastIndexOf(@"\");
+                if (i == -1) {
+                    return FullName;
+                } else {
+                    if (i == 19) {
+                        // no nodes
+                        return null;
+                    } else {
+                        return FullName.Substring(20, i - 20);
+                    }                    
+                }
+            }
+            set {
+                int i=-1;
+                if (FullName != null) { 
+                    i = FullName.LastIndexOf(@"\");
+                }
+                if(i<=19) {
+                    FullName = @"Shrtname\" + value;
+                } else {
+                    FullName = @"Shrtname\" + value + FullName.Substring(20, i - 20);
+                }
+            }
+        }
+        public string ExpressionName {
+            get {
+                var i = FullName.LastIndexOf(@"\");
+                return FullName.Substring(i + 1);
+            }
+            set { 
+                // just alter the last piece of the Fullname
+                var i = FullName.LastIndexOf(@"\");
+                if (i == 19 && FullName.Length > 20) {
+                    FullName = FullName + @"\" + value;
+                } else {
+                    FullName = FullName.Substring(0, i + 1) + value;
+                }
+            }
+        }
+        public override string ToString() {
+            return ExpressionName;
+        }
+        
+        public void Save(Desktop Sis, string LocalRoutingNolName) {
+            // assumes that the expression is new - so need to check otherwise we insert a duplicate
+            // LocalRoutingNolName is the directories Local version
+            if (!FullName.StartsWith("Shrtname\\")) {
+                throw (new Exception("Expression Names must start with ShrtName"));
+            }
+            // save the nol id for later
+            string ncidTemp = Sis.GetStr(2, 0, "$ncid");
+            // now add the nol if needed - if it is not present
+            int nolId = GetNolId(Sis, LocalRoutingNolName);
+
+            // now add the data
+            ExpressionData d = new ExpressionData(NodeName +@"\" + ExpressionName + @"\", Description, Expression, Units);
+            var s = new DataContainer();
+            s.DataObject = d;
+            var j = JsonConvert.SerializeObject(s);
+            Sis.SetStr(2, 0, "$ncid", LocalRoutingNolName);
+            Sis.DefineNolObject("Routing_Expression", FullName, j);
+            Sis.NolSave(nolId);
+            // re-set the nolid as before
+            Sis.SetStr(2, 0, "$ncid", ncidTemp);
+            // reset properties
+            Nol= LocalRoutingNolName;
+        }
+
+         
+        public static void Add3rdPartyFileName(Desktop Sis, string LocalRoutingNolName, string Name3rdParty, string Filename) {
+            // For the 3rd party file names e.g. network dwg or breezometer - those expections may include a filename for that 3rd party package
+            // note these are expections not the final network dwg file name
+            // inputs example Network Builder, ExpInput, CAD\Network.dwg
+
+            if (Name3rdParty == "Breezometer" || Name3rdParty == "Network Builder") {
+                // save the nol id for later
+                string ncidTemp = Sis.GetStr(2, 0, "$ncid");
+                // now add the nol if needed - if it is not present
+                int nolId = GetNolId(Sis, LocalRoutingNolName);
+
+                // load it here so if we are only adding the 3rd party expression (not calling .save) it works
+                ExpressionData d = new ExpressionData();
+                d.Description = Name3rdParty;
+                d.Value = new ExpressionValue();
+                string FileNameOnly;
+                if (Name3rdParty == "Network Builder") {
+                    d.Value.Expression = string.Format(@"FileExists(""{0}"")", Filename.Replace(":", "::"));
+                    FileNameOnly = Common.GetFileNameFirstPartFromFullPath(Filename);
+                } else {
+                    d.Value.Expression = string.Format(@"PathExists(""{0}"")", Filename.Replace(":", "::"));
+                    FileNameOnly = Common.GetLastFolderFromPath(Filename);
+                }
+
+                // now add the data
+                var s = new DataContainer();
+                s.DataObject = d;
+                var j = JsonConvert.SerializeObject(s);
+                Sis.SetStr(2, 0, "$ncid", LocalRoutingNolName);
+                Sis.DefineNolObject("Routing_Expression", string.Format("Shrtname\\{0}_{1}", Name3rdParty, FileNameOnly), j);
+                Sis.NolSave(nolId);
+                // re-set the nolid as before
+                Sis.SetStr(2, 0, "$ncid", ncidTemp);
+            } else {
+                throw new Exception("Parameter Name3rdParty needs to match 'Network Builder' or 'Breezometer'");
+            }            
+        }
+
+        public static void Delete3rdParty(Desktop Sis, string LocalRoutingNolName, string Name3rdParty, string ExpressionName) {
+            // For the 3rd party file names e.g. network dwg or breezometer - those expections may include a network name and filename for that 3rd party package
+            // note these are expections not the final network dwg file name
+            // Example Network Builder, ExpInput, Test_Network
+            if (Name3rdParty == "Breezometer" || Name3rdParty == "Network Builder") {
+                int nolId = GetNolId(Sis, LocalRoutingNolName);
+                if (nolId >= 0) {
+                    string ExpressionTitle = string.Format("Shrtname\\{0}_{1}", Name3rdParty, ExpressionName);
+                    Sis.DeleteNolObject(nolId, "Routing_Expression", ExpressionTitle);
+                    Sis.NolSave(nolId);
+                } else {
+                    Sis.ShowUI("Nol cannot be found", "The Nol cannot be found, so nothing was deleted. Check the routing version you are working with and if that contains a Nol with 3rd party Expressions defined.");
+                }
+            } else {
+                throw new Exception("Parameter Name3rdParty needs to match 'Network Builder' or 'Breezometer'");
+            }
+        }
+        private static int GetNolId(Desktop Sis,  string RoutingNolName) {
+            // inputs are either full filename or just a nol name
+            if (string.IsNullOrWhiteSpace(RoutingNolName) || RoutingNolName.StartsWith("$")) {
+                throw new ArgumentException("No routing Nol was defined or the routing nol name defined startswith $");
+            }
+            // try to find the nol in the open nols anyway first
+            int RoutingNolId = -1;
+            for (int i = 0; i < Sis.GetNumNol(); i++) {
+                if (Sis.GetStr(8, i, "$lfile") == RoutingNolName) {
+                    RoutingNolId = i;
+                }
+            }
+            if(RoutingNolId == -1 && File.Exists(RoutingNolName)) {
+                // Now it is in nol 0 so find that and add that
+                Sis.NolInsert(RoutingNolName, 0, 0);
+                Sis.SetSystemVariable("RoutingNol", "Local" + RoutingNolName);
+                RoutingNolId = 0;
+            }
+            return RoutingNolId;
+        }
+    }
+}

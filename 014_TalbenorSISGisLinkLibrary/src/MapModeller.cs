@@ -1,0 +1,299 @@
+using System;
+namespace Talbenor.SIS.GisLink.Library {
+
+	/// <summary>
+	/// Represents a GIS Link modeller and handles requests and responses sent to and from it.
+	/// </summary>
+	public class MapModeller : MapEditor, IModeller {
+
+		/// <summary>
+		/// Construction stays internal to the library, so callers obtain a modeller from the
+		/// library rather than creating one; the callback and release mode are handed on unchanged
+		/// to MapEditor.
+		/// </summary>
+		internal MapModeller(Delegate inCallback, EReleaseMode inMode) : base(inCallback, inMode) {}
+
+		#region public methods
+		/// <summary>
+		/// Each command method packs its arguments into an object array, keeping exactly the order
+		/// of the method's parameters, and passes that array to DoExecute under the command name.
+		/// Reordering the assignments changes the order in which the values are sent.
+		/// </summary>
+		public void CreateAspectGrid(string list, double resolution) {
+			string cmd = "GisCreateAspectGrid";
+			object[] par = new object[2];
+			par[0] = (object)list;
+			par[1] = (object)resolution;
+			DoExecute(cmd, par);
+		}
+		public void CreateContourTheme(double hMajor, double hMinor) {
+			string cmd = "GisCreateContourTheme";
+			object[] par = new object[2];
+			par[0] = (object)hMajor;
+			par[1] = (object)hMinor;
+			DoExecute(cmd, par);
+		}
+		public void CreateDrapeBitmap(string name) {
+			string cmd = "GisCreateDrapeBitmap";
+			object[] par = new object[1];
+			par[0] = (object)name;
+			DoExecute(cmd, par);
+		}
+		public void CreateExtrudeTheme(string formula) {
+			string cmd = "GisCreateExtrudeTheme";
+			object[] par = new object[1];
+			par[0] = (object)formula;
+			DoExecute(cmd, par);
+		}
+		public void CreateExtrusion(double height) {
+			string cmd = "GisCreateExtrusion";
+			object[] par = new object[1];
+			par[0] = (object)height;
+			DoExecute(cmd, par);
+		}
+		/// <summary>
+		/// Commands that take no arguments still pass an empty array rather than null, so DoExecute
+		/// always receives an array.
+		/// </summary>
+		public void CreateFlowTheme() {
+			string cmd = "GisCreateFlowTheme";
+			object[] par = new object[0];
+			DoExecute(cmd, par);
+		}
+		public void CreateFormulaGrid(string formula) {
+			string cmd = "GisCreateFormulaGrid";
+			object[] par = new object[1];
+			par[0] = (object)formula;
+			DoExecute(cmd, par);
+		}
+		public void CreateGradientGrid(string list, double resolution) {
+			string cmd = "GisCreateGradientGrid";
+			object[] par = new object[2];
+			par[0] = (object)list;
+			par[1] = (object)resolution;
+			DoExecute(cmd, par);
+		}
+		public void CreateGridFromQZone() {
+			string cmd = "GisCreateGridFromQZone";
+			object[] par = new object[0];
+			DoExecute(cmd, par);
+		}
+		/// <summary>
+		/// Thirteen values go out in the same order as the parameter list, so adding, removing or
+		/// moving a parameter means renumbering every slot after it and resizing the array.
+		/// </summary>
+		public void CreateHotSpotGrid(string list, string formula, int kernel, int type, int unit2, int coincident, double bandwidth, double ox, double oy, double oz, double cx, double cy, int flags) {
+			string cmd = "GisCreateHotSpotGrid";
+			object[] par = new object[13];
+			par[0] = (object)list;
+			par[1] = (object)formula;
+			par[2] = (object)kernel;
+			par[3] = (object)type;
+			par[4] = (object)unit2;
+			par[5] = (object)coincident;
+			par[6] = (object)bandwidth;
+			par[7] = (object)ox;
+			par[8] = (object)oy;
+			par[9] = (object)oz;
+			par[10] = (object)cx;
+			par[11] = (object)cy;
+			par[12] = (object)flags;
+			DoExecute(cmd, par);
+		}
+		public void CreateQZoneFromGrid(double v1, double v2) {
+			string cmd = "GisCreateQZoneFromGrid";
+			object[] par = new object[2];
+			par[0] = (object)v1;
+			par[1] = (object)v2;
+			DoExecute(cmd, par);
+		}
+		/// <summary>
+		/// The origin and cell values sit at slots 3 to 7 here, while CreateHotSpotGrid puts them
+		/// at slots 7 to 11, so code shared between the two must not assume common positions.
+		/// </summary>
+		public void CreateScatterGrid(string list, string formula, int mode, double ox, double oy, double oz, double cx, double cy) {
+			string cmd = "GisCreateScatterGrid";
+			object[] par = new object[8];
+			par[0] = (object)list;
+			par[1] = (object)formula;
+			par[2] = (object)mode;
+			par[3] = (object)ox;
+			par[4] = (object)oy;
+			par[5] = (object)oz;
+			par[6] = (object)cx;
+			par[7] = (object)cy;
+			DoExecute(cmd, par);
+		}
+		public void CreateSlopeGrid(string list, double resolution) {
+			string cmd = "GisCreateSlopeGrid";
+			object[] par = new object[2];
+			par[0] = (object)list;
+			par[1] = (object)resolution;
+			DoExecute(cmd, par);
+		}
+		public void CreateSurface() {
+			string cmd = "GisCreateSurface";
+			object[] par = new object[0];
+			DoExecute(cmd, par);
+		}
+		/// <summary>
+		/// bClipToCurItem is an int rather than a bool, and it is passed on exactly as given with
+		/// no check on its value.
+		/// </summary>
+		public void CreateThiessen(string listOutput, string list, int bClipToCurItem) {
+			string cmd = "GisCreateThiessen";
+			object[] par = new object[3];
+			par[0] = (object)listOutput;
+			par[1] = (object)list;
+			par[2] = (object)bClipToCurItem;
+			DoExecute(cmd, par);
+		}
+		public void CreateTin(string list) {
+			string cmd = "GisCreateTin";
+			object[] par = new object[1];
+			par[0] = (object)list;
+			DoExecute(cmd, par);
+		}
+		public void CreateTinEx(string list, string formula, string aclass, int nFaces) {
+			string cmd = "GisCreateTinEx";
+			object[] par = new object[4];
+			par[0] = (object)list;
+			par[1] = (object)formula;
+			par[2] = (object)aclass;
+			par[3] = (object)nFaces;
+			DoExecute(cmd, par);
+		}
+		public void CreateTinFromGrid(double tol) {
+			string cmd = "GisCreateTinFromGrid";
+			object[] par = new object[1];
+			par[0] = (object)tol;
+			DoExecute(cmd, par);
+		}
+		public void CreateViewshed(string list, double x, double y, double z, double r, int bQZone) {
+			string cmd = "GisCreateViewshed";
+			object[] par = new object[6];
+			par[0] = (object)list;
+			par[1] = (object)x;
+			par[2] = (object)y;
+			par[3] = (object)z;
+			par[4] = (object)r;
+			par[5] = (object)bQZone;
+			DoExecute(cmd, par);
+		}
+		public void DecomposeGrid(string list) {
+			string cmd = "GisDecomposeGrid";
+			object[] par = new object[1];
+			par[0] = (object)list;
+			DoExecute(cmd, par);
+		}
+		public void Process(string cursor, string process) {
+			string cmd = "GisProcess";
+			object[] par = new object[2];
+			par[0] = (object)cursor;
+			par[1] = (object)process;
+			DoExecute(cmd, par);
+		}
+		public void SetGridItemValue(double x, double y, double z, double v) {
+			string cmd = "GisSetGridItemValue";
+			object[] par = new object[4];
+			par[0] = (object)x;
+			par[1] = (object)y;
+			par[2] = (object)z;
+			par[3] = (object)v;
+			DoExecute(cmd, par);
+		}
+		public void SnipTin(string list) {
+			string cmd = "GisSnipTin";
+			object[] par = new object[1];
+			par[0] = (object)list;
+			DoExecute(cmd, par);
+		}
+		public void SubdivideTin(int nIterations) {
+			string cmd = "GisSubdivideTin";
+			object[] par = new object[1];
+			par[0] = (object)nIterations;
+			DoExecute(cmd, par);
+		}
+		public void SwdNewWindow3D(double xEye, double yEye, double zEye, double xLook, double yLook, double zLook) {
+			string cmd = "GisSwdNewWindow3D";
+			object[] par = new object[6];
+			par[0] = (object)xEye;
+			par[1] = (object)yEye;
+			par[2] = (object)zEye;
+			par[3] = (object)xLook;
+			par[4] = (object)yLook;
+			par[5] = (object)zLook;
+			DoExecute(cmd, par);
+		}
+		public void DrapeBitmap(string name) {
+			string cmd = "GisDrapeBitmap";
+			object[] par = new object[1];
+			par[0] = (object)name;
+			DoExecute(cmd, par);
+		}
+		public void ExportEcw(string filename, int w, int h, int compression) {
+			string cmd = "GisExportEcw";
+			object[] par = new object[4];
+			par[0] = (object)filename;
+			par[1] = (object)w;
+			par[2] = (object)h;
+			par[3] = (object)compression;
+			DoExecute(cmd, par);
+		}
+		public void ExportVrml(string filename) {
+			string cmd = "GisExportVrml";
+			object[] par = new object[1];
+			par[0] = (object)filename;
+			DoExecute(cmd, par);
+		}
+		/// <summary>
+		/// bSetView0 comes first, ahead of the eye and look coordinates; this differs from
+		/// SwdNewWindow3D, which takes only the six coordinates.
+		/// </summary>
+		public void Set3DView(int bSetView0, double xEye, double yEye, double zEye, double xLook, double yLook, double zLook) {
+			string cmd = "GisSet3DView";
+			object[] par = new object[7];
+			par[0] = (object)bSetView0;
+			par[1] = (object)xEye;
+			par[2] = (object)yEye;
+			par[3] = (object)zEye;
+			par[4] = (object)xLook;
+			par[5] = (object)yLook;
+			par[6] = (object)zLook;
+			DoExecute(cmd, par);
+		}
+		/// <summary>
+		/// A request is formed by adding a type suffix to the command name, "#" here for a numeric
+		/// result, and the value returned by DoRequest is unboxed directly to double. Any other
+		/// boxed type throws InvalidCastException, even a boxed int, because unboxing needs the
+		/// exact type.
+		/// </summary>
+		public double GetGridItemValue(double x, double y, double z) {
+			string cmd = "GisGetGridItemValue";
+			object[] par = new object[3];
+			par[0] = (object)x;
+			par[1] = (object)y;
+			par[2] = (object)z;
+			double result = (double)DoRequest(cmd+"#", par);
+			return result;
+		}
+		/// <summary>
+		/// The "$" suffix asks for a string result, and the cast passes through a null value. No
+		/// parsing is done; SplitPos, declared in IManager, is the declared way to break a position
+		/// string into coordinates.
+		/// </summary>
+		public string Get3DEye() {
+			string cmd = "GisGet3DEye";
+			object[] par = new object[0];
+			string result = (string)DoRequest(cmd+"$", par);
+			return result;
+		}
+		public string Get3DLook() {
+			string cmd = "GisGet3DLook";
+			object[] par = new object[0];
+			string result = (string)DoRequest(cmd+"$", par);
+			return result;
+		}
+		#endregion
+	}
+}

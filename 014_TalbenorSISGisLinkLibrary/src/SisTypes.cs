@@ -1,0 +1,32 @@
+namespace Talbenor.SIS.GisLink.Library
+{
+    /// <summary>
+    /// Generic SisClickHandler as defined in the GisLink.Library namespace
+    /// Use this to register a click handler
+    /// </summary>
+    /// <param name="sender">The object raising the event</param>
+    /// <param name="args">Further event arguments</param>
+    public delegate void SisClickHandler(object sender, SisClickArgs args);
+
+    /// <summary>
+    /// Generic SisTriggerHandler as defined in the GisLink.Library namespace
+    /// Use this to register a trigger handler
+    /// </summary>
+    /// <param name="sender">The object raising the event</param>
+    /// <param name="args">Further event arguments</param>
+    public delegate void SisTriggerHandler(object sender, SisTriggerArgs args);
+
+    /// <summary>
+    /// Generic click handler
+    /// </summary>
+    /// <param name="inClickArgs">The click arguments</param>
+    /// <exclude />
+    internal delegate void OnClickDelegate(SisClickArgs inClickArgs);
+
+    /// <summary>
+    /// Generic object finalisation
+    /// </summary>
+    /// <param name="inProgram">The generic program object being finalised</param>
+    /// <exclude />
+    internal delegate void OnFinalConstruct(object inProgram);
+}

@@ -1,0 +1,37 @@
+namespace Talbenor.WorkloadModeller.Database
+{
+    #region Update enumeration 
+    /// <summary>
+    /// Enumeration class for update statements.
+    /// </summary>
+    public enum Update
+    {
+        /// <summary>
+        /// The Insert and Update members for the coalesced attendance table are listed separately.
+        /// Each names its own statement.
+        /// </summary>
+        AttendanceCoalesced_Insert,
+        AttendanceCoalesced_Update,
+        AttendanceResponse,
+        BaseCapacity,
+        Bases_Values,
+        Callout,
+        Incident,
+        Incidents_SpatialInclusion,
+        Incidents_LifeRiskCategory_Null,
+        Incidents_LifeRiskCategory_Value,
+        OriginalIncidentNumber,
+        /// <summary>
+        /// MO and MR match TableType members by name only. Their integer values differ between the
+        /// two enums.
+        /// </summary>
+        MO,
+        MR,
+        PrioritisationRules,
+        ShiftComment,
+        TurnoutTable,
+        VehicleIds_InResults,
+        VehicleClassResourcedBy
+    }
+    #endregion
+}

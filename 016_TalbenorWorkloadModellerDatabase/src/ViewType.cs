@@ -1,0 +1,21 @@
+namespace Talbenor.WorkloadModeller.Database
+{
+    #region ViewType enumeration
+    /// <summary>
+    /// Enumeration class for list view types that can be returned.
+    /// </summary>
+    public enum ViewType
+    {
+        All_Callouts,
+        Export,
+        PassFailOverlay,
+        PassFailCoalescedOverlay,
+        UnitUtilisationSlot,
+        /// <summary>
+        /// This is the only lower-case member. Lookups by name are case-sensitive unless the caller
+        /// chooses otherwise.
+        /// </summary>
+        internal_sql
+    }
+    #endregion
+}

@@ -1,0 +1,386 @@
+using Microsoft.CSharp.RuntimeBinder;
+using Microsoft.Office.Interop.Excel;
+using System;
+using System.Collections.Generic;
+using System.Runtime.CompilerServices;
+using System.Text;
+
+namespace WorkloadModeller
+{
+  public partial class wmWorkbook
+  {
+    /// <summary>
+    /// Writes one header row of period blocks and then advances the caller's row by one. Block 0
+    /// always exists, so periodCount 0 still writes one block, and periods 1..periodCount follow
+    /// it.
+    /// </summary>
+    private void WriteDataRow(Worksheet sheet, int periodCount, ref int row, bool showExtraColumn, bool compact)
+    {
+      // These layout numbers must match DrawRowBorders, which rebuilds the same block positions to
+      // draw the borders. Changing one without the other misaligns the borders with the headers.
+      int firstColumn = 4;
+      int firstBlockWidth = 5;
+      int blockWidth = 9;
+      if (showExtraColumn)
+        ++blockWidth;
+      // Compact mode replaces all three values, so the earlier widening of blockWidth for
+      // showExtraColumn does not apply in compact mode.
+      if (compact)
+      {
+        firstColumn = 3;
+        firstBlockWidth = 3;
+        blockWidth = 6;
+      }
+      string header = EmbeddedStringLoader.GetString(942366260);
+      if (compact)
+        header = EmbeddedStringLoader.GetString(942366272);
+      sheet.Cells[(object) row, (object) 1] = (object) EmbeddedStringLoader.GetString(942385682);
+      sheet.Cells[(object) row, (object) 2] = (object) EmbeddedStringLoader.GetString(942278031);
+      if (!compact)
+        sheet.Cells[(object) row, (object) 3] = (object) EmbeddedStringLoader.GetString(942385702);
+      for (int period = 0; period <= periodCount; ++period)
+      {
+        // Even periods, including block 0, get the shaded treatment, so the blocks alternate
+        // starting with a shaded one.
+        bool shaded = period % 2 == 0;
+        int column = firstColumn;
+        // Block 0 has its own width and later blocks share blockWidth. In full mode without the
+        // extra column, period 0 starts at column 4, period 1 at 4 + 5 = 9 and period 2 at 9 + 9 =
+        // 18. In compact mode they start at 3, 6 and 12.
+        if (period > 0)
+          column = firstColumn + firstBlockWidth + (period - 1) * blockWidth;
+        if (showExtraColumn && period > 0)
+        {
+          // The extra column is added only for periods after 0, so block 0 keeps its width of
+          // firstBlockWidth.
+          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942385682);
+          if (shaded)
+          {
+            // Each formatting call site is created once on first use and then cached in a static
+            // field. Later rows and periods reuse the binding instead of rebinding the dynamic
+            // member.
+            if (wmWorkbook.CallSiteCache2.bvb == null)
+            {
+              wmWorkbook.CallSiteCache2.bvb = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              {
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              }));
+            }
+            // Sets a member, named by the string table, on the cell just written, using the same
+            // value as every other shaded cell in the block.
+            wmWorkbook.CallSiteCache2.bvb.Target((CallSite) wmWorkbook.CallSiteCache2.bvb, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+          }
+          ++column;
+        }
+        if (!compact)
+        {
+          // In full mode, block 0 gets five columns: this one, the header, and the three that
+          // follow. Later blocks get nine, or ten with the extra column, matching blockWidth.
+          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942385717);
+          if (shaded)
+          {
+            if (wmWorkbook.CallSiteCache2.bvc == null)
+            {
+              wmWorkbook.CallSiteCache2.bvc = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              {
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              }));
+            }
+            wmWorkbook.CallSiteCache2.bvc.Target((CallSite) wmWorkbook.CallSiteCache2.bvc, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+          }
+          ++column;
+        }
+        sheet.Cells[(object) row, (object) column] = (object) header;
+        if (shaded)
+        {
+          if (wmWorkbook.CallSiteCache2.bvd == null)
+          {
+            wmWorkbook.CallSiteCache2.bvd = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            {
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+            }));
+          }
+          wmWorkbook.CallSiteCache2.bvd.Target((CallSite) wmWorkbook.CallSiteCache2.bvd, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+        }
+        // Each write is followed by a column increment, so the column advances only for cells
+        // actually written. The order of these steps is the order of the columns.
+        ++column;
+        // The columns guarded by period > 0 are left out of block 0. This is why firstBlockWidth
+        // is smaller than blockWidth.
+        if (period > 0)
+        {
+          // This header is a string-table prefix followed by the same header text as the previous
+          // column.
+          sheet.Cells[(object) row, (object) column] = (object) (EmbeddedStringLoader.GetString(942278053) + header);
+          if (shaded)
+          {
+            if (wmWorkbook.CallSiteCache2.bve == null)
+            {
+              wmWorkbook.CallSiteCache2.bve = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              {
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              }));
+            }
+            wmWorkbook.CallSiteCache2.bve.Target((CallSite) wmWorkbook.CallSiteCache2.bve, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+          }
+          ++column;
+        }
+        sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942385722);
+        if (shaded)
+        {
+          if (wmWorkbook.CallSiteCache2.bvf == null)
+          {
+            wmWorkbook.CallSiteCache2.bvf = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            {
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+            }));
+          }
+          wmWorkbook.CallSiteCache2.bvf.Target((CallSite) wmWorkbook.CallSiteCache2.bvf, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+        }
+        ++column;
+        if (period > 0)
+        {
+          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942278056);
+          if (shaded)
+          {
+            if (wmWorkbook.CallSiteCache2.bvg == null)
+            {
+              wmWorkbook.CallSiteCache2.bvg = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              {
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              }));
+            }
+            wmWorkbook.CallSiteCache2.bvg.Target((CallSite) wmWorkbook.CallSiteCache2.bvg, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+          }
+          ++column;
+        }
+        sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942359391);
+        if (shaded)
+        {
+          if (wmWorkbook.CallSiteCache2.bvh == null)
+          {
+            wmWorkbook.CallSiteCache2.bvh = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            {
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+            }));
+          }
+          wmWorkbook.CallSiteCache2.bvh.Target((CallSite) wmWorkbook.CallSiteCache2.bvh, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+        }
+        // Unlike the shading, this alignment is applied to every block, whether or not it is
+        // shaded.
+        if (wmWorkbook.CallSiteCache2.bvi == null)
+        {
+          wmWorkbook.CallSiteCache2.bvi = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+          {
+            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+          }));
+        }
+        wmWorkbook.CallSiteCache2.bvi.Target((CallSite) wmWorkbook.CallSiteCache2.bvi, sheet.Cells[(object) row, (object) column], Constants.xlCenter);
+        ++column;
+        if (period > 0)
+        {
+          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942277965);
+          if (shaded)
+          {
+            if (wmWorkbook.CallSiteCache2.bvj == null)
+            {
+              wmWorkbook.CallSiteCache2.bvj = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              {
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              }));
+            }
+            wmWorkbook.CallSiteCache2.bvj.Target((CallSite) wmWorkbook.CallSiteCache2.bvj, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+          }
+          if (wmWorkbook.CallSiteCache2.bvk == null)
+          {
+            wmWorkbook.CallSiteCache2.bvk = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            {
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+            }));
+          }
+          wmWorkbook.CallSiteCache2.bvk.Target((CallSite) wmWorkbook.CallSiteCache2.bvk, sheet.Cells[(object) row, (object) column], Constants.xlCenter);
+          ++column;
+        }
+        // Compact mode drops this column and the one after it. This leaves compact block 0 with
+        // three columns and later compact blocks with six.
+        if (!compact)
+        {
+          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942386122);
+          if (shaded)
+          {
+            if (wmWorkbook.CallSiteCache2.bvl == null)
+            {
+              wmWorkbook.CallSiteCache2.bvl = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              {
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              }));
+            }
+            wmWorkbook.CallSiteCache2.bvl.Target((CallSite) wmWorkbook.CallSiteCache2.bvl, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+          }
+          if (wmWorkbook.CallSiteCache2.bvm == null)
+          {
+            wmWorkbook.CallSiteCache2.bvm = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            {
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+            }));
+          }
+          wmWorkbook.CallSiteCache2.bvm.Target((CallSite) wmWorkbook.CallSiteCache2.bvm, sheet.Cells[(object) row, (object) column], Constants.xlCenter);
+          ++column;
+          if (period > 0)
+          {
+            sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942277970);
+            if (shaded)
+            {
+              if (wmWorkbook.CallSiteCache2.bvn == null)
+              {
+                wmWorkbook.CallSiteCache2.bvn = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+                {
+                  CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+                  CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+                }));
+              }
+              wmWorkbook.CallSiteCache2.bvn.Target((CallSite) wmWorkbook.CallSiteCache2.bvn, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+            }
+            if (wmWorkbook.CallSiteCache2.bvo == null)
+            {
+              wmWorkbook.CallSiteCache2.bvo = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              {
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              }));
+            }
+            wmWorkbook.CallSiteCache2.bvo.Target((CallSite) wmWorkbook.CallSiteCache2.bvo, sheet.Cells[(object) row, (object) column], Constants.xlCenter);
+            ++column;
+          }
+        }
+      }
+      // The row is passed by ref, so the caller's next write lands on the following row.
+      ++row;
+    }
+
+    /// <summary>
+    /// Draws a thin continuous border around each period block, covering rows firstRow through
+    /// lastRow - 1. lastRow is therefore exclusive, and a call with lastRow equal to firstRow + 1
+    /// boxes a single row.
+    /// </summary>
+    private void DrawRowBorders(Worksheet sheet, int periodCount, int firstRow, int lastRow, bool showExtraColumn, bool compact)
+    {
+      int firstColumn = 4;
+      int firstBlockWidth = 5;
+      int blockWidth = 9;
+      if (showExtraColumn)
+        ++blockWidth;
+      if (compact)
+      {
+        firstColumn = 3;
+        firstBlockWidth = 3;
+        blockWidth = 6;
+      }
+      // Block start columns are computed exactly as in WriteDataRow. This way each border encloses
+      // the header cells written there.
+      for (int period = 0; period <= periodCount; ++period)
+      {
+        int startColumn = firstColumn;
+        if (period > 0)
+          startColumn = firstColumn + firstBlockWidth + (period - 1) * blockWidth;
+        StringBuilder stringBuilder = new StringBuilder();
+        stringBuilder.Append(ModellerUtilities.ToColumnLetters(startColumn));
+        stringBuilder.Append(firstRow.ToString());
+        stringBuilder.Append(':');
+        // The closing column is startColumn plus width minus one. In full mode without the extra
+        // column, block 0 spans columns 4 to 8 and block 1 spans columns 9 to 17.
+        if (period > 0)
+          stringBuilder.Append(ModellerUtilities.ToColumnLetters(startColumn + (blockWidth - 1)));
+        else
+          stringBuilder.Append(ModellerUtilities.ToColumnLetters(startColumn + firstBlockWidth - 1));
+        // Subtracting one here makes lastRow the first row outside the border.
+        stringBuilder.Append((lastRow - 1).ToString());
+        ((_Worksheet) sheet).get_Range((object) stringBuilder.ToString(), Type.Missing).BorderAround2((object) XlLineStyle.xlContinuous, XlBorderWeight.xlThin, XlColorIndex.xlColorIndexAutomatic, Type.Missing, Type.Missing);
+      }
+    }
+
+    /// <summary>
+    /// Caps column 1 at width 20 when it is wider than that, and then sets one column per period,
+    /// from period 1 on, to the same width.
+    /// </summary>
+    private void AutoSizeColumns(Worksheet sheet, int periodCount, bool showExtraColumn)
+    {
+      // Only blockWidth is adjusted here. The column positions below use a fixed base of 8 and do
+      // not take the compact layout into account.
+      int blockWidth = 9;
+      if (showExtraColumn)
+        ++blockWidth;
+      if (wmWorkbook.ColumnCallSiteCache.cbj == null)
+      {
+        wmWorkbook.ColumnCallSiteCache.cbj = CallSite<Func<CallSite, object, int>>.Create(Binder.Convert(CSharpBinderFlags.None, typeof (int), typeof (wmWorkbook)));
+      }
+      Func<CallSite, object, int> toIntTarget = wmWorkbook.ColumnCallSiteCache.cbj.Target;
+      CallSite<Func<CallSite, object, int>> toIntSite = wmWorkbook.ColumnCallSiteCache.cbj;
+      if (wmWorkbook.ColumnCallSiteCache.cbi == null)
+      {
+        wmWorkbook.ColumnCallSiteCache.cbi = CallSite<Func<CallSite, Type, object, object>>.Create(Binder.InvokeMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942388995), (IEnumerable<Type>) null, typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+        {
+          CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.IsStaticType, (string) null),
+          CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null)
+        }));
+      }
+      Func<CallSite, Type, object, object> invokeTarget = wmWorkbook.ColumnCallSiteCache.cbi.Target;
+      CallSite<Func<CallSite, Type, object, object>> invokeSite = wmWorkbook.ColumnCallSiteCache.cbi;
+      Type convertType = typeof (Convert);
+      if (wmWorkbook.ColumnCallSiteCache.cbh == null)
+      {
+        wmWorkbook.ColumnCallSiteCache.cbh = CallSite<Func<CallSite, object, object>>.Create(Binder.GetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[1]
+        {
+          CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null)
+        }));
+      }
+      // The width is read dynamically from column 1. It passes through a Convert method whose name
+      // comes from the string table and is then bound to int, so the comparison below is done on
+      // an integer.
+      int firstColumnWidth = toIntTarget((CallSite) toIntSite, invokeTarget((CallSite) invokeSite, convertType, wmWorkbook.ColumnCallSiteCache.cbh.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbh, sheet.Columns[(object) 1, Type.Missing])));
+      // When column 1 is 20 or narrower, no column is changed at all, including the per-period
+      // ones.
+      if (firstColumnWidth > 20)
+      {
+        if (wmWorkbook.ColumnCallSiteCache.cbk == null)
+        {
+          wmWorkbook.ColumnCallSiteCache.cbk = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+          {
+            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, (string) null)
+          }));
+        }
+        wmWorkbook.ColumnCallSiteCache.cbk.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbk, sheet.Columns[(object) 1, Type.Missing], (object) 20);
+        int period = 1;
+        // With periodCount 0 this loop does not run, and only column 1 is resized.
+        for (int lastPeriod = periodCount; period <= lastPeriod; ++period)
+        {
+          // With blockWidth 9, period 1 sets column 8, period 2 sets column 17 and period 3 sets
+          // column 26. With the extra column (blockWidth 10), period 2 sets column 18 instead.
+          int column = 8 + (period - 1) * blockWidth;
+          if (wmWorkbook.ColumnCallSiteCache.cbl == null)
+          {
+            wmWorkbook.ColumnCallSiteCache.cbl = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            {
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, (string) null)
+            }));
+          }
+          wmWorkbook.ColumnCallSiteCache.cbl.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbl, sheet.Columns[(object) column, Type.Missing], (object) 20);
+        }
+      }
+    }
+  }
+}

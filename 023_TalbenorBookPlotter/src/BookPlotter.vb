@@ -1,0 +1,728 @@
+Imports Talbenor.SIS.GisLink.Library
+Imports System.Windows.Forms
+Imports System.IO
+Imports System.Text
+
+<GisLinkProgramAttribute("Book Plotter", "{""FeatureName"":""SIS|GL|BookPlotter""}")> _
+Public Class BookPlotter
+    Private ReadOnly SISAppnp As Talbenor.SIS.GisLink.Library.SisApplication
+
+    Public Shared AppDataLocal As String
+    ''' <summary>
+    ''' Shared so the forms can read the settings. It is replaced on each construction.
+    ''' </summary>
+    Public Shared gvars As BookPlotterParameters
+
+    Sub New(ByVal SISApplication As Talbenor.SIS.GisLink.Library.SisApplication)
+        SISAppnp = SISApplication
+        ' Needs SISAppnp set first, since it takes over the desktop to read the values for the
+        ' folder name.
+        setAppDataLocal()
+        Dim ribg As SisRibbonGroup = SISAppnp.RibbonGroup
+
+        ribg.Text() = ResourceStrings.GetString(-268128436)
+        ribg.Icon = Resources2.GetIcon1()
+
+
+        Dim rTrig As New SisRibbonButton(ResourceStrings.GetString(-268128417), AddressOf Trig)
+        rTrig.LargeImage = True
+        rTrig.AlwaysLargeImage = True
+        rTrig.Description = ResourceStrings.GetString(-268128401)
+        rTrig.Help = ResourceStrings.GetString(-268128417)
+        rTrig.Icon = Resources2.GetIcon1()
+
+        ribg.Controls.Add(rTrig)
+
+        Dim r_help As New SisRibbonButton(ResourceStrings.GetString(-268128509), AddressOf TG)
+        r_help.LargeImage = True
+        r_help.AlwaysLargeImage = True
+        r_help.Description = ResourceStrings.GetString(-268128494)
+        r_help.Help = ResourceStrings.GetString(-268128509)
+        r_help.Icon = Resources2.GetIcon5()
+
+        ribg.Controls.Add(r_help)
+
+        Dim r_plotText As New SisRibbonButton(ResourceStrings.GetString(-268128268), AddressOf PageParameters)
+        r_plotText.LargeImage = False
+        r_plotText.Description = ResourceStrings.GetString(-268128382)
+        r_plotText.Help = ResourceStrings.GetString(-268128268)
+        r_plotText.Icon = Resources2.GetIcon6()
+
+        ribg.Controls.Add(r_plotText)
+
+
+
+        Dim r_params As New SisRibbonButton(ResourceStrings.GetString(-268128642), AddressOf ShowOverlapStyles)
+        r_params.LargeImage = False
+        r_params.Description = ResourceStrings.GetString(-268128766)
+        r_params.Help = ResourceStrings.GetString(-268128642)
+        r_params.Icon = Resources2.GetIcon7()
+
+        ribg.Controls.Add(r_params)
+
+        Dim r_tg As New SisRibbonButton(ResourceStrings.GetString(-268128713), AddressOf PlotText)
+        r_tg.LargeImage = False
+        rTrig.AlwaysLargeImage = False
+        r_tg.Description = ResourceStrings.GetString(-268128574)
+        r_tg.Help = ResourceStrings.GetString(-268128713)
+        r_tg.Icon = Resources2.GetIcon2()
+
+        Dim r_tg2 As New SisRibbonButton(ResourceStrings.GetString(-268128713), AddressOf PlotText)
+        r_tg2.LargeImage = False
+        r_tg2.AlwaysLargeImage = False
+        r_tg2.Description = ResourceStrings.GetString(-268128574)
+        r_tg2.Help = ResourceStrings.GetString(-268128713)
+        r_tg2.Icon = Resources2.GetIcon2()
+
+        ' The first sub-item repeats the parent's caption and handler, so the parent action is
+        ' also in its drop-down list.
+        r_tg.SubItems.Add(r_tg2)
+
+        Dim r_tg3 As New SisRibbonButton(ResourceStrings.GetString(-268128537), AddressOf PageRef)
+        r_tg3.LargeImage = False
+        r_tg3.Description = ResourceStrings.GetString(-268128526)
+        r_tg3.Help = ResourceStrings.GetString(-268128947)
+        r_tg3.Icon = Resources2.GetIcon4()
+
+        r_tg.SubItems.Add(r_tg3)
+
+        Dim r_tg4 As New SisRibbonButton(ResourceStrings.GetString(-268128931), AddressOf PolygonOverlays)
+        r_tg4.LargeImage = False
+        r_tg4.Description = ResourceStrings.GetString(-268128918)
+        r_tg4.Help = ResourceStrings.GetString(-268128984)
+        r_tg4.Icon = Resources2.GetIcon3()
+
+        r_tg.SubItems.Add(r_tg4)
+
+        ribg.Controls.Add(r_tg)
+
+        ' Shown only when exactly one item is selected, and only for items passing the filter
+        ' named below.
+        Dim m_PageRef As New SisMenuItem(ResourceStrings.GetString(-268128966), AddressOf PageRef)
+        m_PageRef.Help = ResourceStrings.GetString(-268128966)
+        m_PageRef.MinStatus = 3
+        m_PageRef.MinSelection = 1
+        m_PageRef.MaxSelection = 1
+        m_PageRef.Filter = ResourceStrings.GetString(-268128817)
+        m_PageRef.Locus = String.Empty
+        m_PageRef.Class = ResourceStrings.GetString(-268128793)
+        m_PageRef.Image = Resources2.GetBitmap()
+
+        SISAppnp.ContextMenu.MenuItems.Add(m_PageRef)
+
+
+        ' Must come before setCustomParams, which clears and fills the lists on gvars.
+        gvars = New BookPlotterParameters()
+
+        ''Read all values from xml file...
+        setCustomParams()
+
+        ' Any failure here is swallowed so the plug-in still loads. The taken-over desktop is
+        ' always disposed in Finally.
+        Dim Sis As Talbenor.SIS.GisLink.Library.Desktop = Nothing
+        Try
+            Sis = SISAppnp.TakeoverDesktop()
+
+            DesktopCalls.TryCreatePropertyFilter(Sis, ResourceStrings.GetString(-268128817), ResourceStrings.GetString(-268128782))
+
+            Dim filePath As String = String.Concat(DesktopExtensions.GetExecutableDirectory(), ResourceStrings.GetString(-268128839))
+            If File.Exists(filePath) = True Then
+                Dim hasFilePath As Boolean = False
+                ' Scans the existing entries so the file is inserted only once, however often the
+                ' plug-in loads.
+                For i = 0 To Sis.GetNumNol() - 1
+                    If Sis.GetStr(8, i, ResourceStrings.GetString(-268129176)) = filePath Then hasFilePath = True
+                Next
+                If hasFilePath = False Then
+                    ' Inserted at position 0, ahead of existing entries.
+                    Sis.NolInsert(filePath, 0, -1)
+                    Sis.SetSystemVariable(ResourceStrings.GetString(-268129179), ResourceStrings.GetString(-268129269) & filePath)
+                End If
+            End If
+        Catch
+        Finally
+            If Not IsNothing(Sis) Then Sis.Dispose()
+        End Try
+    End Sub
+
+
+    Private Sub Trig(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+        ' Each early exit disposes the desktop, as the path after the dialog does.
+        If e.Desktop.GetStr(4, 0, ResourceStrings.GetString(-268129277)) <> ResourceStrings.GetString(-268129263) Then
+            e.Desktop.ShowUI(ResourceStrings.GetString(-268129243), ResourceStrings.GetString(-268129225))
+            e.Desktop.Dispose()
+            Exit Sub
+        End If
+        If e.Desktop.GetInt(4, 0, ResourceStrings.GetString(-268129033)) = 0 Then
+            e.Desktop.ShowUI(ResourceStrings.GetString(-268129243), ResourceStrings.GetString(-268129128))
+            e.Desktop.Dispose()
+            Exit Sub
+        End If
+
+        Dim fNew As New FormBookPlotter(e.Desktop, Me)
+        fNew.StartPosition = FormStartPosition.CenterScreen
+        fNew.ShowDialog()
+        e.Desktop.Dispose() 'we opened this desktop, so Dispose() it...
+    End Sub
+
+    Private Sub help(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+        MsgBox(ResourceStrings.GetString(-268129429))
+    End Sub
+    Private Sub PlotText(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+        If IsNothing(e.Desktop) Then
+            MsgBox(ResourceStrings.GetString(-268129527), MsgBoxStyle.Information, gvars.appTitle)
+            Exit Sub
+        End If
+
+        Dim sis As Talbenor.SIS.GisLink.Library.Desktop = e.Desktop
+        Dim bp_SISAppnp As New FormUserGrid(SISAppnp, sis)
+        bp_SISAppnp.StartPosition = FormStartPosition.CenterScreen
+        bp_SISAppnp.ShowDialog()
+    End Sub
+    Private Sub PageParameters(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+        If IsNothing(e.Desktop) Then
+            MsgBox(ResourceStrings.GetString(-268129332), MsgBoxStyle.Information, gvars.appTitle)
+            Exit Sub
+        End If
+
+        ' The trigger is added before the item is created, and GLPageParameterTg removes itself on
+        ' its first run, so it fires once per click.
+        SISAppnp.AddTrigger(ResourceStrings.GetString(-268129282), AddressOf GLPageParameterTg)
+
+        Dim sis As Talbenor.SIS.GisLink.Library.Desktop = e.Desktop
+        DesktopCalls.CreateGroup(sis, String.Empty)
+        ' A 0.012 by 0.012 square centred on the origin.
+        DesktopCalls.CreateRectangle(sis, -0.006, -0.006, 0.006, 0.006)
+        DesktopCalls.WriteString(sis, 0, 0, ResourceStrings.GetString(-268129384), ResourceStrings.GetString(-268129388))
+        DesktopCalls.WriteString(sis, 0, 0, ResourceStrings.GetString(-268129348), ResourceStrings.GetString(-268129718))
+        DesktopCalls.WriteInt(sis, 0, 0, ResourceStrings.GetString(-268129685), -1)
+        DesktopCalls.UpdateItem(sis)
+        sis.Dispose()
+    End Sub
+
+    Private Sub GLPageParameterTg(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+        Dim Sis As Talbenor.SIS.GisLink.Library.Desktop = SISAppnp.TakeoverDesktop()
+        DesktopCalls.DeselectAll(Sis)
+        Sis.Dispose()
+
+        ' Removal must match the handler passed to AddTrigger.
+        SISAppnp.RemoveTrigger(ResourceStrings.GetString(-268129282), AddressOf GLPageParameterTg)
+    End Sub
+    Private Sub TG(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+        If IsNothing(e.Desktop) Then
+            MsgBox(ResourceStrings.GetString(-268129332), MsgBoxStyle.Information, gvars.appTitle)
+            Exit Sub
+        End If
+        Dim bp_SIS As New FormTextAndPageNumbers(SISAppnp, e.Desktop, Me)
+        bp_SIS.StartPosition = FormStartPosition.CenterScreen
+        ' Shown non-modal, so the form stays open beside the map. It gets Me so it can call
+        ' Takeover.
+        bp_SIS.Show()
+    End Sub
+
+    Private Sub ShowOverlapStyles(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+        If IsNothing(e.Desktop) Then
+            MsgBox(ResourceStrings.GetString(-268129332), MsgBoxStyle.Information, gvars.appTitle)
+            Exit Sub
+        End If
+        Dim bp_SIS As New FormOverlapStyles(e.Desktop)
+        bp_SIS.StartPosition = FormStartPosition.CenterScreen
+        bp_SIS.ShowDialog()
+    End Sub
+
+    Private Sub PageRef(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+        If IsNothing(e.Desktop) Then
+            DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268129527), MessageBoxButtons.OK, MessageBoxIcon.Asterisk, gvars.appTitle)
+            Exit Sub
+        End If
+
+        ' Export works from the current selection. The first selected item sets the dataset that
+        ' is scanned.
+        If e.Desktop.GetNumSelEx() = 0 Then
+            DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268129668), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
+            Exit Sub
+        End If
+
+        'Export...
+        DesktopCalls.OpenSelection(e.Desktop, 0)
+        Dim datasetId As Integer = DesktopCalls.GetDatasetId(e.Desktop)
+
+        ' The evaluated value picks the export: 0 writes the grid text file, anything else writes
+        ' the sheet details file.
+        If CInt(e.Desktop.Evaluate(0, 0, ResourceStrings.GetString(-268129747))) = 0 Then
+
+            Dim sEx As String = DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268129737))
+            If sEx = String.Empty Then
+                DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268129571), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
+                Exit Sub
+            End If
+
+
+            Dim sels As Integer = DesktopCalls.ScanDataset(e.Desktop, ResourceStrings.GetString(-268129660), _
+                            datasetId, ResourceStrings.GetString(-268128817), _
+                            String.Empty)
+
+
+            ' A grid needs at least two sheets. The list is cleared only when the scan found
+            ' something to clear.
+            If sels <= 1 Then
+                DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268129648), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
+                If sels > 0 Then DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
+                Exit Sub
+            End If
+
+            Dim dX1, dY1, dZ1, dX2, dY2, dZ2 As Double
+            DesktopCalls.TrySplitExtent(e.Desktop, dX1, dY1, dZ1, dX2, dY2, dZ2, DesktopCalls.GetListExtent(e.Desktop, ResourceStrings.GetString(-268129660)))
+
+            ' sEx must hold at least four comma-separated fields: columns, rows, then the two
+            ' values written as the second header line.
+            Dim Values() As String = sEx.Split(",")
+            Dim nCols As Integer = CInt(Values(0))
+            Dim nRows As Integer = CInt(Values(1))
+            ' The array has nRows + 1 slots and slot 0 is never used, so rows stay 1-based to
+            ' match the filter values.
+            Dim nCells(nRows) As String
+
+            Dim selListName As String = ResourceStrings.GetString(-268129958)
+            Dim selTargetString As String = ResourceStrings.GetString(-268129945)
+            Dim sw As System.Text.StringBuilder
+            Dim pgNoColIdx As Integer = 0
+            Dim pageManager As List(Of pageReference) = New List(Of pageReference)
+            For i = 1 To nRows
+                sw = New System.Text.StringBuilder()
+                For j = 1 To nCols
+                    DesktopCalls.TryCreatePropertyFilter(e.Desktop, selListName, selTargetString & CStr(i) & ResourceStrings.GetString(-268129929) & CStr(j))
+                    Dim nSels As Integer = DesktopCalls.ScanList(e.Desktop, ResourceStrings.GetString(-268130020), _
+                        ResourceStrings.GetString(-268129660), selListName, String.Empty)
+
+                    ' Each grid cell must hold at most one sheet. A duplicate stops the export
+                    ' with no file written, and the scan list is cleared first.
+                    If nSels > 1 Then
+                        MsgBox(ResourceStrings.GetString(-268130005), MsgBoxStyle.Exclamation, gvars.appTitle)
+                        If sels > 0 Then DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
+                        Exit Sub
+                    ElseIf nSels = 1 Then
+                        ' Each row becomes one digit per column, 1 for a sheet and 0 for a gap.
+                        ' Four columns with only the middle two filled give "0110".
+                        sw.Append("1")
+                        ' This counter runs across the whole grid row by row and is never reset
+                        ' per row. In a 3 by 2 grid with cells (1,2) and (2,1) filled, those cells
+                        ' get 1 and 2.
+                        pgNoColIdx += 1
+                        Dim pgNo As String = DesktopCalls.GetListItemText(e.Desktop, ResourceStrings.GetString(-268130020), 0, ResourceStrings.GetString(-268129795))
+
+                        Dim pR As pageReference = New pageReference(pgNoColIdx, pgNo)
+                        pageManager.Add(pR)
+                    Else
+                        sw.Append("0")
+                    End If
+                Next
+                nCells(i) = sw.ToString
+            Next
+
+            Dim SISSave As System.Windows.Forms.SaveFileDialog = New Windows.Forms.SaveFileDialog
+            SISSave.Title = ResourceStrings.GetString(-268129920)
+            SISSave.OverwritePrompt = True
+            SISSave.Filter = ResourceStrings.GetString(-268129875)
+
+            If SISSave.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Dim TxtWriter As StreamWriter = Nothing
+                Try
+                    TxtWriter = File.CreateText(SISSave.FileName)
+                    TxtWriter.WriteLine(Values(0) & ResourceStrings.GetString(-268130228) & Values(1))
+                    TxtWriter.WriteLine(Values(2) & ResourceStrings.GetString(-268130228) & Values(3))
+                    ' The reader takes this line as the grid's left x and top y and lays boxes out
+                    ' right and down from it, so the grid's corner must be written here.
+                    TxtWriter.WriteLine(CStr(dX1) & ResourceStrings.GetString(-268130228) & CStr(dY2))
+                    For i = 1 To nRows
+                        TxtWriter.WriteLine(nCells(i))
+                    Next
+
+                    ' The page list section is written only when at least one cell held a sheet.
+                    If pageManager.Count > 0 Then
+                        TxtWriter.WriteLine(ResourceStrings.GetString(-268130236))
+                        Dim pR As pageReference
+
+                        For Each pR In pageManager
+                            TxtWriter.WriteLine(CStr(pR.pageNo) & ResourceStrings.GetString(-268130218) & pR.pageRef)
+                        Next
+                    End If
+
+                    TxtWriter.Close()
+                    DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
+                Catch ex As Exception
+                    DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268130194) & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
+                    ' The file may be left partly written. The writer is closed so the file is not
+                    ' kept locked.
+                    If Not IsNothing(TxtWriter) Then TxtWriter.Close()
+                End Try
+
+            End If
+        Else
+
+            Dim num_selDs As Integer = DesktopCalls.ScanDataset(e.Desktop, ResourceStrings.GetString(-268129660), datasetId, ResourceStrings.GetString(-268128817), String.Empty)
+
+            Dim SISSave As System.Windows.Forms.SaveFileDialog = New Windows.Forms.SaveFileDialog
+            SISSave.Title = ResourceStrings.GetString(-268130291)
+            SISSave.OverwritePrompt = True
+            SISSave.Filter = ResourceStrings.GetString(-268130258)
+
+            If SISSave.ShowDialog = Windows.Forms.DialogResult.OK Then
+                Dim TxtWriter As StreamWriter = Nothing
+                Try
+                    Dim mapscales As String = String.Empty
+                    Dim multiple_map_scales As Boolean = False
+                    TxtWriter = File.CreateText(SISSave.FileName)
+                    'write the column names
+                    TxtWriter.WriteLine(ResourceStrings.GetString(-268130100))
+                    TxtWriter.WriteLine(ResourceStrings.GetString(-268130055))
+                    TxtWriter.WriteLine(ResourceStrings.GetString(-268130158))
+
+                    ' Each scanned item is opened in turn and written as one block of fixed lines.
+                    For i As Integer = 0 To num_selDs - 1
+                        e.Desktop.OpenList(ResourceStrings.GetString(-268129660), i)
+
+                        TxtWriter.WriteLine(ResourceStrings.GetString(-268130144))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130115), DesktopCalls.ReadInt(e.Desktop, 0, 0, ResourceStrings.GetString(-268130472))))
+
+                        Dim en As String = e.Desktop.GetExtent
+                        TxtWriter.WriteLine(ResourceStrings.GetString(-268130473))
+
+                        Dim dX1, dY1, dZ1, dX2, dY2, dZ2 As Double
+                        DesktopCalls.TrySplitExtent(e.Desktop, dX1, dY1, dZ1, dX2, dY2, dZ2, en)
+
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130458), dX1))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130547), dX2))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130540), dY1))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130501), dY2))
+
+                        'the remaining attributes....
+                        TxtWriter.WriteLine(ResourceStrings.GetString(-268130366))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130350), DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130309))))
+                        ' mapscales keeps the first item's value and every block writes that
+                        ' value. A different scale on a later item only sets the warning flag.
+                        If i = 0 Then
+                            mapscales = DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130421))
+                        Else
+                            If (DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130421)) <> mapscales) Then multiple_map_scales = True
+                        End If
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130402), mapscales))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130371), DesktopCalls.ReadInt(e.Desktop, 0, 0, ResourceStrings.GetString(-268130746))))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130730), DesktopCalls.ReadInt(e.Desktop, 0, 0, ResourceStrings.GetString(-268130691))))
+
+                        TxtWriter.WriteLine(ResourceStrings.GetString(-268130804))
+                    Next
+
+                    TxtWriter.WriteLine(ResourceStrings.GetString(-268130790))
+
+                    TxtWriter.Close()
+                    DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
+
+                    If multiple_map_scales = True Then
+                        DesktopExtensions.ShowTopMostMessage(String.Format(ResourceStrings.GetString(-268130775), mapscales, ResourceStrings.GetString(-268130585)), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
+                    End If
+                Catch ex As Exception
+                    DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268130194) & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
+                    If Not IsNothing(TxtWriter) Then TxtWriter.Close()
+                End Try
+            End If
+            ' Clears the list even when the save dialog was cancelled.
+            If num_selDs > 0 Then DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
+        End If
+
+    End Sub
+
+    Private Sub PolygonOverlays(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+        If IsNothing(e.Desktop) Then
+            MsgBox(ResourceStrings.GetString(-268129527), MsgBoxStyle.Information, gvars.appTitle)
+            Exit Sub
+        End If
+
+        Dim value As String = String.Empty
+
+        Dim diologBrowseFile As New OpenFileDialog()
+        diologBrowseFile.Title = ResourceStrings.GetString(-268130576)
+        diologBrowseFile.Filter = ResourceStrings.GetString(-268130668)
+        diologBrowseFile.FilterIndex = 0
+        diologBrowseFile.Multiselect = False
+        diologBrowseFile.CheckFileExists = True
+        diologBrowseFile.FileName = String.Empty
+
+        If diologBrowseFile.ShowDialog() = DialogResult.OK Then
+            value = diologBrowseFile.FileName
+        End If
+
+        If Not (String.IsNullOrWhiteSpace(value)) Then
+            ' The name is upper-cased before the suffix test. Any other file is treated as XML.
+            If (value.ToUpper().EndsWith(ResourceStrings.GetString(-268131008))) Then
+                Dim TxtReader As StreamReader = Nothing
+                Try
+                    TxtReader = File.OpenText(value)
+                Catch ex As Exception
+                    DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268130981) & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, gvars.appTitle)
+                    Exit Sub
+                End Try
+
+                Try
+                    Dim headerLine1 As String = TxtReader.ReadLine()
+                    Dim headerLine2 As String = TxtReader.ReadLine()
+                    Dim headerLine3 As String = TxtReader.ReadLine()
+
+                    Dim arr() As String = headerLine1.Split(",")
+                    ' Header values go through CInt and Double.Parse, so a malformed header throws
+                    ' into the Catch before any overlay is created.
+                    Dim NumRows As Integer = CInt(arr(0))
+                    Dim numColumns As Integer = CInt(arr(1))
+
+                    arr = headerLine2.Split(",")
+                    Dim boxwidthInM As Double = Double.Parse(arr(0).Trim())
+                    Dim boxheightInM As Double = Double.Parse(arr(1).Trim())
+
+                    arr = headerLine3.Split(",")
+                    Dim northingx As Double = Double.Parse(arr(0).Trim)
+                    Dim northingy As Double = Double.Parse(arr(1).Trim)
+
+                    ' Skips the occupancy lines and the line after them. Every line left is read
+                    ' one per rectangle below.
+                    For i As Integer = 1 To numColumns
+                        TxtReader.ReadLine()
+                    Next
+
+                    TxtReader.ReadLine()
+                    Dim propagationSheetType As Integer = e.Desktop.GetInt(4, 0, ResourceStrings.GetString(-268129033))
+                    e.Desktop.CreateInternalOverlay(ResourceStrings.GetString(-268130946), propagationSheetType)
+                    e.Desktop.SetInt(4, 0, ResourceStrings.GetString(-268131066), propagationSheetType)
+
+                    Dim r, c As Integer
+                    Dim x1, y1 As Double
+                    For r = 0 To numColumns - 1
+                        For c = 0 To NumRows - 1
+                            ' Columns advance right from the left x and rows go down from the top
+                            ' y, one box per step. With left x 1000, top y 5000, box 200 by 300, r
+                            ' = 0 and c = 1 give a rectangle from 1200,4700 to 1400,5000.
+                            x1 = northingx + c * boxwidthInM
+                            y1 = northingy - (r + 1) * boxheightInM
+
+                            e.Desktop.CreateRectangle(x1, y1, x1 + boxwidthInM, y1 + boxheightInM)
+
+                            e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129384), ResourceStrings.GetString(-268131026))
+                            e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129348), ResourceStrings.GetString(-268131014))
+                            e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130851), r + 1)
+                            e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130836), c + 1)
+                            e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129737), String.Format(ResourceStrings.GetString(-268130821), NumRows, numColumns, boxwidthInM, boxheightInM))
+
+                            ' Each rectangle takes the next line and uses only the text between
+                            ' the first and second "=". Once the file runs out, ReadLine returns
+                            ' Nothing and Split throws, so import stops in the Catch below and the
+                            ' rectangles already made stay.
+                            arr = TxtReader.ReadLine().Split("=")
+                            If ((arr.GetUpperBound(0) > 0) AndAlso (Not (String.IsNullOrWhiteSpace(arr(1))))) Then
+                                e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129795), arr(1))
+                            End If
+
+                            e.Desktop.UpdateItem()
+                        Next
+                    Next
+
+                Catch ex As Exception
+                    DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268130981) & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, gvars.appTitle)
+                Finally
+                    ' Runs on both success and failure. The reader is only reached once the open
+                    ' above succeeded.
+                    TxtReader.Close()
+                End Try
+            Else
+                Dim propagationSheetType As Integer = e.Desktop.GetInt(4, 0, ResourceStrings.GetString(-268129033))
+                ' The overlay is created before the XML is loaded, so a file that fails to load
+                ' still leaves an empty overlay.
+                e.Desktop.CreateInternalOverlay(ResourceStrings.GetString(-268130943), propagationSheetType)
+                e.Desktop.SetInt(4, 0, ResourceStrings.GetString(-268131066), propagationSheetType)
+
+                Dim dom As New System.Xml.XmlDocument()
+                Try
+                    dom.Load(value)
+                    Dim pageNodes As System.Xml.XmlNodeList = dom.DocumentElement.SelectNodes(ResourceStrings.GetString(-268130923))
+
+                    For Each rootNode As System.Xml.XmlNode In pageNodes
+                        Dim pageNoNode As System.Xml.XmlNode = Nothing
+                        Dim pageNo As String = ResourceStrings.GetString(-268130905)
+                        pageNoNode = rootNode.SelectSingleNode(ResourceStrings.GetString(-268130881))
+                        If Not (IsNothing(pageNoNode)) Then
+                            pageNo = pageNoNode.InnerText
+                        End If
+
+                        ' These nodes are required. A missing one makes SelectSingleNode return
+                        ' Nothing, InnerText throws, and the import stops at this page.
+                        Dim lce As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131252)).InnerText
+                        Dim lee As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131240)).InnerText
+                        Dim lpre As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131241)).InnerText
+                        Dim lpe As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131229)).InnerText
+
+                        Dim llx As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131202)).InnerText
+                        Dim urx As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131328)).InnerText
+                        Dim lly As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131310)).InnerText
+                        Dim ury As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131292)).InnerText
+
+                        Dim llxValue, llyValue, urxValue, uryValue As Double
+
+                        ' And, not AndAlso, so all four parses run. A page with any unparsable
+                        ' corner is skipped without a rectangle.
+                        If (Double.TryParse(llx, llxValue) And Double.TryParse(lly, llyValue) And Double.TryParse(urx, urxValue) And Double.TryParse(ury, uryValue)) Then
+                            e.Desktop.CreateRectangle(llxValue, llyValue, urxValue, uryValue)
+
+                            e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129384), ResourceStrings.GetString(-268131026))
+                            e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129348), ResourceStrings.GetString(-268131274))
+
+                            If (Not String.IsNullOrWhiteSpace(pageNo)) Then
+                                ' CInt throws on a non-numeric page number, which also ends the
+                                ' import through the Catch below.
+                                e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130472), CInt(pageNo))
+                            End If
+
+                            If (Not String.IsNullOrWhiteSpace(lpe)) Then
+                                e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130691), CInt(lpe))
+                            End If
+
+                            If (Not String.IsNullOrWhiteSpace(lpre)) Then
+                                e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130746), CInt(lpre))
+                            End If
+
+                            If (Not String.IsNullOrWhiteSpace(lce)) Then
+                                e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268130309), lce)
+                            End If
+
+                            If (Not String.IsNullOrWhiteSpace(lee)) Then
+                                e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268130421), lee)
+                            End If
+
+                            e.Desktop.UpdateItem()
+                        End If
+                    Next
+                Catch ex As Exception
+                    DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268130981) & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, gvars.appTitle)
+                End Try
+            End If
+        End If
+    End Sub
+
+    Private Sub setCustomParams()
+        Dim customParams As String = String.Concat(DesktopExtensions.GetExecutableDirectory(), ResourceStrings.GetString(-268131134))
+
+        If File.Exists(customParams) Then
+            ' Scale and overlap lists are cleared only when the file exists, so without it the
+            ' defaults from BookPlotterParameters stay. pdfDpiValues is not cleared, so file
+            ' values are added to whatever it already holds.
+            gvars.scaleValues.Clear()
+            gvars.overlapValues.Clear()
+
+            Dim doc As New System.Xml.XmlDocument()
+            Try
+                doc.Load(customParams)
+                traverseXmlTree(doc, ResourceStrings.GetString(-268131100))
+            Catch
+                ' A load or parse failure is silent. Lists cleared above stay empty, or stay
+                ' partly filled if a CInt failed partway through.
+                Exit Sub
+            End Try
+        End If
+    End Sub
+
+    Private Sub traverseXmlTree(ByVal node As System.Xml.XmlNode, ByVal nodeTofind As String)
+        If (node.NodeType = Xml.XmlNodeType.Element) Then
+
+            ' The first attribute's name must equal both nodeTofind and the fixed name, and
+            ' attribute order matters. The first attribute's value picks the setting and the
+            ' second holds its value.
+            If (node.Name = ResourceStrings.GetString(-268131074) AndAlso node.Attributes.Count >= 2 AndAlso node.Attributes(0).Name = nodeTofind AndAlso node.Attributes(0).Name = ResourceStrings.GetString(-268131100)) Then
+
+                Dim paramName As String = node.Attributes(0).Value
+                Dim paramValue As String = node.Attributes(1).Value
+
+                Select Case paramName
+
+                    Case Is = ResourceStrings.GetString(-268131192)
+                        'scale parameter
+                        If paramValue <> String.Empty Then
+                            ' CInt throws on a non-integer value, and the caller's Catch ends the
+                            ' whole read at that point.
+                            gvars.scaleValues.Add(CInt(paramValue))
+                        End If
+                    Case Is = ResourceStrings.GetString(-268131196)
+                        '' overlap
+                        If paramValue <> String.Empty Then
+                            gvars.overlapValues.Add(CInt(paramValue))
+                        End If
+                    Case Is = ResourceStrings.GetString(-268131182)
+                        '' pdf dpi
+                        If paramValue <> String.Empty Then
+                            gvars.pdfDpiValues.Add(CInt(paramValue))
+                        End If
+                    Case Is = ResourceStrings.GetString(-268131153)
+                        If paramValue <> String.Empty Then
+                            gvars.styleFoldersToIgnoreBrush = paramValue
+                        End If
+                    Case Is = ResourceStrings.GetString(-268131512)
+                        If paramValue <> String.Empty Then
+                            gvars.styleFoldersToIgnorePen = paramValue
+                        End If
+                End Select
+            End If
+        End If
+
+        Dim Child As System.Xml.XmlNode
+        Child = node.FirstChild
+        ' Depth-first walk, so matching elements are found at any depth and in document order.
+        While Not (Child Is Nothing)
+            traverseXmlTree(Child, nodeTofind)
+            Child = Child.NextSibling
+        End While
+    End Sub
+
+#Region "Public functions"
+    ''' <summary>
+    ''' ByRef, so the caller's variable is swapped for a fresh desktop after the old one is
+    ''' disposed.
+    ''' </summary>
+    Public Sub Takeover(ByRef Sis As Talbenor.SIS.GisLink.Library.Desktop)
+        Sis.Dispose()
+        Sis = SISAppnp.TakeoverDesktop()
+    End Sub
+#End Region
+
+    Private Sub SisCreateGridRectangle(ByVal Sis As Talbenor.SIS.GisLink.Library.Desktop, _
+                                        ByVal overlayname As String, ByVal extent As String)
+        Dim propagationSheetType As Integer = Sis.GetInt(4, 0, ResourceStrings.GetString(-268129033))
+        Sis.CreateInternalOverlay(overlayname, propagationSheetType)
+        Sis.SetInt(4, 0, ResourceStrings.GetString(-268131066), propagationSheetType)
+
+
+        Dim dX1, dY1, dZ1, dX2, dY2, dZ2 As Double
+        ' Z values are split out but not used. The rectangle is drawn flat from the two corners.
+        Sis.SplitExtent(dX1, dY1, dZ1, dX2, dY2, dZ2, extent)
+
+        Sis.CreateRectangle(dX1, dY1, dX2, dY2)
+
+    End Sub
+
+    Private Sub setAppDataLocal()
+        Dim sis_tmp As Talbenor.SIS.GisLink.Library.Desktop = Nothing
+        Try
+            sis_tmp = SISAppnp.TakeoverDesktop()
+            Dim histVerDt As Integer = sis_tmp.GetInt(2, 0, ResourceStrings.GetString(-268131489))
+            Dim histVerDtb As Integer = sis_tmp.GetInt(2, 0, ResourceStrings.GetString(-268131484))
+            ' The folder name depends on the two values read above, so it differs between product
+            ' versions.
+            AppDataLocal = String.Format(ResourceStrings.GetString(-268131575), Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), histVerDt, histVerDtb)
+
+            ''only if it doesnt exist....
+            IO.Directory.CreateDirectory(AppDataLocal)
+        Catch ex As Exception
+            ' On failure AppDataLocal may stay unset, and the plug-in goes on loading after the
+            ' message.
+            MessageBox.Show(ex.Message, ResourceStrings.GetString(-268131536), MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Not IsNothing(sis_tmp) Then sis_tmp.Dispose()
+        End Try
+    End Sub
+
+End Class

@@ -1,0 +1,803 @@
+Imports AeroWizard
+
+Partial Public Class FormBookPlotter
+    Inherits System.Windows.Forms.Form
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormBookPlotter))
+        Me.WizardControl1 = New AeroWizard.WizardControl()
+        Me.WizardPageSelectData = New AeroWizard.WizardPage()
+        Me.GroupBoxBackground = New System.Windows.Forms.GroupBox()
+        Me.PlotLabel = New System.Windows.Forms.Label()
+        Me.CopiesBox = New System.Windows.Forms.NumericUpDown()
+        Me.PortraitOption = New System.Windows.Forms.RadioButton()
+        Me.LandscapeOption = New System.Windows.Forms.RadioButton()
+        Me.SizeOption = New System.Windows.Forms.RadioButton()
+        Me.ColourCheck = New System.Windows.Forms.CheckBox()
+        Me.FrameCheck = New System.Windows.Forms.CheckBox()
+        Me.BrowseButton = New System.Windows.Forms.Button()
+        Me.PathBox = New System.Windows.Forms.TextBox()
+        Me.A4Option = New System.Windows.Forms.RadioButton()
+        Me.A3Option = New System.Windows.Forms.RadioButton()
+        Me.A2Option = New System.Windows.Forms.RadioButton()
+        Me.RadioButtonPrintAsWMF = New System.Windows.Forms.RadioButton()
+        Me.PrintPage = New AeroWizard.WizardPage()
+        Me.PaperRadio = New System.Windows.Forms.RadioButton()
+        Me.ScaleRadio = New System.Windows.Forms.RadioButton()
+        Me.OptionsGroup = New System.Windows.Forms.GroupBox()
+        Me.ScaleBox = New System.Windows.Forms.TextBox()
+        Me.MarginGroup = New System.Windows.Forms.GroupBox()
+        Me.PrinterCombo = New System.Windows.Forms.ComboBox()
+        Me.ListViewLayouts = New System.Windows.Forms.ListView()
+        Me.LayerNameColumn = CType(New System.Windows.Forms.ColumnHeader(),System.Windows.Forms.ColumnHeader)
+        Me.PreviewPage = New AeroWizard.WizardPage()
+        Me.LayerLabel = New System.Windows.Forms.Label()
+        Me.RadioButtonByRanges = New System.Windows.Forms.RadioButton()
+        Me.VisibleLayersOption = New System.Windows.Forms.RadioButton()
+        Me.SelectedLayerList = New System.Windows.Forms.ListView()
+        Me.SelectedNameColumn = CType(New System.Windows.Forms.ColumnHeader(),System.Windows.Forms.ColumnHeader)
+        Me.SetupPage = New AeroWizard.WizardPage()
+        Me.SelectedLabel = New System.Windows.Forms.Label()
+        Me.HeaderLabel = New System.Windows.Forms.Label()
+        Me.FooterLabel = New System.Windows.Forms.Label()
+        Me.TitleLabel = New System.Windows.Forms.Label()
+        Me.ShowTitleCheck = New System.Windows.Forms.CheckBox()
+        Me.ShowLegendCheck = New System.Windows.Forms.CheckBox()
+        Me.LegendLabel = New System.Windows.Forms.Label()
+        Me.PaperSizeCombo = New System.Windows.Forms.ComboBox()
+        Me.PaperSizeLabel = New System.Windows.Forms.Label()
+        Me.OrientationCombo = New System.Windows.Forms.ComboBox()
+        Me.ScaleLabel = New System.Windows.Forms.Label()
+        Me.QualityCombo = New System.Windows.Forms.ComboBox()
+        Me.QualityLabel = New System.Windows.Forms.Label()
+        Me.PreviewButton = New System.Windows.Forms.Button()
+        Me.ReviewPage = New AeroWizard.WizardPage()
+        Me.MonochromeCheck = New System.Windows.Forms.CheckBox()
+        Me.NoteLabel = New System.Windows.Forms.Label()
+        Me.CaptionLabel = New System.Windows.Forms.Label()
+        Me.LeftMarginBox = New System.Windows.Forms.TextBox()
+        Me.RightMarginBox = New System.Windows.Forms.TextBox()
+        Me.CentreCheck = New System.Windows.Forms.CheckBox()
+        Me.FitToPageCheck = New System.Windows.Forms.CheckBox()
+        Me.GetGridFileLabel = New System.Windows.Forms.Label()
+        Me.GetSchemaCombo = New System.Windows.Forms.ComboBox()
+        Me.GetSchemaLabel = New System.Windows.Forms.Label()
+        Me.GetBrowseButton = New System.Windows.Forms.Button()
+        Me.GetGridFileTextBox = New System.Windows.Forms.TextBox()
+        Me.GetExtentLabel = New System.Windows.Forms.Label()
+        Me.GetOverlaysButton = New System.Windows.Forms.Button()
+        Me.GetKeyMapTextBox = New System.Windows.Forms.TextBox()
+        Me.GetKeyMapLabel = New System.Windows.Forms.Label()
+        Me.GetAlignButton = New System.Windows.Forms.Button()
+        Me.GetPrecisionTextBox = New System.Windows.Forms.TextBox()
+        Me.GetSphericalCheck = New System.Windows.Forms.CheckBox()
+        Me.GetOverlayAllCheck = New System.Windows.Forms.CheckBox()
+        Me.GetOverlaySelectedCheck = New System.Windows.Forms.CheckBox()
+        Me.FinishPage = New AeroWizard.WizardPage()
+        Me.GetOverlayButton = New System.Windows.Forms.Button()
+        Me.GetOverlayLabel = New System.Windows.Forms.Label()
+        Me.GetDataLabel = New System.Windows.Forms.Label()
+        Me.GetProgressBar = New System.Windows.Forms.ProgressBar()
+        Me.GetOverlayGrid = New System.Windows.Forms.DataGridView()
+        Me.GetNameColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.SetValueColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.GetTitleLabel = New System.Windows.Forms.Label()
+        Me.GetFooterLabel = New System.Windows.Forms.Label()
+        CType(Me.WizardControl1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.WizardPageSelectData.SuspendLayout()
+        Me.GroupBoxBackground.SuspendLayout()
+        CType(Me.CopiesBox, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PrintPage.SuspendLayout()
+        Me.OptionsGroup.SuspendLayout()
+        Me.MarginGroup.SuspendLayout()
+        Me.PreviewPage.SuspendLayout()
+        Me.SetupPage.SuspendLayout()
+        Me.ReviewPage.SuspendLayout()
+        Me.FinishPage.SuspendLayout()
+        CType(Me.GetOverlayGrid, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        'WizardControl1
+        Me.WizardControl1.Location = New System.Drawing.Point(0, 0)
+        Me.WizardControl1.Name = "WizardControl1"
+        Me.WizardControl1.Pages.Add(Me.WizardPageSelectData)
+        Me.WizardControl1.Pages.Add(Me.PrintPage)
+        Me.WizardControl1.Pages.Add(Me.PreviewPage)
+        Me.WizardControl1.Pages.Add(Me.SetupPage)
+        Me.WizardControl1.Pages.Add(Me.ReviewPage)
+        Me.WizardControl1.Pages.Add(Me.FinishPage)
+        Me.WizardControl1.Size = New System.Drawing.Size(444, 491)
+        Me.WizardControl1.TabIndex = 0
+        Me.WizardControl1.Title = "Wizard Title"
+        Me.WizardControl1.TitleIcon = CType(resources.GetObject("WizardControl1.TitleIcon"),System.Drawing.Icon)
+        'WizardPageSelectData
+        Me.WizardPageSelectData.Controls.Add(Me.GroupBoxBackground)
+        Me.WizardPageSelectData.Controls.Add(Me.ColourCheck)
+        Me.WizardPageSelectData.Controls.Add(Me.FrameCheck)
+        Me.WizardPageSelectData.Controls.Add(Me.BrowseButton)
+        Me.WizardPageSelectData.Controls.Add(Me.PathBox)
+        Me.WizardPageSelectData.Controls.Add(Me.A4Option)
+        Me.WizardPageSelectData.Controls.Add(Me.A3Option)
+        Me.WizardPageSelectData.Controls.Add(Me.A2Option)
+        Me.WizardPageSelectData.Controls.Add(Me.RadioButtonPrintAsWMF)
+        Me.WizardPageSelectData.Name = "WizardPageSelectData"
+        Me.WizardPageSelectData.Size = New System.Drawing.Size(397, 337)
+        Me.WizardPageSelectData.TabIndex = 0
+        Me.WizardPageSelectData.Text = "Print Settings"
+        'GroupBoxBackground
+        Me.GroupBoxBackground.Controls.Add(Me.PlotLabel)
+        Me.GroupBoxBackground.Controls.Add(Me.CopiesBox)
+        Me.GroupBoxBackground.Controls.Add(Me.PortraitOption)
+        Me.GroupBoxBackground.Controls.Add(Me.LandscapeOption)
+        Me.GroupBoxBackground.Controls.Add(Me.SizeOption)
+        Me.GroupBoxBackground.Location = New System.Drawing.Point(25, 206)
+        Me.GroupBoxBackground.Name = "GroupBoxBackground"
+        Me.GroupBoxBackground.Size = New System.Drawing.Size(268, 95)
+        Me.GroupBoxBackground.TabIndex = 17
+        Me.GroupBoxBackground.TabStop = False
+        Me.GroupBoxBackground.Text = "Background"
+        'PlotLabel
+        Me.PlotLabel.AutoSize = True
+        Me.PlotLabel.Location = New System.Drawing.Point(94, 67)
+        Me.PlotLabel.Name = "PlotLabel"
+        Me.PlotLabel.Size = New System.Drawing.Size(62, 15)
+        Me.PlotLabel.TabIndex = 4
+        Me.PlotLabel.Text = "(0-255): "
+        'CopiesBox
+        Me.CopiesBox.Location = New System.Drawing.Point(160, 65)
+        Me.CopiesBox.Maximum = New Decimal(New Integer() {255, 0, 0, 0})
+        Me.CopiesBox.Name = "CopiesBox"
+        Me.CopiesBox.Size = New System.Drawing.Size(43, 23)
+        Me.CopiesBox.TabIndex = 3
+        'PortraitOption
+        Me.PortraitOption.AutoSize = True
+        Me.PortraitOption.Location = New System.Drawing.Point(6, 65)
+        Me.PortraitOption.Name = "PortraitOption"
+        Me.PortraitOption.Size = New System.Drawing.Size(84, 19)
+        Me.PortraitOption.TabIndex = 2
+        Me.PortraitOption.TabStop = True
+        Me.PortraitOption.Text = "Color Key: "
+        Me.PortraitOption.UseVisualStyleBackColor = True
+        'LandscapeOption
+        Me.LandscapeOption.AutoSize = True
+        Me.LandscapeOption.Location = New System.Drawing.Point(6, 42)
+        Me.LandscapeOption.Name = "LandscapeOption"
+        Me.LandscapeOption.Size = New System.Drawing.Size(137, 19)
+        Me.LandscapeOption.TabIndex = 1
+        Me.LandscapeOption.TabStop = True
+        Me.LandscapeOption.Text = "Transparent Image"
+        Me.LandscapeOption.UseVisualStyleBackColor = True
+        'SizeOption
+        Me.SizeOption.AutoSize = True
+        Me.SizeOption.Location = New System.Drawing.Point(6, 19)
+        Me.SizeOption.Name = "SizeOption"
+        Me.SizeOption.Size = New System.Drawing.Size(94, 19)
+        Me.SizeOption.TabIndex = 0
+        Me.SizeOption.TabStop = True
+        Me.SizeOption.Text = "Print Fronted"
+        Me.SizeOption.UseVisualStyleBackColor = True
+        'ColourCheck
+        Me.ColourCheck.AutoSize = True
+        Me.ColourCheck.Location = New System.Drawing.Point(25, 183)
+        Me.ColourCheck.Name = "ColourCheck"
+        Me.ColourCheck.Size = New System.Drawing.Size(152, 19)
+        Me.ColourCheck.TabIndex = 16
+        Me.ColourCheck.Text = "Print with Background"
+        Me.ColourCheck.UseVisualStyleBackColor = True
+        'FrameCheck
+        Me.FrameCheck.AutoSize = True
+        Me.FrameCheck.Location = New System.Drawing.Point(25, 124)
+        Me.FrameCheck.Name = "FrameCheck"
+        Me.FrameCheck.Size = New System.Drawing.Size(200, 19)
+        Me.FrameCheck.TabIndex = 15
+        Me.FrameCheck.Text = "Print Entire Layout (Rasters Only)"
+        Me.FrameCheck.UseVisualStyleBackColor = True
+        'BrowseButton
+        Me.BrowseButton.Location = New System.Drawing.Point(296, 97)
+        Me.BrowseButton.Name = "BrowseButton"
+        Me.BrowseButton.Size = New System.Drawing.Size(30, 25)
+        Me.BrowseButton.TabIndex = 14
+        Me.BrowseButton.Text = "..."
+        Me.BrowseButton.UseVisualStyleBackColor = True
+        'PathBox
+        Me.PathBox.Location = New System.Drawing.Point(25, 98)
+        Me.PathBox.Name = "PathBox"
+        Me.PathBox.ReadOnly = True
+        Me.PathBox.Size = New System.Drawing.Size(265, 23)
+        Me.PathBox.TabIndex = 13
+        'A4Option
+        Me.A4Option.AutoSize = True
+        Me.A4Option.Location = New System.Drawing.Point(3, 160)
+        Me.A4Option.Name = "A4Option"
+        Me.A4Option.Size = New System.Drawing.Size(98, 19)
+        Me.A4Option.TabIndex = 12
+        Me.A4Option.TabStop = True
+        Me.A4Option.Text = "Select Printer"
+        Me.A4Option.UseVisualStyleBackColor = True
+        'A3Option
+        Me.A3Option.AutoSize = True
+        Me.A3Option.Location = New System.Drawing.Point(3, 75)
+        Me.A3Option.Name = "A3Option"
+        Me.A3Option.Size = New System.Drawing.Size(118, 19)
+        Me.A3Option.TabIndex = 11
+        Me.A3Option.TabStop = True
+        Me.A3Option.Text = "Printer File (PRN)"
+        Me.A3Option.UseVisualStyleBackColor = True
+        'A2Option
+        Me.A2Option.AutoSize = True
+        Me.A2Option.Location = New System.Drawing.Point(3, 39)
+        Me.A2Option.Name = "A2Option"
+        Me.A2Option.Size = New System.Drawing.Size(159, 19)
+        Me.A2Option.TabIndex = 10
+        Me.A2Option.TabStop = True
+        Me.A2Option.Text = "Printing to PDF Format"
+        Me.A2Option.UseVisualStyleBackColor = True
+        'RadioButtonPrintAsWMF
+        Me.RadioButtonPrintAsWMF.AutoSize = True
+        Me.RadioButtonPrintAsWMF.Location = New System.Drawing.Point(3, 3)
+        Me.RadioButtonPrintAsWMF.Name = "RadioButtonPrintAsWMF"
+        Me.RadioButtonPrintAsWMF.Size = New System.Drawing.Size(143, 19)
+        Me.RadioButtonPrintAsWMF.TabIndex = 9
+        Me.RadioButtonPrintAsWMF.TabStop = True
+        Me.RadioButtonPrintAsWMF.Text = "Print as WMF Format"
+        Me.RadioButtonPrintAsWMF.UseVisualStyleBackColor = True
+        'PrintPage
+        Me.PrintPage.Controls.Add(Me.PaperRadio)
+        Me.PrintPage.Controls.Add(Me.ScaleRadio)
+        Me.PrintPage.Controls.Add(Me.OptionsGroup)
+        Me.PrintPage.Controls.Add(Me.MarginGroup)
+        Me.PrintPage.Controls.Add(Me.ListViewLayouts)
+        Me.PrintPage.Name = "PrintPage"
+        Me.PrintPage.NextPage = Me.SetupPage
+        Me.PrintPage.Size = New System.Drawing.Size(397, 337)
+        Me.PrintPage.TabIndex = 1
+        Me.PrintPage.Text = "Select Layouts"
+        'PaperRadio
+        Me.PaperRadio.AutoSize = True
+        Me.PaperRadio.Location = New System.Drawing.Point(22, 29)
+        Me.PaperRadio.Name = "PaperRadio"
+        Me.PaperRadio.Size = New System.Drawing.Size(305, 19)
+        Me.PaperRadio.TabIndex = 13
+        Me.PaperRadio.TabStop = True
+        Me.PaperRadio.Text = "Iterate All Layouts in Group on the Publisher's Layout"
+        Me.PaperRadio.UseVisualStyleBackColor = True
+        'ScaleRadio
+        Me.ScaleRadio.AutoSize = True
+        Me.ScaleRadio.Location = New System.Drawing.Point(22, 5)
+        Me.ScaleRadio.Name = "ScaleRadio"
+        Me.ScaleRadio.Size = New System.Drawing.Size(190, 19)
+        Me.ScaleRadio.TabIndex = 12
+        Me.ScaleRadio.TabStop = True
+        Me.ScaleRadio.Text = "Select Layout(s) From List"
+        Me.ScaleRadio.UseVisualStyleBackColor = True
+        'OptionsGroup
+        Me.OptionsGroup.Controls.Add(Me.ScaleBox)
+        Me.OptionsGroup.Location = New System.Drawing.Point(5, 223)
+        Me.OptionsGroup.Name = "OptionsGroup"
+        Me.OptionsGroup.Size = New System.Drawing.Size(363, 48)
+        Me.OptionsGroup.TabIndex = 11
+        Me.OptionsGroup.TabStop = False
+        Me.OptionsGroup.Text = "Connector Filter"
+        'ScaleBox
+        Me.ScaleBox.Location = New System.Drawing.Point(28, 19)
+        Me.ScaleBox.Name = "ScaleBox"
+        Me.ScaleBox.Size = New System.Drawing.Size(315, 23)
+        Me.ScaleBox.TabIndex = 0
+        'MarginGroup
+        Me.MarginGroup.Controls.Add(Me.PrinterCombo)
+        Me.MarginGroup.Location = New System.Drawing.Point(5, 274)
+        Me.MarginGroup.Name = "MarginGroup"
+        Me.MarginGroup.Size = New System.Drawing.Size(363, 48)
+        Me.MarginGroup.TabIndex = 10
+        Me.MarginGroup.TabStop = False
+        Me.MarginGroup.Text = "Layout filter"
+        'PrinterCombo
+        Me.PrinterCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.PrinterCombo.FormattingEnabled = True
+        Me.PrinterCombo.Location = New System.Drawing.Point(28, 19)
+        Me.PrinterCombo.Name = "PrinterCombo"
+        Me.PrinterCombo.Size = New System.Drawing.Size(315, 23)
+        Me.PrinterCombo.Sorted = True
+        Me.PrinterCombo.TabIndex = 4
+        'ListViewLayouts
+        Me.ListViewLayouts.CheckBoxes = True
+        Me.ListViewLayouts.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.LayerNameColumn})
+        Me.ListViewLayouts.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
+        Me.ListViewLayouts.HideSelection = False
+        Me.ListViewLayouts.Location = New System.Drawing.Point(33, 52)
+        Me.ListViewLayouts.Name = "ListViewLayouts"
+        Me.ListViewLayouts.Size = New System.Drawing.Size(335, 165)
+        Me.ListViewLayouts.TabIndex = 9
+        Me.ListViewLayouts.UseCompatibleStateImageBehavior = False
+        Me.ListViewLayouts.View = System.Windows.Forms.View.Details
+        'LayerNameColumn
+        Me.LayerNameColumn.Width = 300
+        'PreviewPage
+        Me.PreviewPage.Controls.Add(Me.LayerLabel)
+        Me.PreviewPage.Controls.Add(Me.RadioButtonByRanges)
+        Me.PreviewPage.Controls.Add(Me.VisibleLayersOption)
+        Me.PreviewPage.Controls.Add(Me.SelectedLayerList)
+        Me.PreviewPage.HelpText = ""
+        Me.PreviewPage.Name = "PreviewPage"
+        Me.PreviewPage.Size = New System.Drawing.Size(397, 337)
+        Me.PreviewPage.TabIndex = 2
+        Me.PreviewPage.Text = "Select Pages"
+        'LayerLabel
+        Me.LayerLabel.AutoSize = True
+        Me.LayerLabel.Location = New System.Drawing.Point(25, 5)
+        Me.LayerLabel.Name = "LayerLabel"
+        Me.LayerLabel.Size = New System.Drawing.Size(315, 30)
+        Me.LayerLabel.TabIndex = 6
+        Me.LayerLabel.Text = "A feature may represent one sheet or be subdivided by premade graticules. Use the" &
+    " options below to select the appropriate method, then choose which pages to print" &
+    "."
+        'RadioButtonByRanges
+        Me.RadioButtonByRanges.AutoSize = True
+        Me.RadioButtonByRanges.Location = New System.Drawing.Point(5, 84)
+        Me.RadioButtonByRanges.Name = "RadioButtonByRanges"
+        Me.RadioButtonByRanges.Size = New System.Drawing.Size(387, 19)
+        Me.RadioButtonByRanges.TabIndex = 5
+        Me.RadioButtonByRanges.TabStop = True
+        Me.RadioButtonByRanges.Text = "Feature represents a sheet and we need to generate any pages needed"
+        Me.RadioButtonByRanges.UseVisualStyleBackColor = True
+        'VisibleLayersOption
+        Me.VisibleLayersOption.AutoSize = True
+        Me.VisibleLayersOption.Location = New System.Drawing.Point(5, 52)
+        Me.VisibleLayersOption.Name = "VisibleLayersOption"
+        Me.VisibleLayersOption.Size = New System.Drawing.Size(268, 19)
+        Me.VisibleLayersOption.TabIndex = 4
+        Me.VisibleLayersOption.TabStop = True
+        Me.VisibleLayersOption.Text = "Feature will generate one page at a time"
+        Me.VisibleLayersOption.UseVisualStyleBackColor = True
+        'SelectedLayerList
+        Me.SelectedLayerList.CheckBoxes = True
+        Me.SelectedLayerList.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.SelectedNameColumn})
+        Me.SelectedLayerList.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
+        Me.SelectedLayerList.HideSelection = False
+        Me.SelectedLayerList.Location = New System.Drawing.Point(28, 113)
+        Me.SelectedLayerList.Name = "SelectedLayerList"
+        Me.SelectedLayerList.Size = New System.Drawing.Size(315, 161)
+        Me.SelectedLayerList.TabIndex = 3
+        Me.SelectedLayerList.UseCompatibleStateImageBehavior = False
+        Me.SelectedLayerList.View = System.Windows.Forms.View.Details
+        'SelectedNameColumn
+        Me.SelectedNameColumn.Width = 300
+        'SetupPage
+        Me.SetupPage.Controls.Add(Me.SelectedLabel)
+        Me.SetupPage.Controls.Add(Me.HeaderLabel)
+        Me.SetupPage.Controls.Add(Me.FooterLabel)
+        Me.SetupPage.Controls.Add(Me.TitleLabel)
+        Me.SetupPage.Controls.Add(Me.ShowTitleCheck)
+        Me.SetupPage.Controls.Add(Me.ShowLegendCheck)
+        Me.SetupPage.Controls.Add(Me.LegendLabel)
+        Me.SetupPage.Controls.Add(Me.PaperSizeCombo)
+        Me.SetupPage.Controls.Add(Me.PaperSizeLabel)
+        Me.SetupPage.Controls.Add(Me.OrientationCombo)
+        Me.SetupPage.Controls.Add(Me.ScaleLabel)
+        Me.SetupPage.Controls.Add(Me.QualityCombo)
+        Me.SetupPage.Controls.Add(Me.QualityLabel)
+        Me.SetupPage.Controls.Add(Me.PreviewButton)
+        Me.SetupPage.Name = "SetupPage"
+        Me.SetupPage.Size = New System.Drawing.Size(397, 337)
+        Me.SetupPage.TabIndex = 3
+        Me.SetupPage.Text = "Publish"
+        'SelectedLabel
+        Me.SelectedLabel.AutoSize = True
+        Me.SelectedLabel.Location = New System.Drawing.Point(97, 125)
+        Me.SelectedLabel.Name = "SelectedLabel"
+        Me.SelectedLabel.Size = New System.Drawing.Size(268, 15)
+        Me.SelectedLabel.TabIndex = 37
+        Me.SelectedLabel.Text = ""
+        Me.SelectedLabel.Visible = False
+        'HeaderLabel
+        Me.HeaderLabel.AutoSize = True
+        Me.HeaderLabel.Location = New System.Drawing.Point(97, 46)
+        Me.HeaderLabel.Name = "HeaderLabel"
+        Me.HeaderLabel.Size = New System.Drawing.Size(183, 15)
+        Me.HeaderLabel.TabIndex = 36
+        Me.HeaderLabel.Text = ""
+        Me.HeaderLabel.Visible = False
+        'FooterLabel
+        Me.FooterLabel.AutoSize = True
+        Me.FooterLabel.Location = New System.Drawing.Point(199, 85)
+        Me.FooterLabel.Name = "FooterLabel"
+        Me.FooterLabel.Size = New System.Drawing.Size(121, 15)
+        Me.FooterLabel.TabIndex = 35
+        Me.FooterLabel.Text = ""
+        Me.FooterLabel.Visible = False
+        'TitleLabel
+        Me.TitleLabel.AutoSize = True
+        Me.TitleLabel.Location = New System.Drawing.Point(97, 85)
+        Me.TitleLabel.Name = "TitleLabel"
+        Me.TitleLabel.Size = New System.Drawing.Size(195, 15)
+        Me.TitleLabel.TabIndex = 34
+        Me.TitleLabel.Text = ""
+        Me.TitleLabel.Visible = False
+        'ShowTitleCheck
+        Me.ShowTitleCheck.AutoSize = True
+        Me.ShowTitleCheck.Location = New System.Drawing.Point(100, 211)
+        Me.ShowTitleCheck.Name = "ShowTitleCheck"
+        Me.ShowTitleCheck.Size = New System.Drawing.Size(104, 19)
+        Me.ShowTitleCheck.TabIndex = 33
+        Me.ShowTitleCheck.Text = "Output for Web"
+        Me.ShowTitleCheck.UseVisualStyleBackColor = True
+        'ShowLegendCheck
+        Me.ShowLegendCheck.AutoSize = True
+        Me.ShowLegendCheck.Location = New System.Drawing.Point(100, 164)
+        Me.ShowLegendCheck.Name = "ShowLegendCheck"
+        Me.ShowLegendCheck.Size = New System.Drawing.Size(107, 19)
+        Me.ShowLegendCheck.TabIndex = 32
+        Me.ShowLegendCheck.Text = "Create World file"
+        Me.ShowLegendCheck.UseVisualStyleBackColor = True
+        'LegendLabel
+        Me.LegendLabel.AutoSize = True
+        Me.LegendLabel.Location = New System.Drawing.Point(10, 85)
+        Me.LegendLabel.Name = "LegendLabel"
+        Me.LegendLabel.Size = New System.Drawing.Size(34, 15)
+        Me.LegendLabel.TabIndex = 31
+        Me.LegendLabel.Text = "Print"
+        'PaperSizeCombo
+        Me.PaperSizeCombo.FormattingEnabled = True
+        Me.PaperSizeCombo.Location = New System.Drawing.Point(100, 82)
+        Me.PaperSizeCombo.Name = "PaperSizeCombo"
+        Me.PaperSizeCombo.Size = New System.Drawing.Size(93, 23)
+        Me.PaperSizeCombo.TabIndex = 30
+        'PaperSizeLabel
+        Me.PaperSizeLabel.AutoSize = True
+        Me.PaperSizeLabel.Location = New System.Drawing.Point(10, 125)
+        Me.PaperSizeLabel.Name = "PaperSizeLabel"
+        Me.PaperSizeLabel.Size = New System.Drawing.Size(61, 15)
+        Me.PaperSizeLabel.TabIndex = 29
+        Me.PaperSizeLabel.Text = "Format as"
+        'OrientationCombo
+        Me.OrientationCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.OrientationCombo.FormattingEnabled = True
+        Me.OrientationCombo.Location = New System.Drawing.Point(100, 122)
+        Me.OrientationCombo.Name = "OrientationCombo"
+        Me.OrientationCombo.Size = New System.Drawing.Size(93, 23)
+        Me.OrientationCombo.TabIndex = 28
+        'ScaleLabel
+        Me.ScaleLabel.AutoSize = True
+        Me.ScaleLabel.Location = New System.Drawing.Point(10, 46)
+        Me.ScaleLabel.Name = "ScaleLabel"
+        Me.ScaleLabel.Size = New System.Drawing.Size(83, 15)
+        Me.ScaleLabel.TabIndex = 27
+        Me.ScaleLabel.Text = "Output Folder:"
+        'QualityCombo
+        Me.QualityCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.QualityCombo.FormattingEnabled = True
+        Me.QualityCombo.Location = New System.Drawing.Point(100, 43)
+        Me.QualityCombo.Name = "QualityCombo"
+        Me.QualityCombo.Size = New System.Drawing.Size(280, 23)
+        Me.QualityCombo.TabIndex = 26
+        'QualityLabel
+        Me.QualityLabel.AutoSize = True
+        Me.QualityLabel.Location = New System.Drawing.Point(213, 265)
+        Me.QualityLabel.Name = "QualityLabel"
+        Me.QualityLabel.Size = New System.Drawing.Size(131, 15)
+        Me.QualityLabel.TabIndex = 25
+        Me.QualityLabel.Text = "Prevent Other Workspaces"
+        'PreviewButton
+        Me.PreviewButton.Location = New System.Drawing.Point(100, 260)
+        Me.PreviewButton.Name = "PreviewButton"
+        Me.PreviewButton.Size = New System.Drawing.Size(107, 23)
+        Me.PreviewButton.TabIndex = 24
+        Me.PreviewButton.Text = "Export Raster"
+        Me.PreviewButton.UseVisualStyleBackColor = True
+        'ReviewPage
+        Me.ReviewPage.Controls.Add(Me.MonochromeCheck)
+        Me.ReviewPage.Controls.Add(Me.NoteLabel)
+        Me.ReviewPage.Controls.Add(Me.CaptionLabel)
+        Me.ReviewPage.Controls.Add(Me.LeftMarginBox)
+        Me.ReviewPage.Controls.Add(Me.RightMarginBox)
+        Me.ReviewPage.Controls.Add(Me.CentreCheck)
+        Me.ReviewPage.Controls.Add(Me.FitToPageCheck)
+        Me.ReviewPage.Controls.Add(Me.GetGridFileLabel)
+        Me.ReviewPage.Controls.Add(Me.GetSchemaCombo)
+        Me.ReviewPage.Controls.Add(Me.GetSchemaLabel)
+        Me.ReviewPage.Controls.Add(Me.GetBrowseButton)
+        Me.ReviewPage.Controls.Add(Me.GetGridFileTextBox)
+        Me.ReviewPage.Controls.Add(Me.GetExtentLabel)
+        Me.ReviewPage.Controls.Add(Me.GetOverlaysButton)
+        Me.ReviewPage.Controls.Add(Me.GetKeyMapTextBox)
+        Me.ReviewPage.Controls.Add(Me.GetKeyMapLabel)
+        Me.ReviewPage.Controls.Add(Me.GetAlignButton)
+        Me.ReviewPage.Controls.Add(Me.GetPrecisionTextBox)
+        Me.ReviewPage.Controls.Add(Me.GetSphericalCheck)
+        Me.ReviewPage.Controls.Add(Me.GetOverlayAllCheck)
+        Me.ReviewPage.Controls.Add(Me.GetOverlaySelectedCheck)
+        Me.ReviewPage.Name = "ReviewPage"
+        Me.ReviewPage.Size = New System.Drawing.Size(397, 337)
+        Me.ReviewPage.TabIndex = 4
+        Me.ReviewPage.Text = "Select Scale and Margins"
+        'MonochromeCheck
+        Me.MonochromeCheck.AutoSize = True
+        Me.MonochromeCheck.Location = New System.Drawing.Point(88, 195)
+        Me.MonochromeCheck.Name = "MonochromeCheck"
+        Me.MonochromeCheck.Size = New System.Drawing.Size(95, 19)
+        Me.MonochromeCheck.TabIndex = 44
+        Me.MonochromeCheck.Text = "Manual Specify "
+        Me.MonochromeCheck.UseVisualStyleBackColor = True
+        Me.MonochromeCheck.Visible = False
+        'NoteLabel
+        Me.NoteLabel.AutoSize = True
+        Me.NoteLabel.Location = New System.Drawing.Point(85, 310)
+        Me.NoteLabel.Name = "NoteLabel"
+        Me.NoteLabel.Size = New System.Drawing.Size(89, 15)
+        Me.NoteLabel.TabIndex = 43
+        Me.NoteLabel.Text = "Manual Height:"
+        Me.NoteLabel.Visible = False
+        'CaptionLabel
+        Me.CaptionLabel.AutoSize = True
+        Me.CaptionLabel.Location = New System.Drawing.Point(85, 282)
+        Me.CaptionLabel.Name = "CaptionLabel"
+        Me.CaptionLabel.Size = New System.Drawing.Size(85, 15)
+        Me.CaptionLabel.TabIndex = 42
+        Me.CaptionLabel.Text = "Manual Width:"
+        Me.CaptionLabel.Visible = False
+        'LeftMarginBox
+        Me.LeftMarginBox.Location = New System.Drawing.Point(179, 307)
+        Me.LeftMarginBox.Name = "LeftMarginBox"
+        Me.LeftMarginBox.Size = New System.Drawing.Size(41, 23)
+        Me.LeftMarginBox.TabIndex = 41
+        Me.LeftMarginBox.Visible = False
+        'RightMarginBox
+        Me.RightMarginBox.Location = New System.Drawing.Point(179, 279)
+        Me.RightMarginBox.Name = "RightMarginBox"
+        Me.RightMarginBox.Size = New System.Drawing.Size(41, 23)
+        Me.RightMarginBox.TabIndex = 40
+        Me.RightMarginBox.Visible = False
+        'CentreCheck
+        Me.CentreCheck.AutoSize = True
+        Me.CentreCheck.Location = New System.Drawing.Point(88, 172)
+        Me.CentreCheck.Name = "CentreCheck"
+        Me.CentreCheck.Size = New System.Drawing.Size(232, 19)
+        Me.CentreCheck.TabIndex = 39
+        Me.CentreCheck.Text = "Remove Margins from Output Extent"
+        Me.CentreCheck.UseVisualStyleBackColor = True
+        Me.CentreCheck.Visible = False
+        'FitToPageCheck
+        Me.FitToPageCheck.AutoSize = True
+        Me.FitToPageCheck.Location = New System.Drawing.Point(88, 149)
+        Me.FitToPageCheck.Name = "FitToPageCheck"
+        Me.FitToPageCheck.Size = New System.Drawing.Size(180, 19)
+        Me.FitToPageCheck.TabIndex = 38
+        Me.FitToPageCheck.Text = "Override Layout Scale Bar"
+        Me.FitToPageCheck.UseVisualStyleBackColor = True
+        Me.FitToPageCheck.Visible = False
+        'GetGridFileLabel
+        Me.GetGridFileLabel.AutoSize = True
+        Me.GetGridFileLabel.Location = New System.Drawing.Point(43, 125)
+        Me.GetGridFileLabel.Name = "GetGridFileLabel"
+        Me.GetGridFileLabel.Size = New System.Drawing.Size(28, 15)
+        Me.GetGridFileLabel.TabIndex = 37
+        Me.GetGridFileLabel.Text = "→"
+        Me.GetGridFileLabel.Visible = False
+        'GetSchemaCombo
+        Me.GetSchemaCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.GetSchemaCombo.FormattingEnabled = True
+        Me.GetSchemaCombo.Location = New System.Drawing.Point(88, 122)
+        Me.GetSchemaCombo.Name = "GetSchemaCombo"
+        Me.GetSchemaCombo.Size = New System.Drawing.Size(77, 23)
+        Me.GetSchemaCombo.TabIndex = 36
+        Me.GetSchemaCombo.Visible = False
+        'GetSchemaLabel
+        Me.GetSchemaLabel.AutoSize = True
+        Me.GetSchemaLabel.Location = New System.Drawing.Point(43, 255)
+        Me.GetSchemaLabel.Name = "GetSchemaLabel"
+        Me.GetSchemaLabel.Size = New System.Drawing.Size(43, 15)
+        Me.GetSchemaLabel.TabIndex = 35
+        Me.GetSchemaLabel.Text = "Value"
+        Me.GetSchemaLabel.Visible = False
+        'GetBrowseButton
+        Me.GetBrowseButton.Location = New System.Drawing.Point(344, 250)
+        Me.GetBrowseButton.Name = "GetBrowseButton"
+        Me.GetBrowseButton.Size = New System.Drawing.Size(30, 22)
+        Me.GetBrowseButton.TabIndex = 34
+        Me.GetBrowseButton.Text = "..."
+        Me.GetBrowseButton.UseVisualStyleBackColor = True
+        Me.GetBrowseButton.Visible = False
+        'GetGridFileTextBox
+        Me.GetGridFileTextBox.Location = New System.Drawing.Point(88, 252)
+        Me.GetGridFileTextBox.Name = "GetGridFileTextBox"
+        Me.GetGridFileTextBox.ReadOnly = True
+        Me.GetGridFileTextBox.Size = New System.Drawing.Size(250, 23)
+        Me.GetGridFileTextBox.TabIndex = 33
+        Me.GetGridFileTextBox.Visible = False
+        'GetExtentLabel
+        Me.GetExtentLabel.AutoSize = True
+        Me.GetExtentLabel.Location = New System.Drawing.Point(43, 99)
+        Me.GetExtentLabel.Name = "GetExtentLabel"
+        Me.GetExtentLabel.Size = New System.Drawing.Size(43, 15)
+        Me.GetExtentLabel.TabIndex = 32
+        Me.GetExtentLabel.Text = "Value"
+        Me.GetExtentLabel.Visible = False
+        'GetOverlaysButton
+        Me.GetOverlaysButton.Location = New System.Drawing.Point(344, 94)
+        Me.GetOverlaysButton.Name = "GetOverlaysButton"
+        Me.GetOverlaysButton.Size = New System.Drawing.Size(30, 22)
+        Me.GetOverlaysButton.TabIndex = 31
+        Me.GetOverlaysButton.Text = "..."
+        Me.GetOverlaysButton.UseVisualStyleBackColor = True
+        Me.GetOverlaysButton.Visible = False
+        'GetKeyMapTextBox
+        Me.GetKeyMapTextBox.Location = New System.Drawing.Point(88, 96)
+        Me.GetKeyMapTextBox.Name = "GetKeyMapTextBox"
+        Me.GetKeyMapTextBox.ReadOnly = True
+        Me.GetKeyMapTextBox.Size = New System.Drawing.Size(250, 23)
+        Me.GetKeyMapTextBox.TabIndex = 30
+        Me.GetKeyMapTextBox.Visible = False
+        'GetKeyMapLabel
+        Me.GetKeyMapLabel.AutoSize = True
+        Me.GetKeyMapLabel.Location = New System.Drawing.Point(43, 30)
+        Me.GetKeyMapLabel.Name = "GetKeyMapLabel"
+        Me.GetKeyMapLabel.Size = New System.Drawing.Size(43, 15)
+        Me.GetKeyMapLabel.TabIndex = 29
+        Me.GetKeyMapLabel.Text = "Value"
+        Me.GetKeyMapLabel.Visible = False
+        'GetAlignButton
+        Me.GetAlignButton.Location = New System.Drawing.Point(344, 25)
+        Me.GetAlignButton.Name = "GetAlignButton"
+        Me.GetAlignButton.Size = New System.Drawing.Size(30, 22)
+        Me.GetAlignButton.TabIndex = 28
+        Me.GetAlignButton.Text = "..."
+        Me.GetAlignButton.UseVisualStyleBackColor = True
+        Me.GetAlignButton.Visible = False
+        'GetPrecisionTextBox
+        Me.GetPrecisionTextBox.Location = New System.Drawing.Point(88, 27)
+        Me.GetPrecisionTextBox.Name = "GetPrecisionTextBox"
+        Me.GetPrecisionTextBox.ReadOnly = True
+        Me.GetPrecisionTextBox.Size = New System.Drawing.Size(250, 23)
+        Me.GetPrecisionTextBox.TabIndex = 27
+        Me.GetPrecisionTextBox.Visible = False
+        'GetSphericalCheck
+        Me.GetSphericalCheck.AutoSize = True
+        Me.GetSphericalCheck.Location = New System.Drawing.Point(23, 229)
+        Me.GetSphericalCheck.Name = "GetSphericalCheck"
+        Me.GetSphericalCheck.Size = New System.Drawing.Size(92, 19)
+        Me.GetSphericalCheck.TabIndex = 26
+        Me.GetSphericalCheck.Text = "Edit Margins"
+        Me.GetSphericalCheck.UseVisualStyleBackColor = True
+        'GetOverlayAllCheck
+        Me.GetOverlayAllCheck.AutoSize = True
+        Me.GetOverlayAllCheck.Location = New System.Drawing.Point(23, 73)
+        Me.GetOverlayAllCheck.Name = "GetOverlayAllCheck"
+        Me.GetOverlayAllCheck.Size = New System.Drawing.Size(88, 19)
+        Me.GetOverlayAllCheck.TabIndex = 25
+        Me.GetOverlayAllCheck.Text = ""
+        Me.GetOverlayAllCheck.UseVisualStyleBackColor = True
+        'GetOverlaySelectedCheck
+        Me.GetOverlaySelectedCheck.AutoSize = True
+        Me.GetOverlaySelectedCheck.Location = New System.Drawing.Point(23, 4)
+        Me.GetOverlaySelectedCheck.Name = "GetOverlaySelectedCheck"
+        Me.GetOverlaySelectedCheck.Size = New System.Drawing.Size(97, 19)
+        Me.GetOverlaySelectedCheck.TabIndex = 24
+        Me.GetOverlaySelectedCheck.Text = ""
+        Me.GetOverlaySelectedCheck.UseVisualStyleBackColor = True
+        'FinishPage
+        Me.FinishPage.AllowNext = False
+        Me.FinishPage.Controls.Add(Me.GetOverlayButton)
+        Me.FinishPage.Controls.Add(Me.GetOverlayLabel)
+        Me.FinishPage.Controls.Add(Me.GetDataLabel)
+        Me.FinishPage.Controls.Add(Me.GetProgressBar)
+        Me.FinishPage.Controls.Add(Me.GetOverlayGrid)
+        Me.FinishPage.Controls.Add(Me.GetTitleLabel)
+        Me.FinishPage.Controls.Add(Me.GetFooterLabel)
+        Me.FinishPage.IsFinishPage = True
+        Me.FinishPage.Name = "FinishPage"
+        Me.FinishPage.Size = New System.Drawing.Size(397, 337)
+        Me.FinishPage.TabIndex = 5
+        Me.FinishPage.Text = "Complete"
+        'GetOverlayButton
+        Me.GetOverlayButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
+        Me.GetOverlayButton.Location = New System.Drawing.Point(277, 278)
+        Me.GetOverlayButton.Name = "GetOverlayButton"
+        Me.GetOverlayButton.Size = New System.Drawing.Size(70, 25)
+        Me.GetOverlayButton.TabIndex = 1022
+        Me.GetOverlayButton.TabStop = False
+        Me.GetOverlayButton.Text = "Validate"
+        Me.GetOverlayButton.UseVisualStyleBackColor = True
+        Me.GetOverlayButton.Visible = False
+        'GetOverlayLabel
+        Me.GetOverlayLabel.AutoSize = True
+        Me.GetOverlayLabel.Location = New System.Drawing.Point(23, 274)
+        Me.GetOverlayLabel.Name = "GetOverlayLabel"
+        Me.GetOverlayLabel.Size = New System.Drawing.Size(66, 15)
+        Me.GetOverlayLabel.TabIndex = 1021
+        Me.GetOverlayLabel.Text = "Validation:"
+        Me.GetOverlayLabel.Visible = False
+        'GetDataLabel
+        Me.GetDataLabel.AutoSize = True
+        Me.GetDataLabel.Location = New System.Drawing.Point(23, 232)
+        Me.GetDataLabel.Name = "GetDataLabel"
+        Me.GetDataLabel.Size = New System.Drawing.Size(75, 15)
+        Me.GetDataLabel.TabIndex = 1020
+        Me.GetDataLabel.Text = "GetDataLabel"
+        Me.GetDataLabel.Visible = False
+        'GetProgressBar
+        Me.GetProgressBar.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
+            Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
+        Me.GetProgressBar.Location = New System.Drawing.Point(27, 258)
+        Me.GetProgressBar.Name = "GetProgressBar"
+        Me.GetProgressBar.Size = New System.Drawing.Size(320, 13)
+        Me.GetProgressBar.TabIndex = 1019
+        Me.GetProgressBar.Visible = False
+        'GetOverlayGrid
+        Me.GetOverlayGrid.AllowUserToAddRows = False
+        Me.GetOverlayGrid.AllowUserToDeleteRows = False
+        Me.GetOverlayGrid.AllowUserToResizeRows = False
+        Me.GetOverlayGrid.BackgroundColor = System.Drawing.SystemColors.Control
+        Me.GetOverlayGrid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.GetOverlayGrid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.GetNameColumn, Me.SetValueColumn})
+        Me.GetOverlayGrid.GridColor = System.Drawing.SystemColors.Control
+        Me.GetOverlayGrid.Location = New System.Drawing.Point(29, 95)
+        Me.GetOverlayGrid.MultiSelect = False
+        Me.GetOverlayGrid.Name = "GetOverlayGrid"
+        Me.GetOverlayGrid.RowHeadersVisible = False
+        Me.GetOverlayGrid.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.CellSelect
+        Me.GetOverlayGrid.ShowCellErrors = False
+        Me.GetOverlayGrid.ShowCellToolTips = False
+        Me.GetOverlayGrid.ShowEditingIcon = False
+        Me.GetOverlayGrid.ShowRowErrors = False
+        Me.GetOverlayGrid.Size = New System.Drawing.Size(335, 205)
+        Me.GetOverlayGrid.TabIndex = 1017
+        Me.GetOverlayGrid.Visible = False
+        'GetNameColumn
+        Me.GetNameColumn.HeaderText = "Status"
+        Me.GetNameColumn.Name = "Status"
+        Me.GetNameColumn.ReadOnly = True
+        'SetValueColumn
+        Me.SetValueColumn.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.SetValueColumn.HeaderText = "Output File"
+        Me.SetValueColumn.Name = "SetValueColumn"
+        'GetTitleLabel
+        Me.GetTitleLabel.AutoSize = True
+        Me.GetTitleLabel.Location = New System.Drawing.Point(26, 33)
+        Me.GetTitleLabel.Name = "GetTitleLabel"
+        Me.GetTitleLabel.Size = New System.Drawing.Size(168, 15)
+        Me.GetTitleLabel.TabIndex = 1016
+        Me.GetTitleLabel.Text = "Click Print to Export the Page(s)"
+        'GetFooterLabel
+        Me.GetFooterLabel.AutoSize = True
+        Me.GetFooterLabel.Location = New System.Drawing.Point(29, 79)
+        Me.GetFooterLabel.Name = "GetFooterLabel"
+        Me.GetFooterLabel.Size = New System.Drawing.Size(344, 15)
+        Me.GetFooterLabel.TabIndex = 1018
+        Me.GetFooterLabel.Text = "The printing output is logged in the following list of columns:"
+        Me.GetFooterLabel.Visible = False
+        'FormBookPlotter
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(444, 491)
+        Me.Controls.Add(Me.WizardControl1)
+        Me.Icon = CType(resources.GetObject("$this.Icon"),System.Drawing.Icon)
+        Me.Name = "FormBookPlotter"
+        Me.Text = "FormBookPlotter"
+        CType(Me.WizardControl1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.WizardPageSelectData.ResumeLayout(False)
+        Me.WizardPageSelectData.PerformLayout()
+        Me.GroupBoxBackground.ResumeLayout(False)
+        Me.GroupBoxBackground.PerformLayout()
+        CType(Me.CopiesBox, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PrintPage.ResumeLayout(False)
+        Me.PrintPage.PerformLayout()
+        Me.OptionsGroup.ResumeLayout(False)
+        Me.OptionsGroup.PerformLayout()
+        Me.MarginGroup.ResumeLayout(False)
+        Me.PreviewPage.ResumeLayout(False)
+        Me.PreviewPage.PerformLayout()
+        Me.SetupPage.ResumeLayout(False)
+        Me.SetupPage.PerformLayout()
+        Me.ReviewPage.ResumeLayout(False)
+        Me.ReviewPage.PerformLayout()
+        Me.FinishPage.ResumeLayout(False)
+        Me.FinishPage.PerformLayout()
+        CType(Me.GetOverlayGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class

@@ -1,0 +1,80 @@
+Imports AeroWizard
+Imports Talbenor.SIS.GisLink.Library
+Imports PdfSharp
+
+Partial Public Class FormBookPlotter
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Each control is declared Friend WithEvents, so any part of this partial class can attach
+    ''' handlers with a Handles clause. Assigning a different control to one of these fields moves
+    ''' those handlers from the old instance to the new one.
+    ''' </summary>
+    Friend WithEvents Wizard As AeroWizard.WizardControl
+    Friend WithEvents IntroPage As AeroWizard.WizardPage
+    Friend WithEvents SheetGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents PlotLabel As System.Windows.Forms.Label
+    ''' <summary>
+    ''' NumericUpDown.Value is a Decimal held between Minimum and Maximum, so it must be converted
+    ''' before it is used as a whole copy count.
+    ''' </summary>
+    Friend WithEvents CopiesBox As System.Windows.Forms.NumericUpDown
+    Friend WithEvents PortraitOption As System.Windows.Forms.RadioButton
+    Friend WithEvents LandscapeOption As System.Windows.Forms.RadioButton
+    Friend WithEvents SizeOption As System.Windows.Forms.RadioButton
+    Friend WithEvents ColourCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents FrameCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents BrowseButton As System.Windows.Forms.Button
+    Friend WithEvents PathBox As System.Windows.Forms.TextBox
+    Friend WithEvents A4Option As System.Windows.Forms.RadioButton
+    Friend WithEvents A3Option As System.Windows.Forms.RadioButton
+    Friend WithEvents A2Option As System.Windows.Forms.RadioButton
+    Friend WithEvents CustomOption As System.Windows.Forms.RadioButton
+    Friend WithEvents PrintPage As AeroWizard.WizardPage
+    Friend WithEvents PreviewPage As AeroWizard.WizardPage
+    Friend WithEvents SetupPage As AeroWizard.WizardPage
+    Friend WithEvents ReviewPage As AeroWizard.WizardPage
+    Friend WithEvents FinishPage As AeroWizard.WizardPage
+    Friend WithEvents PaperRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents ScaleRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents OptionsGroup As System.Windows.Forms.GroupBox
+    ''' <summary>
+    ''' ScaleBox is a free-text box, so its Text may be empty or not a number; any code reading it
+    ''' must parse it and handle failure.
+    ''' </summary>
+    Friend WithEvents ScaleBox As System.Windows.Forms.TextBox
+    Friend WithEvents MarginGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents PrinterCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents LayerList As System.Windows.Forms.ListView
+    Friend WithEvents LayerNameColumn As System.Windows.Forms.ColumnHeader
+    Friend WithEvents LayerLabel As System.Windows.Forms.Label
+    Friend WithEvents AllLayersOption As System.Windows.Forms.RadioButton
+    Friend WithEvents VisibleLayersOption As System.Windows.Forms.RadioButton
+    Friend WithEvents SelectedLayerList As System.Windows.Forms.ListView
+    Friend WithEvents SelectedNameColumn As System.Windows.Forms.ColumnHeader
+    Friend WithEvents SelectedLabel As System.Windows.Forms.Label
+    Friend WithEvents HeaderLabel As System.Windows.Forms.Label
+    Friend WithEvents FooterLabel As System.Windows.Forms.Label
+    Friend WithEvents TitleLabel As System.Windows.Forms.Label
+    Friend WithEvents ShowTitleCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents ShowLegendCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents LegendLabel As System.Windows.Forms.Label
+    Friend WithEvents PaperSizeCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents PaperSizeLabel As System.Windows.Forms.Label
+    Friend WithEvents OrientationCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents ScaleLabel As System.Windows.Forms.Label
+    Friend WithEvents QualityCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents QualityLabel As System.Windows.Forms.Label
+    Friend WithEvents PreviewButton As System.Windows.Forms.Button
+    Friend WithEvents MonochromeCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents NoteLabel As System.Windows.Forms.Label
+    Friend WithEvents CaptionLabel As System.Windows.Forms.Label
+    ''' <summary>
+    ''' The margin boxes are also free text, with the same need to parse and reject empty or
+    ''' non-numeric input.
+    ''' </summary>
+    Friend WithEvents LeftMarginBox As System.Windows.Forms.TextBox
+    Friend WithEvents RightMarginBox As System.Windows.Forms.TextBox
+    Friend WithEvents CentreCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents FitToPageCheck As System.Windows.Forms.CheckBox
+End Class

@@ -1,0 +1,406 @@
+Option Explicit On
+Imports AeroWizard
+Imports Talbenor.SIS.GisLink.Library
+
+Partial Public Class FormBookPlotter
+  Inherits System.Windows.Forms.Form
+
+  Friend WithEvents DpiLabel As System.Windows.Forms.Label
+  Friend WithEvents DpiCombo As System.Windows.Forms.ComboBox
+  Friend WithEvents BrowseButton2 As System.Windows.Forms.Button
+  Friend WithEvents GridFileTextBox As System.Windows.Forms.TextBox
+  Friend WithEvents ExtentLabel As System.Windows.Forms.Label
+  Friend WithEvents OverlaysButton As System.Windows.Forms.Button
+  Friend WithEvents KeyMapTextBox As System.Windows.Forms.TextBox
+  Friend WithEvents KeyMapLabel As System.Windows.Forms.Label
+  Friend WithEvents AlignButton As System.Windows.Forms.Button
+  Friend WithEvents ClearBox As System.Windows.Forms.TextBox
+  Friend WithEvents FlagOneCheck As System.Windows.Forms.CheckBox
+  Friend WithEvents FlagTwoCheck As System.Windows.Forms.CheckBox
+  Friend WithEvents FlagThreeCheck As System.Windows.Forms.CheckBox
+  Friend WithEvents MoveUpButton As System.Windows.Forms.Button
+  Friend WithEvents ElapsedLabel As System.Windows.Forms.Label
+  Friend WithEvents DataLabel As System.Windows.Forms.Label
+  Friend WithEvents ProgressBar As System.Windows.Forms.ProgressBar
+  Friend WithEvents OverlayGrid As System.Windows.Forms.DataGridView
+  Friend WithEvents GridNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+  Friend WithEvents GridValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+  Friend WithEvents GridHeaderLabel As System.Windows.Forms.Label
+
+  'Initialise worksheet controls
+  Private Sub OnFormLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    If _gisDesktop.GetNumSel() = 0 Then
+      A2Option.Enabled = False
+    End If
+    'Read last used grid file
+    Dim gridFileUsed As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127224), String.Empty)
+    ' A stored path is reused only if it is non-empty and the file still exists. Otherwise
+    ' gvars.gridFile is left as it was.
+    If (Not gridFileUsed = String.Empty) AndAlso System.IO.File.Exists(gridFileUsed) Then
+      Me.PathBox.Text = gridFileUsed
+      gvars.gridFile = gridFileUsed
+    End If
+    'Get last extent option
+    Dim extentOptionUsed As Integer = CInt(_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127188), CInt(0)))
+    Select Case extentOptionUsed
+      Case -1
+        ExtentPage.AllowNext = False
+      Case 0
+        CentreCheck.Checked = True
+      Case 1
+        A2Option.Checked = True
+      Case 2
+        A3Option.Checked = True
+      Case 3
+        A4Option.Checked = True
+      Case Else
+        ' An unknown stored option stops loading here. The colour, frame, display extent, title,
+        ' numbering, alignment, name style and copies settings below are then not read.
+        MsgBox(ResourceStrings.GetString(-268127177), MsgBoxStyle.Critical, gvars.appTitle)
+        Exit Sub
+    End Select
+    'Get Display Ppi Variable Threshold Option
+    If (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127023), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101)) Then
+      ColourCheck.Checked = True
+    Else
+      ColourCheck.Checked = False
+    End If
+    gvars.PpiVariableThreshold = ColourCheck.Checked
+    'Get Use those extents ?
+    If (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127075), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101)) Then
+      FrameCheck.Checked = True
+    Else
+      FrameCheck.Checked = False
+    End If
+    gvars.RestrictUserGrid = FrameCheck.Checked
+
+    'Store display bounds
+    gvars.axesAreSpherical = (_gisDesktop.GetAxesType = 1)
+    Dim displayExtentString As String = _gisDesktop.GetDisplayExtent
+    DesktopExtensions.TrySplitExtent(_gisDesktop, gvars.displayX1, gvars.displayY1, 0, gvars.displayX2, gvars.displayY2, 0, displayExtentString)
+
+    If _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127042), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101) Then
+      ShowTitleCheck.Checked = True
+    Else
+      ShowTitleCheck.Checked = False
+    End If
+
+    If _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127396), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101) Then
+      ContinueNumberingCheck.Checked = True
+    Else
+      ContinueNumberingCheck.Checked = False
+    End If
+    LoadGridAlignment()
+
+    gvars.keyMapName = String.Empty
+    ' The stored value is upper-cased before matching. Any value that matches neither case falls
+    ' back to SizeOption.
+    Dim nameStyle As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127362), ResourceStrings.GetString(-268127457)).ToUpper
+    Select Case nameStyle
+      Case ResourceStrings.GetString(-268127446)
+        LandscapeOption.Checked = True
+      Case ResourceStrings.GetString(-268127432)
+        PortraitOption.Checked = True
+      Case Else
+        SizeOption.Checked = True
+    End Select
+    Dim overwriteValue As Integer
+    ' A failed parse leaves 0, which passes the range check and sets copies to 0. Values outside 0
+    ' to 255 leave the box unchanged.
+    Int32.TryParse(_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127437), ResourceStrings.GetString(-268127251)), overwriteValue)
+    If ((overwriteValue >= 0) And (overwriteValue <= 255)) Then
+      CopiesBox.Value = overwriteValue
+    End If
+
+  End Sub
+
+  'Store current selection
+  Private Sub OnExtentOptionChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    ' The blocks run in order, so when more than one box is ticked the later one wins: A4, then
+    ' A3, then A2, then Centre. Only -1 means nothing usable is selected.
+    Dim selOption As Integer = -1
+    If CentreCheck.Checked = True Then
+      selOption = 0
+      ExtentPage.NextPage = PreviewPage
+    End If
+    If A2Option.Checked = True Then
+      ' Extent from selection needs a selected item. If the selection has gone, the option is
+      ' unticked and disabled, and selOption keeps any value set above.
+      If _gisDesktop.GetNumSel() > 0 Then
+        selOption = 1
+        ExtentPage.NextPage = PreviewPage
+      Else
+        A2Option.Enabled = False
+        A2Option.Checked = False
+      End If
+    End If
+    If A3Option.Checked = True Then
+      selOption = 2
+      ExtentPage.NextPage = PreviewPage
+      BrowseButton.Enabled = True
+      FrameCheck.Enabled = True
+      If PathBox.Text = String.Empty Then ExtentPage.AllowNext = False
+    Else
+      BrowseButton.Enabled = False
+      FrameCheck.Enabled = False
+    End If
+    If A4Option.Checked = True Then
+      selOption = 3
+      ExtentPage.NextPage = PrintPage
+      KeyMapOptionCombo.Enabled = True
+    Else
+      KeyMapOptionCombo.Enabled = False
+    End If
+    If selOption = -1 Then
+      ExtentPage.AllowNext = False
+    Else
+      ExtentPage.AllowNext = True
+    End If
+    ' A3 also needs a grid file. That file is set at load only when the stored path still exists,
+    ' and otherwise only by browsing.
+    If selOption = 2 And gvars.gridFile = String.Empty Then ExtentPage.AllowNext = False
+    gvars.extentOption = selOption
+    ' This is stored on every change, including -1, which blocks Next on the next load.
+    _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127188), selOption.ToString)
+  End Sub
+
+  'Browse grid file
+  Private Sub OnBrowseGridFile(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    ' The path is cleared before the dialog opens. Cancelling also clears the stored path and
+    ' gvars.gridFile, so a file chosen earlier is discarded.
+    PathBox.Text = String.Empty
+    Dim gridDialog As New System.Windows.Forms.OpenFileDialog
+    gridDialog.Title = ResourceStrings.GetString(-268130576)
+    gridDialog.Filter = ResourceStrings.GetString(-268130668)
+    gridDialog.FilterIndex = 0
+    gridDialog.Multiselect = False
+    gridDialog.CheckFileExists = True
+    gridDialog.FileName = String.Empty
+    If gridDialog.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+      PathBox.Text = gridDialog.FileName
+      _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127224), gridDialog.FileName)
+      gvars.gridFile = gridDialog.FileName()
+      ExtentPage.AllowNext = True
+    Else
+      PathBox.Text = String.Empty
+      _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127224), String.Empty)
+      gvars.gridFile = String.Empty
+      ExtentPage.AllowNext = False
+    End If
+  End Sub
+
+#Region "Overlays"
+#Region "DataOverlays"
+
+  'Page enter - set overlay
+  Private Sub OnGridPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs)
+    DesktopExtensions.FillListView(_gisDesktop, SelectedLayerList)
+    gvars.selectedDataOverlays.Clear()
+    Dim saveDisplays As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127257), ResourceStrings.GetString(-268127356))
+    ' Any stored value other than the visible-layers value, including an unknown one, selects the
+    ' selected-layers mode.
+    If saveDisplays = ResourceStrings.GetString(-268127356) Then
+      VisibleLayersOption.Checked = True
+    Else
+      SelectedLayersOption.Checked = True
+    End If
+    Dim saveOverlay As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127329), String.Empty)
+    If saveOverlay <> String.Empty Then
+      ' Saved layers are tab-separated names matched on exact item text. Names no longer in the
+      ' list are ignored.
+      Dim tokens() As String = saveOverlay.Split(ControlChars.Tab)
+      Dim index As Integer
+      For index = 0 To tokens.Length - 1 Step 1
+        Dim string_to_compare As String = tokens(index)
+        For Each itm As ListViewItem In SelectedLayerList.Items
+          If itm.Text() = string_to_compare Then
+            itm.Checked = True
+          End If
+        Next
+      Next
+    End If
+    If VisibleLayersOption.Checked = True Then
+      PreviewPage.AllowNext = True
+    Else
+      If SelectedLayerList.CheckedItems.Count > 0 Then
+        If SelectedLayersOption.Checked = True Then
+          PreviewPage.AllowNext = True
+        Else
+          PreviewPage.AllowNext = False
+        End If
+      Else
+        PreviewPage.AllowNext = False
+      End If
+    End If
+
+  End Sub
+
+  'Overlay is being clicked
+  Private Sub OnGridItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs)
+    gvars.selectedDataOverlays.Clear()
+    If SelectedLayerList.CheckedItems.Count = 0 Then
+      If SelectedLayersOption.Checked = True Then
+        PreviewPage.AllowNext = False
+      End If
+    Else
+      If SelectedLayersOption.Checked = True Then
+        PreviewPage.AllowNext = True
+      End If
+      ' These are positions in the list as filled by FillListView, not layer names, so they hold
+      ' only while the list keeps that order.
+      For Each index As Integer In SelectedLayerList.CheckedIndices()
+        gvars.selectedDataOverlays.Add(index)
+      Next
+    End If
+  End Sub
+
+  'Overlay radiobox state changes
+  Private Sub OnOverlayModeChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    If SelectedLayersOption.Checked = True Then
+      SelectedLayerList.Enabled = True
+      If gvars.selectedDataOverlays.Count > 0 Then
+        PreviewPage.AllowNext = True
+      Else
+        PreviewPage.AllowNext = False
+      End If
+      _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127257), ResourceStrings.GetString(-268127308))
+    Else
+      PreviewPage.AllowNext = True
+      SelectedLayerList.Enabled = False
+      _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127257), ResourceStrings.GetString(-268127356))
+    End If
+  End Sub
+
+#End Region
+
+  Private Sub OnAlignButtonClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Dim alignForm As New FormGridAlignment With {.StartPosition = FormStartPosition.CenterParent}
+    alignForm.ShowDialog(Me)
+    ' A form shown with ShowDialog is not disposed on close, so it is released here before the
+    ' label is refreshed.
+    alignForm.Dispose()
+    ApplyGridAlignmentLabel()
+  End Sub
+
+#Region "KeyMapOverlays"
+
+
+  Private Sub OnOverlayPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs)
+    DesktopExtensions.FillListView(_gisDesktop, KeyMapLayerList)
+    gvars.selectedOverlays.Clear()
+    Dim saveOverlay As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127680), String.Empty)
+    If saveOverlay <> String.Empty Then
+      Dim tokens() As String = saveOverlay.Split(ControlChars.Tab)
+      Dim index As Integer
+      For index = 0 To tokens.Length - 1 Step 1
+        Dim string_to_compare As String = tokens(index)
+        For Each itm As ListViewItem In KeyMapLayerList.Items
+          If itm.Text() = string_to_compare Then
+            itm.Checked = True
+          End If
+        Next
+      Next
+    End If
+    ' Next on this page needs at least one key-map layer checked.
+    PrintPage.AllowNext = (KeyMapLayerList.CheckedItems.Count > 0)
+
+    ScaleBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127648), String.Empty)
+
+    Dim savePage As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127737), ResourceStrings.GetString(-268127709)).ToUpper
+
+    If _gisDesktop.GetNumSel() = 0 Then
+      ScaleRadio.Enabled = False
+    End If
+    ' The scale option is restored only when a selection exists. Otherwise paper is used, even if
+    ' scale was saved.
+    If ScaleRadio.Enabled = True And savePage = ResourceStrings.GetString(-268127695) Then
+      ScaleRadio.Checked = True
+    Else
+      PaperRadio.Checked = True
+    End If
+  End Sub
+
+  Private Sub OnOverlayItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs)
+    gvars.selectedOverlays.Clear()
+    If KeyMapLayerList.CheckedItems.Count = 0 Then
+      PrintPage.AllowNext = False
+    Else
+      PrintPage.AllowNext = True
+      For Each index As Integer In KeyMapLayerList.CheckedIndices()
+        gvars.selectedOverlays.Add(index)
+      Next
+    End If
+    RefreshOverlaySchemaList()
+  End Sub
+
+  Private Sub RefreshOverlaySchemaList()
+    PrinterCombo.Items.Clear()
+    Dim columnName As String
+    Dim columnCounts As New Hashtable(100)
+    Dim index As Integer
+    Dim count As Integer
+    Dim savedColumn As String
+    Dim found As Boolean
+    For Each item As ListViewItem In KeyMapLayerList.CheckedItems
+      Dim overlayName As String = item.Text
+      Dim overlayIndex As Integer = DesktopExtensions.FindLayerIndexByName(_gisDesktop, overlayName, False)
+      ' The layer's schema must be fetched and loaded before the column loop, because GetInt and
+      ' GetStr below read from the schema loaded here.
+      _gisDesktop.GetOverlaySchema(overlayIndex, ResourceStrings.GetString(-268127551))
+      _gisDesktop.LoadSchema(ResourceStrings.GetString(-268127551))
+      For index = 0 To _gisDesktop.GetInt(11, 0, ResourceStrings.GetString(-268127506)) - 1
+        columnName = _gisDesktop.GetStr(12, index, ResourceStrings.GetString(-268127489))
+        ' Only columns that pass MatchesPattern and end in one of the two resource characters are
+        ' counted.
+        If DesktopExtensions.MatchesPattern(columnName) AndAlso (CStr(columnName.Last()) = ResourceStrings.GetString(-268127601) Or CStr(columnName.Last()) = ResourceStrings.GetString(-268127609)) Then
+          If IsNothing(columnCounts(columnName)) Then
+            columnCounts.Add(columnName, 1)
+          Else
+            count = CInt(columnCounts(columnName))
+            count = count + 1
+            columnCounts(columnName) = count
+          End If
+        End If
+      Next
+    Next
+    ' When no column qualifies, the combo stays empty, and both the saved column and
+    ' PpiSchemaColumn keep their previous values.
+    If columnCounts.Count > 0 Then
+      savedColumn = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127585), String.Empty)
+      found = False
+      ' The default entry is always the first item. Choosing it means no naming column, which is
+      ' stored as an empty PpiSchemaColumn.
+      PrinterCombo.Items.Add(_defaultSchemaText)
+      For Each entry As DictionaryEntry In columnCounts
+        ' A column is offered only when its count equals the number of checked key-map layers,
+        ' meaning it exists in every one. For example, with 3 layers checked, a column found in
+        ' all 3 reaches 3 and is listed, while one found in 2 is left out.
+        If entry.Value = KeyMapLayerList.CheckedItems.Count Then
+          PrinterCombo.Items.Add(entry.Key)
+          If entry.Key = savedColumn Then
+            found = True
+          End If
+        End If
+      Next
+      If found Then
+        PrinterCombo.Text = savedColumn
+      Else
+        PrinterCombo.Text = _defaultSchemaText
+      End If
+      ' This overwrites the saved column with whatever is now shown. If the saved column is
+      ' missing from the current layers, the default text is stored and the earlier choice is
+      ' lost.
+      _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127585), PrinterCombo.Text)
+      If PrinterCombo.Text = _defaultSchemaText Then
+        gvars.PpiSchemaColumn = String.Empty
+      Else
+        gvars.PpiSchemaColumn = PrinterCombo.Text
+      End If
+    End If
+  End Sub
+
+#End Region
+#End Region
+
+
+End Class

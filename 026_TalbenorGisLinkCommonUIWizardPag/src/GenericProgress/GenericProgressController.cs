@@ -1,0 +1,76 @@
+using System;
+using System.Windows.Forms;
+using Talbenor.GisLink.Common.Utility.Misc;
+
+namespace Talbenor.GisLink.Common.UI.WizardPageControls.GenericProgress
+{
+    public abstract class GenericProgressController : IGenericProgressController
+    {
+        #region -Fields-
+
+        public IGenericProgressModel Model;
+        public IGenericProgressView View;
+        protected bool _progressFailure;
+        protected IProgress<string> _progress;
+
+        #endregion
+
+        #region -Constructors-
+
+        /// <summary>
+        /// The view gets its controller before observing the model, so it can already reach the
+        /// controller when events arrive.
+        /// </summary>
+        public GenericProgressController(IGenericProgressView view, IGenericProgressModel model)
+        {
+            View = view;
+            Model = model;
+            View.AttachController(this);
+            Model.AttachObserver(View);
+
+            // Progress<string> posts each report to the context captured here, so the controller
+            // should be built on the UI thread for entries to land there.
+            Action<string> action = (s => Model.ProgressOutput.Add(s));
+            _progress = new Progress<string>(action);
+        }
+
+        #endregion
+
+        #region -Abstracts-
+
+        public abstract void SetInitialState();
+        protected abstract void DoProgress();
+
+        #endregion
+
+        #region -Public Methods-
+
+        /// <summary>
+        /// Any exception from DoProgress is swallowed and recorded only in _progressFailure; the
+        /// status is not changed here.
+        /// </summary>
+        public virtual void BeginProgress()
+        {
+            try
+            {
+                DoProgress();
+                _progressFailure = false;
+            }
+            catch
+            {
+                _progressFailure = true;
+            }
+        }
+
+        #endregion
+
+        #region -Protected Methods-
+
+        protected void SetStatus(ProgressStatus status)
+        {
+            Model.ProgressStatus = status;
+        }
+
+        #endregion
+    }
+}
