@@ -76,8 +76,10 @@ namespace Talbenor.DataAccess
             var providers = DbProviderFactories.GetFactoryClasses();
             foreach (System.Data.DataRow dr in providers.Rows)
             {
-                //initialize the type
-                var type = DbProviderFactories.GetFactory(dr[counter].ToString()).GetType();
+                //initialize the type; a listed provider that doesn't load (as Mono lists OleDb) is skipped
+                Type type;
+                try { type = DbProviderFactories.GetFactory(dr[counter].ToString()).GetType(); }
+                catch (Exception) { continue; }
                 if (factory.GetType() == type)
                 {
                     providerInvariant = dr[counter].ToString();

@@ -1,0 +1,73 @@
+using System;
+using System.Data;
+using System.Data.Common;
+using Talbenor.DataAccess;
+using Xunit;
+
+public class DataAccessTests
+{
+    static readonly string Pg = Environment.GetEnvironmentVariable("TALBENOR_TEST_PG");
+
+    class PgDatabase : DbDatabase
+    {
+        public DataSet Query(string sql, IDataParameter[] parameters) => RunQuery(Pg, sql, parameters, "t", "Npgsql");
+        public DbResultSet Reader(string sql) => RunQuery(Pg, sql, new IDataParameter[0], "Npgsql");
+    }
+
+    class NumberedException : DbException
+    {
+        public NumberedException(int number) : base("ORA-" + number) { Number = number; }
+        public int Number { get; }
+    }
+
+    [Fact] // DA-1
+    public void RunsAParameterisedQueryThroughTheNamedProvider()
+    {
+        var db = new PgDatabase();
+        Assert.True(db.TestConnection(Pg, "Npgsql", out _));
+        var name = db.GetDBParameterString("n", "Npgsql");
+        var set = db.Query($"SELECT x FROM generate_series(1, 5) x WHERE x > {name}", new IDataParameter[] { db.GetParameter("n", 3, "Npgsql") });
+        Assert.Equal(new object[] { 4, 5 }, new[] { set.Tables["t"].Rows[0][0], set.Tables["t"].Rows[1][0] });
+    }
+
+    [Fact]
+    public void TestConnectionReportsTheFailure()
+    {
+        Assert.False(new PgDatabase().TestConnection("Host=127.0.0.1;Port=1;Username=x;Timeout=2", "Npgsql", out var message));
+        Assert.False(string.IsNullOrEmpty(message));
+    }
+
+    [Fact] // DA-2
+    public void FindsTheInterpreterOfTheConfiguredProvider()
+    {
+        Assert.IsType<SqlServerExceptionInterpreter>(new PgDatabase().GetExceptionInterpreter("System.Data.SqlClient"));
+        Assert.Equal(typeof(DbExceptionInterpreter), new PgDatabase().GetExceptionInterpreter("Npgsql").GetType());
+    }
+
+    [Fact]
+    public void OracleErrorsBecomeTheirWellKnownExceptions()
+    {
+        var interpreter = new OracleExceptionInterpreter();
+        Assert.IsType<DatabaseLoginException>(interpreter.Interpret(new NumberedException(1017)));
+        Assert.IsType<QueryInvalidSchemaException>(interpreter.Interpret(new NumberedException(942)));
+        Assert.IsType<QueryInvalidOutputException>(interpreter.Interpret(new NumberedException(1427)));
+        var other = interpreter.Interpret(new NumberedException(1));
+        Assert.Equal(typeof(TalbenorDbException), other.GetType());
+        Assert.IsType<NumberedException>(other.InnerException);
+    }
+
+    [Fact] // DA-3
+    public void ResultSetGivesTypedValuesAndNulls()
+    {
+        var rs = new PgDatabase().Reader("SELECT 7 AS i, '2.5'::float8 AS d, NULL::int AS n, 'abc' AS s, true AS b");
+        Assert.True(rs.Next());
+        Assert.Equal(7, rs.GetInt("i"));
+        Assert.Equal(2.5, rs.GetDouble("d"));
+        Assert.Null(rs.GetNullableInt("n"));
+        Assert.False(rs.HasValue("n"));
+        Assert.Equal("abc", rs.GetString("s"));
+        Assert.True(rs.GetBool("b"));
+        Assert.False(rs.Next());
+        rs.Close();
+    }
+}
