@@ -23,6 +23,40 @@ namespace Talbenor.SIS.GisLink.Library
 		}
 		#endregion
 
+		#region Constants
+		/// <summary>
+		/// The expression of a straight line between two points, routed by no engine.
+		/// </summary>
+		public const string GIS_TYPE_LINE = "straight line";
+		/// <summary>
+		/// Item properties naming the locus and the buffer definition made from the item.
+		/// </summary>
+		public const string LOC_LABEL = "_locus$";
+		public const string BUFFER_DEFINITION_LABEL = "_bufferDefinition$";
+		/// <summary>
+		/// Document properties: the number of overlays, the current overlay, and the display mode,
+		/// which reads constOVMODE_STDPHOTO while the map is shown on screen.
+		/// </summary>
+		public const string constOVINFO_TEVES = "_nOverlay&";
+		public const string constOVSET_CURRENT = "_nDefaultOverlay&";
+		public const string constOVINFO_MODE = "_mode$";
+		public const string constOVMODE_STDPHOTO = "photo";
+		/// <summary>
+		/// Overlay properties: its name, its dataset number and its dataset class (0 for an image).
+		/// </summary>
+		public const string constMPINFO_TEVES = "_name$";
+		public const string constMPINFO_DATASET = "_nDataset&";
+		public const string constMPINFO_DATASETCLASS = "_nDatasetClass&";
+
+		/// <summary>
+		/// The text behind a string id; without the string table the id itself is the text.
+		/// </summary>
+		public string m(int id)
+		{
+			return id.ToString();
+		}
+		#endregion
+
 		#region IModeller implementation
 		/// <summary>
 		/// Adds the current item to the list.

@@ -295,5 +295,53 @@ namespace Talbenor.SIS.GisLink.Library {
 			return result;
 		}
 		#endregion
+
+		#region IModeller
+		/// <summary>
+		/// The IModeller members MapEditor does not already provide, forwarded by name like Desktop's.
+		/// </summary>
+		public string CompileExpression(string expression, string options) { return (string)DoRequest("GisCompileExpression$", expression, options); }
+		public void CreateDbTableOverlay(int pos, string rs, int nfId) { DoExecute("GisCreateDbTableOverlay", pos, rs, nfId); }
+		public void CreateMarkdown(double x1, double y1, double x2, double y2, string markdown) { DoExecute("GisCreateMarkdown", x1, y1, x2, y2, markdown); }
+		public void CreateProcessOverlay(int oldPos, int newPos, string process) { DoExecute("GisCreateProcessOverlay", oldPos, newPos, process); }
+		public void CreateQueryOverlay(string sql, int pos) { DoExecute("GisCreateQueryOverlay", sql, pos); }
+		public void CreateTable(double x1, double y1, double x2, double y2, int pos, int nRows) { DoExecute("GisCreateTable", x1, y1, x2, y2, pos, nRows); }
+		public object DescribeObject(string url) { return DoRequest("GisDescribeObject@", url); }
+		public string Execute(string sql) { return (string)DoRequest("GisExecute$", sql); }
+		public void ExplodeGroup(string list) { DoExecute("GisExplodeGroup", list); }
+		public void ExportOverlayPdf(string filename, int pos, string paperFormat, string parameters) { DoExecute("GisExportOverlayPdf", filename, pos, paperFormat, parameters); }
+		public string FindRoute(double x1, double y1, double z1, double x2, double y2, double z2, string cost, string options) { return (string)DoRequest("GisFindRoute$", x1, y1, z1, x2, y2, z2, cost, options); }
+		public object GetCommandProperty(string propertyName) { return DoRequest("GisGetCommandProperty@", propertyName); }
+		public object GetDatasetProperty(int nDataset, string propertyName) { return DoRequest("GisGetDatasetProperty@", nDataset, propertyName); }
+		public object GetItemProperty(string propertyName) { return DoRequest("GisGetItemProperty@", propertyName); }
+		public object GetListItemProperty(string list, int n, string propertyName) { return DoRequest("GisGetListItemProperty@", list, n, propertyName); }
+		public object GetNolProperty(int nPos, string propertyName) { return DoRequest("GisGetNolProperty@", nPos, propertyName); }
+		public object GetOverlayProperty(int pos, string propertyName) { return DoRequest("GisGetOverlayProperty@", pos, propertyName); }
+		public object GetSchemaColumnProperty(int nColumn, string propertyName) { return DoRequest("GisGetSchemaColumnProperty@", nColumn, propertyName); }
+		public object GetSchemaProperty(string propertyName) { return DoRequest("GisGetSchemaProperty@", propertyName); }
+		public object GetSwdProperty(string propertyName) { return DoRequest("GisGetSwdProperty@", propertyName); }
+		public object GetSystemOption(string optionName) { return DoRequest("GisGetSystemOption@", optionName); }
+		public object GetSystemVariable(string variableName) { return DoRequest("GisGetSystemVariable@", variableName); }
+		public object GetThemeComponentProperty(int nComponent, string propertyName) { return DoRequest("GisGetThemeComponentProperty@", nComponent, propertyName); }
+		public object GetThemeProperty(string propertyName) { return DoRequest("GisGetThemeProperty@", propertyName); }
+		public void ProcessItem(string process) { DoExecute("GisProcessItem", process); }
+		public object QueryObject(string url, string contenttype, object content) { return DoRequest("GisQueryObject@", url, contenttype, content); }
+		public string RouteMatrix(string sources, string destinations, string cost, string options) { return (string)DoRequest("GisRouteMatrix$", sources, destinations, cost, options); }
+		public void SetCommandProperty(string propertyName, object value) { DoExecute("GisSetCommandProperty", propertyName, value); }
+		public void SetDatasetProperty(int nDataset, string propertyName, object value) { DoExecute("GisSetDatasetProperty", nDataset, propertyName, value); }
+		public void SetItemProperty(string propertyName, object value) { DoExecute("GisSetItemProperty", propertyName, value); }
+		public void SetNolProperty(int nPos, string propertyName, object value) { DoExecute("GisSetNolProperty", nPos, propertyName, value); }
+		public void SetOverlayProperty(int pos, string propertyName, object value) { DoExecute("GisSetOverlayProperty", pos, propertyName, value); }
+		public void SetSchemaColumnProperty(int nColumn, string propertyName, object value) { DoExecute("GisSetSchemaColumnProperty", nColumn, propertyName, value); }
+		public void SetSchemaProperty(string propertyName, object value) { DoExecute("GisSetSchemaProperty", propertyName, value); }
+		public void SetSwdProperty(string propertyName, object value) { DoExecute("GisSetSwdProperty", propertyName, value); }
+		public void SetSystemOption(string optionName, object value) { DoExecute("GisSetSystemOption", optionName, value); }
+		public void SetSystemVariable(string variableName, object value) { DoExecute("GisSetSystemVariable", variableName, value); }
+		public void SetThemeComponentProperty(int nComponent, string propertyName, object value) { DoExecute("GisSetThemeComponentProperty", nComponent, propertyName, value); }
+		public void SetThemeProperty(string propertyName, object value) { DoExecute("GisSetThemeProperty", propertyName, value); }
+		public string ShowUI(string ui, string parameters) { return (string)DoRequest("GisShowUI$", ui, parameters); }
+		public void TopoMergeNode(string list) { DoExecute("GisTopoMergeNode", list); }
+		public void WriteObject(string url, string contenttype, object content) { DoExecute("GisWriteObject", url, contenttype, content); }
+		#endregion
 	}
 }

@@ -75,6 +75,14 @@ namespace Talbenor.SIS.GisLink.Library
 
 
         /// <summary>
+        /// Returns the <see cref="MapEditor">Map Editor</see> object; otherwise null if the object is not a MapEditor object.
+        /// </summary>
+        public MapEditor MapEditor
+        {
+            get { return m_product as MapEditor; }
+        }
+
+        /// <summary>
         /// Returns the <see cref="IModeller">Modeller</see> object; otherwise null if the object is not a Modeller object.</summary>
         public IModeller Modeller
         {

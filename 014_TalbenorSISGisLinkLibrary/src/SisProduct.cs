@@ -75,6 +75,13 @@ namespace Talbenor.SIS.GisLink.Library
 
 		// --------------------------------------------------------------------
 		/// <summary>
+		/// Control class of a command that works on the selected items.
+		/// </summary>
+		// --------------------------------------------------------------------
+		public const string TextSelect = "Select";
+
+		// --------------------------------------------------------------------
+		/// <summary>
 		/// Determine if the control should re-activate the instance when the mode command is completed.
 		/// </summary>
 		// --------------------------------------------------------------------

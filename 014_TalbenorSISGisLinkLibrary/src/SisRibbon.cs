@@ -1156,6 +1156,23 @@ namespace Talbenor.SIS.GisLink.Library
   enum EReleaseMode
   {
     eReleaseModeNormal,
-    eReleaseModeNA
+    eReleaseModeNA,
+    eReleaseModeReActivateAfterModeEnd
+  }
+
+  //----------------------------------------------------------------------------
+  enum EMsgArg
+  {
+    /// <summary>
+    /// 0 to 2 end GetPos/GetPosEx: no more arguments (0), or the operation cannot continue.
+    /// </summary>
+    eMsgArgEof = 0,
+    eMsgArgPos = 3
+  }
+
+  //----------------------------------------------------------------------------
+  enum EObjectType
+  {
+    eObjectTypeMap = 2
   }
 }

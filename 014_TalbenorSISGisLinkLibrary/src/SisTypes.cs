@@ -29,4 +29,11 @@ namespace Talbenor.SIS.GisLink.Library
     /// <param name="inProgram">The generic program object being finalised</param>
     /// <exclude />
     internal delegate void OnFinalConstruct(object inProgram);
+
+    /// <summary>
+    /// A ribbon control or menu item, as it is handed to the host when it is added, changed or removed.
+    /// </summary>
+    public interface ISisUIControl
+    {
+    }
 }
