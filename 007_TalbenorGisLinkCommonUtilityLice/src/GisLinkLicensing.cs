@@ -53,6 +53,16 @@ namespace Talbenor.GisLink.Common.Utility.Licensing
 			}
 		}
 
+		/// <summary>
+		/// The same check for callers that want the result returned; errMsg gets the message.
+		/// </summary>
+		public static bool LicenceCheck( string feature, string version, bool networkFallback, ref string errMsg )
+		{
+			bool licenced;
+			LicenceCheck( feature, version, networkFallback, out licenced, out errMsg );
+			return licenced;
+		}
+
 		public static void LicenceFailureMessageBox( string errorMessage, string title )
 		{
 			// An empty topmost form owns the dialog so the warning stays above other windows.

@@ -355,15 +355,9 @@ namespace Talbenor.Licencing
 
 			private static string GetLicencePath()
 			{
-				string strFileName = Assembly.GetExecutingAssembly().CodeBase;
-				int nNameIndex = strFileName.LastIndexOf('/');
-				strFileName = strFileName.Substring(0, nNameIndex+1);
-				strFileName += @"Talbenor.lservrc";
-				if (strFileName.StartsWith("file:///"))
-				{
-					strFileName = strFileName.Replace("file:///", "");
-				}
-				return strFileName.Replace(@"/", @"\");
+				// The local path of the file URI is absolute, with the platform's separators.
+				string strFileName = new Uri(Assembly.GetExecutingAssembly().CodeBase).LocalPath;
+				return Path.Combine(Path.GetDirectoryName(strFileName), @"Talbenor.lservrc");
 			}
 
 			/// <summary>
