@@ -106,8 +106,8 @@ namespace Talbenor.WML.FindIT.ConstraintServiceDefinition
                 MapSearchConfig config = this.GetMapSearchConfig(mapName);
 
                 this.m_sessionFactory = new GeognosisSessionFactory(
-                    geognosisHostUrl: config.GeognosisUrl,
-                    swdfilePath: config.ConstraintsSwdPath)
+                    geognosisUrl: config.GeognosisUrl,
+                    swdPath: config.ConstraintsSwdPath)
                 {
                     TimeoutMilliseconds = config.TimeoutMilliseconds
                 };

@@ -1,0 +1,1 @@
+<%@ WebService Language="C#" Class="Talbenor.WML.FindIT.ConstraintServiceDefinition.ConstraintService, Talbenor.WML.FindIT" %>
