@@ -28,6 +28,10 @@ public sealed partial class DatabaseInstaller
 			set => schema = value;
 		}
 
+		public string Name => name;
+
+		public bool IsTable => isTable;
+
 		private string schema;
 
 		private string name;
@@ -101,7 +105,7 @@ public sealed partial class DatabaseInstaller
 
 			if (logger is not null)
 			{
-				logger.db(sql);
+				logger.Write(sql);
 			}
 		}
 		catch (Exception ex)
@@ -109,7 +113,7 @@ public sealed partial class DatabaseInstaller
 			dataTable = null;
 			if (logger is not null)
 			{
-				logger.db(ex.Message);
+				logger.Write(ex.Message);
 			}
 		}
 		if (dbCommand != null)
@@ -128,7 +132,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 				MessageBox.Show(ex.Message, applicationName, MessageBoxButton.OK, MessageBoxImage.Hand);
 				dataTable = null;
@@ -155,14 +159,14 @@ public sealed partial class DatabaseInstaller
 
 			if (logger is not null)
 			{
-				logger.db(sql);
+				logger.Write(sql);
 			}
 		}
 		catch (Exception ex)
 		{
 			if (logger is not null)
 			{
-				logger.db(ex.Message);
+				logger.Write(ex.Message);
 			}
 		}
 		if (dbCommand != null)
@@ -204,7 +208,7 @@ public sealed partial class DatabaseInstaller
 		{
 			if (logger is not null)
 			{
-				logger.db(ex.Message);
+				logger.Write(ex.Message);
 			}
 			LastError = ex.Message;
 			return res;
@@ -218,7 +222,7 @@ public sealed partial class DatabaseInstaller
 
 			if (logger is not null)
 			{
-				logger.db(sentence);
+				logger.Write(sentence);
 			}
 
 			res = dbCommand.ExecuteNonQuery();
@@ -230,7 +234,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex2.Message);
+					logger.Write(ex2.Message);
 				}
 				LastError = ex2.Message;
 			}
@@ -259,7 +263,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(string.Format(StringResolver.LookupString(778003810), controlSchema));
+					logger.Write(string.Format(StringResolver.LookupString(778003810), controlSchema));
 				}
 				result = false;
 			}
@@ -268,7 +272,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(string.Format(StringResolver.LookupString(778003810), archiveSchema));
+					logger.Write(string.Format(StringResolver.LookupString(778003810), archiveSchema));
 				}
 				result = false;
 			}
@@ -277,7 +281,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(string.Format(StringResolver.LookupString(778004113), archiveSchema, archiveTable));
+					logger.Write(string.Format(StringResolver.LookupString(778004113), archiveSchema, archiveTable));
 				}
 				result = false;
 			}
@@ -287,7 +291,7 @@ public sealed partial class DatabaseInstaller
 		{
 			if (logger is not null)
 			{
-				logger.db(ex.Message);
+				logger.Write(ex.Message);
 			}
 			result = false;
 		}
@@ -296,7 +300,7 @@ public sealed partial class DatabaseInstaller
 		{
 			if (logger is not null)
 			{
-				logger.db(string.Format(StringResolver.LookupString(778004113), archiveSchema, archiveTable));
+				logger.Write(string.Format(StringResolver.LookupString(778004113), archiveSchema, archiveTable));
 			}
 			result = false;
 		}
@@ -309,8 +313,8 @@ public sealed partial class DatabaseInstaller
 
 		if (logger is not null)
 		{
-			logger.db(string.Empty);
-			logger.db(string.Format(StringResolver.LookupString(778004142), userName, afltype));
+			logger.Write(string.Empty);
+			logger.Write(string.Format(StringResolver.LookupString(778004142), userName, afltype));
 		}
 		
 		bool gemain_Table_Created = true;
@@ -335,12 +339,12 @@ public sealed partial class DatabaseInstaller
 			result = false;
 			if (logger is not null)
 			{
-				logger.db(ex.Message);
+				logger.Write(ex.Message);
 			}
 		}			
 					
 		dbSentence = string.Format(StringResolver.LookupString(778004079), controlSchema);
-		if (logger is not null) { logger.db(dbSentence); }
+		if (logger is not null) { logger.Write(dbSentence); }
 		
 		try
 		{
@@ -358,13 +362,13 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 		}
 		
 		dbSentence = string.Format(StringResolver.LookupString(778004422), controlSchema, userName);
-		if (logger is not null) { logger.db(dbSentence); }
+		if (logger is not null) { logger.Write(dbSentence); }
 		
 		try
 		{
@@ -375,14 +379,14 @@ public sealed partial class DatabaseInstaller
 		{
 			if (logger is not null)
 			{
-				logger.db(ex.Message);
+				logger.Write(ex.Message);
 			}
 		}
 		
 		if (gemain_Table_Created)
 		{
 			dbSentence = string.Format(StringResolver.LookupString(778004463), controlSchema);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -392,7 +396,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 				if (ex.Message.StartsWith(StringResolver.LookupString(778004407)))
 				{
@@ -402,7 +406,7 @@ public sealed partial class DatabaseInstaller
 						command.ExecuteNonQuery();
 					
 						dbSentence = string.Format(StringResolver.LookupString(778004422), controlSchema, userName);
-						if (logger is not null) { logger.db(dbSentence); }
+						if (logger is not null) { logger.Write(dbSentence); }
 						command.CommandText = dbSentence;
 						command.ExecuteNonQuery();
 						Error_Admin_on_TableCreation = true;
@@ -411,8 +415,8 @@ public sealed partial class DatabaseInstaller
 					{
 						if (logger is not null)
 						{
-							logger.db(ex1.Message);
-							logger.db(string.Format(StringResolver.LookupString(778004387), userName));
+							logger.Write(ex1.Message);
+							logger.Write(string.Format(StringResolver.LookupString(778004387), userName));
 						}
 						return false;
 					}
@@ -423,7 +427,7 @@ public sealed partial class DatabaseInstaller
 		if (gemain_Table_Created)
 		{
 			dbSentence = string.Format(StringResolver.LookupString(778004332), ownBarch, controlSchema);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -433,12 +437,12 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 						
 			dbSentence = string.Format(StringResolver.LookupString(778004332), controlSchema, afltype);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -448,12 +452,12 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 
 			dbSentence = string.Format(StringResolver.LookupString(778004231), adminUser, adminPassword);
-			if (logger is not null) { logger.db(dbSentence.Replace(adminPassword, StringResolver.LookupString(778002642))); }
+			if (logger is not null) { logger.Write(dbSentence.Replace(adminPassword, StringResolver.LookupString(778002642))); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -463,7 +467,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 				if (ex.Message.StartsWith(StringResolver.LookupString(778004407)))
 				{
@@ -472,14 +476,14 @@ public sealed partial class DatabaseInstaller
 					dbSentence = string.Format(StringResolver.LookupString(778002629), adminUser, adminPassword);
 					try
 					{
-						if (logger is not null) { logger.db(dbSentence.Replace(adminPassword, StringResolver.LookupString(778002642))); }
+						if (logger is not null) { logger.Write(dbSentence.Replace(adminPassword, StringResolver.LookupString(778002642))); }
 						command.CommandText = dbSentence;
 						command.ExecuteNonQuery();
 						
 						doCreateMain = true;
 						
 						dbSentence = string.Format(StringResolver.LookupString(778002611), adminUser);
-						if (logger is not null) { logger.db(dbSentence); }
+						if (logger is not null) { logger.Write(dbSentence); }
 						command.CommandText = dbSentence;
 						command.ExecuteNonQuery();
 						Error_Admin_on_TableCreation = true;
@@ -488,7 +492,7 @@ public sealed partial class DatabaseInstaller
 					{
 						if (logger is not null)
 						{
-							logger.db(ex1.Message);
+							logger.Write(ex1.Message);
 						}
 						
 						if (!ex1.Message.Contains(StringResolver.LookupString(778003861)))
@@ -496,7 +500,7 @@ public sealed partial class DatabaseInstaller
 							if (doCreateMain)
 							{
 								dbSentence = string.Format(StringResolver.LookupString(778002514), adminUser);
-								if (logger is not null) { logger.db(dbSentence); }
+								if (logger is not null) { logger.Write(dbSentence); }
 								try
 								{
 									command.CommandText = dbSentence;
@@ -506,7 +510,7 @@ public sealed partial class DatabaseInstaller
 								{
 									if (logger is not null)
 									{
-										logger.db(ex2.Message);
+										logger.Write(ex2.Message);
 									}
 								}
 							}
@@ -521,7 +525,7 @@ public sealed partial class DatabaseInstaller
 					{
 						if (logger is not null)
 						{
-							logger.db(ex.Message);
+							logger.Write(ex.Message);
 						}
 						return false;
 					}
@@ -529,7 +533,7 @@ public sealed partial class DatabaseInstaller
 			}
 		
 			dbSentence = string.Format(StringResolver.LookupString(778002558), adminUser, adminPassword);
-			if (logger is not null) { logger.db(dbSentence.Replace(adminPassword, StringResolver.LookupString(778002642))); }
+			if (logger is not null) { logger.Write(dbSentence.Replace(adminPassword, StringResolver.LookupString(778002642))); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -539,7 +543,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 					
@@ -555,13 +559,13 @@ public sealed partial class DatabaseInstaller
 				{
 					if (logger is not null)
 					{
-						logger.db(ex.Message);
+						logger.Write(ex.Message);
 					}
 				}
 			}
 			
 			dbSentence = string.Format(StringResolver.LookupString(778002453), archiveSchema, adminUser);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -571,7 +575,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 		
@@ -588,7 +592,7 @@ public sealed partial class DatabaseInstaller
 			dbSentence = sb.ToString();
 			if (logger is not null)
 			{
-				logger.db(dbSentence);
+				logger.Write(dbSentence);
 			}
 			try
 			{
@@ -599,12 +603,12 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 		
 			dbSentence = string.Format(StringResolver.LookupString(778003073), archiveSchema, archiveTable, adminUser);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -614,12 +618,12 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 		
 			dbSentence = string.Format(StringResolver.LookupString(778003034), archiveSchema, adminUser, afltype);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -629,12 +633,12 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 				
 			dbSentence = string.Format(StringResolver.LookupString(778004332), ownBarch, adminUser);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -644,12 +648,12 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 
 			dbSentence = string.Format(StringResolver.LookupString(778003056), adminUser);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -659,12 +663,12 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 					
 			dbSentence = string.Format(StringResolver.LookupString(778004332), controlSchema, adminUser);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -674,12 +678,12 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 				
 			dbSentence = string.Format(StringResolver.LookupString(778002986), archiveSchema, archiveTable, afltype);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -689,12 +693,12 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 
 			dbSentence = string.Format(StringResolver.LookupString(778003397), afltype);
-			if (logger is not null) { logger.db(dbSentence); }
+			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
 				command.CommandText = dbSentence;
@@ -704,7 +708,7 @@ public sealed partial class DatabaseInstaller
 			{
 				if (logger is not null)
 				{
-					logger.db(ex.Message);
+					logger.Write(ex.Message);
 				}
 			}
 			
@@ -749,13 +753,13 @@ public sealed partial class DatabaseInstaller
 		
 		foreach (TableDefinition table in tables)
 		{
-			if (table.gq())
+			if (table.IsTable)
 			{
 				ProcessArchiveTable(table);
 			}
 			else
 			{
-				RegisterTable(table.Schema, table.cv());
+				RegisterTable(table.Schema, table.Name);
 			}
 		}
 		
@@ -780,12 +784,12 @@ public sealed partial class DatabaseInstaller
 
 		adminInstaller = new DatabaseInstaller(host, port, database, adminUser, adminPassword);
 		adminInstaller.GetConnection().Open();
-		if (tables[index].gq())
+		if (tables[index].IsTable)
 		{
 			if (logger is not null)
 			{
-				logger.db(string.Empty);
-				logger.db(string.Format(StringResolver.LookupString(778005540), tables[index].Schema, tables[index].cv()));
+				logger.Write(string.Empty);
+				logger.Write(string.Format(StringResolver.LookupString(778005540), tables[index].Schema, tables[index].Name));
 			}
 			Database_Affiliate_Delete_res = ProcessArchiveTable(tables[index]);
 		}
@@ -793,10 +797,10 @@ public sealed partial class DatabaseInstaller
 		{
 			if (logger is not null)
 			{
-				logger.db(string.Empty);
-				logger.db(string.Format(StringResolver.LookupString(778005952), tables[index].Schema, tables[index].cv()));
+				logger.Write(string.Empty);
+				logger.Write(string.Format(StringResolver.LookupString(778005952), tables[index].Schema, tables[index].Name));
 			}
-			Database_Affiliate_Delete_res = RegisterTable(tables[index].Schema, tables[index].cv());
+			Database_Affiliate_Delete_res = RegisterTable(tables[index].Schema, tables[index].Name);
 		}
 		if (adminInstaller.GetConnection().State == ConnectionState.Open)
 		{
@@ -810,17 +814,17 @@ public sealed partial class DatabaseInstaller
 	{
 		string result = null;
 		string text = null;
-		text = ExecuteTableStatements(ba.Schema, ba.cv());
+		text = ExecuteTableStatements(ba.Schema, ba.Name);
 		if (text != null && result == null)
 		{
 			result = text;
 		}
-		text = ExecuteControlStatements(ba.Schema, ba.cv());
+		text = ExecuteControlStatements(ba.Schema, ba.Name);
 		if (text != null && result == null)
 		{
 			result = text;
 		}
-		text = BuildArchiveObjects(ba.Schema, ba.cv(), $"{StringResolver.LookupString(778005915)}{ba.cv()}");
+		text = BuildArchiveObjects(ba.Schema, ba.Name, $"{StringResolver.LookupString(778005915)}{ba.Name}");
 		if (text != null && result == null)
 		{
 			result = text;

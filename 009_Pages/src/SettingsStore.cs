@@ -42,7 +42,7 @@ public sealed class SettingsStore
 		{
 			tempConnection.Open( );
 			SQLiteCommand command = tempConnection.CreateCommand( );
-			command.CommandText = @"create table settings( ""key text"", ""value text"", primary key( ""key"" ) );";
+			command.CommandText = @"create table settings( key text, value text, primary key( key ) );";
 			command.ExecuteNonQuery( );
 			command.Dispose( );
 			connection = tempConnection;

@@ -10,13 +10,13 @@ namespace App.Pages
     public LoginPage()
     {
       this.InitializeComponent();
-      this.settings = (SettingsStore) Application.Current.Properties[(object) "HistoryFile"];
+      this.settings = (SettingsStore) Application.Current.Properties[(object) "Cache"];
       // Each box is filled from a stored setting; the port box defaults to 5432 when nothing is
       // saved.
-      this.UserNameBox.Text = this.settings.gs("ServerAddress", string.Empty);
-      this.HostBox.Text = this.settings.gs("PortNumber", "5432");
-      this.DatabaseBox.Text = this.settings.gs("Username", string.Empty);
-      this.PathBox.Text = this.settings.gs("Database", string.Empty);
+      this.UserNameBox.Text = this.settings.GetValue("host", string.Empty);
+      this.HostBox.Text = this.settings.GetValue("port", "5432");
+      this.DatabaseBox.Text = this.settings.GetValue("username", string.Empty);
+      this.PathBox.Text = this.settings.GetValue("database", string.Empty);
     }
 
     private void BackButton_Click(object sender, RoutedEventArgs e) => this.NavigationService.GoBack();
@@ -39,25 +39,25 @@ namespace App.Pages
 
     private void NextButton_Click(object sender, RoutedEventArgs e)
     {
-      DatabaseInstaller installer = new DatabaseInstaller(this.UserNameBox.Text, this.HostBox.Text, this.DatabaseBox.Text, this.PathBox.Text, this.PasswordBox.Password);
+      DatabaseInstaller installer = new DatabaseInstaller(this.UserNameBox.Text, this.HostBox.Text, this.PathBox.Text, this.DatabaseBox.Text, this.PasswordBox.Password);
       // A failed connection test leaves the user on this page with no message.
       if (!installer.TestConnection())
         return;
       // Only the database name is saved; it is written before the objects below are created, so it
       // persists even if that step fails.
-      this.settings.cy("Database", this.PathBox.Text);
-      LogWriter logger = (LogWriter) Application.Current.Properties[(object) "SchemaFile"];
-      // One LogWriter is shared across pages under the "SchemaFile" key; it is created here only
+      this.settings.Write("database", this.PathBox.Text);
+      AppContext logger = (AppContext) Application.Current.Properties[(object) "SchemaFile"];
+      // One AppContext is shared across pages under the "SchemaFile" key; it is created here only
       // if no page has made one yet.
       if (logger == null)
       {
-        logger = new LogWriter();
+        logger = new AppContext();
         Application.Current.Properties[(object) "SchemaFile"] = (object) logger;
       }
-      DatabaseInstaller backupDefinition = (DatabaseInstaller) Application.Current.Properties[(object) "BackupDefinition"];
+      DatabaseInstaller backupDefinition = (DatabaseInstaller) Application.Current.Properties[(object) "options"];
       backupDefinition.SetLogger(logger);
       installer.SetLogger(logger);
-      // Both installers must share the logger first, so the failure text read from it below covers
+      // Both installers must share the logger first, so the log whose path is shown below covers
       // this call.
       if (installer.CreateDatabaseObjects(backupDefinition.GetUserName()))
       {
@@ -65,7 +65,7 @@ namespace App.Pages
       }
       else
       {
-        MessageBox.Show(string.Format("Error in Connection String: {0}", (object) logger.gu()), (string) Application.Current.Properties[(object) "AppName"], MessageBoxButton.OK, MessageBoxImage.Hand);
+        MessageBox.Show(string.Format("Error in Connection String: {0}", (object) logger.GetFilePath()), (string) Application.Current.Properties[(object) "ProductName"], MessageBoxButton.OK, MessageBoxImage.Hand);
       }
     }
   }

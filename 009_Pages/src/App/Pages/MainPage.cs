@@ -108,6 +108,16 @@ namespace App.Pages
 			{
 				this.valid = true;
 			}
+
+			public bool Validate( )
+			{
+				return this.valid;
+			}
+
+			public string GetMessage( )
+			{
+				return this.message;
+			}
 		}
 	}
 }

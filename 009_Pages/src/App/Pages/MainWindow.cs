@@ -12,10 +12,10 @@ namespace App.Pages
     {
       // The shared logger may never have been created if the user closed before connecting, hence
       // the null check.
-      LogWriter logger = (LogWriter) Application.Current.Properties[(object) "SchemaFile"];
+      AppContext logger = (AppContext) Application.Current.Properties[(object) "SchemaFile"];
       if (logger == null)
         return;
-      logger.db();
+      logger.Close();
     }
   }
 }

@@ -11,7 +11,7 @@ namespace App.Pages
     public SelectionPage()
     {
       this.InitializeComponent();
-      this.installer = (DatabaseInstaller) Application.Current.Properties[(object) "BackupDefinition"];
+      this.installer = (DatabaseInstaller) Application.Current.Properties[(object) "options"];
       try
       {
         DataTable table = this.installer.GetTableCatalog();
@@ -56,15 +56,15 @@ namespace App.Pages
         // Creates and shares a logger only if the connect step did not already set one.
         if (this.installer.GetLogger() == null)
         {
-          this.installer.SetLogger(new LogWriter());
+          this.installer.SetLogger(new AppContext());
           Application.Current.Properties[(object) "SchemaFile"] = (object) this.installer.GetLogger();
         }
 
-        this.NavigationService.Navigate(new System.Uri("options.xaml", System.UriKind.Relative));
+        this.NavigationService.Navigate(new System.Uri("snapshot.xaml", System.UriKind.Relative));
       }
       else
       {
-        MessageBox.Show("No Tables Selected", (string) Application.Current.Properties[(object) "AppName"], MessageBoxButton.OK, MessageBoxImage.Exclamation);
+        MessageBox.Show("No Tables Selected", (string) Application.Current.Properties[(object) "ProductName"], MessageBoxButton.OK, MessageBoxImage.Exclamation);
       }
     }
 

@@ -51,7 +51,7 @@ namespace App.Pages
 
 		private void OnSaveClick( object sender, RoutedEventArgs e )
 		{
-			DatabaseInstaller installer = new DatabaseInstaller( this.UserNameBox.Text, this.HostBox.Text, this.DomainBox.Text, this.ReferenceBox.Text, this.PasswordInput.Password );
+			DatabaseInstaller installer = new DatabaseInstaller( this.UserNameBox.Text, this.HostBox.Text, this.ReferenceBox.Text, this.DomainBox.Text, this.PasswordInput.Password );
 			if ( installer.TestConnection( ) )
 			{
 				// cache the values
@@ -62,9 +62,9 @@ namespace App.Pages
 				this.cache.Write( @"database", this.ReferenceBox.Text );
 
 				if ( installer.VerifySchema( ) )
-					this.NavigationService.Navigate( new Uri( @"/a/s/ia.xaml", UriKind.Relative ) );
+					this.NavigationService.Navigate( new Uri( @"/App/Pages/relationshipOptions.xaml", UriKind.Relative ) );
 				else
-					this.NavigationService.Navigate( new Uri( @"/a/s/I1Il.xaml", UriKind.Relative ) );
+					this.NavigationService.Navigate( new Uri( @"/App/Pages/connect.xaml", UriKind.Relative ) );
 			}
 		}
 	}

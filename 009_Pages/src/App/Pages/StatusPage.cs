@@ -26,7 +26,7 @@ namespace App.Pages
       this.ExitButton.IsEnabled = false;
       // Clears entries from an earlier run so the log shows only this pass.
       this.LogList.Items.Clear();
-      DatabaseInstaller installer = (DatabaseInstaller) Application.Current.Properties[(object) "BackupDefinition"];
+      DatabaseInstaller installer = (DatabaseInstaller) Application.Current.Properties[(object) "options"];
       System.ComponentModel.BackgroundWorker worker = new System.ComponentModel.BackgroundWorker()
       {
         WorkerReportsProgress = true
@@ -49,10 +49,10 @@ namespace App.Pages
         DatabaseInstaller.TableDefinition table = installer.GetTables()[index];
         // Runs on the worker thread; log text reaches the UI only through ReportProgress, never by
         // touching LogList directly.
-        if (table.gq())
-          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, (object) string.Format("Archiving... [{0}].[{1}]", (object) table.Schema, (object) table.cv()));
+        if (table.IsTable)
+          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, (object) string.Format("Archiving... [{0}].[{1}]", (object) table.Schema, (object) table.Name));
         else
-          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, (object) string.Format("Restoring... [{0}].[{1}]", (object) table.Schema, (object) table.cv()));
+          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, (object) string.Format("Restoring... [{0}].[{1}]", (object) table.Schema, (object) table.Name));
         string result = installer.GenerateTableScript(index);
         if (result != null)
           ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, (object) result);
