@@ -13,6 +13,13 @@ namespace Talbenor.Routing
     LinkPoints,
     MatchPoints,
     FindNearest,
-    RiskModellerRouteCost
+    RiskModellerRouteCost,
+    // The names that 012's and 010's dialogs pass for the same commands.
+    MeasureSection = Measure,
+    Isochrone = Isochrones,
+    RouteDirections = Directions,
+    LinkPoiints = LinkPoints,
+    Match = MatchPoints,
+    RoutingMapping = RiskModellerRouteCost
   }
 }

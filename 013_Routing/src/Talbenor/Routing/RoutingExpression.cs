@@ -8,6 +8,8 @@ namespace Talbenor.Routing {
         // full expression name is startswith ExpressionNol and In the form of ExpressionNol\Node1\Node2\ExpName
         public RoutingExpression() {
         }
+        // where the node starts in FullName, after the "Shrtname\" prefix
+        private static readonly int NodeStart = ImplicitObjectConstants.ROUTING.Length;
 
         public string FullName { get; set; }
         public string Description { get; set; }
@@ -21,11 +23,11 @@ namespace Talbenor.Routing {
                 if (i == -1) {
                     return FullName;
                 } else {
-                    if (i == 19) {
+                    if (i == NodeStart - 1) {
                         // no nodes
                         return null;
                     } else {
-                        return FullName.Substring(20, i - 20);
+                        return FullName.Substring(NodeStart, i - NodeStart);
                     }                    
                 }
             }
@@ -34,10 +36,10 @@ namespace Talbenor.Routing {
                 if (FullName != null) { 
                     i = FullName.LastIndexOf(@"\");
                 }
-                if(i<=19) {
+                if(i < NodeStart) {
                     FullName = @"Shrtname\" + value;
                 } else {
-                    FullName = @"Shrtname\" + value + FullName.Substring(20, i - 20);
+                    FullName = @"Shrtname\" + value + FullName.Substring(NodeStart, i - NodeStart);
                 }
             }
         }
@@ -49,7 +51,7 @@ namespace Talbenor.Routing {
             set { 
                 // just alter the last piece of the Fullname
                 var i = FullName.LastIndexOf(@"\");
-                if (i == 19 && FullName.Length > 20) {
+                if (i == NodeStart - 1 && FullName.Length > NodeStart) {
                     FullName = FullName + @"\" + value;
                 } else {
                     FullName = FullName.Substring(0, i + 1) + value;

@@ -4,7 +4,6 @@ using System.IO;
 using System.Windows.Forms;
 using AeroWizard;
 using Talbenor.SIS.GisLink.Library;
-using Talbenor.SIS.GisLink.LinkUI;
 using Newtonsoft.Json;
 
 namespace Talbenor.Routing{ 
@@ -41,7 +40,7 @@ namespace Talbenor.Routing{
             {
               // Deserialization assumes every routing key holds a DataContainer whose DataObject
               // and Value are present; a missing part throws a NullReferenceException here.
-              DataContainer dataObject = JsonConvert.DeserializeObject<DataContainer>(Sis.GetImplicitNolObject("ROUTING", key));
+              DataContainer dataObject = JsonConvert.DeserializeObject<DataContainer>(Sis.GetImplicitNolObject("Routing_Expression", key));
               m_expressions.Add(new RoutingExpression()
               {
                 FullName = key,
@@ -708,7 +707,7 @@ namespace Talbenor.Routing{
 
       foreach (string exprn in Directory.GetDirectories(AppDomain.CurrentDomain.BaseDirectory + "\\Valhalla"))
       {
-        RoutingExpression rExpr = new RoutingExpression() { FullName = exprn.Substring(exprn.LastIndexOf('\\') + 1), Expression = string.Format("Valhalla, {0}", exprn.Replace("\\", "$$")) };
+        RoutingExpression rExpr = new RoutingExpression() { FullName = Common.GetLastFolderFromPath(exprn), Expression = string.Format("Valhalla, {0}", exprn.Replace("\\", "$$")) };
         lb.Items.Add(rExpr);
       }
 
@@ -749,7 +748,7 @@ namespace Talbenor.Routing{
               // when it has no colon.
               if (key.StartsWith(string.Format("{0}{1}", ImplicitObjectConstants.THIRD_PARTY, Name3rdParty)))
               {
-                DataContainer dataObject = JsonConvert.DeserializeObject<DataContainer>(Sis.GetImplicitNolObject("ROUTING", key));
+                DataContainer dataObject = JsonConvert.DeserializeObject<DataContainer>(Sis.GetImplicitNolObject("Routing_Expression", key));
                 RoutingExpression rExpr = new RoutingExpression();
                 rExpr.Expression = dataObject.DataObject.Value.Expression;
                 rExpr.Units = dataObject.DataObject.Value.Units;
