@@ -1,6 +1,5 @@
 using System;
 using System.Collections.ObjectModel;
-using Talbenor.SIS.GisLink.Integration;
 using System.Xml.Serialization;
 using System.Windows.Automation;
 using System.Windows;

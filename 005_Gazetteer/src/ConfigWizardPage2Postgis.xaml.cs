@@ -57,11 +57,10 @@ namespace Gazetteer
         /// </summary>
         private void bSearch_Click(object sender, RoutedEventArgs e)
         {
-            // The port box is not passed to the connection, so it is only saved and restored for
-            // the user.
             DB = new dbPostGis();
 
             DB.Source = serverTextBox.Text;
+            DB.Port = portTextBox.Text;
             DB.DbName = databaseTextBox.Text;
             DB.User = userTextBox.Text;
             // The password goes in as plain text from the box; it is not saved with the other

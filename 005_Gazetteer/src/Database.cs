@@ -13,6 +13,18 @@ namespace Gazetteer
 {
     public class Database
     {
+        /// <summary>
+        /// The DatabaseType of each kind of database, also the type attribute of the XML definitions
+        /// </summary>
+        public const string PostGis = "PostGres";
+        public const string SqlServer = "SQL Server";
+        public const string Oracle = "Oracle Spatial";
+        public const string MsAccess = "Microsoft Access";
+
+        /// <summary>
+        /// Owner of a table that has none
+        /// </summary>
+        public const string NoOwner = "";
 
         #region Private
         protected DbConnection _connection;
@@ -26,6 +38,11 @@ namespace Gazetteer
         private string _owner;
         private bool _winAuth;
         internal bool sourceAccessible = true;
+
+        /// <summary>
+        /// Values of the @p0, @p1 ... placeholders of the next query, added by Parameter
+        /// </summary>
+        private List<object> _parameters = new List<object>();
 
         /// <summary>
         /// This key is used to encrypt passwords stored in the ldt
@@ -165,7 +182,7 @@ namespace Gazetteer
             }
             catch(Exception ex)
             {
-                MessageBox.Show(ex.Message, Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning);
+                Utils.Show(() => MessageBox.Show(ex.Message, Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning));
             }
             return result;
         }
@@ -194,7 +211,12 @@ namespace Gazetteer
                 sql.AppendFormat(@", {0} AS ""{1}""", gaz.ResultFields[i].Name, gaz.ResultFields[i].DisplayName);
             }
             sql.AppendFormat(@" FROM {0} ", QualifiedTableName());
-            sql.Append(this.GetWhereClause(gaz, searchCriteria, searchAll, searchOption, forceUpperCaseInDatabase));
+            string where = this.GetWhereClause(gaz, searchCriteria, searchAll, searchOption, forceUpperCaseInDatabase);
+            if (where != null)
+            {
+                sql.Append(" WHERE ").Append(where);
+            }
+            sql.Append(" ) results");
             return this.ExecuteQuery(sql.ToString());
         }
 
@@ -300,6 +322,13 @@ namespace Gazetteer
                 command.CommandText = sql;
                 command.CommandType = CommandType.Text;
                 command.CommandTimeout = 60;
+                for (int i = 0; i < _parameters.Count; i++)
+                {
+                    DbParameter parameter = command.CreateParameter();
+                    parameter.ParameterName = "@p" + i;
+                    parameter.Value = _parameters[i];
+                    command.Parameters.Add(parameter);
+                }
             }
             catch(Exception ex)
             {
@@ -308,26 +337,27 @@ namespace Gazetteer
                     // Check if the database file has been relocated/moved
                     if (!System.IO.File.Exists(this.Source))
                     {
-                        MessageBox.Show(string.Format("The file '{0}' does not exist. \n\nThe file may have been relocated or renamed.", this.Source), Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning);
+                        Utils.Show(() => MessageBox.Show(string.Format("The file '{0}' does not exist. \n\nThe file may have been relocated or renamed.", this.Source), Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning));
                     }
                     else if (!sourceAccessible)
                     {
-                        MessageBox.Show(string.Format("Cannot read the file '{0}' - it may not be a valid sqlite .db file.", this.Source), Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning);
+                        Utils.Show(() => MessageBox.Show(string.Format("Cannot read the file '{0}' - it may not be a valid sqlite .db file.", this.Source), Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning));
                     }
                     else
                     {
-                        MessageBox.Show(ex.Message, Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning);
+                        Utils.Show(() => MessageBox.Show(ex.Message, Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning));
                     }
                 }
                 else
                 {
-                    MessageBox.Show(ex.Message, Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning);
+                    Utils.Show(() => MessageBox.Show(ex.Message, Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning));
                 }
 
 
                 data = null;
             }
-            
+            _parameters.Clear();
+
             if (command != null)
             {
                 DbDataAdapter adapter = (DbDataAdapter)DataApapter();
@@ -347,12 +377,12 @@ namespace Gazetteer
                     if (this.DatabaseType == "SAP Iq" && ex.Message.StartsWith("[Sybase][ODBC Driver][SQL Anywhere]SELECT Command with intermediate query results cannot be an updatable cursor."))
                     {
                         StringBuilder sb = new StringBuilder("SELECT Command with intermediate query results cannot be an updatable cursor.");
-                        MessageBox.Show(sb.ToString(), Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Information);
+                        Utils.Show(() => MessageBox.Show(sb.ToString(), Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Information));
                     }
 
                     else
                     {
-                        MessageBox.Show(ex.Message, Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning);
+                        Utils.Show(() => MessageBox.Show(ex.Message, Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Warning));
                     }
 
                     data = null;
@@ -366,6 +396,15 @@ namespace Gazetteer
             }
 
             return data;
+        }
+
+        /// <summary>
+        /// Adds a value for the next query and returns its placeholder
+        /// </summary>
+        internal string Parameter(object value)
+        {
+            _parameters.Add(value ?? DBNull.Value);
+            return "@p" + (_parameters.Count - 1);
         }
 
         internal virtual bool CaseSensitiveByDefault()

@@ -12,6 +12,7 @@ namespace Gazetteer
         {
             // ContentFrame is null until this call loads the XAML.
             InitializeComponent();
+            ContentFrame.Navigate(new EditWizardPage1());
         }
     }
 }

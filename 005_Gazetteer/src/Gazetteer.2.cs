@@ -5,6 +5,12 @@ namespace Gazetteer
 {
     public class GazetteerField
     {
+        /// <summary>
+        /// Data type of a text field in the XML definitions, and the type it is kept as
+        /// </summary>
+        public const string FieldTypeString = "string";
+        public const string FieldTypeText = "varchar";
+
         string name;
         string dataType;
         string displayName;
@@ -70,6 +76,7 @@ namespace Gazetteer
         public SearchWizard()
         {
             InitializeComponent();
+            PageFrame.Navigate(new SearchWizardCriteriaPage());
         }
     }
 }

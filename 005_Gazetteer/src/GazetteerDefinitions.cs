@@ -180,7 +180,7 @@ namespace Gazetteer
                     default:
                         // An unknown type keeps the base Database and the loop carries on with the
                         // next gazetteer.
-                        MessageBox.Show(string.Format("Unknown database definition '{0}'", gazetteer.Database.DatabaseType), "DesktopGazetteer.ReconstituteDatabaseObjects", MessageBoxButton.OK, MessageBoxImage.Error);
+                        Utils.Show(() => MessageBox.Show(string.Format("Unknown database definition '{0}'", gazetteer.Database.DatabaseType), "DesktopGazetteer.ReconstituteDatabaseObjects", MessageBoxButton.OK, MessageBoxImage.Error));
                         break;
                 }
             }
@@ -207,10 +207,10 @@ namespace Gazetteer
 
                     DefaultGazetteer = null;
                     // The default gazetteer is added first, so it ends up at index 0.
-                    XmlNode defaultGaz = doc.SelectSingleNode(@"/g:gazetteerDefinitions/g:gazetteer[g:default='Yes']");
+                    XmlNode defaultGaz = doc.SelectSingleNode(@"/g:gazetteerDefinitions/g:gazetteer[g:default='Yes']", ns);
                     if (defaultGaz != null)
                     {
-                        string gazName = defaultGaz.SelectSingleNode("g:name").InnerText;
+                        string gazName = defaultGaz.SelectSingleNode("g:name", ns).InnerText;
                         Gazetteer defaultGazetteer = ParseGazetteerNode(defaultGaz, ns);
                         if (defaultGazetteer != null)
                         {
@@ -220,7 +220,7 @@ namespace Gazetteer
                         }
                     }
 
-                    XmlNodeList gazetteers = doc.SelectNodes(@"/g:gazetteerDefinitions/g:gazetteer[not(g:default='Yes')]");
+                    XmlNodeList gazetteers = doc.SelectNodes(@"/g:gazetteerDefinitions/g:gazetteer[not(g:default='Yes')]", ns);
                     foreach (XmlNode gazNode in gazetteers)
                     {
                         Gazetteer gazetteer = ParseGazetteerNode(gazNode, ns);
@@ -252,62 +252,62 @@ namespace Gazetteer
             Gazetteer result = null;
             try
             {
-                Gazetteer gazetteer = new Gazetteer(gazNode.SelectSingleNode("g:name").InnerText);
+                Gazetteer gazetteer = new Gazetteer(gazNode.SelectSingleNode("g:name", ns).InnerText);
 
                 string dbType = gazNode.SelectSingleNode("g:database/@type", ns).Value;
                 switch (dbType)
                 {
                     case Database.SqlServer:
                         dbSQLServer sqlServer = new dbSQLServer();
-                        sqlServer.Source = gazNode.SelectSingleNode("g:database/g:source").InnerText;
-                        sqlServer.DbName = gazNode.SelectSingleNode("g:database/g:name").InnerText;
+                        sqlServer.Source = gazNode.SelectSingleNode("g:database/g:source", ns).InnerText;
+                        sqlServer.DbName = gazNode.SelectSingleNode("g:database/g:name", ns).InnerText;
                         // User and password are read only for SQL authentication; with Windows
                         // authentication those nodes need not exist.
-                        sqlServer.WindowsAuthentication = gazNode.SelectSingleNode("g:database/g:windowsauthentication").InnerText.ToLower() == "yes";
+                        sqlServer.WindowsAuthentication = gazNode.SelectSingleNode("g:database/g:windowsauthentication", ns).InnerText.ToLower() == "yes";
                         if (!sqlServer.WindowsAuthentication)
                         {
-                            sqlServer.User = gazNode.SelectSingleNode("g:database/g:user").InnerText;
-                            sqlServer.Password = gazNode.SelectSingleNode("g:database/g:pwd").InnerText;
+                            sqlServer.User = gazNode.SelectSingleNode("g:database/g:user", ns).InnerText;
+                            sqlServer.Password = gazNode.SelectSingleNode("g:database/g:pwd", ns).InnerText;
                         }
-                        sqlServer.Owner = gazNode.SelectSingleNode("g:database/g:owner").InnerText;
-                        sqlServer.Table = gazNode.SelectSingleNode("g:database/g:table").InnerText;
+                        sqlServer.Owner = gazNode.SelectSingleNode("g:database/g:owner", ns).InnerText;
+                        sqlServer.Table = gazNode.SelectSingleNode("g:database/g:table", ns).InnerText;
                         gazetteer.Database = sqlServer;
                         break;
                     case Database.PostGis:
                         dbPostGis postGis = new dbPostGis();
-                        postGis.Source = gazNode.SelectSingleNode("g:database/g:source").InnerText;
-                        postGis.DbName = gazNode.SelectSingleNode("g:database/g:name").InnerText;
-                        postGis.Port = gazNode.SelectSingleNode("g:database/g:port").InnerText;
-                        postGis.User = gazNode.SelectSingleNode("g:database/g:user").InnerText;
-                        postGis.Password = gazNode.SelectSingleNode("g:database/g:pwd").InnerText;
-                        postGis.Table = gazNode.SelectSingleNode("g:database/g:table").InnerText;
+                        postGis.Source = gazNode.SelectSingleNode("g:database/g:source", ns).InnerText;
+                        postGis.DbName = gazNode.SelectSingleNode("g:database/g:name", ns).InnerText;
+                        postGis.Port = gazNode.SelectSingleNode("g:database/g:port", ns).InnerText;
+                        postGis.User = gazNode.SelectSingleNode("g:database/g:user", ns).InnerText;
+                        postGis.Password = gazNode.SelectSingleNode("g:database/g:pwd", ns).InnerText;
+                        postGis.Table = gazNode.SelectSingleNode("g:database/g:table", ns).InnerText;
                         gazetteer.Database = postGis;
                         break;
                     case Database.Oracle:
                         dbOracle oracle = new dbOracle();
-                        oracle.Source = gazNode.SelectSingleNode("g:database/g:source").InnerText;
-                        oracle.User = gazNode.SelectSingleNode("g:database/g:user").InnerText;
-                        oracle.Password = gazNode.SelectSingleNode("g:database/g:pwd").InnerText;
-                        oracle.Owner = gazNode.SelectSingleNode("g:database/g:owner").InnerText;
-                        oracle.Table = gazNode.SelectSingleNode("g:database/g:table").InnerText;
+                        oracle.Source = gazNode.SelectSingleNode("g:database/g:source", ns).InnerText;
+                        oracle.User = gazNode.SelectSingleNode("g:database/g:user", ns).InnerText;
+                        oracle.Password = gazNode.SelectSingleNode("g:database/g:pwd", ns).InnerText;
+                        oracle.Owner = gazNode.SelectSingleNode("g:database/g:owner", ns).InnerText;
+                        oracle.Table = gazNode.SelectSingleNode("g:database/g:table", ns).InnerText;
                         gazetteer.Database = oracle;
                         break;
                     case Database.MsAccess:
                         dbAccess access = new dbAccess();
-                        access.Source = gazNode.SelectSingleNode("g:database/g:source").InnerText;
-                        access.Table = gazNode.SelectSingleNode("g:database/g:table").InnerText;
-                        access.Password = gazNode.SelectSingleNode("g:database/g:pwd").InnerText;
+                        access.Source = gazNode.SelectSingleNode("g:database/g:source", ns).InnerText;
+                        access.Table = gazNode.SelectSingleNode("g:database/g:table", ns).InnerText;
+                        access.Password = gazNode.SelectSingleNode("g:database/g:pwd", ns).InnerText;
                         gazetteer.Database = access;
                         break;
                     default:
-                        MessageBox.Show(string.Format("Unknown database definition '{0}'", gazNode.SelectSingleNode("g:database/@type", ns).Value), "DesktopGazetteer.ParseGazetteerNode", MessageBoxButton.OK, MessageBoxImage.Error);
+                        Utils.Show(() => MessageBox.Show(string.Format("Unknown database definition '{0}'", gazNode.SelectSingleNode("g:database/@type", ns).Value), "DesktopGazetteer.ParseGazetteerNode", MessageBoxButton.OK, MessageBoxImage.Error));
                         break;
                 }
 
-                XmlNodeList fields = gazNode.SelectNodes("g:fields/field");
+                XmlNodeList fields = gazNode.SelectNodes("g:fields/g:field", ns);
                 foreach (XmlNode fieldNode in fields)
                 {
-                    GazetteerField gf = new GazetteerField(fieldNode.SelectSingleNode("g:name").InnerText, fieldNode.SelectSingleNode("g:datatype").InnerText.ToLower());
+                    GazetteerField gf = new GazetteerField(fieldNode.SelectSingleNode("g:name", ns).InnerText, fieldNode.SelectSingleNode("g:datatype", ns).InnerText.ToLower());
                     // The datatype is lower-cased first, and "string" is then stored as the text
                     // type.
                     if (gf.DataType == GazetteerField.FieldTypeString)
@@ -317,29 +317,29 @@ namespace Gazetteer
 
                     // One field may take several roles; when several fields are flagged for a
                     // role, the last one wins.
-                    if (fieldNode.SelectSingleNode("g:easting").InnerText == "yes")
+                    if (fieldNode.SelectSingleNode("g:easting", ns).InnerText == "yes")
                     {
                         gazetteer.EastingField = gf;
                     }
 
-                    if (fieldNode.SelectSingleNode("g:northing").InnerText == "yes")
+                    if (fieldNode.SelectSingleNode("g:northing", ns).InnerText == "yes")
                     {
                         gazetteer.NorthingField = gf;
                     }
 
-                    if (fieldNode.SelectSingleNode("g:postcode").InnerText == "yes")
+                    if (fieldNode.SelectSingleNode("g:postcode", ns).InnerText == "yes")
                     {
                         gazetteer.PostcodeField = gf;
                     }
 
-                    if (fieldNode.SelectSingleNode("g:searchfield").InnerText == "yes")
-                    {
-                        gazetteer.ResultFields.Add(gf);
-                    }
-
-                    if (fieldNode.SelectSingleNode("g:resultfield").InnerText == "yes")
+                    if (fieldNode.SelectSingleNode("g:searchfield", ns).InnerText == "yes")
                     {
                         gazetteer.SearchFields.Add(gf);
+                    }
+
+                    if (fieldNode.SelectSingleNode("g:resultfield", ns).InnerText == "yes")
+                    {
+                        gazetteer.ResultFields.Add(gf);
                     }
                 }
                 result = gazetteer;

@@ -212,7 +212,7 @@ namespace Gazetteer
                 }
                 else
                 {
-                    MessageBox.Show(string.Format("The gazetteer definitions file\n'{0}'\ncannot be found", definitionsFileName), g_AppName, MessageBoxButton.OK, MessageBoxImage.Warning);
+                    Utils.Show(() => MessageBox.Show(string.Format("The gazetteer definitions file\n'{0}'\ncannot be found", definitionsFileName), g_AppName, MessageBoxButton.OK, MessageBoxImage.Warning));
                 }
             }
             else

@@ -176,139 +176,10 @@ namespace Gazetteer
             }
                 try
                 {
-                if (this.IsSisProductRunningWorkspace(Loader.SIS))
+                if (this.ResultsOverlay().IsSisProductRunningWorkspace(Loader.SIS))
                     {
-                        string sDefaultDisplayProp = this.nameTextBox.Text;
-                        double dZoomScale;
-                        // Any text in the scale box that does not parse as a double falls back to
-                        // a scale of 1250. That scale is used for the new overlay, the view and
-                        // the stored preference.
-                        if (!double.TryParse(this.scaleComboBox.Text, out dZoomScale))
-                        {
-                            dZoomScale = 1250;
-                        }
-
-                        // The active overlay is captured first so it can be restored once the
-                        // points have been added to the results overlay.
-                        int iDefaultActiveOverlay = Loader.SIS.GetInt(4, 0, StringDecoder.DecodeString(-1315517616));
-                        int iDesiredOverlay = -1;
-                        int iNumOverlays = Loader.SIS.GetInt(4, 0, StringDecoder.DecodeString(-1315517624));
-                        // Only the first overlay whose name matches is reused; later duplicates
-                        // are ignored.
-                        for (int iOverlayIndex = 0; iOverlayIndex < iNumOverlays; iOverlayIndex++)
-                        {
-                            if (Loader.SIS.GetStr(5, iOverlayIndex, StringDecoder.DecodeString(-1315517575)) == StringDecoder.DecodeString(-1315517590))
-                            {
-                                // Found previously created overlay.
-                                if (Loader.SIS.GetInt(5, iOverlayIndex, StringDecoder.DecodeString(-1315517667)) != 3)
-                                {
-                                    // Forces the found overlay's mode to 3, so it is in that state
-                                    // before points are added to it.
-                                    Loader.SIS.SetInt(5, iOverlayIndex, StringDecoder.DecodeString(-1315517667), 3);
-                                }
-                                // Existing items are deleted only when the user chose to replace
-                                // results and the scan found at least one item. An empty overlay
-                                // is left as it is.
-                                if (resetOverlay && Loader.SIS.ScanOverlay(StringDecoder.DecodeString(-1315517684), iOverlayIndex, string.Empty, string.Empty) > 0)
-                                {
-                                    // Reset the overlay
-                                    Loader.SIS.Delete(StringDecoder.DecodeString(-1315517684));
-                                }
-                                iDesiredOverlay = iOverlayIndex;
-                                break;
-                            }
-                        }
-                        if (iDesiredOverlay == -1)
-                        {
-                            // No found overlay, create one.
-                            iNumOverlays = Loader.SIS.GetInt(4, 0, StringDecoder.DecodeString(-1315517624));
-                            Loader.SIS.CreateInternalOverlay(StringDecoder.DecodeString(-1315517590), iNumOverlays);
-                            Loader.SIS.SetInt(5, iNumOverlays, StringDecoder.DecodeString(-1315517633), Convert.ToInt32(true));
-                            Loader.SIS.SetFlt(5, iNumOverlays, StringDecoder.DecodeString(-1315517226), dZoomScale);
-                            iDesiredOverlay = iNumOverlays;
-                        }
-                        
-                        // Store this overlay as the active one.
-                        Loader.SIS.SetInt(4, 0, StringDecoder.DecodeString(-1315517616), iDesiredOverlay);
-
-                        // Add each gaz search result.
-                        foreach (DataRowView oDataGridRowView in this.resultsGrid.SelectedItems)
-                        {
-                            double dXCoord = double.Parse(oDataGridRowView[0].ToString());
-                            double dYCoord = double.Parse(oDataGridRowView[1].ToString());
-                            StringBuilder sbProperties = new StringBuilder();
-
-                            // Skip the X,Y columns.
-                            for (int iColIndex = 2; iColIndex < oDataGridRowView.Row.ItemArray.Count<object>(); iColIndex++)
-                            {
-                                if (iColIndex > 2)
-                                {
-                                    sbProperties.Append(StringDecoder.DecodeString(-1315517248));
-                                }
-                                sbProperties.Append(oDataGridRowView[iColIndex].ToString());
-                            }
-                            // The point is created first and the following SetStr calls on item 0
-                            // apply to it, so UpdateItem must follow them to commit the values.
-                            Loader.SIS.CreatePoint(dXCoord, dYCoord, 0, sDefaultDisplayProp, 0, 1);
-                            Loader.SIS.SetStr(0, 0, StringDecoder.DecodeString(-1315517239), this.gaz.Name);
-                            Loader.SIS.SetStr(0, 0, StringDecoder.DecodeString(-1315517186), sbProperties.ToString());
-                            Loader.SIS.UpdateItem();
-                        }
-
-                        Loader.SIS.SetFlt(4, 0, StringDecoder.DecodeString(-1315517293), dZoomScale);
-                        // Applies the stored scale to the overlay only when that property reads
-                        // -1.
-                        if (Loader.SIS.GetInt(5, iDesiredOverlay, StringDecoder.DecodeString(-1315517633)) == -1)
-                        {
-                            Loader.SIS.SetFlt(5, iDesiredOverlay, StringDecoder.DecodeString(-1315517226), dZoomScale);
-                        }
-                        // Builds a list of everything in the overlay, not only the points just
-                        // added. With "replace previous results" off, the zoom therefore covers
-                        // older results too.
-                        Loader.SIS.CreateListFromOverlay(iDesiredOverlay, StringDecoder.DecodeString(-1315517987));
-                        int iListSize = Loader.SIS.GetListSize(StringDecoder.DecodeString(-1315517987));
-                            // One item has no useful extent, so the view is set to a 2×2 box
-                            // around it and then forced to the chosen scale. A point at (500, 200)
-                            // gives 499..501 by 199..201 before the scale is applied.
-                            if (iListSize == 1)
-                            {
-                            Loader.SIS.OpenList(StringDecoder.DecodeString(-1315517987), 0);
-                            double dX1 = Loader.SIS.GetFlt(0, 0, StringDecoder.DecodeString(-1315517308));
-                            double dY1 = Loader.SIS.GetFlt(0, 0, StringDecoder.DecodeString(-1315517261));
-                            Loader.SIS.SetViewExtent(dX1 - 1, dY1 - 1, 0, dX1 + 1, dY1 + 1, 0);
-                            Loader.SIS.SetFlt(4, 0, StringDecoder.DecodeString(-1315517293), dZoomScale);
-                        }
-                    else if (iListSize > 1)
-                        {
-                        // Best fit zoom to the extent of the results list.
-                        double dX1, dY1, dZ1, dX2, dY2, dZ2;
-                        // Several items are fitted to their combined extent. If that fit is closer
-                        // than the chosen scale, the view is pulled back out to it, so the fit
-                        // never zooms in further than the preferred scale.
-                        Loader.SIS.SplitExtent(out dX1, out dY1, out dZ1, out dX2, out dY2, out dZ2, Loader.SIS.GetListExtent(StringDecoder.DecodeString(-1315517987)));
-                            Loader.SIS.SetViewExtent(dX1, dY1, dZ1, dX2, dY2, dZ2);
-                        if (Loader.SIS.GetFlt(4, 0, StringDecoder.DecodeString(-1315517293)) < dZoomScale)
-                        {
-                            Loader.SIS.SetFlt(4, 0, StringDecoder.DecodeString(-1315517293), dZoomScale);
-                        }
-                        }
-
-                    // Reset the overlay temporary list.
-                        Loader.SIS.EmptyList(StringDecoder.DecodeString(-1315517987));
-
-                    // Apply the label theme if the user wants.
-                        if (resetLabelTheme)
-                        {
-                        this.updatePreferredLabelTheme(iDesiredOverlay);
-                        }
-
-                    // Restore original values in the Sis.
-                        Loader.SIS.SetInt(4, 0, StringDecoder.DecodeString(-1315517616), iDefaultActiveOverlay);
-                        
+                        this.ResultsOverlay().WriteResults(this.resultsGrid.SelectedItems, resetLabelTheme, resetOverlay);
                         this.Focus();
-
-                    // Persist these prefs for future uses
-                    Loader.SIS.SetProfileStr(StringDecoder.DecodeString(-1315517850), dZoomScale.ToString());
                     }
                     else
                     {
@@ -327,107 +198,6 @@ namespace Gazetteer
             }
                         
                         
-        /// <summary>
-        /// True only when the desktop has at least one window and a product property equals the
-        /// expected value. The wizard refuses to write into other hosts.
-        /// </summary>
-        private bool IsSisProductRunningWorkspace(Talbenor.SIS.GisLink.Library.Desktop oDesktop)
-        {
-            bool fResult = false;
-            if (oDesktop.GetNumWnd() > 0 && oDesktop.GetStr(4, 0, StringDecoder.DecodeString(-1315517347)) == StringDecoder.DecodeString(-1315517361))
-            {
-            fResult = true;
-            }
-            return fResult;
-        }
-
-        /// <summary>
-        /// Removes any earlier copy of this page's label theme before inserting a new one, so
-        /// repeated saves do not stack themes on the overlay.
-        /// </summary>
-        private void updatePreferredLabelTheme(int iOverlayIndex)
-        {
-            // Firstly remove any old ones.
-            if (this.findLabelTheme(iOverlayIndex) != -1)
-            {
-                this.removeLabelTheme(iOverlayIndex);
-            }
-
-            // Now create the preferred theme and insert it into the overlay.
-            try
-            {
-                // The label theme is built from the three line fields and the size box, then
-                // stored under a fixed name and inserted at position 0 of the overlay's themes.
-                Loader.SIS.CreateLabelTheme(StringDecoder.DecodeString(-1315517186));
-                Loader.SIS.SetInt(13, 0, StringDecoder.DecodeString(-1315517341), Convert.ToInt32(true));
-                Loader.SIS.SetInt(13, 0, StringDecoder.DecodeString(-1315517424), Convert.ToInt32(true));
-                Loader.SIS.SetStr(13, 0, StringDecoder.DecodeString(-1315517435), this.line3TextBox.Text);
-                Loader.SIS.SetStr(13, 0, StringDecoder.DecodeString(-1315517391), this.line2TextBox.Text);
-                Loader.SIS.SetStr(13, 0, StringDecoder.DecodeString(-1315517405), this.line1TextBox.Text);
-                Loader.SIS.SetInt(13, 0, StringDecoder.DecodeString(-1315516971), Convert.ToInt32(true));
-                Loader.SIS.SetInt(13, 0, StringDecoder.DecodeString(-1315516983), 0);
-                Loader.SIS.SetInt(13, 0, StringDecoder.DecodeString(-1315516931), 25);
-                // Convert.ToInt32 of a null Value gives 0, so a cleared size box yields size 0.
-                Loader.SIS.SetInt(13, 0, StringDecoder.DecodeString(-1315516948), Convert.ToInt32(this.labelSizeUpDown.Value));
-                Loader.SIS.SetInt(13, 0, StringDecoder.DecodeString(-1315517055), Convert.ToInt32(false));
-                Loader.SIS.StoreTheme(StringDecoder.DecodeString(-1315517008));
-                Loader.SIS.InsertOverlayTheme(iOverlayIndex, StringDecoder.DecodeString(-1315517008), 0);
-            }
-            catch (Exception ex)
-            {
-                MessageBox.Show(ex.Message, Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Error);
-            }
-            // Releases the connection even after a theme error, so callers reach this point with
-            // Loader.SIS null.
-            Loader.SIS.Dispose();
-            Loader.SIS = null;
-        }
-
-        /// <summary>
-        /// A theme counts as ours when both of its identifying properties match the values used
-        /// when it was created. Returns the first match or -1.
-        /// </summary>
-        private int findLabelTheme(int iOverlayBufferIndex)
-        {
-            int iNumThemes = Loader.SIS.GetInt(5, iOverlayBufferIndex, StringDecoder.DecodeString(-1315517019));
-            for (int iThemeIndex = 0; iThemeIndex < iNumThemes; iThemeIndex++)
-            {
-                // Each theme is copied out to a named slot and loaded, so the GetStr calls below
-                // read that theme's properties.
-                Loader.SIS.GetOverlayTheme(iOverlayBufferIndex, StringDecoder.DecodeString(-1315517100), iThemeIndex);
-                Loader.SIS.LoadTheme(StringDecoder.DecodeString(-1315517100));
-                if (
-                    Loader.SIS.GetStr(13, 0, StringDecoder.DecodeString(-1315517112)) == StringDecoder.DecodeString(-1315517057) &&
-                    Loader.SIS.GetStr(13, 0, StringDecoder.DecodeString(-1315517077)) == StringDecoder.DecodeString(-1315517186)
-                    )
-                {
-                    // Found.
-                    return iThemeIndex;
-                }
-            }
-            return -1;
-        }
-
-        private void removeLabelTheme(int iOverlayBufferIndex)
-        {
-            int iNumThemes = Loader.SIS.GetInt(5, iOverlayBufferIndex, StringDecoder.DecodeString(-1315517019));
-            // Walks from the last index down so that removing a theme does not shift the indexes
-            // still to be visited. It removes every matching copy, not just the first.
-            for (int iThemeIndex = iNumThemes - 1; iThemeIndex >= 0; iThemeIndex--)
-            {
-                Loader.SIS.GetOverlayTheme(iOverlayBufferIndex, StringDecoder.DecodeString(-1315517100), iThemeIndex);
-                Loader.SIS.LoadTheme(StringDecoder.DecodeString(-1315517100));
-                if (
-                    Loader.SIS.GetStr(13, 0, StringDecoder.DecodeString(-1315517112)) == StringDecoder.DecodeString(-1315517057) &&
-                    Loader.SIS.GetStr(13, 0, StringDecoder.DecodeString(-1315517077)) == StringDecoder.DecodeString(-1315517186)
-                    )
-                {
-                    // Found.
-                    Loader.SIS.RemoveOverlayTheme(iOverlayBufferIndex, iThemeIndex);
-                }
-            }
-        }
-
         /// <summary>
         /// Hides the X,Y columns of the gazetteer search results.  They stay part of the in-memory table.
         /// </summary>
@@ -455,14 +225,14 @@ namespace Gazetteer
                 return;
             }
 
-            int iActiveOverlay = this.findLastGazOverlayUsed();
+            int iActiveOverlay = this.ResultsOverlay().findLastGazOverlayUsed();
             // When checked, the choice is stored even if no results overlay exists yet; when
             // unchecked, it is stored only if one exists.
             if (this.labelThemeCheckBox.IsChecked.Value)
             {
                 if (iActiveOverlay != -1)
                 {
-                    this.updatePreferredLabelTheme(iActiveOverlay);
+                    this.ResultsOverlay().updatePreferredLabelTheme(iActiveOverlay);
                 }
 
                 // Remember for next time...
@@ -472,9 +242,9 @@ namespace Gazetteer
             else if (iActiveOverlay != -1)
             {
                 // Try and find the gaz label theme we made and remove it from the overlay
-                if (this.findLabelTheme(iActiveOverlay) != -1)
+                if (this.ResultsOverlay().findLabelTheme(iActiveOverlay) != -1)
                 {
-                    this.removeLabelTheme(iActiveOverlay);
+                    this.ResultsOverlay().removeLabelTheme(iActiveOverlay);
                 }
 
                 // Remember for next time...
@@ -484,27 +254,6 @@ namespace Gazetteer
             
             Loader.SIS.Dispose();
             Loader.SIS = null;
-        }
-
-        /// <summary>
-        /// Same name match as on save, so both paths agree on which overlay holds the results. It
-        /// also sets the mode to 3 as a side effect.
-        /// </summary>
-        private int findLastGazOverlayUsed()
-        {
-            int iNumOverlays = Loader.SIS.GetInt(4, 0, StringDecoder.DecodeString(-1315517624));
-            for (int iOverlayIndex = 0; iOverlayIndex < iNumOverlays; iOverlayIndex++)
-            {
-                if (Loader.SIS.GetStr(5, iOverlayIndex, StringDecoder.DecodeString(-1315517575)) == StringDecoder.DecodeString(-1315517590))
-                {
-                    if (Loader.SIS.GetInt(5, iOverlayIndex, StringDecoder.DecodeString(-1315517667)) != 3)
-                    {
-                        Loader.SIS.SetInt(5, iOverlayIndex, StringDecoder.DecodeString(-1315517667), 3);
-                    }
-                    return iOverlayIndex;
-                }
-            }
-            return -1;
         }
 
         private void gazSearchResultsEditNameButton_Click(object sender, RoutedEventArgs e)
@@ -651,6 +400,14 @@ namespace Gazetteer
                 get { return nolObject; }
                 set { nolObject = value; }
             }
+        }
+
+        /// <summary>
+        /// The SIS side of this page, with the label settings as the controls hold them now
+        /// </summary>
+        private SearchResultsOverlay ResultsOverlay()
+        {
+            return new SearchResultsOverlay(this.gaz, this.nameTextBox.Text, this.scaleComboBox.Text, this.line1TextBox.Text, this.line2TextBox.Text, this.line3TextBox.Text, this.labelSizeUpDown.Value);
         }
 
         [DllImport("user32.dll")]

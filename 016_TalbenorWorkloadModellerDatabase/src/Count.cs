@@ -16,7 +16,21 @@ namespace Talbenor.WorkloadModeller.Database
         Incidents_LifeRiskCategory_Null,
         NamedTable,
         RST_VehicleClasses_FilteredView,
-        SST_CoveredStations
+        SST_CoveredStations,
+        // Used by the Workload Modeller add-in and its pages; added after the first members so their values keep.
+        AddMatchingTriggers,
+        Display_count,
+        NumberOfTriggers,
+        Rows,
+        RowsByAttendanceIncidentClearanceEx,
+        RowsEx,
+        TABLE_ROWS,
+        Table,
+        TableRows,
+        Table_filtered_incident_site,
+        ctTable,
+        ju,
+        jy
     }
     #endregion
 }

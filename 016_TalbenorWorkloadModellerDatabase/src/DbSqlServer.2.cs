@@ -19,8 +19,6 @@ namespace Talbenor.WorkloadModeller.Database
     public partial class DbSqlServer : DbGeneric
     {
         #region Private_Attributes
-        [DllImport("kernel32.dll", EntryPoint = "LoadLibrary", CharSet = CharSet.Auto, SetLastError = true)]
-        private static extern IntPtr LoadLibrary(string fileName);
         #endregion
         #region Update_Tables
         /// <summary>

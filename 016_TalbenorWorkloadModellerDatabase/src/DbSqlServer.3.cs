@@ -14,8 +14,6 @@ namespace Talbenor.WorkloadModeller.Database
     public partial class DbSqlServer : DbGeneric
     {
         #region SQL Server specific
-        [DllImport("kernel32.dll", SetLastError = true, CharSet = CharSet.Auto,EntryPoint ="LoadLibrary")]
-        private static extern IntPtr LoadLibrary(string moduleName);
         #endregion SQL Server specific
 
         internal string BuildFilteredView(Desktop Sis, string IncidentFromName, bool IncidentsPresent, string FilteredIncidentsViewName, bool FilterFromSis)

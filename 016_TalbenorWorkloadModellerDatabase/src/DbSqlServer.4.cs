@@ -15,8 +15,6 @@ namespace Talbenor.WorkloadModeller.Database
         #region Helper functions
 
         #region DLL
-        [DllImport("kernel32.dll", CharSet = CharSet.Auto, SetLastError = true)]
-        private static extern IntPtr LoadLibrary(string lpFileName);
         #endregion DLL
 
         #endregion Helper Functions

@@ -6,16 +6,12 @@ using System.Xml;
 using System.Data;
 using System.IO;
 
-using Talbenor.WorkloadModeller.Logic;
-using Talbenor.WorkloadModeller.Logic.Assignments;
 using Common = Talbenor.WorkloadModeller.Utilities.Common;
 
 namespace Talbenor.WorkloadModeller.Database
 {
     public partial class DbSqlServer : DbGeneric
     {
-        [DllImport("kernel32.dll", EntryPoint = "LoadLibrary", CharSet = CharSet.Auto, SetLastError = true)]
-        private static extern IntPtr LoadLibrary(string fileName);
 
         public bool CreateWorkloadModellerTables()
         {

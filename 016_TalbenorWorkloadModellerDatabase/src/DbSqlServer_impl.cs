@@ -13,8 +13,6 @@ namespace Talbenor.WorkloadModeller.Database
     public partial class DbSqlServer : DbGeneric
     {
         //
-        [System.Runtime.InteropServices.DllImport("kernel32.dll", EntryPoint = "LoadLibrary", CharSet = System.Runtime.InteropServices.CharSet.Auto, SetLastError = true)]
-        private static extern IntPtr LoadLibrary(string lpFileName);
 
         //
         public override bool PopulateTable(Desktop Sis, TableType tableType, string ToTableName, string FromTable)

@@ -31,7 +31,25 @@ namespace Talbenor.WorkloadModeller.Database
         ShiftComment,
         TurnoutTable,
         VehicleIds_InResults,
-        VehicleClassResourcedBy
+        VehicleClassResourcedBy,
+        // Used by the Workload Modeller add-in and its pages; added after the first members so their values keep.
+        LifeRiskCategory,
+        // Names the add-in uses for members above.
+        AVL_REACT_SHIFT_COMMENT = ShiftComment,
+        AttendanceCoalescedInsert = AttendanceCoalesced_Insert,
+        AttendanceCoalescedResult = AttendanceCoalesced_Update,
+        Capacity = BaseCapacity,
+        DispatchIncidents = Callout,
+        ES_CurrentSimulation = MO,
+        HashOriginalIncidentNumber = OriginalIncidentNumber,
+        Incidents = Incident,
+        InsertIncidentAttendanceResponse = AttendanceResponse,
+        MR_Parameters = MR,
+        SpatialMask = Incidents_SpatialInclusion,
+        SqlUpdateParameters = Bases_Values,
+        TURNOUT_PARAMETERS = TurnoutTable,
+        UpdatePrioritisationRuleDetails = PrioritisationRules,
+        VehicleClassSharing = VehicleClassResourcedBy
     }
     #endregion
 }
