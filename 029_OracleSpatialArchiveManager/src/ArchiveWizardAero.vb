@@ -7,7 +7,7 @@ Public Class ArchiveWizardAero
     ''' Connected as the management user, either on page 5 or after the user is created on the tasks
     ''' page.
     ''' </summary>
-    Private _archiveManager As Oracle = Nothing
+    Private WithEvents _archiveManager As Oracle = Nothing
     ''' <summary>
     ''' Connected as the DBA user on page 3 and set to Nothing once the management user's grants are
     ''' done.
@@ -615,6 +615,14 @@ Public Class ArchiveWizardAero
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' The Oracle connections report the steps on the base table's archive columns through their
+    ''' Log event; they go to the task log.
+    ''' </summary>
+    Private Sub Oracle_Log(Message As String) Handles _oracle.Log, _archiveManager.Log
+        Log(Message)
+    End Sub
 
     Public Sub Log(Message As String)
         ' Integer division gives the number of whole visible lines. For example, height 94 and
