@@ -36,4 +36,16 @@ namespace Talbenor.SIS.GisLink.Library
     public interface ISisUIControl
     {
     }
+
+    /// <summary>
+    /// The type characters that end a user data field's name: string, integer, float, and a field
+    /// read and written as an object.
+    /// </summary>
+    public static class UserData
+    {
+        public const string FIELD_TYPE_STRING = "$";
+        public const string FIELD_TYPE_INTEGER = "&";
+        public const string FIELD_TYPE_FLOAT = "#";
+        public const string FIELD_TYPE_OBJECT = "*";
+    }
 }

@@ -215,10 +215,10 @@ Public Class FormDispersePoints
         _sisApp.OpenSel(0)
         Dim datasetId As Integer = _sisApp.GetDataset
 
-        For i As Integer = 0 To _sisApp.GetInt(4, 0, "cTag") - 1
+        For i As Integer = 0 To _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES) - 1
             Try
-                If _sisApp.GetInt(5, i, "Overlay") = datasetId Then
-                    schemaItem = _sisApp.GetStr(5, i, "cLayerName")
+                If _sisApp.GetInt(5, i, Library.Desktop.constMPINFO_DATASET) = datasetId Then
+                    schemaItem = _sisApp.GetStr(5, i, Library.Desktop.constMPINFO_TEVES)
                     result = i
                     Exit For
                 End If
@@ -267,7 +267,7 @@ Public Class FormDispersePoints
         Dim result As Boolean = False
         If fieldNumber >= 0 Then
             Try
-                Dim myTag As Integer = _sisApp.GetInt(5, fieldNumber, "Overlay")
+                Dim myTag As Integer = _sisApp.GetInt(5, fieldNumber, Library.Desktop.constMPINFO_DATASET)
                 Dim str3 As String = _sisApp.GetStr(6, myTag, "Type").ToUpper
                 If str3.Contains("NG") Or
                     str3.Contains("EABNG") Or
@@ -400,9 +400,9 @@ Public Class FormDispersePoints
     ''' </summary>
     Private Function getOverlayToCreate() As Integer
         Dim result As Integer = -1
-        Dim fieldCount As Integer = _sisApp.GetInt(4, 0, "cTag")
+        Dim fieldCount As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
         For i As Integer = fieldCount - 1 To 0 Step -1
-            Dim name As String = _sisApp.GetStr(5, i, "cLayerName")
+            Dim name As String = _sisApp.GetStr(5, i, Library.Desktop.constMPINFO_TEVES)
             If name <> hrupdateofFirstMoveJobNumbersCONNECTIONLIST And name <> hrupdateofFirstMoveJobNumbersPOLYGONLIST AndAlso
                 (_sisApp.GetInt(5, i, "type") = 3 And name = SisHousingToolkitEnable) Then
                 result = i
@@ -426,14 +426,14 @@ Public Class FormDispersePoints
 
         ' The active overlay is read here so it can be restored after the run switches it to the
         ' target.
-        Dim currentActiveOverlayIndex As Integer = _sisApp.GetInt(4, 0, "cActive")
+        Dim currentActiveOverlayIndex As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVSET_CURRENT)
 
         Dim targetOverlayIndex As Integer = -1
         Dim useMyWrapper As Boolean = False
         If CreateNewRadio.Checked = True Then
-            ' The new overlay is created at the index read from cTag, the same bound
+            ' The new overlay is created at the overlay count, the same bound
             ' getOverlayToCreate loops up to, and takes the schema of the target overlay.
-            targetOverlayIndex = _sisApp.GetInt(4, 0, "cTag")
+            targetOverlayIndex = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
             _sisApp.CreateInternalOverlay(SisHousingToolkitEnable, targetOverlayIndex)
             _sisApp.SetFlt(5, targetOverlayIndex, "alpha", -0.5)
             _sisApp.GetOverlaySchema(_targetSchemaField, "Title")
@@ -452,7 +452,7 @@ Public Class FormDispersePoints
             ' The target gets type 3 and becomes active before any point is created; a failure
             ' here ends the run before any item is changed.
             _sisApp.SetInt(5, targetOverlayIndex, "type", 3)
-            _sisApp.SetInt(4, 0, "cActive", targetOverlayIndex)
+            _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, targetOverlayIndex)
         Catch ex As Exception
             Loader.topMostMsgBox("Unable to disperse all points in overlay", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 
@@ -473,7 +473,7 @@ Public Class FormDispersePoints
                 End If
 
             Case DisperseMode.scatterPoints
-                Dim selectionSource As Integer = _sisApp.GetInt(5, _targetSchemaField, "Overlay")
+                Dim selectionSource As Integer = _sisApp.GetInt(5, _targetSchemaField, Library.Desktop.constMPINFO_DATASET)
                 ' Only selected items from the target overlay's dataset are dispersed; other
                 ' selected items are ignored.
                 For i As Integer = 0 To _sisApp.GetNumSelEx - 1
@@ -524,7 +524,7 @@ Public Class FormDispersePoints
 
         End Select
 
-        _sisApp.SetInt(4, 0, "cActive", currentActiveOverlayIndex)
+        _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, currentActiveOverlayIndex)
 
     End Sub
 
@@ -812,7 +812,7 @@ Public Class FormDispersePoints
 
         Dim pass As Boolean = True
 
-        Dim ocl As Integer = _sisApp.GetInt(4, 0, "cActive")
+        Dim ocl As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVSET_CURRENT)
 
         Dim gpm As New List(Of gridPoint)
         Dim gpo As New List(Of gridPoint)
@@ -882,11 +882,11 @@ Public Class FormDispersePoints
                 Dim py As Double = yMin - deltaY
 
                 Try
-                    pointOverlay1 = _sisApp.GetInt(4, 0, "cTag")
+                    pointOverlay1 = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
 
                     _sisApp.CreateInternalOverlay(pointsCaptureOverlay, pointOverlay1)
 
-                    _sisApp.SetInt(4, 0, "cActive", pointOverlay1)
+                    _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, pointOverlay1)
 
                     Dim xOnNextLine As Double = px
                     Dim yPointOnNextLine As Double = py
@@ -974,7 +974,7 @@ Public Class FormDispersePoints
                     End If
 
                     If ocl <> -1 Then
-                        _sisApp.SetInt(4, 0, "cActive", ocl)
+                        _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, ocl)
                     End If
 
                 End Try
@@ -1130,12 +1130,12 @@ Public Class FormDispersePoints
             Return returnValue
         End If
 
-        Dim currentActiveOverlayIndex As Integer = _sisApp.GetInt(4, 0, "cActive")
+        Dim currentActiveOverlayIndex As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVSET_CURRENT)
 
-        Dim captureThresholdLayerIndex As Integer = _sisApp.GetInt(4, 0, "cTag")
+        Dim captureThresholdLayerIndex As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
 
         _sisApp.CreateInternalOverlay(captureThresholdLayer, captureThresholdLayerIndex)
-        _sisApp.SetInt(4, 0, "cActive", captureThresholdLayerIndex)
+        _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, captureThresholdLayerIndex)
 
         _sisApp.AddToList("HousingToolkitCapture")
 
@@ -1197,7 +1197,7 @@ Public Class FormDispersePoints
             ' The previous active overlay is restored, the temporary overlay removed and the
             ' capture list emptied on every path, including errors.
             If currentActiveOverlayIndex <> -1 Then
-                _sisApp.SetInt(4, 0, "cActive", currentActiveOverlayIndex)
+                _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, currentActiveOverlayIndex)
             End If
             _sisApp.RemoveOverlay(captureThresholdLayerIndex)
 

@@ -9,4 +9,12 @@ Partial Public Class FormProgress
         CancelClicked = True
         Application.DoEvents()
     End Sub
+
+    Public Function GetProgressBar() As ProgressBar
+        Return ProgressBar1
+    End Function
+
+    Public Function GetStatusTextBox() As TextBox
+        Return txt_Exit
+    End Function
 End Class

@@ -549,13 +549,13 @@ Public Class Loader
     End Function
 
     ''' <summary>
-    ''' Returns everything before the last backslash. For example, "C:\Addins\Tk.dll" gives
-    ''' "C:\Addins". No backslash, or one at index 0 or 1, gives an empty string.
+    ''' Returns everything before the last directory separator. For example, "C:\Addins\Tk.dll"
+    ''' gives "C:\Addins". No separator, or one at index 0 or 1, gives an empty string.
     ''' </summary>
     Public Function GetFolderFromFileName(path As String) As String
         Dim folder As String
 
-        Dim delimiter As Integer = path.LastIndexOf("\")
+        Dim delimiter As Integer = path.LastIndexOf(IO.Path.DirectorySeparatorChar)
         If delimiter <= 1 Then
             Return String.Empty
         End If

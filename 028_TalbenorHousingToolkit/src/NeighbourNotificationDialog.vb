@@ -400,9 +400,9 @@ Public Class NeighbourNotificationDialog
         Dim fb As New FolderBrowserDialog
         fb.Description = "Select a folder to save your output to."
         fb.ShowNewFolderButton = True
-        ' Only a stored path containing a backslash is preselected, so an empty profile value
-        ' leaves the dialog's default.
-        If sNNTDir.Contains("\") Then fb.SelectedPath = sNNTDir
+        ' Only a stored path containing a directory separator is preselected, so an empty profile
+        ' value leaves the dialog's default.
+        If sNNTDir.Contains(Path.DirectorySeparatorChar) Then fb.SelectedPath = sNNTDir
         If fb.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             Loader.SIS.SetProfileStr("NNTOutputDirectory", fb.SelectedPath)
         Else
@@ -471,7 +471,7 @@ Public Class NeighbourNotificationDialog
                 If IsNothing(oCell.Value) = True Then
                     sLine.Append(","c)
                 Else
-                    sLine.AppendFormat(".{0}{1}.,", """"c, oCell.Value.ToString)
+                    sLine.AppendFormat("{0}{1}{0},", """"c, oCell.Value.ToString)
                 End If
             Next
             headerLine = sLine.ToString.TrimEnd(","c)
@@ -667,7 +667,7 @@ Public Class NeighbourNotificationDialog
     End Function
 
     Private Sub ExportCsvCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportCsvCheckBox.CheckedChanged
-        Dim sValue As String = "TRUE"
+        Dim sValue As String = "FALSE"
         If ExportCsvCheckBox.Checked Then
             sValue = "TRUE"
         End If
@@ -675,7 +675,7 @@ Public Class NeighbourNotificationDialog
     End Sub
 
     Private Sub ExportJpegCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportJpegCheckBox.CheckedChanged
-        Dim sValue As String = "TRUE"
+        Dim sValue As String = "FALSE"
         If ExportJpegCheckBox.Checked Then
             sValue = "TRUE"
         End If
@@ -683,7 +683,7 @@ Public Class NeighbourNotificationDialog
     End Sub
 
     Private Sub ExportPdfCheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportPdfCheckBox.CheckedChanged
-        Dim sValue As String = "TRUE"
+        Dim sValue As String = "FALSE"
         If ExportPdfCheckBox.Checked Then
             sValue = "TRUE"
         End If

@@ -59,7 +59,7 @@ Public Sub FillOverlayCombo(ByVal dxp As Desktop, ByVal cb As ComboBox, ByVal nO
 
     dxp.GetOverlaySchema(CType(nOverlay, Short), FNS_SDX_SCH_LKP)
     dxp.LoadSchema(FNS_SDX_SCH_LKP)
-    For i As Integer = 0 To dxp.GetInt(11, 0, ciFunctionCount) - 1
+    For i As Integer = 0 To dxp.GetInt(11, 0, GET_FIELD_COUNT) - 1
         Dim strColumn As String = dxp.GetStr(12, i, ciSchLookupCode)
         cb.Items.Add(strColumn)
     Next i
