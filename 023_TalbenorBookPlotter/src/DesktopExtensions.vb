@@ -310,8 +310,8 @@ Module DesktopExtensions
   End Function
 
   Function StripFileName(ByVal strInFile As String) As String
-    ' The path needs at least one backslash, otherwise nLast is -1 and Substring throws.
-    Dim nLast As Integer = strInFile.LastIndexOf("\")
+    ' The path needs at least one directory separator, otherwise nLast is -1 and Substring throws.
+    Dim nLast As Integer = strInFile.LastIndexOf(IO.Path.DirectorySeparatorChar)
     Return strInFile.Substring(0, nLast)
   End Function
 

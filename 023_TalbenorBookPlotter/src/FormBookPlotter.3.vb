@@ -77,4 +77,34 @@ Partial Public Class FormBookPlotter
     Friend WithEvents RightMarginBox As System.Windows.Forms.TextBox
     Friend WithEvents CentreCheck As System.Windows.Forms.CheckBox
     Friend WithEvents FitToPageCheck As System.Windows.Forms.CheckBox
+    ' The designer's other controls.
+    Friend WithEvents GetAlignButton As System.Windows.Forms.Button
+    Friend WithEvents GetBrowseButton As System.Windows.Forms.Button
+    Friend WithEvents GetDataLabel As System.Windows.Forms.Label
+    Friend WithEvents GetExtentLabel As System.Windows.Forms.Label
+    Friend WithEvents GetFooterLabel As System.Windows.Forms.Label
+    Friend WithEvents GetGridFileLabel As System.Windows.Forms.Label
+    Friend WithEvents GetGridFileTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents GetKeyMapLabel As System.Windows.Forms.Label
+    Friend WithEvents GetKeyMapTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents GetNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents GetOverlayAllCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents GetOverlayButton As System.Windows.Forms.Button
+    Friend WithEvents GetOverlayGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents GetOverlayLabel As System.Windows.Forms.Label
+    Friend WithEvents GetOverlaySelectedCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents GetOverlaysButton As System.Windows.Forms.Button
+    Friend WithEvents GetPrecisionTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents GetProgressBar As System.Windows.Forms.ProgressBar
+    Friend WithEvents GetSchemaCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents GetSchemaLabel As System.Windows.Forms.Label
+    Friend WithEvents GetSphericalCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents GetTitleLabel As System.Windows.Forms.Label
+    Friend WithEvents GroupBoxBackground As System.Windows.Forms.GroupBox
+    Friend WithEvents ListViewLayouts As System.Windows.Forms.ListView
+    Friend WithEvents RadioButtonByRanges As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioButtonPrintAsWMF As System.Windows.Forms.RadioButton
+    Friend WithEvents SetValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents WizardControl1 As AeroWizard.WizardControl
+    Friend WithEvents WizardPageSelectData As AeroWizard.WizardPage
 End Class

@@ -44,9 +44,9 @@ Partial Public Class FormBookPlotter
     Dim extentOptionUsed As Integer = CInt(_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127188), CInt(0)))
     Select Case extentOptionUsed
       Case -1
-        ExtentPage.AllowNext = False
+        WizardPageSelectData.AllowNext = False
       Case 0
-        CentreCheck.Checked = True
+        RadioButtonPrintAsWMF.Checked = True
       Case 1
         A2Option.Checked = True
       Case 2
@@ -86,9 +86,9 @@ Partial Public Class FormBookPlotter
     End If
 
     If _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127396), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101) Then
-      ContinueNumberingCheck.Checked = True
+      ShowLegendCheck.Checked = True
     Else
-      ContinueNumberingCheck.Checked = False
+      ShowLegendCheck.Checked = False
     End If
     LoadGridAlignment()
 
@@ -115,20 +115,20 @@ Partial Public Class FormBookPlotter
   End Sub
 
   'Store current selection
-  Private Sub OnExtentOptionChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub OnExtentOptionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonPrintAsWMF.CheckedChanged, A2Option.CheckedChanged, A3Option.CheckedChanged, A4Option.CheckedChanged
     ' The blocks run in order, so when more than one box is ticked the later one wins: A4, then
     ' A3, then A2, then Centre. Only -1 means nothing usable is selected.
     Dim selOption As Integer = -1
-    If CentreCheck.Checked = True Then
+    If RadioButtonPrintAsWMF.Checked = True Then
       selOption = 0
-      ExtentPage.NextPage = PreviewPage
+      WizardPageSelectData.NextPage = PreviewPage
     End If
     If A2Option.Checked = True Then
       ' Extent from selection needs a selected item. If the selection has gone, the option is
       ' unticked and disabled, and selOption keeps any value set above.
       If _gisDesktop.GetNumSel() > 0 Then
         selOption = 1
-        ExtentPage.NextPage = PreviewPage
+        WizardPageSelectData.NextPage = PreviewPage
       Else
         A2Option.Enabled = False
         A2Option.Checked = False
@@ -136,36 +136,36 @@ Partial Public Class FormBookPlotter
     End If
     If A3Option.Checked = True Then
       selOption = 2
-      ExtentPage.NextPage = PreviewPage
+      WizardPageSelectData.NextPage = PreviewPage
       BrowseButton.Enabled = True
       FrameCheck.Enabled = True
-      If PathBox.Text = String.Empty Then ExtentPage.AllowNext = False
+      If PathBox.Text = String.Empty Then WizardPageSelectData.AllowNext = False
     Else
       BrowseButton.Enabled = False
       FrameCheck.Enabled = False
     End If
     If A4Option.Checked = True Then
       selOption = 3
-      ExtentPage.NextPage = PrintPage
-      KeyMapOptionCombo.Enabled = True
+      WizardPageSelectData.NextPage = PrintPage
+      GroupBoxBackground.Enabled = True
     Else
-      KeyMapOptionCombo.Enabled = False
+      GroupBoxBackground.Enabled = False
     End If
     If selOption = -1 Then
-      ExtentPage.AllowNext = False
+      WizardPageSelectData.AllowNext = False
     Else
-      ExtentPage.AllowNext = True
+      WizardPageSelectData.AllowNext = True
     End If
     ' A3 also needs a grid file. That file is set at load only when the stored path still exists,
     ' and otherwise only by browsing.
-    If selOption = 2 And gvars.gridFile = String.Empty Then ExtentPage.AllowNext = False
+    If selOption = 2 And gvars.gridFile = String.Empty Then WizardPageSelectData.AllowNext = False
     gvars.extentOption = selOption
     ' This is stored on every change, including -1, which blocks Next on the next load.
     _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127188), selOption.ToString)
   End Sub
 
   'Browse grid file
-  Private Sub OnBrowseGridFile(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub OnBrowseGridFile(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
     ' The path is cleared before the dialog opens. Cancelling also clears the stored path and
     ' gvars.gridFile, so a file chosen earlier is discarded.
     PathBox.Text = String.Empty
@@ -180,12 +180,12 @@ Partial Public Class FormBookPlotter
       PathBox.Text = gridDialog.FileName
       _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127224), gridDialog.FileName)
       gvars.gridFile = gridDialog.FileName()
-      ExtentPage.AllowNext = True
+      WizardPageSelectData.AllowNext = True
     Else
       PathBox.Text = String.Empty
       _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127224), String.Empty)
       gvars.gridFile = String.Empty
-      ExtentPage.AllowNext = False
+      WizardPageSelectData.AllowNext = False
     End If
   End Sub
 
@@ -193,7 +193,7 @@ Partial Public Class FormBookPlotter
 #Region "DataOverlays"
 
   'Page enter - set overlay
-  Private Sub OnGridPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs)
+  Private Sub OnGridPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs) Handles PreviewPage.Initialize
     DesktopExtensions.FillListView(_gisDesktop, SelectedLayerList)
     gvars.selectedDataOverlays.Clear()
     Dim saveDisplays As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127257), ResourceStrings.GetString(-268127356))
@@ -202,7 +202,7 @@ Partial Public Class FormBookPlotter
     If saveDisplays = ResourceStrings.GetString(-268127356) Then
       VisibleLayersOption.Checked = True
     Else
-      SelectedLayersOption.Checked = True
+      RadioButtonByRanges.Checked = True
     End If
     Dim saveOverlay As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127329), String.Empty)
     If saveOverlay <> String.Empty Then
@@ -223,7 +223,7 @@ Partial Public Class FormBookPlotter
       PreviewPage.AllowNext = True
     Else
       If SelectedLayerList.CheckedItems.Count > 0 Then
-        If SelectedLayersOption.Checked = True Then
+        If RadioButtonByRanges.Checked = True Then
           PreviewPage.AllowNext = True
         Else
           PreviewPage.AllowNext = False
@@ -236,14 +236,14 @@ Partial Public Class FormBookPlotter
   End Sub
 
   'Overlay is being clicked
-  Private Sub OnGridItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs)
+  Private Sub OnGridItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles SelectedLayerList.ItemChecked
     gvars.selectedDataOverlays.Clear()
     If SelectedLayerList.CheckedItems.Count = 0 Then
-      If SelectedLayersOption.Checked = True Then
+      If RadioButtonByRanges.Checked = True Then
         PreviewPage.AllowNext = False
       End If
     Else
-      If SelectedLayersOption.Checked = True Then
+      If RadioButtonByRanges.Checked = True Then
         PreviewPage.AllowNext = True
       End If
       ' These are positions in the list as filled by FillListView, not layer names, so they hold
@@ -255,8 +255,8 @@ Partial Public Class FormBookPlotter
   End Sub
 
   'Overlay radiobox state changes
-  Private Sub OnOverlayModeChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-    If SelectedLayersOption.Checked = True Then
+  Private Sub OnOverlayModeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonByRanges.CheckedChanged
+    If RadioButtonByRanges.Checked = True Then
       SelectedLayerList.Enabled = True
       If gvars.selectedDataOverlays.Count > 0 Then
         PreviewPage.AllowNext = True
@@ -273,7 +273,7 @@ Partial Public Class FormBookPlotter
 
 #End Region
 
-  Private Sub OnAlignButtonClick(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub OnAlignButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PreviewButton.Click
     Dim alignForm As New FormGridAlignment With {.StartPosition = FormStartPosition.CenterParent}
     alignForm.ShowDialog(Me)
     ' A form shown with ShowDialog is not disposed on close, so it is released here before the
@@ -285,8 +285,8 @@ Partial Public Class FormBookPlotter
 #Region "KeyMapOverlays"
 
 
-  Private Sub OnOverlayPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs)
-    DesktopExtensions.FillListView(_gisDesktop, KeyMapLayerList)
+  Private Sub OnOverlayPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs) Handles PrintPage.Initialize
+    DesktopExtensions.FillListView(_gisDesktop, ListViewLayouts)
     gvars.selectedOverlays.Clear()
     Dim saveOverlay As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127680), String.Empty)
     If saveOverlay <> String.Empty Then
@@ -294,7 +294,7 @@ Partial Public Class FormBookPlotter
       Dim index As Integer
       For index = 0 To tokens.Length - 1 Step 1
         Dim string_to_compare As String = tokens(index)
-        For Each itm As ListViewItem In KeyMapLayerList.Items
+        For Each itm As ListViewItem In ListViewLayouts.Items
           If itm.Text() = string_to_compare Then
             itm.Checked = True
           End If
@@ -302,7 +302,7 @@ Partial Public Class FormBookPlotter
       Next
     End If
     ' Next on this page needs at least one key-map layer checked.
-    PrintPage.AllowNext = (KeyMapLayerList.CheckedItems.Count > 0)
+    PrintPage.AllowNext = (ListViewLayouts.CheckedItems.Count > 0)
 
     ScaleBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127648), String.Empty)
 
@@ -320,13 +320,13 @@ Partial Public Class FormBookPlotter
     End If
   End Sub
 
-  Private Sub OnOverlayItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs)
+  Private Sub OnOverlayItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles ListViewLayouts.ItemChecked
     gvars.selectedOverlays.Clear()
-    If KeyMapLayerList.CheckedItems.Count = 0 Then
+    If ListViewLayouts.CheckedItems.Count = 0 Then
       PrintPage.AllowNext = False
     Else
       PrintPage.AllowNext = True
-      For Each index As Integer In KeyMapLayerList.CheckedIndices()
+      For Each index As Integer In ListViewLayouts.CheckedIndices()
         gvars.selectedOverlays.Add(index)
       Next
     End If
@@ -341,7 +341,7 @@ Partial Public Class FormBookPlotter
     Dim count As Integer
     Dim savedColumn As String
     Dim found As Boolean
-    For Each item As ListViewItem In KeyMapLayerList.CheckedItems
+    For Each item As ListViewItem In ListViewLayouts.CheckedItems
       Dim overlayName As String = item.Text
       Dim overlayIndex As Integer = DesktopExtensions.FindLayerIndexByName(_gisDesktop, overlayName, False)
       ' The layer's schema must be fetched and loaded before the column loop, because GetInt and
@@ -375,7 +375,7 @@ Partial Public Class FormBookPlotter
         ' A column is offered only when its count equals the number of checked key-map layers,
         ' meaning it exists in every one. For example, with 3 layers checked, a column found in
         ' all 3 reaches 3 and is listed, while one found in 2 is left out.
-        If entry.Value = KeyMapLayerList.CheckedItems.Count Then
+        If entry.Value = ListViewLayouts.CheckedItems.Count Then
           PrinterCombo.Items.Add(entry.Key)
           If entry.Key = savedColumn Then
             found = True

@@ -7,9 +7,9 @@ Partial Public Class FormBookPlotter
 
 #Region " Book Plot Tab "
 
-    Private Sub OnFormLoad2(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnFormLoad2(ByVal sender As Object, ByVal e As EventArgs) Handles SetupPage.Initialize
         ' Next stays off until every visible required selection has a value.
-        Me.wizardCustom.AllowNext = False
+        Me.SetupPage.AllowNext = False
         DesktopExtensions.FillComboBoxFromCatalog(_gisDesktop, Me.QualityCombo)
         Dim protemp As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127565), "")
         If protemp <> "" Then
@@ -21,22 +21,22 @@ Partial Public Class FormBookPlotter
             End If
         End If
 
-        DesktopExtensions.FillComboBoxWithInts(Me.comboBoxScale, BookPlotter.gvars.scaleValues)
+        DesktopExtensions.FillComboBoxWithInts(Me.PaperSizeCombo, BookPlotter.gvars.scaleValues)
         Dim proScale As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127915), "")
         If proScale <> "" Then
             ' Unlike template and overlap, the saved scale is not checked against the list of
             ' offered values.
-            Me.comboBoxScale.Text = proScale
+            Me.PaperSizeCombo.Text = proScale
             BookPlotter.gvars.printScale = proScale
         End If
 
-        DesktopExtensions.FillComboBoxWithInts(Me.comboBoxOverlap, BookPlotter.gvars.overlapValues)
+        DesktopExtensions.FillComboBoxWithInts(Me.OrientationCombo, BookPlotter.gvars.overlapValues)
         ' Overlap has a non-empty default, so this branch runs even with no saved entry. The
         ' default is still applied only if the list contains it.
         Dim proOverlap As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127873), ResourceStrings.GetString(-268130905))
         If proOverlap <> "" Then
-            If DesktopExtensions.ComboBoxContains(Me.comboBoxOverlap, proOverlap) Then
-                Me.comboBoxOverlap.Text = proOverlap
+            If DesktopExtensions.ComboBoxContains(Me.OrientationCombo, proOverlap) Then
+                Me.OrientationCombo.Text = proOverlap
                 BookPlotter.gvars.printOverlap = proOverlap
             End If
         End If
@@ -44,46 +44,46 @@ Partial Public Class FormBookPlotter
         ' In extent option 2 scale is hidden and not required, so Next depends only on
         ' template and overlap.
         If BookPlotter.gvars.extentOption = 2 Then
-            Me.comboBoxScale.Visible = False
+            Me.PaperSizeCombo.Visible = False
             Me.TitleLabel.Visible = True
 
             ' Here template and overlap are shown read-only, but their hidden combos' text
             ' still gates Next below.
             If _hasMatrixSuffix Then
                 Me.QualityCombo.Visible = False
-                Me.comboBoxTemplateReadOnly.Visible = True
+                Me.HeaderLabel.Visible = True
 
-                Me.comboBoxOverlap.Visible = False
+                Me.OrientationCombo.Visible = False
 
-                Me.labelOverlap.Visible = False
+                Me.PaperSizeLabel.Visible = False
                 Me.SelectedLabel.Visible = True
             Else
                 Me.QualityCombo.Visible = True
-                Me.comboBoxTemplateReadOnly.Visible = False
+                Me.HeaderLabel.Visible = False
 
-                Me.comboBoxOverlap.Visible = True
+                Me.OrientationCombo.Visible = True
 
-                Me.labelOverlap.Visible = True
+                Me.PaperSizeLabel.Visible = True
                 Me.SelectedLabel.Visible = False
             End If
 
-            If Me.QualityCombo.Text <> "" And Me.comboBoxOverlap.Text <> "" Then
-                Me.wizardCustom.AllowNext = True
+            If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" Then
+                Me.SetupPage.AllowNext = True
             End If
         Else
-            Me.comboBoxScale.Visible = True
+            Me.PaperSizeCombo.Visible = True
             Me.TitleLabel.Visible = False
 
             Me.QualityCombo.Visible = True
-            Me.comboBoxTemplateReadOnly.Visible = False
+            Me.HeaderLabel.Visible = False
 
-            Me.comboBoxOverlap.Visible = True
+            Me.OrientationCombo.Visible = True
 
-            Me.labelOverlap.Visible = True
+            Me.PaperSizeLabel.Visible = True
             Me.SelectedLabel.Visible = False
 
-            If Me.QualityCombo.Text <> "" And Me.comboBoxScale.Text <> "" And Me.comboBoxOverlap.Text <> "" Then
-                Me.wizardCustom.AllowNext = True
+            If Me.QualityCombo.Text <> "" And Me.PaperSizeCombo.Text <> "" And Me.OrientationCombo.Text <> "" Then
+                Me.SetupPage.AllowNext = True
             End If
         End If
 
@@ -97,59 +97,59 @@ Partial Public Class FormBookPlotter
     ''' <summary>
     ''' An empty selection is neither saved nor acted on, and AllowNext keeps its current value.
     ''' </summary>
-    Private Sub OnTemplateChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnTemplateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles QualityCombo.SelectedIndexChanged
         If Me.QualityCombo.Text <> "" Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127565), Me.QualityCombo.Text)
             BookPlotter.gvars.printTemplate = Me.QualityCombo.Text
 
             ' Scale visibility marks the extent mode: when it is hidden, scale is not part of
             ' the requirement.
-            If Me.comboBoxScale.Visible Then
-                If Me.QualityCombo.Text <> "" And Me.comboBoxOverlap.Text <> "" And Me.comboBoxScale.Text <> "" Then
-                    Me.wizardCustom.AllowNext = True
+            If Me.PaperSizeCombo.Visible Then
+                If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" And Me.PaperSizeCombo.Text <> "" Then
+                    Me.SetupPage.AllowNext = True
                 End If
             Else
-                If Me.QualityCombo.Text <> "" And Me.comboBoxOverlap.Text <> "" Then
-                    Me.wizardCustom.AllowNext = True
+                If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" Then
+                    Me.SetupPage.AllowNext = True
                 End If
             End If
         End If
     End Sub
 
-    Private Sub OnOverlapChanged(ByVal sender As Object, ByVal e As EventArgs)
-        If Me.comboBoxOverlap.Text <> "" Then
-            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127873), Me.comboBoxOverlap.Text)
-            BookPlotter.gvars.printOverlap = Me.comboBoxOverlap.Text
+    Private Sub OnOverlapChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OrientationCombo.SelectedIndexChanged
+        If Me.OrientationCombo.Text <> "" Then
+            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127873), Me.OrientationCombo.Text)
+            BookPlotter.gvars.printOverlap = Me.OrientationCombo.Text
 
-            If Me.QualityCombo.Text <> "" And Me.comboBoxOverlap.Text <> "" And Me.comboBoxScale.Text <> "" Then
-                Me.wizardCustom.AllowNext = True
+            If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" And Me.PaperSizeCombo.Text <> "" Then
+                Me.SetupPage.AllowNext = True
             End If
         End If
     End Sub
 
-    Private Sub OnScaleChanged(ByVal sender As Object, ByVal e As EventArgs)
-        If comboBoxScale.Text <> "" Then
+    Private Sub OnScaleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PaperSizeCombo.TextChanged
+        If PaperSizeCombo.Text <> "" Then
             Try
                 ' CInt rounds before the test, so "0.4" becomes 0 and is rejected, while
                 ' "1500.7" becomes 1501 and passes but is saved as typed. Non-numeric or
                 ' out-of-range text throws, and the Catch only warns: nothing is saved and
                 ' AllowNext keeps its value.
-                If CInt(comboBoxScale.Text) <= 0 Then Throw New ArgumentException
-                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127915), Me.comboBoxScale.Text)
-                BookPlotter.gvars.printScale = Me.comboBoxScale.Text
-                If Me.QualityCombo.Text <> "" And Me.comboBoxOverlap.Text <> "" And Me.comboBoxScale.Text <> "" Then
-                    Me.wizardCustom.AllowNext = True
+                If CInt(PaperSizeCombo.Text) <= 0 Then Throw New ArgumentException
+                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127915), Me.PaperSizeCombo.Text)
+                BookPlotter.gvars.printScale = Me.PaperSizeCombo.Text
+                If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" And Me.PaperSizeCombo.Text <> "" Then
+                    Me.SetupPage.AllowNext = True
                 End If
             Catch
                 MsgBox(ResourceStrings.GetString(-268127973), MsgBoxStyle.Exclamation, BookPlotter.gvars.appTitle)
             End Try
         Else
             ' Clearing the scale always disables Next.
-            Me.wizardCustom.AllowNext = False
+            Me.SetupPage.AllowNext = False
         End If
     End Sub
 
-    Private Sub OnPdfSettingsLoad(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnPdfSettingsLoad(ByVal sender As Object, ByVal e As EventArgs) Handles ReviewPage.Initialize
         Me.ReviewPage.AllowNext = False
         DesktopExtensions.FillComboBoxWithInts(Me.GetSchemaCombo, BookPlotter.gvars.pdfDpiValues)
         Me.GetPrecisionTextBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127964), "")
@@ -320,7 +320,7 @@ Partial Public Class FormBookPlotter
 
     End Sub
 
-    Private Sub OnBrowsePrimaryClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnBrowsePrimaryClick(ByVal sender As Object, ByVal e As EventArgs) Handles GetAlignButton.Click
         Dim fdlg As New FolderBrowserDialog
         fdlg.Description = ResourceStrings.GetString(-268136698)
         fdlg.ShowNewFolderButton = True
@@ -338,7 +338,7 @@ Partial Public Class FormBookPlotter
         UpdateOutputSelection(ResourceStrings.GetString(-268127774))
     End Sub
 
-    Private Sub OnBrowseSecondaryClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnBrowseSecondaryClick(ByVal sender As Object, ByVal e As EventArgs) Handles GetOverlaysButton.Click
         Dim fdlg As New FolderBrowserDialog
         fdlg.Description = ResourceStrings.GetString(-268136512)
         fdlg.ShowNewFolderButton = True
@@ -353,7 +353,7 @@ Partial Public Class FormBookPlotter
         UpdateOutputSelection(ResourceStrings.GetString(-268128054))
     End Sub
 
-    Private Sub OnBrowseTertiaryClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnBrowseTertiaryClick(ByVal sender As Object, ByVal e As EventArgs) Handles GetBrowseButton.Click
         Dim fdlg As New FolderBrowserDialog
         fdlg.Description = ResourceStrings.GetString(-268136566)
         fdlg.ShowNewFolderButton = True
@@ -368,13 +368,13 @@ Partial Public Class FormBookPlotter
         UpdateOutputSelection(ResourceStrings.GetString(-268136639))
     End Sub
 
-    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnFormClosed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.FormClosed
         ' clearCentres takes the desktop, so it must run before Dispose.
         BookPlotter.gvars.clearCentres(_gisDesktop)
         _gisDesktop.Dispose()
     End Sub
 
-    Private Sub OnExitClick(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnExitClick(ByVal sender As Object, ByVal e As EventArgs) Handles WizardControl1.Finished
         ' RunPlot returns before the desktop is disposed and the wizard closes.
         RunPlot()
         _gisDesktop.Dispose()

@@ -29,7 +29,7 @@ Partial Public Class FormBookPlotter
 
       ' Pages whose area ScanOverlays rejects are marked to skip here. The main loop still walks
       ' them, so rowIndex counts every centre while pageNumber counts only printed pages.
-      If chkByBookPlotter().Checked = True And BookPlotter.gvars.extentOption <> 3 Then
+      If RadioButtonByRanges().Checked = True And BookPlotter.gvars.extentOption <> 3 Then
 
          Dim minX As Double, minY As Double, maxX As Double, maxY As Double
 
@@ -319,7 +319,7 @@ TIDY_UP:
 
             ' Shading is skipped in option 3 and when printOverlap equals the given resource
             ' value.
-            If chkCreateShading().Checked = True And BookPlotter.gvars.printOverlap <> ResourceStrings.GetString(-268130905) And BookPlotter.gvars.extentOption <> 3 Then
+            If ShowLegendCheck().Checked = True And BookPlotter.gvars.printOverlap <> ResourceStrings.GetString(-268130905) And BookPlotter.gvars.extentOption <> 3 Then
 
                _gisDesktop.OpenList(ResourceStrings.GetString(-268137458), 0)
 
@@ -408,6 +408,7 @@ TIDY_UP:
                Try
 
                   _gisDesktop.ExportPdf(pdfFileName, pdfOptions, pdfParameters.ToString)
+                  pdfFiles.Add(pdfFileName)
 
                Catch Ex As Exception
 

@@ -11,14 +11,14 @@ Partial Public Class FormBookPlotter
     ''' Sets the title text for the current extent option, and enables Next only when pages were
     ''' found and a document is open.
     ''' </summary>
-    Private Sub RefreshPageInfo(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RefreshPageInfo(ByVal sender As Object, ByVal e As System.EventArgs) Handles FinishPage.Initialize
 
         ' Check if the basic parameters have been set
         ' this might not have occurred if the user has come over from the previous page using the override check box
         Dim bCanContinue As Boolean = True
 
         Select Case gvars.extentOption
-            Case ExtentOptions.NoSelection, ExtentOptions.SelectUserGrid
+            Case ExtentOption.CurrentViewExtent, ExtentOption.SelectedItems
                 ' Grid is selected
                 Call LoadPlotSetup()
 
@@ -33,7 +33,7 @@ Partial Public Class FormBookPlotter
 
                     ' If there are datalayers selected then make the people aware that the total number of maps curently selected
                     ' only equals 1 - as we have only selected one location within which the maps have already been defined
-                    If gvars.selectedDataOverlays.Count > 0 And chkLablesMatchToTiles.Checked Then
+                    If gvars.selectedDataOverlays.Count > 0 And RadioButtonByRanges.Checked Then
                         str.Append(ResourceStrings.GetString(-268138430))
                     End If
 
@@ -41,9 +41,9 @@ Partial Public Class FormBookPlotter
                     str.Append(ResourceStrings.GetString(-268138401))
                 End If
 
-                TitleLabel.Text = str.ToString()
+                GetTitleLabel.Text = str.ToString()
 
-            Case ExtentOptions.SelectTemplates
+            Case ExtentOption.PagePerItem
                 ' Templates are selected
                 Call LoadPlotSetup()
 
@@ -51,7 +51,7 @@ Partial Public Class FormBookPlotter
                 ' still set.
                 If BuildCentreGrid() = False Then
                     ' Move the page back
-                    Call wizPlotter.PreviousPage()
+                    Call WizardControl1.PreviousPage()
                 End If
 
                 ' Get the number of pages selected from the List
@@ -69,22 +69,22 @@ Partial Public Class FormBookPlotter
 
                         End If
 
-                        TitleLabel.Text = sb.ToString()
+                        GetTitleLabel.Text = sb.ToString()
 
                     Case 1
-                        TitleLabel.Text = ResourceStrings.GetString(-268138493)
+                        GetTitleLabel.Text = ResourceStrings.GetString(-268138493)
 
                     Case Else
-                        TitleLabel.Text = gvars.numPagesCalculated() & ResourceStrings.GetString(-268138463)
+                        GetTitleLabel.Text = gvars.numPagesCalculated() & ResourceStrings.GetString(-268138463)
 
                 End Select
 
-            Case ExtentOptions.SelectDataLayer
+            Case ExtentOption.UserDefinedGrid
                 ' Data Layer is selected
 
                 If gvars.IsMultiGrid() Then
                     ' Multi-grid shows only a fixed message and leaves bCanContinue set.
-                    TitleLabel.Text = ResourceStrings.GetString(-268138289)
+                    GetTitleLabel.Text = ResourceStrings.GetString(-268138289)
                 Else
                     Call LoadPlotSetup()
 
@@ -92,7 +92,7 @@ Partial Public Class FormBookPlotter
 
                     ' If there are datalayers selected then make the people aware that the total number of maps curently selected
                     ' only equals 1 - as we have only selected one location within which the maps have already been defined
-                    If gvars.selectedDataOverlays.Count > 0 And chkLablesMatchToTiles.Checked Then
+                    If gvars.selectedDataOverlays.Count > 0 And RadioButtonByRanges.Checked Then
                         str.Append(ResourceStrings.GetString(-268138430))
                     End If
 
@@ -108,13 +108,13 @@ Partial Public Class FormBookPlotter
                         End If
                     End If
 
-                    TitleLabel.Text = str.ToString()
+                    GetTitleLabel.Text = str.ToString()
 
                 End If
 
-            Case ExtentOptions.NoGrid
+            Case ExtentOption.None
 
-                TitleLabel.Text = ResourceStrings.GetString(-268138687)
+                GetTitleLabel.Text = ResourceStrings.GetString(-268138687)
 
         End Select
 
@@ -134,27 +134,27 @@ Partial Public Class FormBookPlotter
 
                 ' Refresh the grid
                 gvars.bookLabels.Sort()
-                OverlayGrid.Rows.Clear()
+                GetOverlayGrid.Rows.Clear()
 
                 ' idx matches the index of each new row only because Rows was cleared first.
                 Dim idx As Integer = 0
                 For Each r As String In gvars.bookLabels
                     ' Add labels to the datagrid view.
                     Dim aRow As New DataGridViewRow
-                    OverlayGrid.Rows.Add(aRow)
-                    OverlayGrid(0, idx).Value = r
+                    GetOverlayGrid.Rows.Add(aRow)
+                    GetOverlayGrid(0, idx).Value = r
 
                     idx += 1
                 Next
 
-                OverlayGrid.Visible = True
-                FooterLabel.Visible = True
+                GetOverlayGrid.Visible = True
+                GetFooterLabel.Visible = True
                 ' Needs at least one row, which Count > 0 guarantees here.
-                OverlayGrid(1, 0).Selected = True
+                GetOverlayGrid(1, 0).Selected = True
 
             Else
-                OverlayGrid.Visible = False
-                FooterLabel.Visible = False
+                GetOverlayGrid.Visible = False
+                GetFooterLabel.Visible = False
             End If
 
             FinishPage.AllowNext = True
@@ -164,11 +164,11 @@ Partial Public Class FormBookPlotter
 
     End Sub
 
-    Private Sub SaveLabelToProfile(ByVal sender As Object, ByVal e As System.EventArgs)
-        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127814), SchemaCombo.Text)
+    Private Sub SaveLabelToProfile(ByVal sender As Object, ByVal e As System.EventArgs) Handles GetSchemaCombo.SelectedIndexChanged
+        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127814), GetSchemaCombo.Text)
     End Sub
 
-    Private Sub HandleOptionOneChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleOptionOneChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CentreCheck.CheckedChanged
 
         ' The two options are exclusive. Checking this box clears FitToPageCheck, and the profile
         ' stores one of two fixed values for this option.
@@ -183,7 +183,7 @@ Partial Public Class FormBookPlotter
 
     End Sub
 
-    Private Sub HandleOptionTwoChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleOptionTwoChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles FitToPageCheck.CheckedChanged
 
         ' Mirror of HandleOptionOneChanged. Checking this box clears CentreCheck.
         If FitToPageCheck.Checked Then

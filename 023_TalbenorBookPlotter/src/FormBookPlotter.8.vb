@@ -227,7 +227,7 @@ Partial Public Class FormBookPlotter
 #End Region
 
 #Region "Event Handlers"
-    Private Sub RestrictUserGridCheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub RestrictUserGridCheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FrameCheck.CheckedChanged
         If FrameCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127075), ResourceStrings.GetString(-268127101))
         Else
@@ -241,11 +241,11 @@ Partial Public Class FormBookPlotter
     ''' name containing a tab would come back as two. No checked items saves an empty string. The
     ''' result of ApplyPropertyFilter is not checked here.
     ''' </summary>
-    Private Sub SaveCheckedOverlayList(ByVal sender As Object, ByVal e As AeroWizard.WizardPageConfirmEventArgs)
+    Private Sub SaveCheckedOverlayList(ByVal sender As Object, ByVal e As AeroWizard.WizardPageConfirmEventArgs) Handles PrintPage.Commit
         'Move the lines to the result
         Dim sb As New StringBuilder
 
-        For Each lvi As ListViewItem In lvwLayers.CheckedItems
+        For Each lvi As ListViewItem In ListViewLayouts.CheckedItems
             If sb.Length > 0 Then sb.Append(vbTab)
             sb.Append(lvi.Text)
         Next
@@ -276,7 +276,7 @@ Partial Public Class FormBookPlotter
             Dim layerNo As Integer = -1
 
             ' Only the first checked layer that exists in the map is used to test the expression.
-            For Each lvi As ListViewItem In lvwLayers.CheckedItems
+            For Each lvi As ListViewItem In ListViewLayouts.CheckedItems
                 layerNo = DesktopExtensions.FindLayerIndexByName(_gisDesktop, lvi.Text, False)
                 If layerNo <> -1 Then
                     Exit For
@@ -549,7 +549,7 @@ Partial Public Class FormBookPlotter
         Return photoWidthHeight
     End Function
 
-    Private Sub PpiVariableThresholdCheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub PpiVariableThresholdCheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ColourCheck.CheckedChanged
         If ColourCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127023), ResourceStrings.GetString(-268127101))
         Else
@@ -558,7 +558,7 @@ Partial Public Class FormBookPlotter
         gvars.PpiVariableThreshold = ColourCheck.Checked
     End Sub
 
-    Private Sub PpiSchemaColumnTextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub PpiSchemaColumnTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PrinterCombo.SelectedIndexChanged
 
         _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127585), PrinterCombo.Text)  'save it to the profile
 

@@ -45,7 +45,7 @@ Partial Public Class FormBookPlotter
                 _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129384), ResourceStrings.GetString(-268139335))
 
                 'Add page number attribute
-                If BookPlotter.gvars.extentOption = PrintBorderOption.gridReference Then
+                If BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid Then
                     ' In grid reference mode the label holds the centre's matrix position rather
                     ' than its drawing order. The alternative reference is indexed by drawing
                     ' order.
@@ -140,7 +140,7 @@ Partial Public Class FormBookPlotter
 
 #End Region
 
-    Private Sub SaveFirstOptionToProfile(sender As Object, e As EventArgs)
+    Private Sub SaveFirstOptionToProfile(sender As Object, e As EventArgs) Handles ShowTitleCheck.CheckedChanged
         If ShowTitleCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127042), ResourceStrings.GetString(-268127101))
         Else
@@ -167,7 +167,7 @@ Partial Public Class FormBookPlotter
         End If
         ' _hasMatrixSuffix is set in UpdateExtentOption. The matrix-based label applies only when
         ' that flag is off.
-        If BookPlotter.gvars.extentOption = PrintBorderOption.gridReference And Not _hasMatrixSuffix Then
+        If BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid And Not _hasMatrixSuffix Then
             If BookPlotter.gvars.altPageRef(centre.userMatrix) = String.Empty Then
                 pageLabel = prefix & ResourceStrings.GetString(-268139916) & CStr(centre.userMatrix) & suffix
             Else
@@ -177,8 +177,8 @@ Partial Public Class FormBookPlotter
         Return pageLabel
     End Function
 
-    Private Sub SaveSecondOptionToProfile(sender As Object, e As EventArgs)
-        If cbVisibleLabels.Checked Then
+    Private Sub SaveSecondOptionToProfile(sender As Object, e As EventArgs) Handles ShowLegendCheck.CheckedChanged
+        If ShowLegendCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127396), ResourceStrings.GetString(-268127101))
         Else
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127396), ResourceStrings.GetString(-268127094))
@@ -328,7 +328,7 @@ Partial Public Class FormBookPlotter
         _gisDesktop.SetStr(1, 0, ResourceStrings.GetString(-268129348), String.Empty)
     End Sub
 
-    Private Sub SaveCheckedItemsToProfile(ByVal sender As Object, ByVal e As WizardPageConfirmEventArgs)
+    Private Sub SaveCheckedItemsToProfile(ByVal sender As Object, ByVal e As WizardPageConfirmEventArgs) Handles PreviewPage.Commit
         Dim sbAttributeNames As StringBuilder = New StringBuilder
         ' Names are joined by tabs with no trailing tab. If nothing is checked, an empty string is
         ' stored.
@@ -356,7 +356,7 @@ Partial Public Class FormBookPlotter
         Return False
     End Function
 
-    Private Sub OnScanPagesClick(sender As Object, e As EventArgs)
+    Private Sub OnScanPagesClick(sender As Object, e As EventArgs) Handles GetSphericalCheck.CheckedChanged
         UpdateOutputSelection(ResourceStrings.GetString(-268136639))
     End Sub
 
@@ -425,7 +425,7 @@ Partial Public Class FormBookPlotter
         _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268140061), ResourceStrings.GetString(-268140155))
     End Sub
 
-    Private Sub OnSettingsChanged(sender As Object, e As EventArgs)
+    Private Sub OnSettingsChanged(sender As Object, e As EventArgs) Handles WizardControl1.Cancelling
         _cancelRequested = True
     End Sub
 
@@ -499,14 +499,14 @@ Partial Public Class FormBookPlotter
     ''' is allowed only when quality, width and overlap are all filled in.
     ''' </summary>
     Private Sub ValidateInputFields(sender As Object, e As EventArgs)
-        If tbGridOverlap.Text <> String.Empty Then
-            If Not IsNumeric(tbGridOverlap.Text) Then
-                tbGridOverlap.Text = String.Empty
-            ElseIf tbGridOverlap.Text.StartsWith(ResourceStrings.GetString(-268140362)) Then
-                tbGridOverlap.Text = String.Empty
+        If OrientationCombo.Text <> String.Empty Then
+            If Not IsNumeric(OrientationCombo.Text) Then
+                OrientationCombo.Text = String.Empty
+            ElseIf OrientationCombo.Text.StartsWith(ResourceStrings.GetString(-268140362)) Then
+                OrientationCombo.Text = String.Empty
             End If
         End If
-        GridOverlapPage.AllowNext = QualityCombo.Text <> String.Empty And tbGridWidth.Text <> String.Empty And tbGridOverlap.Text <> String.Empty
+        SetupPage.AllowNext = QualityCombo.Text <> String.Empty And PaperSizeCombo.Text <> String.Empty And OrientationCombo.Text <> String.Empty
     End Sub
 
     ''' <summary>
@@ -555,15 +555,15 @@ Partial Public Class FormBookPlotter
         Return d
     End Function
 
-    Private Sub OnScanLabelsClick(sender As Object, e As EventArgs)
+    Private Sub OnScanLabelsClick(sender As Object, e As EventArgs) Handles LeftMarginBox.TextChanged, RightMarginBox.TextChanged
         UpdateOutputSelection(ResourceStrings.GetString(-268136639))
     End Sub
 
-    Private Sub OnScanGridClick(sender As Object, e As EventArgs)
+    Private Sub OnScanGridClick(sender As Object, e As EventArgs) Handles GetOverlayAllCheck.CheckedChanged
         UpdateOutputSelection(ResourceStrings.GetString(-268128054))
     End Sub
 
-    Private Sub OnScanOverlaysClick(sender As Object, e As EventArgs)
+    Private Sub OnScanOverlaysClick(sender As Object, e As EventArgs) Handles GetOverlaySelectedCheck.CheckedChanged
         UpdateOutputSelection(ResourceStrings.GetString(-268127774))
     End Sub
 
@@ -613,19 +613,19 @@ Partial Public Class FormBookPlotter
 
 #End Region
 
-    Private Sub UpdateExtentOption(sender As Object, e As WizardPageConfirmEventArgs)
+    Private Sub UpdateExtentOption(sender As Object, e As WizardPageConfirmEventArgs) Handles WizardPageSelectData.Commit
         ' The suffix check ignores case because the path is uppercased first.
         If A3Option.Checked And PathBox.Text.ToUpper.EndsWith(ResourceStrings.GetString(-268138582)) Then
             _hasMatrixSuffix = True
         Else
             _hasMatrixSuffix = False
         End If
-        If BookPlotter.gvars.extentOption = PrintBorderOption.Enlargement Then
+        If BookPlotter.gvars.extentOption = ExtentOption.PagePerItem Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127437), CStr(CopiesBox.Value))
         End If
     End Sub
 
-    Private Sub SaveRadioSelection(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SaveRadioSelection(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LandscapeOption.CheckedChanged, PortraitOption.CheckedChanged, SizeOption.CheckedChanged
         Dim compOperator As String = ResourceStrings.GetString(-268127457)
         ' If both options are checked, portrait wins because it is tested last.
         If LandscapeOption.Checked Then
@@ -637,8 +637,8 @@ Partial Public Class FormBookPlotter
         _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127362), compOperator)
     End Sub
 
-    Private Sub ToggleDependentControl(sender As Object, e As EventArgs)
-        CustomPaperControl.Enabled = PaperRadio.Checked
+    Private Sub ToggleDependentControl(sender As Object, e As EventArgs) Handles PaperRadio.CheckedChanged
+        OptionsGroup.Enabled = PaperRadio.Checked
     End Sub
 
     ''' <summary>

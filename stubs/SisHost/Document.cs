@@ -275,6 +275,7 @@ namespace SisHost
                 case "GisCloseItem": OpenItem = null; return null;
                 case "GisCreatePoint": OpenItem = NewItem(GetOverlay(CurrentOverlay), "point", new[] { new[] { (double)a[0], (double)a[1], (double)a[2] } }); return null;
                 case "GisCreateText": OpenItem = NewItem(GetOverlay(CurrentOverlay), "text", new[] { new[] { (double)a[0], (double)a[1], (double)a[2] } }); OpenItem.Props["_text$"] = a[3]; return null;
+                case "GisCreateRectangle": OpenItem = NewItem(GetOverlay(CurrentOverlay), "area", new[] { new[] { (double)a[0], (double)a[1], 0.0 }, new[] { (double)a[2], (double)a[1], 0.0 }, new[] { (double)a[2], (double)a[3], 0.0 }, new[] { (double)a[0], (double)a[3], 0.0 }, new[] { (double)a[0], (double)a[1], 0.0 } }); return null;
                 case "GisMoveTo": m_geometry = new List<double[]>(); goto case "GisLineTo";
                 case "GisLineTo": m_geometry.Add(new[] { (double)a[0], (double)a[1], (double)a[2] }); return null;
                 case "GisStoreAsLine": OpenItem = NewItem(GetOverlay(CurrentOverlay), "line", m_geometry); return null;

@@ -1,0 +1,80 @@
+Imports System.IO
+Imports PdfSharp.Pdf
+Imports PdfSharp.Pdf.IO
+Imports SisHost
+Imports Talbenor.BookPlotter
+
+''' <summary>
+''' BP-1, the book plot wizard, behind its product-licence check (which the stand-in refuses, see
+''' LoaderTests): the form is made with a desktop as Book Plot makes it after that check, and each
+''' page is filled in and passed with the wizard's own Next button.
+''' </summary>
+Public Class BookPlotTests
+
+    <Fact>
+    Public Sub BP1_PagePerSelectedItemExportsOnePdfEachAndMergesThem()
+        Dim host As Host = Start(Map("{'overlays':[{'name':'Parcels','items':[" &
+            "{'type':'point','points':[[100,200]]},{'type':'point','points':[[500,200]]}]}]}"))
+        host.Document.Selection.AddRange(host.Document.Overlays(0).Items)
+        ' What SIS knows and the stand-in does not: the print templates, the placed template's
+        ' extent on paper and each item's extent.
+        host.Answers("GisNolCatalog$") = Function(a) "A4 Landscape"
+        host.Answers("GisGetDatasetExtent$") = Function(a) "0,0,0,0.28,0.19,0"
+        host.Answers("GisGetImplicitNolObject$") = Function(a) ""
+        host.Answers("GisGetExtent$") = Function(a)
+                                            Dim x As Double = host.Document.OpenItem.Points(0)(0)
+                                            Return $"{x - 50},150,0,{x + 50},250,0"
+                                        End Function
+        ' The overlap values the settings file would list.
+        BookPlotter.gvars.overlapValues.Add(10)
+
+        Dim outDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())).FullName
+        Dim pageFiles = {1, 2}.Select(Function(n) outDir & Id(-268139916) & n & Id(-268137431)).ToArray()
+        ' The stand-in exports nothing, so each page PDF that SIS would write is there beforehand.
+        For Each file As String In pageFiles
+            Using page As New PdfDocument()
+                page.AddPage()
+                page.Save(file)
+            End Using
+        Next
+
+        Using boxes As New MessageBoxes()
+            Dim form As New FormBookPlotter(host.NewDesktop(), CType(host.Programs(0), BookPlotter))
+            form.Show()
+            Application.DoEvents()
+            Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
+
+            ' Extent: one page per item.
+            Field(Of RadioButton)(form, "A4Option").Checked = True
+            PressNext(wizard)
+            ' Items: the selected ones, on the checked layer.
+            Assert.Same(Field(Of Object)(form, "PrintPage"), wizard.SelectedPage)
+            Field(Of ListView)(form, "ListViewLayouts").Items(0).Checked = True
+            Field(Of RadioButton)(form, "ScaleRadio").Checked = True
+            PressNext(wizard)
+            ' Template, scale and overlap.
+            Field(Of ComboBox)(form, "QualityCombo").SelectedIndex = 0
+            Field(Of ComboBox)(form, "PaperSizeCombo").Text = "1250"
+            Field(Of ComboBox)(form, "OrientationCombo").SelectedIndex = 0
+            PressNext(wizard)
+            ' Output: PDF pages into the folder, merged into one.
+            Field(Of TextBox)(form, "GetKeyMapTextBox").Text = outDir
+            Field(Of CheckBox)(form, "GetOverlayAllCheck").Checked = True
+            Field(Of CheckBox)(form, "FitToPageCheck").Checked = True
+            PressNext(wizard)
+            Assert.Same(Field(Of Object)(form, "FinishPage"), wizard.SelectedPage)
+            Assert.Equal("2" & Id(-268138463), Field(Of Label)(form, "GetTitleLabel").Text)
+            PressNext(wizard)
+
+            Assert.Empty(boxes.Texts)
+            Assert.False(form.Visible)
+        End Using
+
+        Assert.Equal(pageFiles, host.Calls.Where(Function(c) c.StartsWith("Execute GisExportPdf(")).Select(Function(c) c.Split(""""c)(1)))
+        Assert.Equal("1250", host.Document.Profile(Id(-268127915)))
+        Using merged As PdfDocument = PdfReader.Open(outDir & Id(-268137499), PdfDocumentOpenMode.Import)
+            Assert.Equal(2, merged.PageCount)
+        End Using
+        Assert.False(pageFiles.Any(Function(f) File.Exists(f)))
+    End Sub
+End Class
