@@ -61,6 +61,24 @@ public sealed class FindITSite : IDisposable
             return (response.StatusCode, JObject.Parse(reader.ReadToEnd()));
     }
 
+    /// <summary>A page or file of the site, and its status.</summary>
+    public (HttpStatusCode Status, string Body) Get(string path)
+    {
+        var request = (HttpWebRequest)WebRequest.Create(SiteUrl + path);
+        HttpWebResponse response;
+        try
+        {
+            response = (HttpWebResponse)request.GetResponse();
+        }
+        catch (WebException e) when (e.Response != null)
+        {
+            response = (HttpWebResponse)e.Response;
+        }
+        using (response)
+        using (var reader = new StreamReader(response.GetResponseStream()))
+            return (response.StatusCode, reader.ReadToEnd());
+    }
+
     static Process Start(string program, int port)
     {
         var process = Process.Start(new ProcessStartInfo("mono", $"--debug \"{program}\" {port}")

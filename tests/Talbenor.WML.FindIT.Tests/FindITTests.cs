@@ -1,5 +1,7 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
+using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -11,6 +13,8 @@ using Talbenor.WML.FindIT.ConstraintServiceDefinition.Configuration.Commands;
 using Talbenor.WML.FindIT.ConstraintServiceDefinition.Logging;
 using Talbenor.WML.FindIT.ConstraintServiceDefinition.Results;
 using Talbenor.WML.FindIT.ConstraintsGeognosis;
+using Talbenor.WML.FindIT.Templating;
+using Talbenor.WML.FindIT.Templating.PageFormatting;
 using Xunit;
 
 [CollectionDefinition("site")]
@@ -180,6 +184,142 @@ public class ConstraintServiceTests
             factory.CreateCommand("Data Source=127.0.0.1:1/x;User ID=x;Password=x;Pooling=false", "System.Data.OracleClient", "Searches", "Constraints").Save(results));
         Assert.True(oracle is DllNotFoundException || oracle is System.Data.OracleClient.OracleException, oracle?.ToString());
         Assert.Null(factory.CreateCommand("x", "MySql.Data.MySqlClient", "Searches", "Constraints"));
+    }
+
+    [Fact] // FI-3
+    public void TheReportHoldsTheSearchsLayers()
+    {
+        var results = Search();
+        results.PolygonId = "42";
+        string text = Report(results, out int pages);
+
+        // Front page, one page a layer, back page.
+        Assert.Equal(4, pages);
+        Assert.Contains("Search polygon: 42", text);
+        Assert.Contains("Constraint features found: 2", text);
+        foreach (string found in new[] { "Conservation Areas (features: 1)", "Name: Old Town", "Listed Buildings (features: 1)", "Market Hall", "Page 1 of 4", "Page 4 of 4" })
+            Assert.Contains(found, text);
+    }
+
+    [Fact] // FI-3: a layer too long for a page goes on over the next ones, and none of it is lost
+    public void LongLayersSplitOverPages()
+    {
+        var results = new ConstraintSearchResults { SearchDateTime = new DateTime(2024, 3, 5, 14, 7, 9), PolygonId = "7" };
+        var large = new LayerAttributes { LayerName = "Tree Preservation Orders" };
+        var feature = new FeatureAttributes();
+        feature.AddAttribute(new SisAttribute { Key = "Order", Value = "TPO-1" });
+        for (int i = 1; i <= 44; i++)
+            feature.AddAttribute(new SisAttribute { Key = "Tree" + i, Value = "Oak " + i });
+        large.Features.Add(feature);
+        var small = new LayerAttributes { LayerName = "Flood Zones" };
+        for (int i = 1; i <= 10; i++)
+        {
+            var zone = new FeatureAttributes();
+            zone.AddAttribute(new SisAttribute { Key = "Zone", Value = "Z" + i });
+            zone.AddAttribute(new SisAttribute { Key = "Risk", Value = "Risk " + i });
+            zone.AddAttribute(new SisAttribute { Key = "Source", Value = "River " + i });
+            small.Features.Add(zone);
+        }
+        results.Layers.AddRange(new[] { large, small });
+        string text = Report(results, out int pages);
+
+        // 19 attribute rows a page under a feature's header (20 with the site's settings): 44 go
+        // on 3 pages; 3-row features, 6 a page: 10 go on 2 pages.
+        Assert.Equal(1 + 3 + 2 + 1, pages);
+        Assert.Contains("05/03/2024", text);
+        Assert.Contains("Page 7 of 7", text);
+        Assert.Single(Occurrences(text, "Tree Preservation Orders"));
+        Assert.Single(Occurrences(text, "Flood Zones"));
+        for (int i = 1; i <= 44; i++)
+            Assert.Contains($"Tree{i}: Oak {i}\n", text);
+        for (int i = 1; i <= 10; i++)
+            Assert.Contains($"Zone: Z{i}\n", text);
+    }
+
+    static IEnumerable<int> Occurrences(string text, string value)
+    {
+        for (int i = text.IndexOf(value); i >= 0; i = text.IndexOf(value, i + 1))
+            yield return i;
+    }
+
+    /// <summary>
+    /// The report as GeneratePdf makes it, from the site's map configuration (its template paths
+    /// are read from the site's folder), with a context map; its text (pdftotext) and page count.
+    /// </summary>
+    string Report(ConstraintSearchResults results, out int pages)
+    {
+        MapSearchConfig config = new ConstraintsDb(m_site.ConfigDb, "System.Data.SQLite").GetMapSearchConfiguration("Constraints");
+        string Site(string path) => Path.Combine(m_site.Folder, path);
+        var template = new ConstraintTemplate(new PageFormatter { RowHeightCoefficient = config.RowHeightCoefficient, PageHeight = config.PageHeight }, Site(config.TableTemplateFile))
+        {
+            FrontTemplate = new FrontPage(TemplateLoader.GetFrontPageTemplate(Site(config.FrontTemplateFile))),
+            BackTemplate = new BackPage(TemplateLoader.GetBackPageTemplate(Site(config.BackTemplateFile)))
+        };
+        using (var map = new Bitmap(40, 30))
+        using (var png = new MemoryStream())
+        {
+            using (Graphics graphics = Graphics.FromImage(map))
+                graphics.Clear(Color.SteelBlue);
+            map.Save(png, System.Drawing.Imaging.ImageFormat.Png);
+            results.ContextImage = "data:image/png;base64," + Convert.ToBase64String(png.ToArray());
+        }
+        byte[] pdf = template.NewMethodology(results).ToArray();
+        pages = PdfSharp.Pdf.IO.PdfReader.Open(new MemoryStream(pdf), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).PageCount;
+        string file = Path.GetTempFileName();
+        try
+        {
+            File.WriteAllBytes(file, pdf);
+            using (Process pdftotext = Process.Start(new ProcessStartInfo("pdftotext", $"\"{file}\" -") { UseShellExecute = false, RedirectStandardOutput = true }))
+                return pdftotext.StandardOutput.ReadToEnd();
+        }
+        finally
+        {
+            File.Delete(file);
+        }
+    }
+
+    [Fact] // FI-7 and FI-8: the map page's two menu items and their dialogs
+    public void TheMapPageShowsBothMenuItemsAndTheirDialogs()
+    {
+        var (status, page) = m_site.Get("");
+        Assert.Equal(HttpStatusCode.OK, status);
+        Assert.Contains("<a id=\"PrePlanningConstraintsMenuItem\" data-dialog=\"FindITDialog\">Find It</a>", page);
+        Assert.Contains("<a id=\"FindItAdminMenuId\" data-dialog=\"FindItAdminDialogId\">Find It Options</a>", page);
+        Assert.Contains("<div id=\"FindITDialog\">", page);
+        Assert.Contains("<div id=\"FindItAdminDialogId\" class=\"hidden\">", page);
+
+        // FI-8: its form, its scripts and its map's settings.
+        Assert.Contains("id=\"ManageFindITControl_GeognoSISURL\"", page);
+        Assert.Contains("Admin.ManageFindITControl = class", page);
+        Assert.Contains("Admin.ManageFindITDialog = class", page);
+        Assert.Contains($"'GeognosisUrl':'{m_site.GeognosisUrl}'", page);
+
+        // FI-7: its client class and settings, but no scripts: the licence refuses them.
+        Assert.Contains("create('Talbenor.UI.Extension.FindIT.MainDialog', {id: 'FindITDialog'", page);
+        Assert.Contains("searchEndpoint: 'ConstraintService.asmx/SearchByGeometryGeoJson'", page);
+        Assert.Contains("pingIntervalMs: 60000", page);
+        Assert.DoesNotContain("FindIT.MainDialog = class", page);
+        Assert.DoesNotContain("axios", page);
+
+        foreach (string file in new[] { "css/Talbenor.WML.FindIT.Admin.css", "img/SearchUIOn.png", "img/SearchUIOff.png", "js/axios.min.js" })
+            Assert.Equal(HttpStatusCode.OK, m_site.Get(file).Status);
+    }
+
+    [Fact] // FI-7 behind the licence: the scripts the dialog emits are in the plug-in, one by one and in one
+    public void TheConstraintsDialogsScriptsAreInThePlugIn()
+    {
+        var plugIn = typeof(Talbenor.WML.FindIT.Controls.PrePlanningConstraintsDialog).Assembly;
+        string Script(string name)
+        {
+            using (Stream stream = plugIn.GetManifestResourceStream("Talbenor.WML.FindIT.Resources.PrePlanningConstraints." + name))
+                return stream == null ? null : new StreamReader(stream).ReadToEnd();
+        }
+        string min = Script("Min.js");
+        foreach (string name in new[] { "MainDialog", "ResultsDialog", "StateContainer", "LabelledButtonControl", "SnappingEnabledControl", "AttributesDialog" })
+        {
+            Assert.Contains($"FindIT.{name} = class", Script(name + ".js"));
+            Assert.Contains($"FindIT.{name} = class", min);
+        }
     }
 
     /// <summary>The results tables of 015's script (as the site ships it), made anew.</summary>

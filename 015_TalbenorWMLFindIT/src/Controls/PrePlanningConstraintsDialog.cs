@@ -75,9 +75,8 @@ namespace Talbenor.WML.FindIT.Controls
                 {
                     this.EmitJavascriptFrom("PrePlanningConstraints.Min.js", "Talbenor.WML.FindIT.Resources.PrePlanningConstraints.Min.js", typeof(PrePlanningConstraintsDialog));
                 }
-                // The HTTP client script is loaded from a public CDN at a pinned version, so the
-                // page needs access to that host.
-                this.RenderJavascriptInclude("axios.js", "https://unpkg.com/axios@0.19.0/dist/axios.min.js");
+                // The HTTP client script, at a pinned version, comes with the plug-in's site files.
+                this.RenderJavascriptInclude("axios.js", "js/axios.min.js");
             }
         }
 

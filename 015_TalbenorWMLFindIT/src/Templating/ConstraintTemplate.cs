@@ -9,12 +9,16 @@ using Talbenor.WML.FindIT.Templating.PageFormatting;
 using PdfSharp.Pdf;
 using PdfSharp.Pdf.IO;
 using Spire.Doc;
+#if XCEED_DOCX
 using Xceed.Document.NET;
 using Xceed.Words.NET;
+#endif
 using Document = Spire.Doc.Document;
+#if XCEED_DOCX
 using Table = Xceed.Document.NET.Table;
 using Row = Xceed.Document.NET.Row;
 using Paragraph = Xceed.Document.NET.Paragraph;
+#endif
 
 namespace Talbenor.WML.FindIT.Templating
 {
@@ -24,6 +28,7 @@ namespace Talbenor.WML.FindIT.Templating
     /// </summary>
     public class ConstraintTemplate
     {
+#if XCEED_DOCX // The older Xceed DocX version of the report, out of the build.
         /// <summary>
         /// Front and back templates are only read by Interpolate and the Get*Template methods;
         /// Formatter stays null here, so GetFormatStrategy cannot be used with this constructor.
@@ -35,6 +40,7 @@ namespace Talbenor.WML.FindIT.Templating
             m_frontPageTemplatePath = frontPageTemplatePath;
         }
 
+#endif
         /// <summary>
         /// Front and back page paths stay null with this constructor, so Interpolate and the front
         /// or back template getters need the other one.
@@ -160,6 +166,7 @@ namespace Talbenor.WML.FindIT.Templating
             return stream;
         }
 
+#if XCEED_DOCX // The older Xceed DocX version of the report, out of the build.
         public InterpolatedTemplate Interpolate(ConstraintSearchResults results)
         {
             var nCountPages = 1;
@@ -322,6 +329,7 @@ namespace Talbenor.WML.FindIT.Templating
                 .ReplaceText("%LAYER_TOTAL_FEATURES%", featuresCount.ToString()));
         }
 
+#endif
         private string m_backPageTemplatePath;
         private string m_frontPageTemplatePath;
         private string m_tableTemplatePath;

@@ -1,6 +1,7 @@
 // Stand-in for the web-map site's UI library (Talbenor.Web.UI): the base controls, the menu item,
-// the extender interface and the helpers that the FindIT plug-in calls. A control renders its own
-// tag and hands its configuration to its client script class; the site's own scripts aren't here.
+// the extender interface and the helpers that the FindIT plug-in calls, and the site's map page. A
+// control renders its own tag and hands its configuration to its client script class; the site's
+// own script (TalbenorMini.js here) opens a dialog from its menu item.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -62,7 +63,7 @@ namespace Talbenor.Web.UI
         {
             base.OnPreRender(e);
             if (!string.IsNullOrEmpty(ScriptClass))
-                Page.ClientScript.RegisterStartupScript(typeof(ControlBase), ClientID, $"new {ScriptClass}({{{GetConfig()}}});", true);
+                Page.ClientScript.RegisterStartupScript(typeof(ControlBase), ClientID, $"Talbenor.Web.UI.create({GetJsonString(ScriptClass)}, {{{GetConfig()}}});", true);
         }
     }
 }
@@ -192,10 +193,20 @@ namespace Talbenor.Web.UI.OpenLayers
     {
     }
 
-    /// <summary>The map control; MapName names the site's map configuration.</summary>
+    /// <summary>The map control; MapName names the site's map configuration. It draws nothing: it
+    /// gives the page's scripts its name and its projection (the appSetting "&lt;map name&gt;.Projection").</summary>
     public class Map : OLControlBase
     {
         public string MapName { get; set; }
+
+        protected override HtmlTextWriterTag TagKey => HtmlTextWriterTag.Div;
+
+        protected override void AddAttributesToRender(HtmlTextWriter writer)
+        {
+            base.AddAttributesToRender(writer);
+            writer.AddAttribute("data-map-name", MapName);
+            writer.AddAttribute("data-projection", System.Configuration.ConfigurationManager.AppSettings[MapName + ".Projection"]);
+        }
     }
 }
 
@@ -207,8 +218,8 @@ namespace Talbenor.Web.UI.Common.Util
         public static string GetErrorLogFolder() =>
             HostingEnvironment.IsHosted ? HostingEnvironment.MapPath("~/app_data") : AppDomain.CurrentDomain.BaseDirectory;
 
-        /// <summary>A JavaScript string literal, or null.</summary>
-        public static string GetJsonString(string value) => value == null ? "null" : HttpUtility.JavaScriptStringEncode(value, true);
+        /// <summary>A JavaScript string literal in single quotes, or null.</summary>
+        public static string GetJsonString(string value) => value == null ? "null" : "'" + HttpUtility.JavaScriptStringEncode(value) + "'";
 
         public static string GetResourceString(string resourceBase, string key) => GetResourceString(resourceBase, key, null);
 
@@ -226,6 +237,46 @@ namespace Talbenor.Web.UI.Common.Util
                     return new ResourceManager(name.Substring(0, name.Length - ".resources".Length), assembly).GetString(key) ?? defaultValue;
             }
             return defaultValue;
+        }
+    }
+}
+
+namespace Talbenor.Web.UI
+{
+    using System.Configuration;
+    using Talbenor.Web.UI.Interfaces;
+
+    /// <summary>
+    /// The site's map page: its own script, the map, and for each extender component of the
+    /// appSetting "Extenders" (type names, ';'-separated) its menu item in the page's "menu" and its
+    /// dialog in its "MainContent", with those of the scripts it lists that are the site's own (a
+    /// plug-in's own scripts are its dialog's to emit).
+    /// </summary>
+    public class MapPage : Page
+    {
+        private const string SiteScript = "Talbenor.Web.UI.Script.MinimisedScripts.TalbenorMini.js";
+
+        protected override void OnInit(EventArgs e)
+        {
+            base.OnInit(e);
+            Control menu = FindControl("menu");
+            Control content = FindControl("MainContent");
+            var map = new OpenLayers.Map { ID = "theMap", MapName = Talbenor.Configuration.ConfigurationManager.GetDefaultMapName(), CssClass = "map" };
+            content.Controls.Add(map);
+            map.EmitJavascriptFrom(SiteScript, SiteScript);
+            string extenders = ConfigurationManager.AppSettings["Extenders"] ?? "";
+            foreach (string typeName in extenders.Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries))
+            {
+                var extender = (IWMLExtenderComponent)Activator.CreateInstance(Type.GetType(typeName.Trim(), true));
+                if (extender.ControlMenuItem != null)
+                    menu.Controls.Add(extender.ControlMenuItem);
+                content.Controls.Add(extender.ControlDialog);
+                foreach (var script in extender.WebScriptUrls ?? new Dictionary<string, Type>())
+                {
+                    if (script.Value.Assembly == typeof(MapPage).Assembly)
+                        map.EmitJavascriptFrom(script.Key, script.Key, script.Value);
+                }
+            }
         }
     }
 }

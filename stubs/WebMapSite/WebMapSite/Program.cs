@@ -1,5 +1,6 @@
 // Example host of the web-map site stand-in: it serves the site around this program's folder (its
-// web.config, ConstraintService.asmx, app_data/, and in bin/ this program and the plug-in) with ASP.NET, through
+// web.config, the map page Default.aspx (at /), ConstraintService.asmx, app_data/, the plug-in's css/, img/ and
+// js/, and in bin/ this program and the plug-in) with ASP.NET, through
 // System.Web's ApplicationHost behind an HttpListener on 127.0.0.1, since Debian's xsp4 crashes on
 // this Mono. On its first start it makes the configuration database app_data/ConstraintService.db
 // from the scripts app_data/ConstraintService.sql and app_data/ConstraintService.Example.sql.
@@ -21,6 +22,8 @@ namespace WebMapSite
         {
             int port = args.Length > 0 ? int.Parse(args[0]) : 8090;
             string site = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, ".."));
+            // Relative paths in the configuration (the report templates) are read from the site's folder.
+            Directory.SetCurrentDirectory(site);
             CreateConfigDatabase(Path.Combine(site, "app_data"));
 
             var host = (SiteHost)ApplicationHost.CreateApplicationHost(typeof(SiteHost), "/", site);
@@ -75,11 +78,26 @@ namespace WebMapSite
     {
         private readonly HttpListenerContext m_context;
         private readonly byte[] m_body;
+        private readonly string m_filePath;
+        private readonly string m_pathInfo = "";
 
         public ListenerWorkerRequest(HttpListenerContext context)
-            : base(context.Request.Url.AbsolutePath.TrimStart('/'), context.Request.Url.Query.TrimStart('?'), TextWriter.Null)
+            : base(context.Request.Url.AbsolutePath == "/" ? "Default.aspx" : context.Request.Url.AbsolutePath.TrimStart('/'), context.Request.Url.Query.TrimStart('?'), TextWriter.Null)
         {
             m_context = context;
+            // The file is the first part of the path that names one (ConstraintService.asmx of
+            // ConstraintService.asmx/Method, css/site.css), the rest is its path info; / is the map page.
+            string path = context.Request.Url.AbsolutePath == "/" ? "/Default.aspx" : context.Request.Url.AbsolutePath;
+            m_filePath = path;
+            for (int i = path.IndexOf('/', 1); i > 0; i = path.IndexOf('/', i + 1))
+            {
+                if (File.Exists(Path.Combine(HttpRuntime.AppDomainAppPath, path.Substring(1, i - 1))))
+                {
+                    m_filePath = path.Substring(0, i);
+                    m_pathInfo = path.Substring(i);
+                    break;
+                }
+            }
             using (var body = new MemoryStream())
             {
                 context.Request.InputStream.CopyTo(body);
@@ -87,6 +105,10 @@ namespace WebMapSite
             }
         }
 
+        public override string GetFilePath() => m_filePath;
+        public override string GetPathInfo() => m_pathInfo;
+        public override string GetUriPath() => m_filePath + m_pathInfo;
+        public override string GetFilePathTranslated() => Path.Combine(HttpRuntime.AppDomainAppPath, m_filePath.TrimStart('/'));
         public override string GetHttpVerbName() => m_context.Request.HttpMethod;
         public override string GetHttpVersion() => $"HTTP/{m_context.Request.ProtocolVersion}";
         public override string GetRemoteAddress() => m_context.Request.RemoteEndPoint.Address.ToString();

@@ -222,7 +222,7 @@ namespace Talbenor.WML.FindIT.Controls.Admin
                 m_rm.GetString("UpdateButton_Text", CultureInfo.CurrentCulture),
                 m_rm.GetString("CancelButton_Text", CultureInfo.CurrentCulture),
                 m_rm.GetString("Loading_Text", CultureInfo.CurrentCulture),
-                m_rm.GetString("GetSearchConfig_Failed_Message_Text", CultureInfo.CurrentCulture),
+                EscapeInvalidJavascriptChars(m_rm.GetString("GetSearchConfig_Failed_Message_Text", CultureInfo.CurrentCulture)),
                 m_rm.GetString("Update_Successful_Message_Text", CultureInfo.CurrentCulture),
                 m_rm.GetString("Update_Successful_NoChages_Message_Text", CultureInfo.CurrentCulture),
                 m_rm.GetString("Update_Failed_Message_Text", CultureInfo.CurrentCulture),
