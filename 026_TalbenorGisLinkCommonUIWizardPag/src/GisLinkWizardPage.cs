@@ -15,13 +15,24 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls
         protected WizardControl ParentWizardControl;
         protected abstract void InitControls();
              
-        public GisLinkWizardPage(string title)
+        public GisLinkWizardPage(string title) : this(title, true)
+        {
+        }
+
+        /// <summary>
+        /// A page whose constructor must set its fields before its controls are built passes
+        /// false and calls InitControls itself.
+        /// </summary>
+        protected GisLinkWizardPage(string title, bool initControls)
         {
             Dock = System.Windows.Forms.DockStyle.Fill;
             Title = title;
             // Runs from the base constructor, so subclass field initializers have run but their
             // constructor bodies have not.
-            InitControls();
+            if (initControls)
+            {
+                InitControls();
+            }
             Initialize += Init_SetTitle;
         }
 

@@ -1,11 +1,7 @@
-#if !MONO
-using System.IO.Compression;
-using Talbenor.GisLink.Common.Data.Config;
-using Oracle.ManagedDataAccess;
-using Oracle.ManagedDataAccess.Client;
-
 namespace Talbenor.GisLink.Common.Data.Db
 {
-    public enum CacheStatus { Unpopulated, Valid, Invalid }
+    /// <summary>
+    /// SPATIAL names the Valid state: the metadata holds the table's spatial values.
+    /// </summary>
+    public enum CacheStatus { Unpopulated, Valid, Invalid, SPATIAL = Valid }
 }
-#endif

@@ -118,10 +118,9 @@ namespace Talbenor.GisLink.Common.Data.Db
         /// <returns>True if the connection succeeds and false otherwise.</returns>
         public bool TestConnection(out string errorMessage)
         {
-            string error = null;
-            // The base method reports failure through the ref string, which is copied into the out
-            // parameter so callers see null on success.
-            var connectionSuccessful = base.TestConnection(ConnectionString, Provider, ref error);
+            string error;
+            // The base method reports failure through its out string, which is null on success.
+            var connectionSuccessful = base.TestConnection(ConnectionString, Provider, out error);
 
             errorMessage = error;
 

@@ -6,7 +6,6 @@ namespace Talbenor.GisLink.Common.Data.Db
     using System.Linq;
 
     using Talbenor.DataAccess;
-    using Talbenor.DataAccess.Helper;
 
     /// <summary>
     /// Class to calculate Sql Server metadata.

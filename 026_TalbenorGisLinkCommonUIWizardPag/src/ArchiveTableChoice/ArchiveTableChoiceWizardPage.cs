@@ -36,7 +36,7 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.ArchiveTableChoice
         /// </summary>
         /// <param name="title">The page title.</param>
         public ArchiveTableChoiceWizardPage(string title)
-            : base(title)
+            : base(title, false)
         {
             // Next stays disabled until the user changes a cell; the grid handler is the only
             // place that turns it back on.

@@ -1,18 +1,17 @@
 using Talbenor.GisLink.Common.Data.Db;
 using System;
-using System.Collections.Generic;
 
 namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
 {
     /// <summary>
-    /// Passes the details dictionary itself, not a copy, along with the save flag.
+    /// Passes the details object itself, not a copy, along with the save flag.
     /// </summary>
     public class DbLoginDetailsChangedEventArgs : EventArgs
     {
-        public Dictionary<string, string> ConnectionDetails;
+        public DbConnectionInformation ConnectionDetails;
         public bool PersistConnectionDetails;
 
-        public DbLoginDetailsChangedEventArgs(Dictionary<string, string> connectionDetails, bool persistConnectionDetails)
+        public DbLoginDetailsChangedEventArgs(DbConnectionInformation connectionDetails, bool persistConnectionDetails)
         {
             ConnectionDetails = connectionDetails;
             PersistConnectionDetails = persistConnectionDetails;

@@ -57,6 +57,13 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
             Controls.Add(passwordLabel, 0, 2);
         }
 
+        public DbLoginFieldsTable(string name, string serverLabelText, string usernameLabelText, string passwordLabelText) : this(name)
+        {
+            serverLabel.Text = serverLabelText;
+            userLabel.Text = usernameLabelText;
+            passwordLabel.Text = passwordLabelText;
+        }
+
         public void AddServerChoiceControl(Control ctl)
         {
             Controls.Add(ctl, 1, 0);

@@ -1,4 +1,3 @@
-using System.Collections.Generic;
 using Talbenor.GisLink.Common.Data.Db;
 using Talbenor.GisLink.Common.Utility.Misc;
 
@@ -10,22 +9,22 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
     /// </summary>
     public class DbLoginModel : IDbLoginModel
     {
-        private Dictionary<string, string> _connectionDetails;
+        protected DbConnectionInformation m_connectionDetails;
         /// <summary>
-        /// Replacing the dictionary raises the event; changing entries in place does not.
+        /// Replacing the details raises the event; changing entries in place does not.
         /// </summary>
-        public Dictionary<string, string> ConnectionDetails
+        public DbConnectionInformation ConnectionDetails
         {
             set
             {
-                _connectionDetails = value;
+                m_connectionDetails = value;
                 // The event carries the current PersistConnectionDetails, so set that flag before
                 // the details.
                 Connection_DetailsChanged.SafeInvoke(this, new DbLoginDetailsChangedEventArgs(value, PersistConnectionDetails));
             }
             get
             {
-                return _connectionDetails;
+                return m_connectionDetails;
             }
         }
         public bool PersistConnectionDetails { get; set; }
@@ -45,12 +44,19 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
 
         public DbLoginModel()
         {
-            // Both keys exist from the start so observers can index "Username" and "Server"
-            // without a missing-key error.
-            _connectionDetails = new Dictionary<string, string>();
-            _connectionDetails.Add("Username", null);
-            _connectionDetails.Add("Server", null);                        
+            // Empty details exist from the start so observers can read "User Id" and "Data Source"
+            // before any are loaded.
+            m_connectionDetails = new DbLoginDetails(null, null);
             // A fresh status is created without raising an event, so Valid starts at its default.
+            _connectionIsValid = new DbConnectionStatus();
+        }
+
+        /// <summary>
+        /// Details that build connection strings for the given provider.
+        /// </summary>
+        public DbLoginModel(string provider)
+        {
+            m_connectionDetails = new DbConnectionInformation(provider);
             _connectionIsValid = new DbConnectionStatus();
         }
 

@@ -6,6 +6,7 @@ using Talbenor.GisLink.Common.UI.WizardPageControls;
 using AeroWizard;
 using System.Drawing;
 using System.ComponentModel;
+using Talbenor.GisLink.Common.Data.Db;
 
 namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
 {
@@ -16,7 +17,10 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
     public class DbLoginWizardPage : GisLinkWizardPage, IDbLoginView, IDbLoginModelObserver, IWizardControlRegisterable
     {
         #region Properties
-        private IDbLoginController Controller { get; set; }
+        protected IDbLoginController m_Controller { get; set; }
+        private string m_ConnectionSucceededLabel;
+        private string m_ConnectionFailedLabel;
+        private string m_SaveDetailsLabel;
         protected DbLoginCheckBox SaveDetails_CheckBox;
         protected DbLoginPasswordTextBox Password_TextBox;
         protected DbLoginTextBox Username_TextBox;
@@ -59,6 +63,19 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
         }
 
         /// <summary>
+        /// For a page that builds its own controls and commits its own details: the subclass sets
+        /// its fields, then calls InitControls.
+        /// </summary>
+        public DbLoginWizardPage(string title, string connectionSucceededLabel, string connectionFailedLabel, string saveDetailsLabel) : base(title, false)
+        {
+            m_ConnectionSucceededLabel = connectionSucceededLabel;
+            m_ConnectionFailedLabel = connectionFailedLabel;
+            m_SaveDetailsLabel = saveDetailsLabel;
+            Name = "LoginWizardPage";
+            Initialize += DbLoginWizardPage_OnInit;
+        }
+
+        /// <summary>
         /// Each time the page opens, the password is cleared and Next stays blocked until a new
         /// test succeeds.
         /// </summary>
@@ -69,12 +86,12 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
             AllowNext = false;
             // May raise the details-changed event, which sets the field values and their clean
             // baselines.
-            Controller.SetInitialState();
+            m_Controller.SetInitialState();
         }
 
         public void AttachController(IDbLoginController controller)
         {
-            Controller = controller;
+            m_Controller = controller;
         }
 
         /// <summary>
@@ -87,7 +104,7 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
             {
                 if (control.CheckIsDirty())
                 {
-                    Controller.SetLoginDetails(PersistingDetails, Username, Server);
+                    m_Controller.SetLoginDetails(PersistingDetails, Username, Server);
                     break;
                 }
             }
@@ -98,6 +115,10 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
             // InitControls runs from the base constructor, so each control registers itself in
             // DirtyTrackedControls here.
             SaveDetails_CheckBox = new DbLoginCheckBox("SaveDetails_CheckBox", this, false);
+            if (m_SaveDetailsLabel != null)
+            {
+                SaveDetails_CheckBox.Text = m_SaveDetailsLabel;
+            }
             SaveDetails_CheckBox.Margin = new Padding(3);
             SaveDetails_CheckBox.Anchor = (System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Right);
             SaveDetails_CheckBox.Size = new System.Drawing.Size(258, 19);
@@ -115,17 +136,43 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
             Server_TextBox.TabIndex = 0;
             ConnTest_Button = new DbLoginTestButton("ConnTest_Button", this);
             ConnTest_Button.TabIndex = 3;
-            LoginFields_Table = new DbLoginFieldsTable("LoginFields_Table");
-            LoginFields_Table.AddServerChoiceControl(Server_TextBox);
-            LoginFields_Table.AddUsernameChoiceControl(Username_TextBox);
-            LoginFields_Table.AddPasswordChoiceControl(Password_TextBox);
-            LoginFields_Table.AddDetailPersistenceControl(SaveDetails_CheckBox);
-            LoginFields_Table.AddTestControl(ConnTest_Button);
+            LoginFields_Table = BuildLoginFieldsTable();
             Controls.Add(LoginFields_Table);
             TabIndex = 0;
         }
 
-        public void LoginTextChanged(object sender, EventArgs e)
+        /// <summary>
+        /// Lays the login controls out in a table; a subclass lays out its own set.
+        /// </summary>
+        protected virtual DbLoginFieldsTable BuildLoginFieldsTable()
+        {
+            var table = new DbLoginFieldsTable("LoginFields_Table");
+            table.AddServerChoiceControl(Server_TextBox);
+            table.AddUsernameChoiceControl(Username_TextBox);
+            table.AddPasswordChoiceControl(Password_TextBox);
+            table.AddDetailPersistenceControl(SaveDetails_CheckBox);
+            table.AddTestControl(ConnTest_Button);
+            return table;
+        }
+
+        /// <summary>
+        /// The details on screen as a connection for the given provider.
+        /// </summary>
+        public virtual DbConnectionInformation GetDetailsFromControls(string provider)
+        {
+            var connectionInformation = new DbConnectionInformation(provider);
+            connectionInformation.AddToConnectionString("Data Source", Server);
+            connectionInformation.AddToConnectionString("User Id", Username);
+            connectionInformation.AddToConnectionString("Password", Password);
+            return connectionInformation;
+        }
+
+        protected void ShowFailureMessage(string errorMessage)
+        {
+            MessageBox.Show(errorMessage, m_ConnectionFailedLabel);
+        }
+
+        public virtual void LoginTextChanged(object sender, EventArgs e)
         {
             // Each field needs at least two characters before a test is offered.
             ConnTest_Button.Enabled = Password_TextBox.ValidLength() && Username_TextBox.ValidLength() && Server_TextBox.ValidLength();
@@ -137,15 +184,13 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
             // disabled.
             if (e.KeyChar == '\r')
             {
-                Controller.TestLogin(Server, Username, Password);
+                m_Controller.TestLogin(Server, Username, Password);
             }
         }
 
         public void OnConnectionDetailsChanged(object sender, DbLoginDetailsChangedEventArgs e)
         {
-            Username = e.ConnectionDetails["Username"];
-            Server = e.ConnectionDetails["Server"];
-            PersistingDetails = e.PersistConnectionDetails;
+            UpdateLoginControlDetails(e);
             Refresh();
             // Only controls with no baseline yet (IsDirty null) take one, so the first loaded
             // values become the clean state.
@@ -157,25 +202,45 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
             }
         }
 
+        /// <summary>
+        /// Fills the fields from the details the model now holds.
+        /// </summary>
+        protected virtual void UpdateLoginControlDetails(DbLoginDetailsChangedEventArgs e)
+        {
+            Username = e.ConnectionDetails.GetValueFromKey("User Id");
+            Server = e.ConnectionDetails.GetValueFromKey("Data Source");
+            PersistingDetails = e.PersistConnectionDetails;
+        }
+
         public void OnConnectionValidate(object sender, DbLoginValidityEventArgs e)
         {
             if (!e.ConnectionIsValid)
             {
                 // A failed status always carries the caught exception, so Message is available
                 // here.
-                MessageBox.Show(string.Format("Connection failed: \r\n {0}", e.LoginException.Message));
-                AllowNext = false;
+                HandleConnectionInvalid(e.LoginException.Message);
             }
             else
             {
-                MessageBox.Show("Connection succeeded.");
-                AllowNext = true;
+                HandleConnectionValid();
             }
+        }
+
+        protected virtual void HandleConnectionValid()
+        {
+            MessageBox.Show(m_ConnectionSucceededLabel ?? "Connection succeeded.");
+            AllowNext = true;
+        }
+
+        protected virtual void HandleConnectionInvalid(string errorMessage)
+        {
+            MessageBox.Show(string.Format("{0}: \r\n {1}", m_ConnectionFailedLabel ?? "Connection failed", errorMessage));
+            AllowNext = false;
         }
 
         public void ConnTest_Click(object sender, EventArgs e)
         {
-            Controller.TestLogin(Server, Username, Password);
+            m_Controller.TestLogin(Server, Username, Password);
         }
     }
 }

@@ -1,3 +1,5 @@
+using Talbenor.GisLink.Common.Data.Db;
+
 namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
 {
     /// <summary>
@@ -11,5 +13,25 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
         void DeleteSavedDetails();
         void GetLoginDetails();
         void SetInitialState();
+
+        /// <summary>
+        /// The provider of the model's connection details.
+        /// </summary>
+        string GetProvider();
+
+        /// <summary>
+        /// Puts the details from the page into the model, ready for <see cref="TestLogin()"/>.
+        /// </summary>
+        void SetLoginDetails(bool Persisting, DbConnectionInformation connectionInformation);
+
+        /// <summary>
+        /// Tests the model's connection details; a failure throws.
+        /// </summary>
+        bool TestLogin();
+
+        /// <summary>
+        /// Reads what the login offers beyond the connection, such as its databases.
+        /// </summary>
+        void GetExtraInformation();
     }
 }

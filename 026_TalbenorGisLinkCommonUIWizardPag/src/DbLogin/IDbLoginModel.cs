@@ -1,5 +1,4 @@
 using System;
-using System.Collections.Generic;
 using Talbenor.GisLink.Common.Data.Db;
 
 namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
@@ -12,7 +11,7 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
         /// <summary>
         /// Stores the connection details.
         /// </summary>
-        Dictionary<string, string> ConnectionDetails { get; set; }
+        DbConnectionInformation ConnectionDetails { get; set; }
 
         /// <summary>
         /// Flag for whether to save the connection 
@@ -39,7 +38,7 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
         event EventHandler<DbLoginValidityEventArgs> Connection_Validate;
 
         /// <summary>
-        /// Occurs when the <see cref="ConnectionDetails">connection details</see> dictionary has changed.
+        /// Occurs when the <see cref="ConnectionDetails">connection details</see> have changed.
         /// <para>
         /// This event is subscribed to by classes implementing <see cref="IDbLoginModelObserver"/>.
         /// </para>

@@ -1,5 +1,5 @@
 using System;
-using System.Collections.Generic;
+using Talbenor.GisLink.Common.Data.Db;
 
 namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
 {
@@ -12,11 +12,16 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
         /// A flag for if the model is persisting the
         /// <see cref="DbLoginModel.ConnectionDetails"/> or not.
         /// </summary>
-        Boolean PersistingConnectionDetails { get; set; }
+        Boolean PersistingConnectionString { get; set; }
 
         /// <summary>
         /// Maintains the database connection details.
         /// </summary>
-        Dictionary<String, String> ConnectionDetails { get; set; }
+        DbConnectionInformation ConnectionString { get; set; }
+
+        /// <summary>
+        /// Removes the stored connection details.
+        /// </summary>
+        void ClearConnectionString();
     }
 }

@@ -1,11 +1,13 @@
 using System;
+using Talbenor.GisLink.Common.UI.WizardPageControls.DbTable;
 
 namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbSetExtents
 {
     /// <summary>
-    /// Each handler here pairs with one event on IDbSetExtentsModel.
+    /// Each handler here pairs with one event on IDbSetExtentsModel. The extents model is also a
+    /// table model, so its observer observes the table list and selection too.
     /// </summary>
-    public interface IDbSetExtentsModelObserver
+    public interface IDbSetExtentsModelObserver : IDbSpatialTableModelObserver
     {
         #region Event Handlers
 

@@ -12,6 +12,8 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.GenericProgress
         public IGenericProgressView View;
         protected bool _progressFailure;
         protected IProgress<string> _progress;
+        protected bool m_progressFailure => _progressFailure;
+        protected IProgress<string> m_progress => _progress;
 
         #endregion
 

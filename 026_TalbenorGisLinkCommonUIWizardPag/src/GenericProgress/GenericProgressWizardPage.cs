@@ -53,6 +53,15 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.GenericProgress
             AllowBack = false;
         }
 
+        /// <summary>
+        /// As above, but rollback lets the user go back from the page.
+        /// </summary>
+        public GenericProgressWizardPage(string title, string updateFinishedText, bool rollback)
+            : this(title, updateFinishedText)
+        {
+            AllowBack = rollback;
+        }
+
         #endregion
 
         /// <summary>

@@ -17,5 +17,13 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.WarehouseConfig
         EsriMaterialised = 2,
         MapInfo = 4,
         MapInfoMasterMapStyles = 8,
+
+        /// <summary>
+        /// The names the progress controller reads the same four flags by.
+        /// </summary>
+        IsCompatible = Esri,
+        EsriFileStyle = EsriMaterialised,
+        IsMapinfoStyled = MapInfo,
+        UseStyleSheet = MapInfoMasterMapStyles,
     }
 }

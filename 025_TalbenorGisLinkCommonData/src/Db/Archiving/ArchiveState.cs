@@ -11,7 +11,12 @@ namespace Talbenor.GisLink.Common.Data.Db.Archiving
         /// </summary>
         Unknown = 0,
         Archived = 1,
-        NotArchived = 2
+        NotArchived = 2,
+        /// <summary>
+        /// The names the table choice page uses for the two states a tick box can show.
+        /// </summary>
+        ArchiveableOrArchived = Archived,
+        NotArchiveable = NotArchived
     }
     // end::definition[]
 }
