@@ -55,6 +55,14 @@ namespace Talbenor.WorkloadModeller.Database
         }
 
         /// <summary>
+        /// The JSON that reopens the database, kept in a saved calculation and the SIS profile.
+        /// </summary>
+        public string JsonConnection
+        {
+            get { return database.JsonConnection; }
+        }
+
+        /// <summary>
         /// The kind of routing the costs were calculated for and the version of the calculation,
         /// as LoadTypeAndVersion read them.
         /// </summary>
@@ -235,6 +243,15 @@ namespace Talbenor.WorkloadModeller.Database
         {
             object value = Scalar($"SELECT Value FROM {T(ParameterTable)} WHERE Name = @p0", name);
             return value == null ? defaultValue : value.ToString();
+        }
+
+        /// <summary>
+        /// Sets a calculation parameter, replacing an earlier value.
+        /// </summary>
+        public bool SetParameter(string name, string value)
+        {
+            return TryNonQuery($"DELETE FROM {T(ParameterTable)} WHERE Name = @p0", name)
+                && TryNonQuery($"INSERT INTO {T(ParameterTable)} (Name, Value) VALUES (@p0, @p1)", name, value);
         }
 
         /// <summary>

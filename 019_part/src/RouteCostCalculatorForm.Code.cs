@@ -69,6 +69,14 @@ public sealed class RouteCostCalculatorForm : Form
 			EventNotifier.ShowNotification(ResourceStrings.ce(-281252582), EventLogEntryType.Error);
 			return;
 		}
+		this.CalculateRouteCosts();
+	}
+
+	/// <summary>
+	/// Behind the licence check: loads the swd, opens its RcDb and works through the queued tasks.
+	/// </summary>
+	private void CalculateRouteCosts()
+	{
 		string swdPath = DbGeneric.AppDataLocalFolder + ResourceStrings.ce(-281253519) + this.xstr;
 		// Drops the last three characters of the path (the extension) and appends a different
 		// suffix, so the log sits beside the loaded file.

@@ -11,6 +11,7 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Interop;
 using Properties = Talbenor.WorkloadModeller.UserInterface.Properties;
+using App = System.Windows.Application;
 
 #region Common helpers
 internal sealed class AppHelpers
@@ -67,9 +68,9 @@ internal sealed class AppHelpers
     #endregion
     #region LoadLastParameters
     /// <summary>
-    /// Each name is the file name with its first 9 and last 4 characters dropped, so a file named
-    /// "WorkloadModeller9_X.wld" (23 characters) gives the 10 characters from index 9 on. An empty
-    /// list is returned when the folder is missing.
+    /// Each name is the file name with its 18-character prefix "WorkloadModeller9_" and its last 4
+    /// characters dropped, so "WorkloadModeller9_X.wld" gives "X". An empty list is returned when
+    /// the folder is missing.
     /// </summary>
     public static List<string> GetLocalDatabaseNames()
     {
@@ -79,7 +80,7 @@ internal sealed class AppHelpers
             DirectoryInfo di = new DirectoryInfo(DbGeneric.AppDataLocalFolder);
             foreach (FileInfo fi in di.GetFiles("WorkloadModeller9_*.wld"))
             {
-                dbList.Add(fi.Name.Substring(9, fi.Name.Length - 13));
+                dbList.Add(fi.Name.Substring(18, fi.Name.Length - 22));
             }
         }
         else
@@ -118,11 +119,11 @@ internal sealed class AppHelpers
                 switch (iLineNo)
                 {
                     case 1:
-                        // The same 9-character prefix and 4-character suffix are trimmed as for
-                        // the .wld names, so a line of 13 characters or fewer leaves dbName empty.
-                        if (line.Length > 13)
+                        // The same 18-character prefix and 4-character suffix are trimmed as for
+                        // the .wld names, so a line of 22 characters or fewer leaves dbName empty.
+                        if (line.Length > 22)
                         {
-                            dbName = line.Substring(9, line.Length - 13);
+                            dbName = line.Substring(18, line.Length - 22);
                         }
                         break;
                     case 2:
@@ -375,7 +376,7 @@ internal sealed class AppHelpers
     {
         List<string> to_return = new List<string>();
         desktop.OpenOverlayCursor(Globals.WLMODELLEROVRCURTMP, overlayId, "Localname", 0);
-        string lays = desktop.GetCursorValues(Globals.WLMODELLEROVRCURTMP, 0, 0, "localname", string.Empty);
+        string lays = desktop.GetCursorValues(Globals.WLMODELLEROVRCURTMP, 0, 0, ",", string.Empty);
         desktop.CloseCursor(Globals.WLMODELLEROVRCURTMP);
         foreach (string l in lays.Split(','))
         {
@@ -451,7 +452,7 @@ internal sealed class AppHelpers
 
             HashSet<string> Snapped = new HashSet<string>();
             desktop.OpenOverlayCursor("New_2passHubSnap1", overlayId + 1, parameterfile, 0);
-            string hubNames = desktop.GetCursorValues("New_2passHubSnap1", 0, 0, Globals.DBLINE_HUBLAYERNAME, string.Empty);
+            string hubNames = desktop.GetCursorValues("New_2passHubSnap1", 0, 0, ",", string.Empty);
             desktop.CloseCursor("New_2passHubSnap1");
 
             foreach (string sName in hubNames.Split(','))
@@ -469,7 +470,7 @@ internal sealed class AppHelpers
             {
                 // Fields come back tab-separated as name, X and Y. double.Parse uses the current
                 // culture, so the decimal separator must match it.
-                row = desktop.GetCursorFieldValues(Globals.WLMODELLEROVRCURTMP, "Localname", string.Empty).Split('\t');
+                row = desktop.GetCursorFieldValues(Globals.WLMODELLEROVRCURTMP, "\t", string.Empty).Split('\t');
                 if (!Snapped.Contains(row[0]))
                 {
                     ctnInsert+=1;
@@ -589,7 +590,7 @@ internal sealed class AppHelpers
         List<string> hubLayerList = new List<string>();
 
         desktop.OpenOverlayCursor("New_GetLayers", iOvrID, column, 0);
-        string hubNames = desktop.GetCursorValues("New_GetLayers", 0, 0, Globals.DBLINE_HUBLAYERNAME, string.Empty);
+        string hubNames = desktop.GetCursorValues("New_GetLayers", 0, 0, ",", string.Empty);
         desktop.CloseCursor("New_GetLayers");
 
         foreach (string hName in hubNames.Split(','))

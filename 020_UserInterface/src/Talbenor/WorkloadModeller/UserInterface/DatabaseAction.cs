@@ -1,7 +1,7 @@
 namespace Talbenor.WorkloadModeller.UserInterface;
 
 /// <summary>
-/// None marks the absence of any database action.
+/// None marks the absence of any database action. The last four are the names the add-in uses.
 /// </summary>
 public enum DatabaseAction
 {
@@ -12,5 +12,9 @@ public enum DatabaseAction
 	Rcd_CreateNew,
 	SelectNetwork,
 	Csv_AverageSpeeds,
-	None
+	None,
+	CREATE_DATABASE = New,
+	UPDATE_DATABASE = Open,
+	SelectPrimary = Rcd_OpenExisting,
+	SelectSecondary = Rcd_OpenExisting2nd
 }

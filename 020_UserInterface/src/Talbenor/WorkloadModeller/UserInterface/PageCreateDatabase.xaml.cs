@@ -102,10 +102,10 @@ namespace Talbenor.WorkloadModeller.UserInterface
             schemaComboBox.Text = CloneDb.Schema;
 
             // Create schema list - all Workload Model Tables
-            if (Action == DatabaseAction.New)
+            if (Action != DatabaseAction.Rcd_CreateNew)
             {
-                // This list is only for the overwrite check in OnbtnRefreshClick: WM-table schemas
-                // for New, route-cost schemas otherwise.
+                // This list is only for the overwrite check in OnbtnRefreshClick: route-cost
+                // schemas for Rcd_CreateNew, WM-table schemas otherwise.
                 CurrentSchemaList = CloneDb.SchemaWithWMTables();
             }
             // Create schema list  - all Route Cost Tables
@@ -190,7 +190,7 @@ namespace Talbenor.WorkloadModeller.UserInterface
                 // check to overwrite
                 string msgText;
 
-                if (Action == DatabaseAction.New)
+                if (Action != DatabaseAction.Rcd_CreateNew)
                 {
                     msgText = string.Format(UserInterfaceConstants.ErrorOverwriteData, schemaComboBox.Text);
                 }
@@ -235,7 +235,7 @@ namespace Talbenor.WorkloadModeller.UserInterface
             BackgroundWorker wBgw = new BackgroundWorker();
             wBgw.WorkerReportsProgress = true;
 
-            if (Action == DatabaseAction.New)
+            if (Action != DatabaseAction.Rcd_CreateNew)
             {
                 wBgw.DoWork += new DoWorkEventHandler(wBgw_DoWorkCreateWorkloadModeller);
                 wBgw.RunWorkerCompleted += new RunWorkerCompletedEventHandler(wBgw_RunWorkerCompletedCreateWorkloadModeller);

@@ -121,9 +121,9 @@ namespace Talbenor.WorkloadModeller.UserInterface
         private void buttonOK_Click(object sender, RoutedEventArgs e)
         {
 
-            // None skips the skeleton copy and goes straight to testing the connection on the
+            // Open skips the skeleton copy and goes straight to testing the connection on the
             // given path.
-            if (action == DatabaseAction.New || action == DatabaseAction.None)
+            if (action == DatabaseAction.New || action == DatabaseAction.Open)
             {
                 bool proceed = false;
 
@@ -161,7 +161,7 @@ namespace Talbenor.WorkloadModeller.UserInterface
                     proceed = true;
                 }
 
-                // Both New and None end with a connection test. Only a successful connection
+                // Both New and Open end with a connection test. Only a successful connection
                 // stores the JSON connection in the profile and closes the host dialog with
                 // DialogResult true.
                 if (proceed)

@@ -9,5 +9,6 @@ public partial class WindowRouteCostDatabase : Window
 			InitializeComponent();
 			// Registers this window as the current one in shared application properties.
 			Application.Current.Properties[ResourceStrings2.bu(1811818015)] = this;
+			contentFrame.Navigate(new PageRcdAction());
 		}
 }

@@ -22,5 +22,6 @@ public partial class WindowSelectDatabase : Window
 				Title = ResourceStrings2.bu(1811817428);
 			}
 			Application.Current.Properties[ResourceStrings2.bu(1811818015)] = this;
+			contentFrame.Navigate(new PageSelectDatabaseType());
 		}
 }
