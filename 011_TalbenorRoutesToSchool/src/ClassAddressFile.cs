@@ -5,6 +5,7 @@ using System.IO;
 using System.Windows.Forms;
 using System.Text.RegularExpressions;
 using System.Runtime.InteropServices;
+using Microsoft.VisualBasic;
 
 namespace Talbenor.RoutesToSchool
 {
@@ -93,11 +94,10 @@ namespace Talbenor.RoutesToSchool
             {
                 if (File.Exists(fileName))
                 {
-                    // Excel is created by its registered COM class id rather than a compile-time
-                    // type, so the automation object comes from whatever Excel is installed.
+                    // Excel is created by its ProgId rather than a compile-time type, so the
+                    // automation object comes from whatever Excel is installed.
                     Excel.Application excelApp =
-                        (Excel.Application)Activator.CreateInstance(
-                            Marshal.GetTypeFromCLSID(new Guid("00024500-0000-0000-C000-000000000046")));
+                        (Excel.Application)Interaction.CreateObject("Excel.Application");
                     // The second and third arguments are UpdateLinks false and ReadOnly true, so
                     // the spreadsheet is never modified.
                     Excel.Workbook wb = excelApp.Workbooks.Open(fileName,
@@ -159,7 +159,8 @@ namespace Talbenor.RoutesToSchool
                         // references; the final release and the two collections around the
                         // finalizer wait drop them so EXCEL.EXE can exit.
                         excelApp.Quit();
-                        Marshal.FinalReleaseComObject(excelApp);
+                        if (Marshal.IsComObject(excelApp))
+                            Marshal.FinalReleaseComObject(excelApp);
                         excelApp = null;
                         GC.Collect();
                         GC.WaitForPendingFinalizers();

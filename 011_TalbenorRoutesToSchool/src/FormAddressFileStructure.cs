@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 
-using Talbenor.DesktopGazetteer;
 using Talbenor.SIS.GisLink.Library;
 
 using Excel = Microsoft.Office.Interop.Excel;

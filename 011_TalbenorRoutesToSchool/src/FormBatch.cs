@@ -10,6 +10,7 @@ using System.Text;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using System.Xml;
+using Microsoft.VisualBasic;
 
 using Talbenor.SIS.GisLink.Library;
 using Talbenor.Routing;
@@ -371,8 +372,7 @@ namespace Talbenor.RoutesToSchool
                 int validAddresses = 0;
                 try
                 {
-                    Type excelApp = Type.GetTypeFromCLSID(new Guid(StringTable.GetString(931812648)));
-                    Excel.Application applicationClass = (Excel.Application)Activator.CreateInstance(excelApp);
+                    Excel.Application applicationClass = (Excel.Application)Interaction.CreateObject("Excel.Application");
                     Excel.Workbook workBookClass = null;
 
                     workBookClass = applicationClass.Workbooks.Open(fileName, false, true, Type.Missing, Type.Missing,
@@ -561,7 +561,8 @@ namespace Talbenor.RoutesToSchool
                         // FinalReleaseComObject plus two GC passes with finalizers in between let
                         // the Excel process shut down. Without them, the COM references held by
                         // Workbook and Range wrappers can keep it alive.
-                        Marshal.FinalReleaseComObject(applicationClass);
+                        if (Marshal.IsComObject(applicationClass))
+                            Marshal.FinalReleaseComObject(applicationClass);
                         applicationClass = null;
                         GC.Collect();
                         GC.WaitForPendingFinalizers();
@@ -1130,7 +1131,7 @@ namespace Talbenor.RoutesToSchool
         {
             try
             {
-                Excel.Application excelApp = (Excel.Application)Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid(StringTable.GetString(931812648))));
+                Excel.Application excelApp = (Excel.Application)Interaction.CreateObject("Excel.Application");
                 Excel.Workbook workbook = excelApp.Workbooks.Add(Type.Missing);
                 Excel.Worksheet worksheet = (Excel.Worksheet)workbook.Worksheets[1];
                 worksheet.Name = this.GetLabel(school);
@@ -1248,7 +1249,8 @@ namespace Talbenor.RoutesToSchool
         {
             try
             {
-                Marshal.ReleaseComObject(o);
+                if (Marshal.IsComObject(o))
+                    Marshal.ReleaseComObject(o);
                 o = null;
             }
             catch (Exception e)
