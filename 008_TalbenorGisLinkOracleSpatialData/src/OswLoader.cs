@@ -68,9 +68,9 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
 
     private void ValidateGeometry(object sender, SisClickArgs e)
     {
-      // The MapEditor is disposed once the dialog returns, because Show on each form blocks until
+      // The product binding is disposed once the dialog returns, because Show on each form blocks until
       // its dialog closes.
-      using (MapEditor sis = e.MapEditor)
+      using (IModeller sis = e.Modeller)
       {
         IGisLinkShowable validateGeom = new OswValidateGeomForm(sis);
         validateGeom.Show();
@@ -79,7 +79,7 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
 
     private void ConfigureSpatialWarehouse(object sender, SisClickArgs e)
     {
-      using (MapEditor sis = e.MapEditor)
+      using (IModeller sis = e.Modeller)
       {
         IGisLinkShowable configure = new OswConfigureForm(sis, SisProfileNamespace, ResourceLocation);
         configure.Show();
@@ -88,7 +88,7 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
 
     private void SetSpatialExtent(object sender, SisClickArgs e)
     {
-      using (MapEditor sis = e.MapEditor)
+      using (IModeller sis = e.Modeller)
       {
         IGisLinkShowable sse = new OswSpatialExtentsForm(sis, SisProfileNamespace);
         sse.Show();

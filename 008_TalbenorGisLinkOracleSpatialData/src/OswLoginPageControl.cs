@@ -15,7 +15,7 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
     /// Wires the Oracle login page; dbContainer receives the opened database, so later pages must
     /// read it from the container rather than hold their own.
     /// </summary>
-    public OswLoginPageControl(MapEditor Sis, string PersistenceProfileLocation, ISpatialDbContainer dbContainer)
+    public OswLoginPageControl(IModeller Sis, string PersistenceProfileLocation, ISpatialDbContainer dbContainer)
     {
       View = new DbLoginWizardPage("Select Oracle connection:");
       Model = new DbLoginModel();

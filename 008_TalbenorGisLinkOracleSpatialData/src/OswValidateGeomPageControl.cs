@@ -14,7 +14,7 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
     public ISisValidateGeomController Controller;
     public ISisValidateGeomLogic Logic;
 
-    public OswValidateGeomPageControl(MapEditor Sis)
+    public OswValidateGeomPageControl(IModeller Sis)
     {
       View = new SisValidateGeomWizardPage("Select Overlay to Validate:");
       Model = new SisValidateGeomModel();

@@ -44,7 +44,7 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
 
     public SpatialDatabase Db { get; set; }
 
-    public OswConfigureForm(MapEditor Sis, string PersistenceProfileLocation, string ResourceFileLocation)
+    public OswConfigureForm(IModeller Sis, string PersistenceProfileLocation, string ResourceFileLocation)
     {
       Login = new OswLoginPageControl(Sis, PersistenceProfileLocation, this);
       Options = new OswConfigureOptionsPageControl(this);
@@ -93,7 +93,7 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
 
     public SpatialDatabase Db { get; set; }
 
-    public OswSpatialExtentsForm(MapEditor Sis, string PersistenceProfileLocation)
+    public OswSpatialExtentsForm(IModeller Sis, string PersistenceProfileLocation)
     {
       Login = new OswLoginPageControl(Sis, PersistenceProfileLocation, this);
       SetExtents = new OswSetExtentsPageControl(this);
@@ -130,7 +130,7 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
     private WizardControlForm Form;
     private OswValidateGeomPageControl Validate;
 
-    public OswValidateGeomForm(MapEditor Sis)
+    public OswValidateGeomForm(IModeller Sis)
     {
       Validate = new OswValidateGeomPageControl(Sis);
 

@@ -6,7 +6,7 @@ namespace Talbenor.GisLink.Common.SisLogic
 {
     public static class SisOverlay
     {
-        public static List<string> GetOverlayNameList(MapManager Sis)
+        public static List<string> GetOverlayNameList(IModeller Sis)
         {
             List<string> LayerNameList = new List<string>();
 
@@ -21,7 +21,7 @@ namespace Talbenor.GisLink.Common.SisLogic
             return LayerNameList;
         }
 
-        public static int GetNumOverlays(MapManager Sis)
+        public static int GetNumOverlays(IModeller Sis)
         {
             return Sis.GetInt(4, 0, "_nOverlay&");
         }

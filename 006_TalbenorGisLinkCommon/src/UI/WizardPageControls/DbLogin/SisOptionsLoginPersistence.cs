@@ -10,7 +10,7 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
     /// </summary>
     public class SisOptionsLoginPersistence : DbLoginPersistence
     {
-        MapManager _sis;
+        IModeller _sis;
         string ProfileLocation;
 
         /// <summary>
@@ -18,7 +18,7 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
         /// </summary>
         /// <param name="Sis">The SIS instance to persist login details to</param>
         /// <param name="profileLocation">The "location" of the profile persistence in SIS</param>
-        public SisOptionsLoginPersistence(MapManager Sis, string profileLocation)
+        public SisOptionsLoginPersistence(IModeller Sis, string profileLocation)
         {
             ProfileLocation = profileLocation;
             _sis = Sis;

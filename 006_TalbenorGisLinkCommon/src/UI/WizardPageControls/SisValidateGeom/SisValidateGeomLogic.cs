@@ -6,9 +6,9 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.SisValidateGeom
 {
     public class SisValidateGeomLogic : ISisValidateGeomLogic
     {
-        private MapEditor Sis;
+        private IModeller Sis;
 
-        public SisValidateGeomLogic(MapEditor sis)
+        public SisValidateGeomLogic(IModeller sis)
         {
             Sis = sis;
             // The filters are registered once per instance, because ValidateItems depends on the
