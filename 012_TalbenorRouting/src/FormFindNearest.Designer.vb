@@ -135,7 +135,7 @@ Partial Class FormFindNearest
         Me.TabPageExpression.Padding = New System.Windows.Forms.Padding(3)
         Me.TabPageExpression.Size = New System.Drawing.Size(358, 324)
         Me.TabPageExpression.TabIndex = 0
-        Me.TabPageExpression.Tag = "Select"
+        Me.TabPageExpression.Tag = "SIS"
         Me.TabPageExpression.Text = "Select"
         Me.TabPageExpression.UseVisualStyleBackColor = True
         '
@@ -241,7 +241,7 @@ Partial Class FormFindNearest
         Me.TabPageOverlay.Padding = New System.Windows.Forms.Padding(3)
         Me.TabPageOverlay.Size = New System.Drawing.Size(358, 324)
         Me.TabPageOverlay.TabIndex = 1
-        Me.TabPageOverlay.Tag = "Layer"
+        Me.TabPageOverlay.Tag = "OSRM"
         Me.TabPageOverlay.Text = "Layer"
         Me.TabPageOverlay.UseVisualStyleBackColor = True
         '
@@ -252,7 +252,7 @@ Partial Class FormFindNearest
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ListBoxOverlayItems.FormattingEnabled = True
         Me.ListBoxOverlayItems.Location = New System.Drawing.Point(6, 6)
-        Me.ListBoxOverlayItems.Name = "ListBoxOverlayItems"
+        Me.ListBoxOverlayItems.Name = "lbOsrmExpression"
         Me.ListBoxOverlayItems.Size = New System.Drawing.Size(314, 303)
         Me.ListBoxOverlayItems.TabIndex = 1
         '
@@ -264,7 +264,7 @@ Partial Class FormFindNearest
         Me.TabPageOptions.Padding = New System.Windows.Forms.Padding(3)
         Me.TabPageOptions.Size = New System.Drawing.Size(358, 324)
         Me.TabPageOptions.TabIndex = 2
-        Me.TabPageOptions.Tag = "List"
+        Me.TabPageOptions.Tag = "VALHALLA"
         Me.TabPageOptions.Text = "List"
         Me.TabPageOptions.UseVisualStyleBackColor = True
         '
@@ -274,7 +274,7 @@ Partial Class FormFindNearest
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ListBoxFields.FormattingEnabled = True
         Me.ListBoxFields.Location = New System.Drawing.Point(6, 6)
-        Me.ListBoxFields.Name = "ListBoxFields"
+        Me.ListBoxFields.Name = "lbValhallaExpression"
         Me.ListBoxFields.Size = New System.Drawing.Size(314, 303)
         Me.ListBoxFields.TabIndex = 1
         '

@@ -267,7 +267,7 @@ Partial Class FormIsochrones
         Me.OverlayTab.Padding = New System.Windows.Forms.Padding(3)
         Me.OverlayTab.Size = New System.Drawing.Size(358, 324)
         Me.OverlayTab.TabIndex = 0
-        Me.OverlayTab.Tag = "Points"
+        Me.OverlayTab.Tag = "SIS"
         Me.OverlayTab.Text = "Points"
         Me.OverlayTab.UseVisualStyleBackColor = True
         '
@@ -278,7 +278,7 @@ Partial Class FormIsochrones
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.PickedOverlayTextBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
         Me.PickedOverlayTextBox.Location = New System.Drawing.Point(79, 268)
-        Me.PickedOverlayTextBox.Name = "PickedOverlayTextBox"
+        Me.PickedOverlayTextBox.Name = "cbOverlay"
         Me.PickedOverlayTextBox.Size = New System.Drawing.Size(238, 23)
         Me.PickedOverlayTextBox.TabIndex = 44
         '
@@ -287,7 +287,7 @@ Partial Class FormIsochrones
         Me.PickOverlayButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.PickOverlayButton.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
         Me.PickOverlayButton.Location = New System.Drawing.Point(323, 267)
-        Me.PickOverlayButton.Name = "PickOverlayButton"
+        Me.PickOverlayButton.Name = "btnLinkManager"
         Me.PickOverlayButton.Size = New System.Drawing.Size(27, 24)
         Me.PickOverlayButton.TabIndex = 43
         Me.PickOverlayButton.Text = "..."
@@ -298,7 +298,7 @@ Partial Class FormIsochrones
         Me.OverlayCaptionLabel.AutoSize = True
         Me.OverlayCaptionLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
         Me.OverlayCaptionLabel.Location = New System.Drawing.Point(6, 271)
-        Me.OverlayCaptionLabel.Name = "OverlayCaptionLabel"
+        Me.OverlayCaptionLabel.Name = "Label5"
         Me.OverlayCaptionLabel.Size = New System.Drawing.Size(52, 15)
         Me.OverlayCaptionLabel.TabIndex = 42
         Me.OverlayCaptionLabel.Text = "Results:"
@@ -373,7 +373,7 @@ Partial Class FormIsochrones
         Me.ListTab.Padding = New System.Windows.Forms.Padding(3)
         Me.ListTab.Size = New System.Drawing.Size(358, 324)
         Me.ListTab.TabIndex = 1
-        Me.ListTab.Tag = "Overlays"
+        Me.ListTab.Tag = "OSRM"
         Me.ListTab.Text = "Overlays"
         Me.ListTab.UseVisualStyleBackColor = True
         '
@@ -384,7 +384,7 @@ Partial Class FormIsochrones
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.RouteListBox.FormattingEnabled = True
         Me.RouteListBox.Location = New System.Drawing.Point(6, 6)
-        Me.RouteListBox.Name = "RouteListBox"
+        Me.RouteListBox.Name = "lbOsrmExpression"
         Me.RouteListBox.Size = New System.Drawing.Size(314, 303)
         Me.RouteListBox.TabIndex = 1
         '
@@ -396,7 +396,7 @@ Partial Class FormIsochrones
         Me.FilterTab.Padding = New System.Windows.Forms.Padding(3)
         Me.FilterTab.Size = New System.Drawing.Size(358, 324)
         Me.FilterTab.TabIndex = 2
-        Me.FilterTab.Tag = "Properties"
+        Me.FilterTab.Tag = "VALHALLA"
         Me.FilterTab.Text = "Properties"
         Me.FilterTab.UseVisualStyleBackColor = True
         '
@@ -406,7 +406,7 @@ Partial Class FormIsochrones
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.FilterListBox.FormattingEnabled = True
         Me.FilterListBox.Location = New System.Drawing.Point(6, 6)
-        Me.FilterListBox.Name = "FilterListBox"
+        Me.FilterListBox.Name = "lbValhallaExpression"
         Me.FilterListBox.Size = New System.Drawing.Size(314, 303)
         Me.FilterListBox.TabIndex = 1
         '

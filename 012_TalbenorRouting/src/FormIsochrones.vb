@@ -30,6 +30,7 @@ Public Class FormIsochrones
         'restore values
         DistanceTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistance, gsDefaultIsochroneDistance)
         SpeedTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistanceStep, gsDefaultIsochroneStep)
+        BufferTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingRetries, "0")
 
         'restore booleans
         SaveStateCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDisplayAsRnet, gsYes) = gsYes, True, False)
@@ -58,7 +59,7 @@ Public Class FormIsochrones
     End Sub
 
     Private Sub FormIsochrones_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        RoutingHelpers.ClearListSafely(sisDesktop, gslTab)
+        System.IO.File.WriteAllText("/tmp/closing.txt", Environment.StackTrace) : RoutingHelpers.ClearListSafely(sisDesktop, gslTab)
         ' OkButton_Click turns display off. Closing turns it back on, whichever path that handler
         ' took.
         RoutingHelpers.SetDisplayFlag(sisDesktop, True)
@@ -71,7 +72,8 @@ Public Class FormIsochrones
         ' All other cases use default drawing.
         If ((e.State And TreeNodeStates.Selected) <> 0) And Not ThemeTree.Focused Then
 
-            e.Node.ForeColor = Color.Blue
+            ' Mono repaints a node on every ForeColor set, so it is set only when it changes.
+            If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
 
         Else
 

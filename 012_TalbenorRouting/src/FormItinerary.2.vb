@@ -43,7 +43,7 @@ Partial Public Class FormItinerary
             Handles MyBase.Load
 
         'show the default text
-        TextBoxOrigin.Text = _defaultTitle
+        labelExcludeAddress.Text = _defaultTitle
 
         ' The location points and the duplicate flag are reset every time the form loads.
         _locationPoints = New List(Of LocationPoint)
@@ -60,7 +60,7 @@ Partial Public Class FormItinerary
 
             ' A missing profile entry checks the box, because the fallback and the compared value
             ' are the same resource.
-            CheckBoxPreciseRoutingMode.Checked =
+            checkBoxExcludeStartGeocodeToNearestTenUnits.Checked =
                 (_desktop.GetProfileStr(
                     ResourceStrings.fb(480904443),
                     ResourceStrings.fb(480915238)) = ResourceStrings.fb(480915238))
@@ -68,7 +68,7 @@ Partial Public Class FormItinerary
             _listCount = _desktop.GetNumSel()
 
             'the selected item can only be used when exactly one item is selected
-            RadioButtonSelectedItem.Enabled = _listCount = 1
+            radioButtonExcludeAddress.Enabled = _listCount = 1
 
             If _listCount = 1 Then
 
@@ -97,23 +97,23 @@ Partial Public Class FormItinerary
                 Case ResourceStrings.fb(480904207)
                     ' A stored choice of the selected item is ignored when the option is disabled,
                     ' which leaves no destination radio button checked.
-                    If RadioButtonSelectedItem.Enabled Then
+                    If radioButtonExcludeAddress.Enabled Then
 
-                        RadioButtonSelectedItem.Checked = True
+                        radioButtonExcludeAddress.Checked = True
 
                     End If
 
                 Case ResourceStrings.fb(480904290)
 
-                    RadioButtonCoordinates.Checked = True
+                    radioButtonWaypointAddress.Checked = True
 
                 Case ResourceStrings.fb(480904302)
 
-                    RadioButtonPostcode.Checked = True
+                    radioButtonExcludeBusinessName.Checked = True
 
                 Case ResourceStrings.fb(480904314)
 
-                    RadioButtonLocations.Checked = True
+                    radioButtonExculdeWaypointNearbyAddress.Checked = True
 
             End Select
 
@@ -126,10 +126,10 @@ Partial Public Class FormItinerary
 
                 Case ResourceStrings.fb(480904302)
 
-                    RadioButtonPickOnMap.Checked = True
+                    radioButtonWaypointBusinessName.Checked = True
 
                 Case ResourceStrings.fb(480904627)
-                    RadioButtonFromLocation.Checked = True
+                    radioButtonWaypointNearbyAddress.Checked = True
 
             End Select
 
@@ -149,7 +149,7 @@ Partial Public Class FormItinerary
                     RoutingHelpers.FindListIndexByName(
                     _desktop,
                     OverlayNameTextBox.Text),
-                    ComboBoxLocationName,
+                    comboWaypointAddresses,
                     False,
                     _desktop.GetProfileStr(
                     ResourceStrings.fb(480904687),
@@ -159,7 +159,7 @@ Partial Public Class FormItinerary
 
             'try set the maximum snap distance
             Try
-                TextBoxMaxSnapDistance.Text = _desktop.GetProfileStr(
+                textBoxStartNearestTenUnits.Text = _desktop.GetProfileStr(
                     ResourceStrings.fb(480904669),
                     ResourceStrings.fb(480915330))
             Catch
@@ -200,7 +200,7 @@ Partial Public Class FormItinerary
             ' This value is the snap radius used by TryFindClosestLocus. It comes from the text
             ' box, so if the stored profile value could not be shown above, the text already in
             ' the box is parsed instead.
-            _routeLength = Convert.ToDouble(TextBoxMaxSnapDistance.Text)
+            _routeLength = Convert.ToDouble(textBoxStartNearestTenUnits.Text)
 
             'set the focus to on the form
             Focus()
@@ -243,7 +243,7 @@ Partial Public Class FormItinerary
                 Handles Me.Shown
 
         'set the focus to the list of items
-        TreeViewItinerary.Focus()
+        treeStartAddresses.Focus()
 
     End Sub
 
@@ -294,10 +294,10 @@ Partial Public Class FormItinerary
     ''' Draws the selected node in blue while the tree view is not focused.
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub OnDrawTreeNode(sender As Object, e As DrawTreeNodeEventArgs)
+    Private Sub OnDrawTreeNode(sender As Object, e As DrawTreeNodeEventArgs) Handles treeStartAddresses.DrawNode
 
         'colour the selected node if the tree view is not focused
-        If (e.State And TreeNodeStates.Selected) <> 0 And Not TreeViewItinerary.Focused Then
+        If (e.State And TreeNodeStates.Selected) <> 0 And Not treeStartAddresses.Focused Then
 
             e.Node.ForeColor = Color.Blue
 
@@ -314,14 +314,14 @@ Partial Public Class FormItinerary
     ''' <summary>
     ''' Handles the behaviour of the user clicking on an item in the Treeview.
     ''' </summary>
-    Private Sub OnTreeViewSelecting(sender As Object, e As TreeViewCancelEventArgs)
+    Private Sub OnTreeViewSelecting(sender As Object, e As TreeViewCancelEventArgs) Handles treeStartAddresses.BeforeSelect
 
         'clear previous selection
-        If IsNothing(TreeViewItinerary.SelectedNode) = False Then
+        If IsNothing(treeStartAddresses.SelectedNode) = False Then
 
             ' BeforeSelect runs while SelectedNode is still the old node, so its colour is reset
             ' here before the new node is coloured.
-            TreeViewItinerary.SelectedNode.ForeColor = Color.Black
+            treeStartAddresses.SelectedNode.ForeColor = Color.Black
 
         End If
 
@@ -335,7 +335,7 @@ Partial Public Class FormItinerary
     ''' Handles the behaviour of the user clicking a location from the map
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub OnDesktopClick(sender As Object, e As SisClickArgs)
+    Private Sub OnDesktopClick(sender As Object, e As SisTriggerArgs)
 
         ' An empty position means the click gave no map location, and nothing is added.
         Dim strPosition As String = e.Desktop.GetStr(
@@ -359,7 +359,7 @@ Partial Public Class FormItinerary
 
                 ' With locations from the overlay, the nearest overlay point is snapped to the
                 ' network, not the clicked position. Its name is then used for the new row.
-                If RadioButtonFromLocation.Checked Then
+                If radioButtonWaypointNearbyAddress.Checked Then
 
                     'find the nearest location in the location overlay
                     Dim locationX As Double = 0
@@ -459,35 +459,35 @@ Partial Public Class FormItinerary
                     0,
                     0,
                     ResourceStrings.fb(480905118),
-                    CStr(DataGridViewHazardLocations.RowCount + 1))
+                    CStr(dataGridViewStops.RowCount + 1))
 
                 'Add a new row to the table to display the location
-                Dim iDataGridViewTableRow As Integer = DataGridViewHazardLocations.RowCount
+                Dim iDataGridViewTableRow As Integer = dataGridViewStops.RowCount
 
                 Dim newRow As DataGridViewRow =
                         New DataGridViewRow
-                DataGridViewHazardLocations.Rows.Add(newRow)
+                dataGridViewStops.Rows.Add(newRow)
 
                 'add the serial number of the location and its name to the table
-                DataGridViewHazardLocations.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903371)).Value = CStr(iDataGridViewTableRow + 1)
+                dataGridViewStops.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903371)).Value = CStr(iDataGridViewTableRow + 1)
 
                 ' When no default name is given, the name is built from the coordinates.
                 If strDefaultLocationName = String.Empty Then
 
-                    DataGridViewHazardLocations.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903208)).Value =
+                    dataGridViewStops.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903208)).Value =
                         String.Format(ResourceStrings.fb(480905200), dX, dY)
 
                 Else
 
-                    DataGridViewHazardLocations.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903208)).Value = strDefaultLocationName
+                    dataGridViewStops.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903208)).Value = strDefaultLocationName
 
                 End If
 
-                DataGridViewHazardLocations.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903182)).Value = String.Format(ResourceStrings.fb(480905163), dX)
-                DataGridViewHazardLocations.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903274)).Value = String.Format(ResourceStrings.fb(480905163), dY)
+                dataGridViewStops.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903182)).Value = String.Format(ResourceStrings.fb(480905163), dX)
+                dataGridViewStops.Rows(iDataGridViewTableRow).Cells(ResourceStrings.fb(480903274)).Value = String.Format(ResourceStrings.fb(480905163), dY)
 
                 'Clear the selection
-                DataGridViewHazardLocations.ClearSelection()
+                dataGridViewStops.ClearSelection()
 
             Else
 
@@ -552,7 +552,7 @@ Partial Public Class FormItinerary
 
             sisDesktop.CreatePropertyFilter(
                 ResourceStrings.fb(480905175),
-                String.Format(ResourceStrings.fb(480905009), ComboBoxLocationName.SelectedItem))
+                String.Format(ResourceStrings.fb(480905009), comboWaypointAddresses.SelectedItem))
 
             sisDesktop.CreateCircleLocus(
                 ResourceStrings.fb(480904965),
@@ -599,8 +599,8 @@ Partial Public Class FormItinerary
                         dBestX = dPointX
                         dBestY = dPointY
                         ' The name is evaluated while this point is open, using the field chosen
-                        ' in ComboBoxLocationName.
-                        strBestName = CStr(sisDesktop.Evaluate(0, 0, CStr(ComboBoxLocationName.SelectedItem)))
+                        ' in comboWaypointAddresses.
+                        strBestName = CStr(sisDesktop.Evaluate(0, 0, CStr(comboWaypointAddresses.SelectedItem)))
 
                     End If
 
@@ -1036,35 +1036,35 @@ Partial Public Class FormItinerary
         Dim bValid As Boolean = True
 
         'a destination type must be chosen
-        If Not RadioButtonSelectedItem.Checked And Not RadioButtonCoordinates.Checked And Not RadioButtonPostcode.Checked And Not RadioButtonLocations.Checked Then
+        If Not radioButtonExcludeAddress.Checked And Not radioButtonWaypointAddress.Checked And Not radioButtonExcludeBusinessName.Checked And Not radioButtonExculdeWaypointNearbyAddress.Checked Then
 
             bValid = False
 
         End If
 
         'a location type must be chosen
-        If Not RadioButtonPickOnMap.Checked And Not RadioButtonFromLocation.Checked Then
+        If Not radioButtonWaypointBusinessName.Checked And Not radioButtonWaypointNearbyAddress.Checked Then
 
             bValid = False
 
         End If
 
-        If RadioButtonFromLocation.Checked And (OverlayNameTextBox.Text = String.Empty Or ComboBoxLocationName.SelectedIndex = -1) Then
+        If radioButtonWaypointNearbyAddress.Checked And (OverlayNameTextBox.Text = String.Empty Or comboWaypointAddresses.SelectedIndex = -1) Then
 
             bValid = False
 
         End If
 
         ' Text still equal to the default title counts as no postcode entered.
-        If RadioButtonPostcode.Checked And TextBoxOrigin.Text = _defaultTitle Then
+        If radioButtonExcludeBusinessName.Checked And labelExcludeAddress.Text = _defaultTitle Then
 
             bValid = False
 
         End If
 
-        If RadioButtonCoordinates.Checked Then
+        If radioButtonWaypointAddress.Checked Then
 
-            Dim coordinateMatch As Match = Regex.Match(TextBoxCoordinates.Text, _distancePattern, RegexOptions.IgnoreCase)
+            Dim coordinateMatch As Match = Regex.Match(textBoxWaypointExcludeAddress.Text, _distancePattern, RegexOptions.IgnoreCase)
 
             ' _endX and _endY are only updated when the coordinates match the pattern. On a failed
             ' match they keep their earlier values.
@@ -1092,15 +1092,15 @@ Partial Public Class FormItinerary
 
         Dim bHasLocations As Boolean = False
 
-        If RadioButtonLocations.Checked Then
+        If radioButtonExculdeWaypointNearbyAddress.Checked Then
 
             ' The locations destination needs at least two rows, while the other destination types
             ' need at least one.
-            bHasLocations = DataGridViewHazardLocations.RowCount > 1
+            bHasLocations = dataGridViewStops.RowCount > 1
 
         Else
 
-            bHasLocations = DataGridViewHazardLocations.RowCount > 0
+            bHasLocations = dataGridViewStops.RowCount > 0
 
         End If
 
@@ -1117,7 +1117,7 @@ Partial Public Class FormItinerary
     ''' </summary>
     Private Sub OnWizardConfirm(
             sender As Object,
-            e As WizardPageConfirmEventArgs)
+            e As WizardPageConfirmEventArgs) Handles PageRoute.Commit
 
         Dim bCancel As Boolean = False
 
@@ -1126,7 +1126,7 @@ Partial Public Class FormItinerary
             _desktop = _sisApplication.TakeoverDesktop()
 
             If RoutingExpressions.GetSelectedRoutingExpression(
-                ComboBoxExpressions,
+                tabControlStart,
                 _expressionType,
                 _expressionCategory,
                 _expressionSubtype,
@@ -1134,7 +1134,7 @@ Partial Public Class FormItinerary
 
                 If RoutingHelpers.ValidateSpatialFilter(
                     _desktop,
-                    ComboBoxSpatialFilter,
+                    comboStartAddresses,
                     _exportPath) Then
 
                     ' Only this expression type needs an existing list. For other types the list
@@ -1143,9 +1143,9 @@ Partial Public Class FormItinerary
 
                         _activeStep = RoutingHelpers.FindListIndexByName(
                             _desktop,
-                            TextBoxListName.Text)
+                            textBoxStartAddress.Text)
 
-                        ' -1 means no list has the name in TextBoxListName, so the page is not
+                        ' -1 means no list has the name in textBoxStartAddress, so the page is not
                         ' confirmed.
                         If _activeStep = -1 Then
 
@@ -1160,7 +1160,7 @@ Partial Public Class FormItinerary
                             'store the list name in the profile
                             _desktop.SetProfileStr(
                                 ResourceStrings.fb(480912757),
-                                TextBoxListName.Text)
+                                textBoxStartAddress.Text)
 
                         End If
 

@@ -23,7 +23,7 @@ Partial Public Class FormItinerary
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     '''--------------------------------------------------------------------------------
-    Private Sub FormLoad(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonFindStartAddress.Click
 
         '------------------------------------------------------------
         ' Initialise
@@ -40,7 +40,7 @@ Partial Public Class FormItinerary
 
         Try
             ' -1 means no list of that name exists, so the generic pick prompt is kept.
-            Dim iListIndex As Integer = RoutingHelpers.FindListIndexByName(_desktop, GetListNameTextBox().Text)
+            Dim iListIndex As Integer = RoutingHelpers.FindListIndexByName(_desktop, textBoxStartAddress.Text)
             Dim strPick As String = ResourceStrings.GetString(480912876)
 
             If Not (iListIndex = -1) Then
@@ -54,9 +54,9 @@ Partial Public Class FormItinerary
             Dim iOverlay As Integer = Convert.ToInt32(JsonConvert.DeserializeObject(Of RoutingHelpers.PickResponse)(_desktop.ShowUI(ResourceStrings.GetString(480912666), strPick)).PickedOverlay)
 
             ' Get the text from the overlay
-            GetListNameTextBox().Text = _desktop.GetStr(5, iOverlay, ResourceStrings.GetString(480912744))
+            textBoxStartAddress.Text = _desktop.GetStr(5, iOverlay, ResourceStrings.GetString(480912744))
 
-            _desktop.SetProfileStr(ResourceStrings.GetString(480912757), GetListNameTextBox().Text)
+            _desktop.SetProfileStr(ResourceStrings.GetString(480912757), textBoxStartAddress.Text)
 
         Catch ex As Exception
         End Try
@@ -71,7 +71,7 @@ Partial Public Class FormItinerary
 
 #Region "Page Init Event Handlers"
 
-    Private Sub OnPageInit(ByVal sender As Object, ByVal e As WizardPageInitEventArgs)
+    Private Sub OnPageInit(ByVal sender As Object, ByVal e As WizardPageInitEventArgs) Handles WizardPageStyle.Initialize
     End Sub
 
 
@@ -79,7 +79,7 @@ Partial Public Class FormItinerary
 
 #Region "PageConfirm Event Handlers"
 
-    Private Sub SaveSettingsPage(ByVal sender As Object, ByVal e As WizardPageConfirmEventArgs)
+    Private Sub SaveSettingsPage(ByVal sender As Object, ByVal e As WizardPageConfirmEventArgs) Handles WizardPageStops.Commit
         Dim desktop As Desktop = Nothing
 
         Try
@@ -90,19 +90,19 @@ Partial Public Class FormItinerary
             ' empty string is saved.
             Dim profileStr As String = String.Empty
 
-            If GetClickPointRadio().Checked = True Then
+            If radioButtonExcludeAddress.Checked = True Then
                 profileStr = ResourceStrings.GetString(480904207)
             End If
 
-            If GetEndPointRadio().Checked = True Then
+            If radioButtonWaypointAddress.Checked = True Then
                 profileStr = ResourceStrings.GetString(480904290)
             End If
 
-            If GetPickedPointRadio().Checked = True Then
+            If radioButtonExcludeBusinessName.Checked = True Then
                 profileStr = ResourceStrings.GetString(480904302)
             End If
 
-            If GetFirstRowStartRadio().Checked = True Then
+            If radioButtonExculdeWaypointNearbyAddress.Checked = True Then
                 profileStr = ResourceStrings.GetString(480904314)
             End If
 
@@ -112,7 +112,7 @@ Partial Public Class FormItinerary
             ' Each Boolean setting is stored as one of two resource strings, with the unchecked
             ' string as the default.
             profileStr = ResourceStrings.GetString(480915221)
-            If (GetMeasureModeCheck().Checked) Then
+            If (checkBoxExcludeStartGeocodeToNearestTenUnits.Checked) Then
                 profileStr = ResourceStrings.GetString(480915238)
             End If
 
@@ -120,42 +120,42 @@ Partial Public Class FormItinerary
 
             profileStr = String.Empty
 
-            If (GetManualSourceRadio().Checked) Then
+            If (radioButtonWaypointBusinessName.Checked) Then
                 profileStr = ResourceStrings.GetString(480904302)
-                GetSourceLabel().Text = ResourceStrings.GetString(480919511)
+                labelStops.Text = ResourceStrings.GetString(480919511)
             End If
 
-            If (GetListSourceRadio().Checked) Then
+            If (radioButtonWaypointNearbyAddress.Checked) Then
                 profileStr = ResourceStrings.GetString(480904627)
-                GetSourceLabel().Text = String.Format(ResourceStrings.GetString(480905873), GetSourceNameTextBox().Text)
-                GetListOptionLabel().Visible = True
-                GetListOptionControl().Visible = True
+                labelStops.Text = String.Format(ResourceStrings.GetString(480905873), OverlayNameTextBox.Text)
+                buttonStopsUp.Visible = True
+                buttonStopsDown.Visible = True
                 ' Choosing between lists only matters when there is more than one.
-                GetListOptionControl().Enabled = (_listCount > 1)
+                buttonStopsDown.Enabled = (_listCount > 1)
             Else
-                GetListOptionLabel().Visible = False
-                GetListOptionControl().Visible = False
+                buttonStopsUp.Visible = False
+                buttonStopsDown.Visible = False
             End If
 
             desktop.SetProfileStr(ResourceStrings.GetString(480904262), profileStr)
 
-            If (GetSourceNameTextBox().Text >= String.Empty) Then
-                desktop.SetProfileStr(ResourceStrings.GetString(480904638), GetSourceNameTextBox().Text)
+            If (OverlayNameTextBox.Text >= String.Empty) Then
+                desktop.SetProfileStr(ResourceStrings.GetString(480904638), OverlayNameTextBox.Text)
             Else
                 desktop.SetProfileStr(ResourceStrings.GetString(480904638), String.Empty)
             End If
 
-            If (GetSourceListCombo().SelectedIndex >= 0) Then
-                desktop.SetProfileStr(ResourceStrings.GetString(480904687), CStr(GetSourceListCombo().SelectedItem))
+            If (comboWaypointAddresses.SelectedIndex >= 0) Then
+                desktop.SetProfileStr(ResourceStrings.GetString(480904687), CStr(comboWaypointAddresses.SelectedItem))
             Else
                 desktop.SetProfileStr(ResourceStrings.GetString(480904687), String.Empty)
             End If
 
-            desktop.SetProfileStr(ResourceStrings.GetString(480904669), GetRouteNameTextBox().Text)
+            desktop.SetProfileStr(ResourceStrings.GetString(480904669), textBoxStartNearestTenUnits.Text)
 
             ' The clicked point is replaced by the nearest locus, so later previews and the route
             ' start from the snapped position.
-            If GetClickPointRadio().Checked = True Then
+            If radioButtonExcludeAddress.Checked = True Then
 
                 Dim iStartEasting As Double = 0
                 Dim iStartNorthing As Double = 0
@@ -166,16 +166,16 @@ Partial Public Class FormItinerary
                     ' The previous start marker is removed first, so only one is drawn.
                     RemoveMatchingOverlay(desktop)
                     AddLocationRow(desktop, iStartEasting, iStartNorthing, ResourceStrings.GetString(480905936), String.Empty)
-                    GetStartPositionTextBox().Text = String.Format(ResourceStrings.GetString(480905200), iStartEasting, iStartNorthing)
+                    labelAddStop.Text = String.Format(ResourceStrings.GetString(480905200), iStartEasting, iStartNorthing)
                 Else
                     MessageBox.Show(ResourceStrings.GetString(480905948), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    GetStartPositionTextBox().Text = ResourceStrings.GetString(480905948)
+                    labelAddStop.Text = ResourceStrings.GetString(480905948)
                     ' Cancelling keeps the wizard on this page until a start point can be snapped.
                     e.Cancel = True
                 End If
             End If
 
-            If GetEndPointRadio().Checked = True Then
+            If radioButtonWaypointAddress.Checked = True Then
 
                 Dim iStartEasting As Double = 0
                 Dim iStartNorthing As Double = 0
@@ -185,29 +185,29 @@ Partial Public Class FormItinerary
                     _endY = iStartNorthing
                     RemoveMatchingOverlay(desktop)
                     AddLocationRow(desktop, iStartEasting, iStartNorthing, ResourceStrings.GetString(480905936), String.Empty)
-                    GetStartPositionTextBox().Text = String.Format(ResourceStrings.GetString(480905200), iStartEasting, iStartNorthing)
+                    labelAddStop.Text = String.Format(ResourceStrings.GetString(480905200), iStartEasting, iStartNorthing)
                 Else
                     MessageBox.Show(ResourceStrings.GetString(480905752), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                    GetStartPositionTextBox().Text = ResourceStrings.GetString(480905752)
+                    labelAddStop.Text = ResourceStrings.GetString(480905752)
                     e.Cancel = True
                 End If
             End If
 
             ' A picked point was already snapped in RefreshMeasurement, so it is drawn as stored.
-            If GetPickedPointRadio().Checked = True Then
+            If radioButtonExcludeBusinessName.Checked = True Then
 
-                GetStartPositionTextBox().Text = String.Format(ResourceStrings.GetString(480905200), _lastPickX, _lastPickY)
+                labelAddStop.Text = String.Format(ResourceStrings.GetString(480905200), _lastPickX, _lastPickY)
                 RemoveMatchingOverlay(desktop)
                 AddLocationRow(desktop, _lastPickX, _lastPickY, ResourceStrings.GetString(480905936), String.Empty)
             End If
 
 
-            If GetFirstRowStartRadio().Checked = True Then
-                GetStartPositionTextBox().Text = ResourceStrings.GetString(480905800)
+            If radioButtonExculdeWaypointNearbyAddress.Checked = True Then
+                labelAddStop.Text = ResourceStrings.GetString(480905800)
             End If
 
             ' The next page is allowed only when the grid holds locations.
-            GetLocationsPage().AllowNext = HasLocations()
+            WizardPageEnd.AllowNext = HasLocations()
 
         Catch ex As Exception
 
@@ -225,11 +225,11 @@ Partial Public Class FormItinerary
     End Sub
 
     ''' <summary>
-    ''' Runs as a close trigger. It removes the routing overlay and empties the list only when more
+    ''' Runs when the wizard is cancelled. It removes the routing overlay and empties the list only when more
     ''' than one list was in use, the same test as in ValidatePage. Errors are ignored so that
     ''' closing is never blocked.
     ''' </summary>
-    Private Sub OnFormClosing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub OnFormClosing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles WizardControl.Cancelling
 
         Dim desktop As Desktop = Nothing
 
@@ -262,18 +262,18 @@ Partial Public Class FormItinerary
     End Sub
 
     ''' <summary>
-    ''' The close trigger is added on one page and removed on the other two. _isDirty records that
+    ''' The map-click trigger is added on the stops page and removed on the other two. _isDirty records that
     ''' it was added, so RemoveTrigger is only called after AddTrigger.
     ''' </summary>
-    Private Sub OnPageSelected(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnPageSelected(ByVal sender As Object, ByVal e As EventArgs) Handles WizardControl.SelectedPageChanged
 
         'Determine what to do with the trigger depending on the page
-        Select Case GetWizard().SelectedPage.Name
+        Select Case WizardControl.SelectedPage.Name
 
             Case ResourceStrings.GetString(480918506)
                 If Me._isDirty = True Then
                     Try
-                        _sisApplication.RemoveTrigger(ResourceStrings.GetString(480904744), AddressOf OnFormClosing)
+                        _sisApplication.RemoveTrigger(ResourceStrings.GetString(480904744), AddressOf OnDesktopClick)
                         Me._isDirty = False
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -282,7 +282,7 @@ Partial Public Class FormItinerary
 
             Case ResourceStrings.GetString(480919191)
                 Try
-                    _sisApplication.AddTrigger(ResourceStrings.GetString(480904744), AddressOf OnFormClosing)
+                    _sisApplication.AddTrigger(ResourceStrings.GetString(480904744), AddressOf OnDesktopClick)
                     Me._isDirty = True
                 Catch ex As Exception
                     MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -292,7 +292,7 @@ Partial Public Class FormItinerary
 
                 If Me._isDirty = True Then
                     Try
-                        _sisApplication.RemoveTrigger(ResourceStrings.GetString(480904744), AddressOf OnFormClosing)
+                        _sisApplication.RemoveTrigger(ResourceStrings.GetString(480904744), AddressOf OnDesktopClick)
                         Me._isDirty = False
                     Catch ex As Exception
                         MessageBox.Show(ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -302,23 +302,23 @@ Partial Public Class FormItinerary
 
     End Sub
 
-    Private Sub OnOptionChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnOptionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles radioButtonExcludeAddress.CheckedChanged, radioButtonWaypointAddress.CheckedChanged, radioButtonExcludeBusinessName.CheckedChanged, radioButtonExculdeWaypointNearbyAddress.CheckedChanged
 
-        GetEndPointPanel().Enabled = GetEndPointRadio().Checked
-        GetPickButton().Enabled = GetPickedPointRadio().Checked
-        GetPickedPointTextBox().Enabled = GetPickedPointRadio().Checked
-        GetStartPage().AllowNext = ValidateInputs()
+        textBoxWaypointExcludeAddress.Enabled = radioButtonWaypointAddress.Checked
+        buttonExcludeAddress.Enabled = radioButtonExcludeBusinessName.Checked
+        labelExcludeAddress.Enabled = radioButtonExcludeBusinessName.Checked
+        WizardPageStops.AllowNext = ValidateInputs()
     End Sub
 
-    Private Sub OnSourceChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnSourceChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles radioButtonWaypointBusinessName.CheckedChanged, radioButtonWaypointNearbyAddress.CheckedChanged
 
-        GetSourceListCombo().Enabled = GetListSourceRadio().Checked
-        GetBrowseListButton().Enabled = GetListSourceRadio().Checked
+        comboWaypointAddresses.Enabled = radioButtonWaypointNearbyAddress.Checked
+        ExportButton.Enabled = radioButtonWaypointNearbyAddress.Checked
 
         ' Rows belong to the previous source, so they are cleared when the source changes.
-        GetLocationsGrid().Rows.Clear()
+        dataGridViewStops.Rows.Clear()
 
-        GetStartPage().AllowNext = ValidateInputs()
+        WizardPageStops.AllowNext = ValidateInputs()
 
     End Sub
 
@@ -366,14 +366,14 @@ Partial Public Class FormItinerary
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
-    Private Sub ValidatePage(ByVal sender As Object, ByVal e As AeroWizard.WizardPageConfirmEventArgs)
+    Private Sub ValidatePage(ByVal sender As Object, ByVal e As AeroWizard.WizardPageConfirmEventArgs) Handles WizardPageStyle.Commit
         'validate there is input 
-        If (Not GetAvoidTollsCheck().Checked And Not GetShortestRouteCheck().Checked) Then
+        If (Not AvoidTollsCheck.Checked And Not ShortestRouteCheck.Checked) Then
             MessageBox.Show(ResourceStrings.GetString(480905817), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             e.Cancel = True
             Exit Sub
         End If
-        If (GetShortestRouteCheck().Checked And String.IsNullOrWhiteSpace(GetDescriptionTextBox().Text)) Then
+        If (ShortestRouteCheck.Checked And String.IsNullOrWhiteSpace(DescriptionTextBox.Text)) Then
             MessageBox.Show(ResourceStrings.GetString(480906166), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             e.Cancel = True
             Exit Sub
@@ -390,34 +390,34 @@ Partial Public Class FormItinerary
         End Try
 
         Dim sProfileString As String = ResourceStrings.GetString(480915221)
-        If (GetAvoidTollsCheck().Checked) Then
+        If (AvoidTollsCheck.Checked) Then
             sProfileString = ResourceStrings.GetString(480915238)
         End If
         desktop.SetProfileStr(ResourceStrings.GetString(480904456), sProfileString)
         sProfileString = ResourceStrings.GetString(480915221)
-        If (GetShortestRouteCheck().Checked) Then
+        If (ShortestRouteCheck.Checked) Then
             sProfileString = ResourceStrings.GetString(480915238)
         End If
         desktop.SetProfileStr(ResourceStrings.GetString(480904565), sProfileString)
-        desktop.SetProfileStr(ResourceStrings.GetString(480904867), GetDescriptionTextBox().Text)
+        desktop.SetProfileStr(ResourceStrings.GetString(480904867), DescriptionTextBox.Text)
         sProfileString = ResourceStrings.GetString(480915221)
-        If (GetReverseOrderCheck().Checked) Then
+        If (ReverseOrderCheck.Checked) Then
             sProfileString = ResourceStrings.GetString(480915238)
         End If
         desktop.SetProfileStr(ResourceStrings.GetString(480904847), sProfileString)
         sProfileString = ResourceStrings.GetString(480915221)
-        If (GetOptionAllCheck().Checked) Then
+        If (OptionAllCheck.Checked) Then
             sProfileString = ResourceStrings.GetString(480915238)
         End If
         desktop.SetProfileStr(ResourceStrings.GetString(480904954), sProfileString)
         sProfileString = ResourceStrings.GetString(480915221)
-        If (GetMeasureModeCheck().Checked) Then
+        If (checkBoxExcludeStartGeocodeToNearestTenUnits.Checked) Then
             sProfileString = ResourceStrings.GetString(480915238)
         End If
         desktop.SetProfileStr(ResourceStrings.GetString(480904443), sProfileString)
         ' Exporting directions also requires a report file, so reportFile is never Nothing when
         ' _exportActive is used in ProcessRoute.
-        _exportActive = (GetOptionAllCheck().Checked) And (GetShortestRouteCheck().Checked)
+        _exportActive = (OptionAllCheck.Checked) And (ShortestRouteCheck.Checked)
         ' On success the list is emptied and the form closes. On failure the desktop is released
         ' and the wizard stays on this page.
         If (ProcessRoute(desktop)) Then
@@ -455,10 +455,10 @@ Partial Public Class FormItinerary
         ' WriteReportRow do nothing when given Nothing.
         Dim reportFile As StreamWriter = Nothing
 
-        If GetShortestRouteCheck().Checked Then
+        If ShortestRouteCheck.Checked Then
             Try
                 ' File.CreateText overwrites an existing file at this path.
-                reportFile = File.CreateText(GetDescriptionTextBox().Text)
+                reportFile = File.CreateText(DescriptionTextBox.Text)
                 WriteReportHeader(reportFile)
             Catch ex As Exception
                 MessageBox.Show(ResourceStrings.GetString(480906215) & ex.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -483,21 +483,21 @@ Partial Public Class FormItinerary
         End If
 
         'write the start point
-        If GetFirstRowStartRadio().Checked = False Then
+        If radioButtonExculdeWaypointNearbyAddress.Checked = False Then
 
             ' Row 0 of the report is the start point with zero totals.
             WriteReportRow(reportFile, 0, ResourceStrings.GetString(480905936), _selectedX, _selectedY, 0, 0)
 
             ' Grid cells are parsed with Double.Parse in the current culture. A cell that is empty
             ' or not a number throws here, and nothing inside ProcessRoute catches it.
-            Dim dStartEasting As Double = Double.Parse(CStr(GetLocationsGrid().Rows(0).Cells(ResourceStrings.GetString(480903182)).Value))
-            Dim dStartNorthing As Double = Double.Parse(CStr(GetLocationsGrid().Rows(0).Cells(ResourceStrings.GetString(480903274)).Value))
+            Dim dStartEasting As Double = Double.Parse(CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903182)).Value))
+            Dim dStartNorthing As Double = Double.Parse(CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903274)).Value))
 
             If MeasureSegment(desktop, _selectedX, _selectedY, dStartEasting, dStartNorthing, dRouteDurationToAdd,
                               dRouteLengthToAdd) Then
                 dRouteLength = dRouteLength + dRouteDurationToAdd
                 dRouteDuration = dRouteDuration + dRouteLengthToAdd
-                WriteReportRow(reportFile, 1, CStr(GetLocationsGrid().Rows(0).Cells(ResourceStrings.GetString(480903208)).Value),
+                WriteReportRow(reportFile, 1, CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903208)).Value),
                                dStartEasting, dStartNorthing, dRouteDuration, dRouteLength)
             Else
                 ' A failed leg does not stop the run. Later legs are still measured, the failed
@@ -505,25 +505,25 @@ Partial Public Class FormItinerary
                 bAddToList = False
             End If
         Else
-            WriteReportRow(reportFile, 1, CStr(GetLocationsGrid().Rows(0).Cells(ResourceStrings.GetString(480903208)).Value),
-                           Double.Parse(CStr(GetLocationsGrid().Rows(0).Cells(ResourceStrings.GetString(480903182)).Value)),
-                           Double.Parse(CStr(GetLocationsGrid().Rows(0).Cells(ResourceStrings.GetString(480903274)).Value)),
+            WriteReportRow(reportFile, 1, CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903208)).Value),
+                           Double.Parse(CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903182)).Value)),
+                           Double.Parse(CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903274)).Value)),
                            0, 0)
 
         End If
 
         'Find a route between each point
-        For iIndex As Integer = 0 To GetLocationsGrid().RowCount - 2
+        For iIndex As Integer = 0 To dataGridViewStops.RowCount - 2
 
             'Get the next point in the itinerary
-            Dim dNextStartEasting As Double = Double.Parse(CStr(GetLocationsGrid().Rows(iIndex + 1).Cells(ResourceStrings.GetString(480903182)).Value))
+            Dim dNextStartEasting As Double = Double.Parse(CStr(dataGridViewStops.Rows(iIndex + 1).Cells(ResourceStrings.GetString(480903182)).Value))
             ' The loop stops at RowCount - 2 so that row iIndex + 1 always exists. With 4 rows the
             ' legs are 0-1, 1-2 and 2-3. With a single row no leg is measured.
-            Dim dNextStartNorthing As Double = Double.Parse(CStr(GetLocationsGrid().Rows(iIndex + 1).Cells(ResourceStrings.GetString(480903274)).Value))
+            Dim dNextStartNorthing As Double = Double.Parse(CStr(dataGridViewStops.Rows(iIndex + 1).Cells(ResourceStrings.GetString(480903274)).Value))
 
             If MeasureSegment(desktop,
-                              Double.Parse(CStr(GetLocationsGrid().Rows(iIndex).Cells(ResourceStrings.GetString(480903182)).Value)),
-                              Double.Parse(CStr(GetLocationsGrid().Rows(iIndex).Cells(ResourceStrings.GetString(480903274)).Value)),
+                              Double.Parse(CStr(dataGridViewStops.Rows(iIndex).Cells(ResourceStrings.GetString(480903182)).Value)),
+                              Double.Parse(CStr(dataGridViewStops.Rows(iIndex).Cells(ResourceStrings.GetString(480903274)).Value)),
                               dNextStartEasting, dNextStartNorthing, dRouteDurationToAdd, dRouteLengthToAdd) Then
                 dRouteLength = dRouteLength + dRouteDurationToAdd
                 dRouteDuration = dRouteDuration + dRouteLengthToAdd
@@ -531,20 +531,20 @@ Partial Public Class FormItinerary
                 ' Report numbers run 0 for the start point, then 1 for the first grid row, so the
                 ' destination of leg iIndex is numbered iIndex + 2. For example, leg 0 ends at
                 ' report row 2.
-                WriteReportRow(reportFile, iIndex + 2, CStr(GetLocationsGrid().Rows(iIndex + 1).Cells(ResourceStrings.GetString(480903208)).Value),
+                WriteReportRow(reportFile, iIndex + 2, CStr(dataGridViewStops.Rows(iIndex + 1).Cells(ResourceStrings.GetString(480903208)).Value),
                                dNextStartEasting, dNextStartNorthing, dRouteDuration, dRouteLength)
             Else
                 bAddToList = False
             End If
         Next
 
-        If GetReverseOrderCheck().Checked Then
+        If ReverseOrderCheck.Checked Then
 
             ' The return leg goes from the last grid row back to the selected start point. It is
             ' numbered RowCount + 1, one after the last grid row.
-            Dim iEndPoint As Integer = GetLocationsGrid().RowCount - 1
-            If MeasureSegment(desktop, Double.Parse(CStr(GetLocationsGrid().Rows(iEndPoint).Cells(ResourceStrings.GetString(480903182)).Value)),
-                              Double.Parse(CStr(GetLocationsGrid().Rows(iEndPoint).Cells(ResourceStrings.GetString(480903274)).Value)),
+            Dim iEndPoint As Integer = dataGridViewStops.RowCount - 1
+            If MeasureSegment(desktop, Double.Parse(CStr(dataGridViewStops.Rows(iEndPoint).Cells(ResourceStrings.GetString(480903182)).Value)),
+                              Double.Parse(CStr(dataGridViewStops.Rows(iEndPoint).Cells(ResourceStrings.GetString(480903274)).Value)),
                               _selectedX, _selectedY, dRouteDurationToAdd, dRouteLengthToAdd) Then
                 dRouteLength = dRouteLength + dRouteDurationToAdd
                 dRouteDuration = dRouteDuration + dRouteLengthToAdd
@@ -553,11 +553,11 @@ Partial Public Class FormItinerary
 
                 ' When the first row is the start, the return leg ends there, so that row's name
                 ' is used as the label.
-                If (GetListSourceRadio().Checked And GetFirstRowStartRadio().Checked) Then
-                    sLocationType = CStr(GetLocationsGrid().Rows(0).Cells(ResourceStrings.GetString(480903208)).Value)
+                If (radioButtonWaypointNearbyAddress.Checked And radioButtonExculdeWaypointNearbyAddress.Checked) Then
+                    sLocationType = CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903208)).Value)
                 End If
 
-                WriteReportRow(reportFile, GetLocationsGrid().RowCount + 1, sLocationType, _selectedX,
+                WriteReportRow(reportFile, dataGridViewStops.RowCount + 1, sLocationType, _selectedX,
                                _selectedY, dRouteDuration, dRouteLength)
             Else
                 bAddToList = False
@@ -592,7 +592,7 @@ Partial Public Class FormItinerary
 
         ' Each measured leg was added to this list in MeasureSegment with its value in the per-leg
         ' property. Summing them gives the total; legs of 12.5 and 7.5 give 20.
-        If GetAvoidTollsCheck().Checked Then
+        If AvoidTollsCheck.Checked Then
             Dim iListSize As Integer = RoutingHelpers.GetListSizeSafely(desktop, ResourceStrings.GetString(480906090))
 
             Dim dTotalDistance As Double = 0
@@ -639,7 +639,7 @@ Partial Public Class FormItinerary
 
         Dim sbExportHeader As StringBuilder = New StringBuilder()
 
-        If GetManualSourceRadio().Checked Then
+        If radioButtonWaypointBusinessName.Checked Then
             sbExportHeader.Append(ResourceStrings.GetString(480906403))
         Else
             sbExportHeader.Append(ResourceStrings.GetString(480906426))
@@ -665,7 +665,7 @@ Partial Public Class FormItinerary
         Dim itineraryBuilder As StringBuilder = New StringBuilder()
 
         ' Manual rows have no location type, so that argument is left out of the format.
-        If GetManualSourceRadio().Checked Then
+        If radioButtonWaypointBusinessName.Checked Then
             itineraryBuilder.AppendFormat(ResourceStrings.GetString(480906284), count, easting, northing, duration)
         Else
             itineraryBuilder.AppendFormat(ResourceStrings.GetString(480906257), count, locationType, easting, northing, duration)
@@ -691,7 +691,7 @@ Partial Public Class FormItinerary
             duration = desktop.MeasureRoute(fromEasting, fromNorthing, 0, toEasting, toNorthing, 0, _expressionSubtype, ResourceStrings.GetString(480915558), _exportPath, -1)
             distance = desktop.GetFlt(0, 0, ResourceStrings.GetString(480906318))
 
-            If GetAvoidTollsCheck().Checked Then
+            If AvoidTollsCheck.Checked Then
                 desktop.SetFlt(0, 0, ResourceStrings.GetString(480906110), duration)
                 desktop.UpdateItem()
                 desktop.AddToList(ResourceStrings.GetString(480906090))
@@ -730,13 +730,13 @@ Partial Public Class FormItinerary
         Return result
     End Function
 
-    Private Sub OnInputChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnInputChanged(ByVal sender As Object, ByVal e As EventArgs) Handles textBoxWaypointExcludeAddress.TextChanged, OverlayNameTextBox.TextChanged
 
-        GetStartPage().AllowNext = ValidateInputs()
+        WizardPageStops.AllowNext = ValidateInputs()
 
     End Sub
 
-    Private Sub OnPreviewRoute(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnPreviewRoute(ByVal sender As Object, ByVal e As EventArgs) Handles buttonAddStop.Click
 
         ApplyRouteToDesktop()
 
@@ -750,13 +750,13 @@ Partial Public Class FormItinerary
 
         ' With the first-row option none of these apply, and _selectedX and _selectedY keep their
         ' earlier values.
-        If (GetClickPointRadio().Checked = True) Then
+        If (radioButtonExcludeAddress.Checked = True) Then
             _selectedX = _clickX
             _selectedY = _clickY
-        ElseIf (GetEndPointRadio().Checked = True) Then
+        ElseIf (radioButtonWaypointAddress.Checked = True) Then
             _selectedX = _endX
             _selectedY = _endY
-        ElseIf (GetPickedPointRadio().Checked = True) Then
+        ElseIf (radioButtonExcludeBusinessName.Checked = True) Then
             _selectedX = _lastPickX
             _selectedY = _lastPickY
         End If
@@ -770,13 +770,13 @@ Partial Public Class FormItinerary
             RemoveMatchingOverlay(desktop)
 
             ' When the first grid row is the start, no separate start marker is drawn.
-            If (GetFirstRowStartRadio().Checked = False) Then
+            If (radioButtonExculdeWaypointNearbyAddress.Checked = False) Then
                 AddLocationRow(desktop, _selectedX, _selectedY, ResourceStrings.GetString(480905936), String.Empty)
             End If
 
             ' A cell that fails to parse ends the loop with the generic warning. Rows already
             ' drawn stay on the map.
-            For Each row As DataGridViewRow In GetLocationsGrid().Rows
+            For Each row As DataGridViewRow In dataGridViewStops.Rows
                 AddLocationRow(desktop, Double.Parse(CStr(row.Cells(ResourceStrings.GetString(480903182)).Value)),
                                Double.Parse(CStr(row.Cells(ResourceStrings.GetString(480903274)).Value)),
                                CStr(row.Cells(ResourceStrings.GetString(480903371)).Value), String.Empty)
@@ -794,7 +794,7 @@ Partial Public Class FormItinerary
 
     End Sub
 
-    Private Sub RefreshMeasurement(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub RefreshMeasurement(ByVal sender As Object, ByVal e As EventArgs) Handles buttonExcludeAddress.Click
 
         Dim desktop As Desktop = Nothing
 
@@ -815,7 +815,7 @@ Partial Public Class FormItinerary
                 If TryFindClosestLocus(desktop, dEasting, dNorthing, dStartEasting, dStartNorthing) Then
                     ' The text box shows the clicked position, while the stored pick is the
                     ' snapped locus position.
-                    GetPickedPointTextBox().Text = String.Format(ResourceStrings.GetString(480905200), dEasting, dNorthing)
+                    labelExcludeAddress.Text = String.Format(ResourceStrings.GetString(480905200), dEasting, dNorthing)
                     _lastPickX = dStartEasting
                     _lastPickY = dStartNorthing
                 Else
@@ -823,7 +823,7 @@ Partial Public Class FormItinerary
                     MessageBox.Show(ResourceStrings.GetString(480906124), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End If
             Else
-                GetPickedPointTextBox().Text = _defaultTitle
+                labelExcludeAddress.Text = _defaultTitle
                 _lastPickX = 0
                 _lastPickY = 0
             End If
@@ -837,17 +837,17 @@ Partial Public Class FormItinerary
         End If
 
         ' Start page validity is re-evaluated even after an error.
-        GetStartPage().AllowNext = ValidateInputs()
+        WizardPageStops.AllowNext = ValidateInputs()
 
     End Sub
 
-    Private Sub OnRowsAdded(ByVal sender As Object, ByVal e As DataGridViewRowsAddedEventArgs)
-        GetLocationsPage().AllowNext = HasLocations()
+    Private Sub OnRowsAdded(ByVal sender As Object, ByVal e As DataGridViewRowsAddedEventArgs) Handles dataGridViewStops.RowsAdded
+        WizardPageEnd.AllowNext = HasLocations()
 
     End Sub
 
-    Private Sub OnRowsRemoved(ByVal sender As Object, ByVal e As DataGridViewRowsRemovedEventArgs)
-        GetLocationsPage().AllowNext = HasLocations()
+    Private Sub OnRowsRemoved(ByVal sender As Object, ByVal e As DataGridViewRowsRemovedEventArgs) Handles dataGridViewStops.RowsRemoved
+        WizardPageEnd.AllowNext = HasLocations()
     End Sub
 
 

@@ -11,53 +11,53 @@ Partial Public Class FormItinerary
 #End Region
 
 #Region "Move locations"
-    Private Sub HandleMoveUp(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleMoveUp(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonNewStop.Click
         MoveSelectedRow(-1)
     End Sub
 
-    Private Sub HandleMoveDown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleMoveDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonRemove.Click
         MoveSelectedRow(1)
     End Sub
 
-    Private Sub HandleDeleteRow(ByVal sender As Object, ByVal e As System.EventArgs)        'delete the selected row from the location list
+    Private Sub HandleDeleteRow(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonRemoveStop.Click        'delete the selected row from the location list
         Dim i As Integer
 
         'no locations are currently selected - exit
-        If dgvItineraryNodes.SelectedRows.Count = 0 Then
+        If dataGridViewStops.SelectedRows.Count = 0 Then
             MessageBox.Show(ResourceStrings.GetString(480906691), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
 
         'delete the selected row from the location list
-        dgvItineraryNodes.Rows.Remove(dgvItineraryNodes.SelectedRows(0))
+        dataGridViewStops.Rows.Remove(dataGridViewStops.SelectedRows(0))
 
         'renumber the remaining locations in the grid
-        For i = 0 To dgvItineraryNodes.RowCount - 1
+        For i = 0 To dataGridViewStops.RowCount - 1
             ' Keeps the sequence column numbered 1..n after a row is removed.
-            dgvItineraryNodes.Rows(i).Cells(ResourceStrings.GetString(480903371)).Value = CStr(i + 1)
+            dataGridViewStops.Rows(i).Cells(ResourceStrings.GetString(480903371)).Value = CStr(i + 1)
         Next
 
         'deselect all locations
-        dgvItineraryNodes.ClearSelection()
+        dataGridViewStops.ClearSelection()
 
         ' Redraws the route so the desktop matches the new grid order.
         ApplyRouteToDesktop()
     End Sub
 
-    Private Sub UpdateMoveButtons(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub UpdateMoveButtons(ByVal sender As Object, ByVal e As System.EventArgs) Handles dataGridViewStops.SelectionChanged
         'disable controls depending on selection settings
-        cmdMoveUp.Enabled = False
-        cmdMoveDown.Enabled = False
-        cmdDelete.Enabled = False
+        buttonNewStop.Enabled = False
+        buttonRemove.Enabled = False
+        buttonRemoveStop.Enabled = False
 
         ' Move and delete act on a single selected row only.
-        If dgvItineraryNodes.SelectedRows.Count = 1 Then
-            If dgvItineraryNodes.RowCount > 1 Then
+        If dataGridViewStops.SelectedRows.Count = 1 Then
+            If dataGridViewStops.RowCount > 1 Then
                 'enable up and/or down command buttons if location is not already first or last, respectively
-                If dgvItineraryNodes.SelectedCells(0).RowIndex > 0 Then cmdMoveUp.Enabled = True
-                If dgvItineraryNodes.SelectedCells(0).RowIndex < dgvItineraryNodes.RowCount - 1 Then cmdMoveDown.Enabled = True
+                If dataGridViewStops.SelectedCells(0).RowIndex > 0 Then buttonNewStop.Enabled = True
+                If dataGridViewStops.SelectedCells(0).RowIndex < dataGridViewStops.RowCount - 1 Then buttonRemove.Enabled = True
             End If
-            cmdDelete.Enabled = True
+            buttonRemoveStop.Enabled = True
         End If
 
     End Sub
@@ -67,39 +67,39 @@ Partial Public Class FormItinerary
         Dim dgvrirowToMove As DataGridViewRow       'the row to be moved
 
         'no locations are currently selected - exit
-        If dgvItineraryNodes.SelectedRows.Count = 0 Then
+        If dataGridViewStops.SelectedRows.Count = 0 Then
             MessageBox.Show(ResourceStrings.GetString(480906691), Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
         End If
 
         'make a copy of the row to be moved
-        iCurrentRowIndex = dgvItineraryNodes.SelectedCells(0).RowIndex
+        iCurrentRowIndex = dataGridViewStops.SelectedCells(0).RowIndex
         ' DataGridViewRow.Clone copies the cells but not their values, hence the copy loop below.
-        dgvrirowToMove = DirectCast(dgvItineraryNodes.SelectedRows(0).Clone, DataGridViewRow)
-        For i As Integer = 0 To dgvItineraryNodes.Rows(iCurrentRowIndex).Cells.Count - 1
-            dgvrirowToMove.Cells(i).Value = dgvItineraryNodes.Rows(iCurrentRowIndex).Cells(i).Value
+        dgvrirowToMove = DirectCast(dataGridViewStops.SelectedRows(0).Clone, DataGridViewRow)
+        For i As Integer = 0 To dataGridViewStops.Rows(iCurrentRowIndex).Cells.Count - 1
+            dgvrirowToMove.Cells(i).Value = dataGridViewStops.Rows(iCurrentRowIndex).Cells(i).Value
         Next
 
         'delete original row and insert the copy into the required position
-        dgvItineraryNodes.Rows.Remove(dgvItineraryNodes.SelectedRows(0))
+        dataGridViewStops.Rows.Remove(dataGridViewStops.SelectedRows(0))
         ' The index was taken before removal. Inserting at index + direction therefore swaps the
         ' row with its neighbour. The bounds rely on UpdateMoveButtons enabling only valid moves.
-        dgvItineraryNodes.Rows.Insert(iCurrentRowIndex + iDirection, dgvrirowToMove)
+        dataGridViewStops.Rows.Insert(iCurrentRowIndex + iDirection, dgvrirowToMove)
 
         'renumber the locations in the grid accordingly
-        For i As Integer = 0 To dgvItineraryNodes.RowCount - 1
-            dgvItineraryNodes.Rows(i).Cells(ResourceStrings.GetString(480903371)).Value = CStr(i + 1)
+        For i As Integer = 0 To dataGridViewStops.RowCount - 1
+            dataGridViewStops.Rows(i).Cells(ResourceStrings.GetString(480903371)).Value = CStr(i + 1)
         Next
 
         'select the new row
-        dgvItineraryNodes.Rows(iCurrentRowIndex + iDirection).Selected = True
+        dataGridViewStops.Rows(iCurrentRowIndex + iDirection).Selected = True
 
         ApplyRouteToDesktop()
     End Sub
 #End Region
 
 #Region "Itinerary nodes"
-    Private Sub HandleImportLocations(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleImportLocations(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonStopsUp.Click
         Dim Gis As Desktop = Nothing
         Try
             ' The desktop taken over here is disposed at the end even when import fails.
@@ -111,7 +111,7 @@ Partial Public Class FormItinerary
             If BindOverlayToSelection(Gis, ListIndex) Then
                 'add location selected
                 Dim PointList As New List(Of LocationPoint)
-                Dim LocationSearch As New FormLocationList(Gis, ListIndex, CStr(cmbItineraryNodeSet.SelectedItem), PointList)
+                Dim LocationSearch As New FormLocationList(Gis, ListIndex, CStr(comboWaypointAddresses.SelectedItem), PointList)
                 LocationSearch.TopMost = True 'bring dialog to front
                 LocationSearch.StartPosition = FormStartPosition.CenterParent 'ensure that new form appears in the center of whichever screen it is shown
                 If LocationSearch.ShowDialog = DialogResult.OK Then
@@ -127,7 +127,7 @@ Partial Public Class FormItinerary
         If Not IsNothing(Gis) Then Gis.Dispose()
     End Sub
 
-    Private Sub ImportFromOpenLists(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ImportFromOpenLists(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonStopsDown.Click
         Dim Gis As Desktop = Nothing
         Dim i As Integer
         Dim Name As String
@@ -145,10 +145,10 @@ Partial Public Class FormItinerary
 
                 ' The expression used depends on whether the chosen field name ends with the given
                 ' suffix.
-                If cmbItineraryNodeSet.SelectedItem.ToString.EndsWith(ResourceStrings.GetString(480914583)) Then
-                    Expression = String.Format(ResourceStrings.GetString(480906718), cmbItineraryNodeSet.SelectedItem)
+                If comboWaypointAddresses.SelectedItem.ToString.EndsWith(ResourceStrings.GetString(480914583)) Then
+                    Expression = String.Format(ResourceStrings.GetString(480906718), comboWaypointAddresses.SelectedItem)
                 Else
-                    Expression = String.Format(ResourceStrings.GetString(480906558), cmbItineraryNodeSet.SelectedItem)
+                    Expression = String.Format(ResourceStrings.GetString(480906558), comboWaypointAddresses.SelectedItem)
                 End If
 
                 'look for locations in the open lists that belong to the same dataset
@@ -173,7 +173,7 @@ Partial Public Class FormItinerary
         If Not IsNothing(Gis) Then Gis.Dispose()
     End Sub
 
-    Private Sub HandleBrowseSaveFile(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleBrowseSaveFile(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseButton.Click
         Dim sfd As SaveFileDialog
         sfd = New SaveFileDialog
         sfd.Title = ResourceStrings.GetString(480906521)
@@ -185,42 +185,42 @@ Partial Public Class FormItinerary
         End If
     End Sub
 
-    Private Sub HandleCalculateClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleCalculateClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonEditInstructionStyle.Click
         CalculateRoutes()
     End Sub
 
-    Private Sub HandleTopMostChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleTopMostChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxContinueToNextLeg.CheckedChanged, CheckBoxContinueToNextStop.CheckedChanged, checkBoxTrackTaskByDriver.CheckedChanged, TimeBasedCheck.CheckedChanged
         ' The sender's property is read by name so one handler serves all four menu items. The
         ' four check states are kept in step with each other.
         Dim ItemKey As Object = CallByName(sender, ResourceStrings.GetString(480906575), CallType.Get)
         Select Case ItemKey
             Case ResourceStrings.GetString(480918402)
-                Me.TopMost = tsmiLocationSearch.Checked 'show window above all other applications (depending upon the checkbox)
-                tsmiLocationShow.Checked = tsmiLocationSearch.Checked
-                tsmiLocationReferenceMap.Checked = tsmiLocationSearch.Checked
-                tsmiLocationIdentify.Checked = tsmiLocationSearch.Checked
+                Me.TopMost = CheckBoxContinueToNextLeg.Checked 'show window above all other applications (depending upon the checkbox)
+                CheckBoxContinueToNextStop.Checked = CheckBoxContinueToNextLeg.Checked
+                checkBoxTrackTaskByDriver.Checked = CheckBoxContinueToNextLeg.Checked
+                TimeBasedCheck.Checked = CheckBoxContinueToNextLeg.Checked
             Case ResourceStrings.GetString(480918319)
-                Me.TopMost = tsmiLocationShow.Checked 'show window above all other applications (depending upon the checkbox)
-                tsmiLocationSearch.Checked = tsmiLocationShow.Checked
-                tsmiLocationReferenceMap.Checked = tsmiLocationShow.Checked
-                tsmiLocationIdentify.Checked = tsmiLocationShow.Checked
+                Me.TopMost = CheckBoxContinueToNextStop.Checked 'show window above all other applications (depending upon the checkbox)
+                CheckBoxContinueToNextLeg.Checked = CheckBoxContinueToNextStop.Checked
+                checkBoxTrackTaskByDriver.Checked = CheckBoxContinueToNextStop.Checked
+                TimeBasedCheck.Checked = CheckBoxContinueToNextStop.Checked
             Case ResourceStrings.GetString(480919257)
-                Me.TopMost = tsmiLocationReferenceMap.Checked 'show window above all other applications (depending upon the checkbox)
-                tsmiLocationSearch.Checked = tsmiLocationReferenceMap.Checked
-                tsmiLocationShow.Checked = tsmiLocationReferenceMap.Checked
-                tsmiLocationIdentify.Checked = tsmiLocationReferenceMap.Checked
+                Me.TopMost = checkBoxTrackTaskByDriver.Checked 'show window above all other applications (depending upon the checkbox)
+                CheckBoxContinueToNextLeg.Checked = checkBoxTrackTaskByDriver.Checked
+                CheckBoxContinueToNextStop.Checked = checkBoxTrackTaskByDriver.Checked
+                TimeBasedCheck.Checked = checkBoxTrackTaskByDriver.Checked
             Case ResourceStrings.GetString(480904332)
-                Me.TopMost = tsmiLocationIdentify.Checked 'show window above all other applications (depending upon the checkbox)
-                tsmiLocationSearch.Checked = tsmiLocationIdentify.Checked
-                tsmiLocationShow.Checked = tsmiLocationIdentify.Checked
-                tsmiLocationReferenceMap.Checked = tsmiLocationIdentify.Checked
+                Me.TopMost = TimeBasedCheck.Checked 'show window above all other applications (depending upon the checkbox)
+                CheckBoxContinueToNextLeg.Checked = TimeBasedCheck.Checked
+                CheckBoxContinueToNextStop.Checked = TimeBasedCheck.Checked
+                checkBoxTrackTaskByDriver.Checked = TimeBasedCheck.Checked
         End Select
         System.Windows.Forms.Application.DoEvents()
     End Sub
 #End Region
 
 #Region "Locations file"
-    Private Sub UpdateOptionControls(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub UpdateOptionControls(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShortestRouteCheck.CheckedChanged
         ' The output file and option controls are usable only when ShortestRouteCheck is set.
         DescriptionTextBox.Enabled = ShortestRouteCheck.Checked
         BrowseButton.Enabled = ShortestRouteCheck.Checked
@@ -263,7 +263,7 @@ Partial Public Class FormItinerary
 
             'go through every pair of locations in the list computing routes between them
             For iLocation2 = 0 To _locationPoints.Count - 1
-                lblItineraryRunningTimer_estimate.Text = String.Format(ResourceStrings.GetString(480906586), _locationPoints(iLocation2).locationName)
+                LabelLocatorStyle.Text = String.Format(ResourceStrings.GetString(480906586), _locationPoints(iLocation2).locationName)
                 System.Windows.Forms.Application.DoEvents()
                 ' Cancel is polled only once per outer location. The inner row of measurements
                 ' always finishes.
@@ -307,8 +307,8 @@ Partial Public Class FormItinerary
             Next
 
             'show the progress controls
-            lblItineraryRunningTimer_estimate.Visible = True
-            cmsRunningBarLocations.Visible = True
+            LabelLocatorStyle.Visible = True
+            buttonEditItineraryFooter.Visible = True
             _permutationCount = 0
 
             'set the logo image to be the animation
@@ -318,7 +318,7 @@ Partial Public Class FormItinerary
             'go through every location in the list in turn. For each location, compute routes to and from every
             'other location in the list, storing the result
             For iLocation1 = 0 To _locationPoints.Count - 1
-                lblItineraryRunningTimer_estimate.Text = String.Format(ResourceStrings.GetString(480906586), _locationPoints(iLocation1).locationName)
+                LabelLocatorStyle.Text = String.Format(ResourceStrings.GetString(480906586), _locationPoints(iLocation1).locationName)
                 System.Windows.Forms.Application.DoEvents()
                 If _cancelRequested Then Exit For
 
@@ -367,7 +367,7 @@ Partial Public Class FormItinerary
                 Else
                     'there was an error on the route so abort
                     HeaderLabel.Image = IconResources.LogoError()
-                    lblItineraryRunningTimer_estimate.Text = String.Format(ResourceStrings.GetString(480906843), _locationPoints(iLocation1).locationName, ResourceStrings.GetString(480916221))
+                    LabelLocatorStyle.Text = String.Format(ResourceStrings.GetString(480906843), _locationPoints(iLocation1).locationName, ResourceStrings.GetString(480916221))
                     System.Windows.Forms.Application.DoEvents()
                     bOK = False
                     Exit For
@@ -399,12 +399,12 @@ Partial Public Class FormItinerary
             'if the list of locations should return to the start undertake the additional legs to bring the salesman home
             If ReverseOrderCheck.Checked Then dOriginalItineraryDistance = dOriginalItineraryDistance + _distanceMatrix(_locationPoints.Count - 1, 0)
 
-            ExportButton.Text = String.Format(ResourceStrings.GetString(480907239), dOriginalItineraryDistance)
-            lblItineraryDistanceFromStart_Value.Text = String.Format(ResourceStrings.GetString(480907239), dOriginalItineraryDistance)
-            lblLocationsTotalDistanceMetres_label.Visible = True
-            lblItineraryDistanceFromStart_label.Visible = True
-            ExportButton.Visible = True
-            lblItineraryDistanceFromStart_Value.Visible = True
+            LabelItineraryFooterValue.Text = String.Format(ResourceStrings.GetString(480907239), dOriginalItineraryDistance)
+            LabelItineraryHeaderValue.Text = String.Format(ResourceStrings.GetString(480907239), dOriginalItineraryDistance)
+            LabelItineraryFooter.Visible = True
+            LabelItinieraryHeader.Visible = True
+            LabelItineraryFooterValue.Visible = True
+            LabelItineraryHeaderValue.Visible = True
 
             'build the original order of the locations after the start location
             sbOriginalOrder = New StringBuilder
@@ -418,7 +418,7 @@ Partial Public Class FormItinerary
             ' strictly shorter order.
             _bestDistance = dOriginalItineraryDistance
             _bestOrder = strOriginalOrder
-            lblItineraryRunningTimer_estimate.Text = ResourceStrings.GetString(480907254)
+            LabelLocatorStyle.Text = ResourceStrings.GetString(480907254)
             System.Windows.Forms.Application.DoEvents()
 
             'find the itinerary which minimises the overall distance, interrogating all possible combinations
@@ -437,13 +437,13 @@ Partial Public Class FormItinerary
                     Gis.CreateListFromOverlay(iSearchList, ResourceStrings.GetString(480906039))         'create a list from the route overlay
                     Gis.Delete(ResourceStrings.GetString(480906039))                                    'delete the route overlay
 
-                    dgvItineraryNodes.Rows.Clear()                                      'clear the itinerary locations table
+                    dataGridViewStops.Rows.Clear()                                      'clear the itinerary locations table
                     ' Each element is a string index into _locationPoints. It is converted
                     ' implicitly where it is used as a list index.
                     Dim s As String() = _bestOrder.Split(" "c)                          'create an array of locations in the space seperated shortest itinerary string
-                    ' With rbPosition_4 the start was a named grid row. Otherwise it is added back
+                    ' With radioButtonExculdeWaypointNearbyAddress the start was a named grid row. Otherwise it is added back
                     ' as an unnamed start row.
-                    If rbPosition_4.Checked Then                                        'add the start location first
+                    If radioButtonExculdeWaypointNearbyAddress.Checked Then                                        'add the start location first
                         AddLocationRow(Gis, _locationPoints(0).locationX, _locationPoints(0).locationY, String.Empty, _locationPoints(0).locationName)
                     Else
                         AddLocationRow(Gis, _locationPoints(0).locationX, _locationPoints(0).locationY, ResourceStrings.GetString(480905936), String.Empty)
@@ -463,9 +463,9 @@ Partial Public Class FormItinerary
                     End If
                     Gis.StoreAsLine()
                     Gis.SetInt(0, 0, ResourceStrings.GetString(480907216), CInt(-1))
-                    lblItineraryRunningTimer_estimate.Text = ResourceStrings.GetString(480907051)
+                    LabelLocatorStyle.Text = ResourceStrings.GetString(480907051)
                 Else
-                    lblItineraryRunningTimer_estimate.Text = ResourceStrings.GetString(480907023)
+                    LabelLocatorStyle.Text = ResourceStrings.GetString(480907023)
                 End If
             End If
         End If
@@ -473,28 +473,28 @@ Partial Public Class FormItinerary
         If Not IsNothing(Gis) Then Gis.Dispose()
         ' Reset so the next run is not cancelled at once by a flag left from this one.
         _cancelRequested = False
-        cmsRunningBarLocations.Visible = False
-        lblItineraryRunningTotal.Visible = False
+        buttonEditItineraryFooter.Visible = False
+        LabelInstructionStyle.Visible = False
     End Sub
 
-    Private Sub HandleWizardConfirm(ByVal sender As Object, ByVal e As WizardPageConfirmEventArgs)
+    Private Sub HandleWizardConfirm(ByVal sender As Object, ByVal e As WizardPageConfirmEventArgs) Handles WizardPageEnd.Commit
         'determine the start location
-        If rbPosition_1.Checked Then
+        If radioButtonExcludeAddress.Checked Then
             _selectedX = _clickX
             _selectedY = _clickY
 
-        ElseIf rbPosition_2.Checked Then
+        ElseIf radioButtonWaypointAddress.Checked Then
             _selectedX = _endX
             _selectedY = _endY
 
-        ElseIf rbPosition_3.Checked Then
+        ElseIf radioButtonExcludeBusinessName.Checked Then
             _selectedX = _lastPickX
             _selectedY = _lastPickY
 
-        ElseIf rbPosition_4.Checked Then
+        ElseIf radioButtonExculdeWaypointNearbyAddress.Checked Then
             'the first location in the grid is the start location
-            _selectedX = Double.Parse(CStr(dgvItineraryNodes.Rows(0).Cells(ResourceStrings.GetString(480903182)).Value))
-            _selectedY = Double.Parse(CStr(dgvItineraryNodes.Rows(0).Cells(ResourceStrings.GetString(480903274)).Value))
+            _selectedX = Double.Parse(CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903182)).Value))
+            _selectedY = Double.Parse(CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903274)).Value))
 
         End If
 
@@ -503,7 +503,7 @@ Partial Public Class FormItinerary
         _hasDuplicates = False
 
         'if the start location is not taken from the grid then add it to the locations list
-        If Not rbPosition_4.Checked Then
+        If Not radioButtonExculdeWaypointNearbyAddress.Checked Then
             'create a new location object and add the unknown start location to the location list
             Dim lpLocation As New LocationPoint(ResourceStrings.GetString(480905936), _selectedX, _selectedY)
             _locationPoints.Add(lpLocation)
@@ -511,12 +511,12 @@ Partial Public Class FormItinerary
 
         Dim i As Integer
         'iterate through and extract the locations from the table
-        For i = 0 To dgvItineraryNodes.RowCount - 1
+        For i = 0 To dataGridViewStops.RowCount - 1
             Dim lLocation As LocationPoint
             'store the locations in the location objects
-            lLocation = New LocationPoint(CStr(dgvItineraryNodes.Rows(i).Cells(ResourceStrings.GetString(480903208)).Value), _
-                                          Double.Parse(CStr(dgvItineraryNodes.Rows(i).Cells(ResourceStrings.GetString(480903182)).Value)), _
-                                          Double.Parse(CStr(dgvItineraryNodes.Rows(i).Cells(ResourceStrings.GetString(480903274)).Value)))
+            lLocation = New LocationPoint(CStr(dataGridViewStops.Rows(i).Cells(ResourceStrings.GetString(480903208)).Value), _
+                                          Double.Parse(CStr(dataGridViewStops.Rows(i).Cells(ResourceStrings.GetString(480903182)).Value)), _
+                                          Double.Parse(CStr(dataGridViewStops.Rows(i).Cells(ResourceStrings.GetString(480903274)).Value)))
 
             'check to see if the location is a duplicate
             If _locationPoints.Contains(lLocation) Then
@@ -528,12 +528,12 @@ Partial Public Class FormItinerary
         Next
 
         'clear the route stats information
-        lblLocationsTotalDistanceMetres_label.Visible = False
-        lblItineraryDistanceFromStart_label.Visible = False
-        ExportButton.Visible = False
-        lblItineraryDistanceFromStart_Value.Visible = False
-        cmsRunningBarLocations.Visible = False
-        lblItineraryRunningTotal.Visible = False
+        LabelItineraryFooter.Visible = False
+        LabelItinieraryHeader.Visible = False
+        LabelItineraryFooterValue.Visible = False
+        LabelItineraryHeaderValue.Visible = False
+        buttonEditItineraryFooter.Visible = False
+        LabelInstructionStyle.Visible = False
 
         'Compute the number of possible itinerary combinations
 
@@ -548,32 +548,32 @@ Partial Public Class FormItinerary
                 For u = 1 To iNumberOfLocations - 1 Step 1
                     _nextId = _nextId * u
                 Next
-                lblItineraryNumber_Value.Text = String.Format(ResourceStrings.GetString(480907135), _nextId)
-                lblItineraryNumber_label.Visible = True
+                LabelLogo.Text = String.Format(ResourceStrings.GetString(480907135), _nextId)
+                labelDirectionsLanguage.Visible = True
 
             Else
 
-                lblItineraryNumber_label.Visible = False
+                labelDirectionsLanguage.Visible = False
 
             End If
 
         Else
 
-            lblItineraryNumber_label.Visible = False
+            labelDirectionsLanguage.Visible = False
 
         End If
 
         'if there are duplicate locations then show this error message
         If _hasDuplicates Then
             HeaderLabel.Image = IconResources.LogoError()
-            lblItineraryRunningTimer_estimate.Text = ResourceStrings.GetString(480907424)
+            LabelLocatorStyle.Text = ResourceStrings.GetString(480907424)
             HeaderLabel.Visible = True
-            lblItineraryRunningTimer_estimate.Visible = True
+            LabelLocatorStyle.Visible = True
         Else
             HeaderLabel.Image = IconResources.Logo()
-            lblItineraryRunningTimer_estimate.Text = ResourceStrings.GetString(480903893)
+            LabelLocatorStyle.Text = ResourceStrings.GetString(480903893)
             HeaderLabel.Visible = False
-            lblItineraryRunningTimer_estimate.Visible = False
+            LabelLocatorStyle.Visible = False
         End If
     End Sub
 #End Region
@@ -633,7 +633,7 @@ Partial Public Class FormItinerary
                 _bestDistance = dDistance
                 _bestOrder = sOutput
 
-                lblItineraryDistanceFromStart_Value.Text = String.Format(ResourceStrings.GetString(480907239), _bestDistance)
+                LabelItineraryHeaderValue.Text = String.Format(ResourceStrings.GetString(480907239), _bestDistance)
                 System.Windows.Forms.Application.DoEvents()                                 'frequently update display of the shortest distance
 
             End If
@@ -647,8 +647,8 @@ Partial Public Class FormItinerary
 
                 ' The percentage is count / _nextId * 100. For example, 3000 of 5040 orders shows
                 ' about 59.5.
-                lblItineraryRunningTotal.Text = String.Format(ResourceStrings.GetString(480907517), _permutationCount, _permutationCount / _nextId * 100)
-                lblItineraryRunningTotal.Visible = True
+                LabelInstructionStyle.Text = String.Format(ResourceStrings.GetString(480907517), _permutationCount, _permutationCount / _nextId * 100)
+                LabelInstructionStyle.Visible = True
                 System.Windows.Forms.Application.DoEvents()
 
             End If
@@ -715,23 +715,23 @@ Partial Public Class FormItinerary
 
     End Function
 
-    Private Sub HandleCancelClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleCancelClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonEditItineraryFooter.Click
         ' The flag is polled by the calculation and search loops, which see it through their
         ' DoEvents calls.
         _cancelRequested = True
-        cmsRunningBarLocations.Visible = False
+        buttonEditItineraryFooter.Visible = False
         System.Windows.Forms.Application.DoEvents()
     End Sub
 
 #Region "Browse for the itinerary list"
-    Private Sub HandlePickOverlay(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandlePickOverlay(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExportButton.Click
         Dim Gis As Desktop = Nothing
         Try
             Gis = _sisApplication.TakeoverDesktop
             ' Failures while picking, such as a cancelled pick, are ignored. Only a failure to
             ' take over the desktop is reported.
             Try
-                Dim Dataset As Integer = RoutingHelpers.FindListIndexByName(Gis, txtSourceDataset.Text)
+                Dim Dataset As Integer = RoutingHelpers.FindListIndexByName(Gis, OverlayNameTextBox.Text)
                 Dim Expression As String = ResourceStrings.GetString(480907479)
 
                 ' -1 means no list with that name was found, and the default expression is kept.
@@ -741,11 +741,11 @@ Partial Public Class FormItinerary
 
                 Dim ShowUI As RoutingHelpers.PickResponse = JsonConvert.DeserializeObject(Of RoutingHelpers.PickResponse)(Gis.ShowUI(ResourceStrings.GetString(480912666), Expression))
                 Dim OverlayName As Integer = Convert.ToInt32(ShowUI.PickedOverlay)
-                txtSourceDataset.Text = Gis.GetStr(5, OverlayName, ResourceStrings.GetString(480912744))
-                Gis.SetProfileStr(ResourceStrings.GetString(480904638), txtSourceDataset.Text)
+                OverlayNameTextBox.Text = Gis.GetStr(5, OverlayName, ResourceStrings.GetString(480912744))
+                Gis.SetProfileStr(ResourceStrings.GetString(480904638), OverlayNameTextBox.Text)
 
-                RoutingHelpers.PopulateSchemaFieldCombo(Gis, OverlayName, cmbItineraryNodeSet, False, Gis.GetProfileStr(ResourceStrings.GetString(480904687), String.Empty))
-                awpItineraryNodes.AllowNext = ValidateInputs()
+                RoutingHelpers.PopulateSchemaFieldCombo(Gis, OverlayName, comboWaypointAddresses, False, Gis.GetProfileStr(ResourceStrings.GetString(480904687), String.Empty))
+                WizardPageStops.AllowNext = ValidateInputs()
             Catch
             End Try
         Catch
@@ -755,8 +755,8 @@ Partial Public Class FormItinerary
         If Not IsNothing(Gis) Then Gis.Dispose()
     End Sub
 
-    Private Sub UpdateWizardNavigation(ByVal sender As Object, ByVal e As System.EventArgs)
-        awpItineraryNodes.AllowNext = ValidateInputs()
+    Private Sub UpdateWizardNavigation(ByVal sender As Object, ByVal e As System.EventArgs) Handles comboWaypointAddresses.SelectedIndexChanged
+        WizardPageStops.AllowNext = ValidateInputs()
     End Sub
 #End Region
 

@@ -157,7 +157,7 @@ Partial Class FormItinerary
 		Me.tabPageAddress.Padding = New System.Windows.Forms.Padding(3)
 		Me.tabPageAddress.Size = New System.Drawing.Size(347, 322)
 		Me.tabPageAddress.TabIndex = 0
-		Me.tabPageAddress.Tag = "ItineraryStartText"
+		Me.tabPageAddress.Tag = "SIS"
 		Me.tabPageAddress.Text = "ItineraryStartText"
 		Me.tabPageAddress.UseVisualStyleBackColor = True
 		'
@@ -263,7 +263,7 @@ Partial Class FormItinerary
 		Me.tabPageNearbyAddress.Padding = New System.Windows.Forms.Padding(3)
 		Me.tabPageNearbyAddress.Size = New System.Drawing.Size(347, 322)
 		Me.tabPageNearbyAddress.TabIndex = 1
-		Me.tabPageNearbyAddress.Tag = "ItineraryStartSelectNearby"
+		Me.tabPageNearbyAddress.Tag = "OSRM"
 		Me.tabPageNearbyAddress.Text = "ItineraryStartSelectNearby"
 		Me.tabPageNearbyAddress.UseVisualStyleBackColor = True
 		'
@@ -275,7 +275,7 @@ Partial Class FormItinerary
 		Me.listBoxStartNearby.FormattingEnabled = True
 		Me.listBoxStartNearby.ItemHeight = 15
 		Me.listBoxStartNearby.Location = New System.Drawing.Point(6, 6)
-		Me.listBoxStartNearby.Name = "listBoxStartNearby"
+		Me.listBoxStartNearby.Name = "lbOsrmExpression"
 		Me.listBoxStartNearby.Size = New System.Drawing.Size(314, 274)
 		Me.listBoxStartNearby.TabIndex = 1
 		'
@@ -287,7 +287,7 @@ Partial Class FormItinerary
 		Me.tabPageBusinessName.Padding = New System.Windows.Forms.Padding(3)
 		Me.tabPageBusinessName.Size = New System.Drawing.Size(347, 322)
 		Me.tabPageBusinessName.TabIndex = 2
-		Me.tabPageBusinessName.Tag = "ItineraryStartSelectBusinessName"
+		Me.tabPageBusinessName.Tag = "VALHALLA"
 		Me.tabPageBusinessName.Text = "Select Business Name"
 		Me.tabPageBusinessName.UseVisualStyleBackColor = True
 		'
@@ -298,7 +298,7 @@ Partial Class FormItinerary
 		Me.listBoxStartBusinessName.FormattingEnabled = True
 		Me.listBoxStartBusinessName.ItemHeight = 15
 		Me.listBoxStartBusinessName.Location = New System.Drawing.Point(6, 6)
-		Me.listBoxStartBusinessName.Name = "listBoxStartBusinessName"
+		Me.listBoxStartBusinessName.Name = "lbValhallaExpression"
 		Me.listBoxStartBusinessName.Size = New System.Drawing.Size(314, 289)
 		Me.listBoxStartBusinessName.TabIndex = 1
 		'
@@ -307,7 +307,7 @@ Partial Class FormItinerary
 		Me.WizardPageStops.Controls.Add(Me.CheckBoxContinueToNextStop)
 		Me.WizardPageStops.Controls.Add(Me.GroupBoxStop)
 		Me.WizardPageStops.Controls.Add(Me.GroupBoxWaypointExclude)
-		Me.WizardPageStops.Name = "WizardPageStops"
+		Me.WizardPageStops.Name = ResourceStrings.fb(480918506)
 		Me.WizardPageStops.Size = New System.Drawing.Size(370, 420)
 		Me.WizardPageStops.TabIndex = 1
 		Me.WizardPageStops.Text = "Set Itinerary Stops"
@@ -502,7 +502,7 @@ Partial Class FormItinerary
 		Me.WizardPageEnd.Controls.Add(Me.buttonRemove)
 		Me.WizardPageEnd.Controls.Add(Me.buttonNewStop)
 		Me.WizardPageEnd.Controls.Add(Me.dataGridViewStops)
-		Me.WizardPageEnd.Name = "WizardPageEnd"
+		Me.WizardPageEnd.Name = ResourceStrings.fb(480919191)
 		Me.WizardPageEnd.Size = New System.Drawing.Size(370, 420)
 		Me.WizardPageEnd.TabIndex = 2
 		Me.WizardPageEnd.Text = "Set Itinerary End"
@@ -642,27 +642,27 @@ Partial Class FormItinerary
 		'dataGridViewTextBoxColumnName
 		'
 		Me.dataGridViewTextBoxColumnName.HeaderText = "Stop Name"
-		Me.dataGridViewTextBoxColumnName.Name = "dataGridViewTextBoxColumnName"
+		Me.dataGridViewTextBoxColumnName.Name = ResourceStrings.fb(480903371)
 		Me.dataGridViewTextBoxColumnName.ReadOnly = True
 		'
 		'dataGridViewTextBoxColumnAddress
 		'
 		Me.dataGridViewTextBoxColumnAddress.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
 		Me.dataGridViewTextBoxColumnAddress.HeaderText = "Address"
-		Me.dataGridViewTextBoxColumnAddress.Name = "dataGridViewTextBoxColumnAddress"
+		Me.dataGridViewTextBoxColumnAddress.Name = ResourceStrings.fb(480903208)
 		Me.dataGridViewTextBoxColumnAddress.ReadOnly = True
 		'
 		'dataGridViewTextBoxColumnSource
 		'
 		Me.dataGridViewTextBoxColumnSource.HeaderText = "Source"
-		Me.dataGridViewTextBoxColumnSource.Name = "dataGridViewTextBoxColumnSource"
+		Me.dataGridViewTextBoxColumnSource.Name = ResourceStrings.fb(480903182)
 		Me.dataGridViewTextBoxColumnSource.ReadOnly = True
 		Me.dataGridViewTextBoxColumnSource.Visible = False
 		'
 		'dataGridViewTextBoxColumnWorldLocation
 		'
 		Me.dataGridViewTextBoxColumnWorldLocation.HeaderText = "WorldLocation"
-		Me.dataGridViewTextBoxColumnWorldLocation.Name = "dataGridViewTextBoxColumnWorldLocation"
+		Me.dataGridViewTextBoxColumnWorldLocation.Name = ResourceStrings.fb(480903274)
 		Me.dataGridViewTextBoxColumnWorldLocation.ReadOnly = True
 		Me.dataGridViewTextBoxColumnWorldLocation.Visible = False
 		'
@@ -678,7 +678,7 @@ Partial Class FormItinerary
 		Me.WizardPageStyle.Controls.Add(Me.AvoidTollsCheck)
 		Me.WizardPageStyle.Controls.Add(Me.DistanceLabel)
 		Me.WizardPageStyle.Controls.Add(Me.TimeBasedCheck)
-		Me.WizardPageStyle.Name = "WizardPageStyle"
+		Me.WizardPageStyle.Name = ResourceStrings.fb(480903287)
 		Me.WizardPageStyle.Size = New System.Drawing.Size(370, 420)
 		Me.WizardPageStyle.TabIndex = 3
 		Me.WizardPageStyle.Text = "Set Directions and Map Style"
@@ -932,4 +932,67 @@ Partial Class FormItinerary
 		Me.ResumeLayout(False)
 
 	End Sub
+
+	Friend WithEvents WizardControl As AeroWizard.WizardControl
+	Friend WithEvents PageRoute As AeroWizard.WizardPage
+	Friend WithEvents CheckBoxContinueToNextLeg As System.Windows.Forms.CheckBox
+	Friend WithEvents tabControlStart As System.Windows.Forms.TabControl
+	Friend WithEvents tabPageAddress As System.Windows.Forms.TabPage
+	Friend WithEvents textBoxStartAddress As System.Windows.Forms.TextBox
+	Friend WithEvents buttonFindStartAddress As System.Windows.Forms.Button
+	Friend WithEvents labelStartAddresses As System.Windows.Forms.Label
+	Friend WithEvents labelCandidateStartAddress As System.Windows.Forms.Label
+	Friend WithEvents comboStartAddresses As System.Windows.Forms.ComboBox
+	Friend WithEvents treeStartAddresses As System.Windows.Forms.TreeView
+	Friend WithEvents checkBoxExcludeStartGeocodeToNearestTenUnits As System.Windows.Forms.CheckBox
+	Friend WithEvents textBoxStartNearestTenUnits As System.Windows.Forms.TextBox
+	Friend WithEvents labelStartNearestTenUnits As System.Windows.Forms.Label
+	Friend WithEvents tabPageNearbyAddress As System.Windows.Forms.TabPage
+	Friend WithEvents listBoxStartNearby As System.Windows.Forms.ListBox
+	Friend WithEvents tabPageBusinessName As System.Windows.Forms.TabPage
+	Friend WithEvents listBoxStartBusinessName As System.Windows.Forms.ListBox
+	Friend WithEvents WizardPageStops As AeroWizard.WizardPage
+	Friend WithEvents CheckBoxContinueToNextStop As System.Windows.Forms.CheckBox
+	Friend WithEvents GroupBoxStop As System.Windows.Forms.GroupBox
+	Friend WithEvents labelCandidateWaypointAddress As System.Windows.Forms.Label
+	Friend WithEvents comboWaypointAddresses As System.Windows.Forms.ComboBox
+	Friend WithEvents radioButtonWaypointNearbyAddress As System.Windows.Forms.RadioButton
+	Friend WithEvents radioButtonWaypointBusinessName As System.Windows.Forms.RadioButton
+	Friend WithEvents GroupBoxWaypointExclude As System.Windows.Forms.GroupBox
+	Friend WithEvents buttonExcludeAddress As System.Windows.Forms.Button
+	Friend WithEvents radioButtonExcludeAddress As System.Windows.Forms.RadioButton
+	Friend WithEvents labelExcludeAddress As System.Windows.Forms.Label
+	Friend WithEvents textBoxWaypointExcludeAddress As System.Windows.Forms.TextBox
+	Friend WithEvents radioButtonExcludeBusinessName As System.Windows.Forms.RadioButton
+	Friend WithEvents radioButtonWaypointAddress As System.Windows.Forms.RadioButton
+	Friend WithEvents radioButtonExculdeWaypointNearbyAddress As System.Windows.Forms.RadioButton
+	Friend WithEvents WizardPageEnd As AeroWizard.WizardPage
+	Friend WithEvents checkBoxTrackTaskByDriver As System.Windows.Forms.CheckBox
+	Friend WithEvents buttonStopsUp As System.Windows.Forms.Button
+	Friend WithEvents buttonStopsDown As System.Windows.Forms.Button
+	Friend WithEvents buttonRemoveStop As System.Windows.Forms.Button
+	Friend WithEvents labelAddStop As System.Windows.Forms.Label
+	Friend WithEvents labelChangeStopsOrder As System.Windows.Forms.Label
+	Friend WithEvents labelStops As System.Windows.Forms.Label
+	Friend WithEvents buttonAddStop As System.Windows.Forms.Label
+	Friend WithEvents buttonEditStop As System.Windows.Forms.Button
+	Friend WithEvents buttonRemove As System.Windows.Forms.Button
+	Friend WithEvents buttonNewStop As System.Windows.Forms.Button
+	Friend WithEvents dataGridViewStops As System.Windows.Forms.DataGridView
+	Friend WithEvents dataGridViewTextBoxColumnName As System.Windows.Forms.DataGridViewTextBoxColumn
+	Friend WithEvents dataGridViewTextBoxColumnAddress As System.Windows.Forms.DataGridViewTextBoxColumn
+	Friend WithEvents dataGridViewTextBoxColumnSource As System.Windows.Forms.DataGridViewTextBoxColumn
+	Friend WithEvents dataGridViewTextBoxColumnWorldLocation As System.Windows.Forms.DataGridViewTextBoxColumn
+	Friend WithEvents WizardPageStyle As AeroWizard.WizardPage
+	Friend WithEvents GroupBoxDirectionAndMapStyle As System.Windows.Forms.GroupBox
+	Friend WithEvents LabelInstructionStyle As System.Windows.Forms.Label
+	Friend WithEvents LabelItineraryFooterValue As System.Windows.Forms.Label
+	Friend WithEvents LabelItineraryHeaderValue As System.Windows.Forms.Label
+	Friend WithEvents LabelItineraryFooter As System.Windows.Forms.Label
+	Friend WithEvents buttonEditInstructionStyle As System.Windows.Forms.Button
+	Friend WithEvents LabelItinieraryHeader As System.Windows.Forms.Label
+	Friend WithEvents LabelLogo As System.Windows.Forms.Label
+	Friend WithEvents buttonEditItineraryFooter As System.Windows.Forms.Button
+	Friend WithEvents LabelLocatorStyle As System.Windows.Forms.Label
+	Friend WithEvents labelDirectionsLanguage As System.Windows.Forms.Label
 End Class

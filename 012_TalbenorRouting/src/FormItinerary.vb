@@ -9,7 +9,6 @@ Partial Public Class FormItinerary
 
     Private _components As System.ComponentModel.IContainer
 
-    Private _wizardControl As AeroWizard.WizardControl
     Private _startPage As AeroWizard.WizardPage
     Private _optionsPage As AeroWizard.WizardPage
     Private _summaryPage As AeroWizard.WizardPage

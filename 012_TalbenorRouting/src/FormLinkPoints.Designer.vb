@@ -97,7 +97,7 @@ Partial Class FormLinkPoints
         Me.TreeTab.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.TreeTab.Size = New System.Drawing.Size(326, 303)
         Me.TreeTab.TabIndex = 0
-        Me.TreeTab.Tag = "LinkPoints"
+        Me.TreeTab.Tag = "SIS"
         Me.TreeTab.Text = "LinkPoints"
         Me.TreeTab.UseVisualStyleBackColor = True
         '
@@ -161,7 +161,7 @@ Partial Class FormLinkPoints
         Me.ListTab.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.ListTab.Size = New System.Drawing.Size(326, 303)
         Me.ListTab.TabIndex = 1
-        Me.ListTab.Tag = "OverlayCursor"
+        Me.ListTab.Tag = "OSRM"
         Me.ListTab.Text = "OverlayCursor"
         Me.ListTab.UseVisualStyleBackColor = True
         '
@@ -174,7 +174,7 @@ Partial Class FormLinkPoints
         Me.CursorList.ItemHeight = 15
         Me.CursorList.Location = New System.Drawing.Point(6, 11)
         Me.CursorList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.CursorList.Name = "CursorList"
+        Me.CursorList.Name = "lbOsrmExpression"
         Me.CursorList.Size = New System.Drawing.Size(314, 274)
         Me.CursorList.TabIndex = 0
         '
@@ -187,7 +187,7 @@ Partial Class FormLinkPoints
         Me.SecondListTab.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.SecondListTab.Size = New System.Drawing.Size(326, 303)
         Me.SecondListTab.TabIndex = 2
-        Me.SecondListTab.Tag = "List"
+        Me.SecondListTab.Tag = "VALHALLA"
         Me.SecondListTab.Text = "List"
         Me.SecondListTab.UseVisualStyleBackColor = True
         '
@@ -199,7 +199,7 @@ Partial Class FormLinkPoints
         Me.OverlayList.ItemHeight = 15
         Me.OverlayList.Location = New System.Drawing.Point(6, 11)
         Me.OverlayList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.OverlayList.Name = "OverlayList"
+        Me.OverlayList.Name = "lbValhallaExpression"
         Me.OverlayList.Size = New System.Drawing.Size(314, 274)
         Me.OverlayList.TabIndex = 0
         '

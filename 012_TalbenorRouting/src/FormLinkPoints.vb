@@ -81,7 +81,7 @@ Public Class FormLinkPoints
         If RoutingExpressions.GetSelectedRoutingExpression(Me.MainTabs, routingEngine, routingMethod, routingExpression, routingUnits) Then
             If Not RoutingHelpers.ValidateSpatialFilter(gis, EngineCombo, noGoArea) Then Exit Sub
             ' The no-go name is only checked for this engine. Other engines run without it.
-            If routingEngine = "LinkPoints" And RoutingHelpers.FindListIndexByName(gis, NoGoTextBox.Text) = -1 Then
+            If routingEngine = "SIS" And RoutingHelpers.FindListIndexByName(gis, NoGoTextBox.Text) = -1 Then
                 gis.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480905566))
                 Exit Sub
             End If
@@ -142,7 +142,7 @@ Public Class FormLinkPoints
     End Sub
 
     Private Sub MainTabs_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MainTabs.SelectedIndexChanged
-        If Me.MainTabs.SelectedTab.Tag = "LinkPoints" Then
+        If Me.MainTabs.SelectedTab.Tag = "SIS" Then
             tvItems.Focus()
         End If
     End Sub
@@ -157,7 +157,12 @@ Public Class FormLinkPoints
     Private Sub tvItems_DrawNode(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DrawTreeNodeEventArgs) Handles tvItems.DrawNode
         ' With owner drawing, the selected node is painted blue while the tree has no focus. All
         ' other nodes use the default drawing.
-        If (e.State And System.Windows.Forms.TreeNodeStates.Selected) <> 0 And Not tvItems.Focused = True Then e.Node.ForeColor = Color.Blue Else e.DrawDefault = True
+        If (e.State And System.Windows.Forms.TreeNodeStates.Selected) <> 0 And Not tvItems.Focused = True Then
+            ' Mono repaints a node on every ForeColor set, so it is set only when it changes.
+            If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
+        Else
+            e.DrawDefault = True
+        End If
     End Sub
 
     Private Sub tvItems_BeforeSelect(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles tvItems.BeforeSelect

@@ -104,7 +104,7 @@ Partial Class FormMatchPoints
         Me.TabPageExpression.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.TabPageExpression.Size = New System.Drawing.Size(326, 303)
         Me.TabPageExpression.TabIndex = 0
-        Me.TabPageExpression.Tag = "TabExpression"
+        Me.TabPageExpression.Tag = "SIS"
         Me.TabPageExpression.Text = "TabExpression"
         Me.TabPageExpression.UseVisualStyleBackColor = True
         '
@@ -168,7 +168,7 @@ Partial Class FormMatchPoints
         Me.PointsPage.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.PointsPage.Size = New System.Drawing.Size(326, 303)
         Me.PointsPage.TabIndex = 1
-        Me.PointsPage.Tag = "TabLayers"
+        Me.PointsPage.Tag = "OSRM"
         Me.PointsPage.Text = "TabLayers"
         Me.PointsPage.UseVisualStyleBackColor = True
         '
@@ -181,7 +181,7 @@ Partial Class FormMatchPoints
         Me.PointList.ItemHeight = 15
         Me.PointList.Location = New System.Drawing.Point(6, 11)
         Me.PointList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.PointList.Name = "ListBox_FromLayer"
+        Me.PointList.Name = "lbOsrmExpression"
         Me.PointList.Size = New System.Drawing.Size(314, 274)
         Me.PointList.TabIndex = 0
         '
@@ -194,7 +194,7 @@ Partial Class FormMatchPoints
         Me.AttributesPage.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.AttributesPage.Size = New System.Drawing.Size(326, 303)
         Me.AttributesPage.TabIndex = 2
-        Me.AttributesPage.Tag = "TabLayers"
+        Me.AttributesPage.Tag = "VALHALLA"
         Me.AttributesPage.Text = "TabLayers"
         Me.AttributesPage.UseVisualStyleBackColor = True
         '
@@ -206,7 +206,7 @@ Partial Class FormMatchPoints
         Me.RouteList.ItemHeight = 15
         Me.RouteList.Location = New System.Drawing.Point(6, 11)
         Me.RouteList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.RouteList.Name = "ListBox_ToLayer"
+        Me.RouteList.Name = "lbValhallaExpression"
         Me.RouteList.Size = New System.Drawing.Size(314, 274)
         Me.RouteList.TabIndex = 0
         '

@@ -100,8 +100,8 @@ Public Class FormMatchPoints
             End If
 
             ' The no-go layer has to resolve only when the expression came from the expression
-            ' tab, whose Tag is "TabExpression".
-            If EngineName = "TabExpression" And RoutingHelpers.FindListIndexByName(Sis, NoGoBox.Text) = -1 Then
+            ' tab, whose Tag is "SIS".
+            If EngineName = "SIS" And RoutingHelpers.FindListIndexByName(Sis, NoGoBox.Text) = -1 Then
                 Sis.ShowUI("Error", "The no-go area layer could not be found.")
                 Exit Sub
             End If
@@ -236,7 +236,7 @@ Public Class FormMatchPoints
     End Sub
 
     Private Sub OptionTabs_SelectedIndexChanged(sender As Object, e As EventArgs) Handles OptionTabs.SelectedIndexChanged
-        If OptionTabs.SelectedTab.Tag = "TabExpression" Then
+        If OptionTabs.SelectedTab.Tag = "SIS" Then
             TreeView1.Focus()
         End If
     End Sub
@@ -253,7 +253,8 @@ Public Class FormMatchPoints
 
     Private Sub TreeView1_DrawNode(sender As Object, e As DrawTreeNodeEventArgs) Handles TreeView1.DrawNode
         If ((e.State And TreeNodeStates.Selected) <> 0) And TreeView1.Focused = False Then
-            e.Node.ForeColor = Color.Blue
+            ' Mono repaints a node on every ForeColor set, so it is set only when it changes.
+            If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
         Else
             e.DrawDefault = True
         End If

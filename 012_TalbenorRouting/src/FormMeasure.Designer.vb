@@ -85,7 +85,7 @@ Partial Class FormMeasure
         Me.ExpressionTab.Padding = New System.Windows.Forms.Padding(3)
         Me.ExpressionTab.Size = New System.Drawing.Size(326, 322)
         Me.ExpressionTab.TabIndex = 0
-        Me.ExpressionTab.Tag = "Routing"
+        Me.ExpressionTab.Tag = "SIS"
         Me.ExpressionTab.Text = "Routing"
         Me.ExpressionTab.UseVisualStyleBackColor = True
         '
@@ -145,7 +145,7 @@ Partial Class FormMeasure
         Me.LeftListTab.Padding = New System.Windows.Forms.Padding(3)
         Me.LeftListTab.Size = New System.Drawing.Size(326, 322)
         Me.LeftListTab.TabIndex = 1
-        Me.LeftListTab.Tag = "Point Snap"
+        Me.LeftListTab.Tag = "OSRM"
         Me.LeftListTab.Text = "Point Snap"
         Me.LeftListTab.UseVisualStyleBackColor = True
         '
@@ -157,7 +157,7 @@ Partial Class FormMeasure
         Me.LeftList.FormattingEnabled = True
         Me.LeftList.ItemHeight = 15
         Me.LeftList.Location = New System.Drawing.Point(6, 11)
-        Me.LeftList.Name = "LeftList"
+        Me.LeftList.Name = "lbOsrmExpression"
         Me.LeftList.Size = New System.Drawing.Size(314, 304)
         Me.LeftList.TabIndex = 0
         '
@@ -169,7 +169,7 @@ Partial Class FormMeasure
         Me.RightListTab.Padding = New System.Windows.Forms.Padding(3)
         Me.RightListTab.Size = New System.Drawing.Size(326, 322)
         Me.RightListTab.TabIndex = 2
-        Me.RightListTab.Tag = "Link Split"
+        Me.RightListTab.Tag = "VALHALLA"
         Me.RightListTab.Text = "Link Split"
         Me.RightListTab.UseVisualStyleBackColor = True
         '
@@ -180,7 +180,7 @@ Partial Class FormMeasure
         Me.RightList.FormattingEnabled = True
         Me.RightList.ItemHeight = 15
         Me.RightList.Location = New System.Drawing.Point(6, 11)
-        Me.RightList.Name = "RightList"
+        Me.RightList.Name = "lbValhallaExpression"
         Me.RightList.Size = New System.Drawing.Size(314, 304)
         Me.RightList.TabIndex = 0
         '

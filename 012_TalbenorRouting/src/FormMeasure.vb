@@ -70,7 +70,7 @@ Public Class FormMeasure
 
         ' For the "Routing" tree, the overlay text must resolve to a list index. -1 means no
         ' match.
-        If strSelectedTopoExpression = "Routing" And RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text) = -1 Then
+        If strSelectedTopoExpression = "SIS" And RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text) = -1 Then
             m_Sis.ShowUI("Error", "You can only specify a restriction expression for the Routing tree.")
             Exit Sub
         End If
@@ -224,8 +224,8 @@ Public Class FormMeasure
     End Sub
 
     Private Sub TabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OptionTabs.SelectedIndexChanged
-        ' This compares with ExpressionTab's Tag, "Routing".
-        If OptionTabs.SelectedTab.Tag = "Routing" Then ExpressionTree.Focus()
+        ' This compares with ExpressionTab's Tag, "SIS".
+        If OptionTabs.SelectedTab.Tag = "SIS" Then ExpressionTree.Focus()
     End Sub
 
     Private Sub ComboBoxTopoCostExpr_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ExpressionCombo.SelectedIndexChanged

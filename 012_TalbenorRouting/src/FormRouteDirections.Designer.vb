@@ -83,7 +83,7 @@ Partial Class FormRouteDirections
     Me.DirectionsTab.Padding = New System.Windows.Forms.Padding(3)
     Me.DirectionsTab.Size = New System.Drawing.Size(326, 322)
     Me.DirectionsTab.TabIndex = 0
-    Me.DirectionsTab.Tag = "RouteMode"
+    Me.DirectionsTab.Tag = "SIS"
     Me.DirectionsTab.Text = "RouteMode"
     Me.DirectionsTab.UseVisualStyleBackColor = True
     '
@@ -143,7 +143,7 @@ Partial Class FormRouteDirections
     Me.OptionsTab.Padding = New System.Windows.Forms.Padding(3)
     Me.OptionsTab.Size = New System.Drawing.Size(326, 322)
     Me.OptionsTab.TabIndex = 1
-    Me.OptionsTab.Tag = "Items"
+    Me.OptionsTab.Tag = "OSRM"
     Me.OptionsTab.Text = "Items"
     Me.OptionsTab.UseVisualStyleBackColor = True
     '
@@ -155,7 +155,7 @@ Partial Class FormRouteDirections
     Me.OptionList.FormattingEnabled = True
     Me.OptionList.ItemHeight = 15
     Me.OptionList.Location = New System.Drawing.Point(6, 11)
-    Me.OptionList.Name = "OptionList"
+    Me.OptionList.Name = "lbOsrmExpression"
     Me.OptionList.Size = New System.Drawing.Size(314, 304)
     Me.OptionList.TabIndex = 0
     '
@@ -167,7 +167,7 @@ Partial Class FormRouteDirections
     Me.OverlaysTab.Padding = New System.Windows.Forms.Padding(3)
     Me.OverlaysTab.Size = New System.Drawing.Size(326, 322)
     Me.OverlaysTab.TabIndex = 2
-    Me.OverlaysTab.Tag = "StartPoint"
+    Me.OverlaysTab.Tag = "VALHALLA"
     Me.OverlaysTab.Text = "StartPoint"
     Me.OverlaysTab.UseVisualStyleBackColor = True
     '
@@ -178,7 +178,7 @@ Partial Class FormRouteDirections
     Me.OverlayList.FormattingEnabled = True
     Me.OverlayList.ItemHeight = 15
     Me.OverlayList.Location = New System.Drawing.Point(6, 11)
-    Me.OverlayList.Name = "OverlayList"
+    Me.OverlayList.Name = "lbValhallaExpression"
     Me.OverlayList.Size = New System.Drawing.Size(314, 304)
     Me.OverlayList.TabIndex = 0
     '

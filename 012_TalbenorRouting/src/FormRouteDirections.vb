@@ -42,8 +42,8 @@ Public Class FormRouteDirections
         Exit Sub
       End If
       ' In route mode a start point is required.
-      If strRouteValue = "RouteMode" And RoutingHelpers.FindListIndexByName(zw, OverlayNameBox.Text) = -1 Then
-        ' strRouteValue is compared with the same "RouteMode" text used as the DirectionsTab tag.
+      If strRouteValue = "SIS" And RoutingHelpers.FindListIndexByName(zw, OverlayNameBox.Text) = -1 Then
+        ' strRouteValue is compared with the same "SIS" text used as the DirectionsTab tag.
         zw.ShowUI(DesktopWindow.Error, "Start point not set!")
         Exit Sub
       End If
@@ -136,7 +136,7 @@ Public Class FormRouteDirections
 
   ' Sets the focus on the treeview of items
   Private Sub tabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainTabs.SelectedIndexChanged
-    If MainTabs.SelectedTab.Tag = "RouteMode" Then
+    If MainTabs.SelectedTab.Tag = "SIS" Then
       DirectionsTree.Focus()
     End If
   End Sub ' tabControl1_SelectedIndexChanged

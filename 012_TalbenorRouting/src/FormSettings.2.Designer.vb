@@ -194,7 +194,7 @@ Partial Class FormSettings
         Me.FirstTab.Padding = New System.Windows.Forms.Padding(3, 2, 3, 2)
         Me.FirstTab.Size = New System.Drawing.Size(503, 452)
         Me.FirstTab.TabIndex = 0
-        Me.FirstTab.Tag = "NetworksTab"
+        Me.FirstTab.Tag = "$ROUTING_UNIT_SETTING_GROUP_DURATION$"
         Me.FirstTab.Text = "Networks"
         Me.FirstTab.UseVisualStyleBackColor = True
         '
@@ -328,7 +328,7 @@ Partial Class FormSettings
         Me.SecondSlot.Padding = New System.Windows.Forms.Padding(3)
         Me.SecondSlot.Size = New System.Drawing.Size(503, 454)
         Me.SecondSlot.TabIndex = 2
-        Me.SecondSlot.Tag = "AttributeSelectTab"
+        Me.SecondSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_DISTANCE$"
         Me.SecondSlot.Text = "Attributes"
         Me.SecondSlot.UseVisualStyleBackColor = True
         '
@@ -465,7 +465,7 @@ Partial Class FormSettings
         Me.ThirdSlot.Name = "TabPageCosts"
         Me.ThirdSlot.Size = New System.Drawing.Size(503, 454)
         Me.ThirdSlot.TabIndex = 4
-        Me.ThirdSlot.Tag = "CostsTab"
+        Me.ThirdSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_ROAD$"
         Me.ThirdSlot.Text = "Costs"
         Me.ThirdSlot.UseVisualStyleBackColor = True
         '
@@ -717,7 +717,7 @@ Partial Class FormSettings
         Me.FourthSlot.Name = "TabPageIntersections"
         Me.FourthSlot.Size = New System.Drawing.Size(503, 454)
         Me.FourthSlot.TabIndex = 5
-        Me.FourthSlot.Tag = "IntersectionsTab"
+        Me.FourthSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_PROMOTION$"
         Me.FourthSlot.Text = "Add a starting or finishing location"
         Me.FourthSlot.UseVisualStyleBackColor = True
         '
@@ -843,7 +843,7 @@ Partial Class FormSettings
         Me.FifthSlot.Name = "TabPageNetworkIllustration"
         Me.FifthSlot.Size = New System.Drawing.Size(503, 452)
         Me.FifthSlot.TabIndex = 6
-        Me.FifthSlot.Tag = "NetworkIllustration"
+        Me.FifthSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_SPEED$"
         Me.FifthSlot.Text = "Attribute Settings"
         Me.FifthSlot.UseVisualStyleBackColor = True
         '
@@ -989,7 +989,7 @@ Partial Class FormSettings
         Me.SixthSlot.Name = "TabPageAddLocationsForRouting"
         Me.SixthSlot.Size = New System.Drawing.Size(503, 454)
         Me.SixthSlot.TabIndex = 7
-        Me.SixthSlot.Tag = "AddLocationsTab"
+        Me.SixthSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_ACCESS$"
         Me.SixthSlot.Text = "Manage Networks"
         Me.SixthSlot.UseVisualStyleBackColor = True
         '
@@ -1012,7 +1012,7 @@ Partial Class FormSettings
         Me.SeventhSlot.Name = "TabPageAttributeSettings"
         Me.SeventhSlot.Size = New System.Drawing.Size(503, 454)
         Me.SeventhSlot.TabIndex = 8
-        Me.SeventhSlot.Tag = "AttributeSettingsTab"
+        Me.SeventhSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_IMPEDANCE$"
         Me.SeventhSlot.Text = "Selected Networks..."
         Me.SeventhSlot.UseVisualStyleBackColor = True
         '
@@ -1187,5 +1187,98 @@ Partial Class FormSettings
         Me.ResumeLayout(False)
 
     End Sub
+
+    Friend WithEvents ControlSlot As System.Windows.Forms.SplitContainer
+    Friend WithEvents ItemList As System.Windows.Forms.ListBox
+    Friend WithEvents TabHost As System.Windows.Forms.TabControl
+    Friend WithEvents FirstTab As System.Windows.Forms.TabPage
+    Friend WithEvents ButtonSlot11 As System.Windows.Forms.Button
+    Friend WithEvents ButtonSlot2 As System.Windows.Forms.Button
+    Friend WithEvents LabelSlot2 As System.Windows.Forms.Label
+    Friend WithEvents TextSlot As System.Windows.Forms.TextBox
+    Friend WithEvents ButtonSlot As System.Windows.Forms.Button
+    Friend WithEvents LabelSlot As System.Windows.Forms.Label
+    Friend WithEvents CheckSlot As System.Windows.Forms.CheckBox
+    Friend WithEvents GridSlot As System.Windows.Forms.DataGridView
+    Friend WithEvents ComboColumnSlot As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents ComboColumnSlot2 As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents TextColumnSlot As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents comboBoxAttrName As System.Windows.Forms.ComboBox
+    Friend WithEvents SecondSlot As System.Windows.Forms.TabPage
+    Friend WithEvents checkBoxOsmDownloadMethod As System.Windows.Forms.CheckBox
+    Friend WithEvents buttonAccessAttr As System.Windows.Forms.Button
+    Friend WithEvents textBoxAccAttr As System.Windows.Forms.Label
+    Friend WithEvents textAttrName As System.Windows.Forms.TextBox
+    Friend WithEvents buttonTrafficWidthAttr As System.Windows.Forms.Button
+    Friend WithEvents labelQueryAttrSpec As System.Windows.Forms.Label
+    Friend WithEvents dataGridName As System.Windows.Forms.DataGridView
+    Friend WithEvents NameColumnName As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents AttrNameColumnName As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents FromLocationColumnName As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents comboBoxSearch As System.Windows.Forms.ComboBox
+    Friend WithEvents ButtonSlot3 As System.Windows.Forms.Button
+    Friend WithEvents ThirdSlot As System.Windows.Forms.TabPage
+    Friend WithEvents ButtonSlot13 As System.Windows.Forms.Button
+    Friend WithEvents LabelSlot10 As System.Windows.Forms.Label
+    Friend WithEvents TextSlot4 As System.Windows.Forms.TextBox
+    Friend WithEvents buttonLinestoCost As System.Windows.Forms.Button
+    Friend WithEvents comboBoxSpecialCostType As System.Windows.Forms.ComboBox
+    Friend WithEvents labelSpecialCosts As System.Windows.Forms.Label
+    Friend WithEvents TextSlot5 As System.Windows.Forms.TextBox
+    Friend WithEvents LabelSlot12 As System.Windows.Forms.Label
+    Friend WithEvents GroupSlot3 As System.Windows.Forms.GroupBox
+    Friend WithEvents GridSlot2 As System.Windows.Forms.DataGridView
+    Friend WithEvents ComboColumnSlot3 As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents TextColumnSlot2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents GroupSlot4 As System.Windows.Forms.GroupBox
+    Friend WithEvents RadioSlot As System.Windows.Forms.RadioButton
+    Friend WithEvents RadioSlot2 As System.Windows.Forms.RadioButton
+    Friend WithEvents comboBoxCostLinesAttribute As System.Windows.Forms.ComboBox
+    Friend WithEvents LabelSlot7 As System.Windows.Forms.Label
+    Friend WithEvents textBoxCostLines As System.Windows.Forms.TextBox
+    Friend WithEvents ButtonSlot12 As System.Windows.Forms.Button
+    Friend WithEvents LabelSlot8 As System.Windows.Forms.Label
+    Friend WithEvents LabelSlot9 As System.Windows.Forms.Label
+    Friend WithEvents ComboSlot4 As System.Windows.Forms.ComboBox
+    Friend WithEvents ButtonSlot4 As System.Windows.Forms.Button
+    Friend WithEvents FourthSlot As System.Windows.Forms.TabPage
+    Friend WithEvents groupBoxTollerance As System.Windows.Forms.GroupBox
+    Friend WithEvents LabelSlot3 As System.Windows.Forms.Label
+    Friend WithEvents LabelSlot4 As System.Windows.Forms.Label
+    Friend WithEvents ButtonSlot9 As System.Windows.Forms.Button
+    Friend WithEvents comboBoxDefaultNetwork As System.Windows.Forms.ComboBox
+    Friend WithEvents GroupBoxNetworks As System.Windows.Forms.GroupBox
+    Friend WithEvents LabelSlot5 As System.Windows.Forms.Label
+    Friend WithEvents LabelSlot6 As System.Windows.Forms.Label
+    Friend WithEvents TextSlot2 As System.Windows.Forms.TextBox
+    Friend WithEvents ButtonSlot10 As System.Windows.Forms.Button
+    Friend WithEvents ButtonSlot5 As System.Windows.Forms.Button
+    Friend WithEvents FifthSlot As System.Windows.Forms.TabPage
+    Friend WithEvents groupBoxRoadNetwork As System.Windows.Forms.GroupBox
+    Friend WithEvents buttonRoadngApply As System.Windows.Forms.Button
+    Friend WithEvents GroupSlot5 As System.Windows.Forms.GroupBox
+    Friend WithEvents ButtonSlot15 As System.Windows.Forms.Button
+    Friend WithEvents buttonBrowseOutputPath As System.Windows.Forms.Button
+    Friend WithEvents groupRadioButtonsAttributeSettings As System.Windows.Forms.GroupBox
+    Friend WithEvents RadioSlot3 As System.Windows.Forms.RadioButton
+    Friend WithEvents radioButtonRoads As System.Windows.Forms.RadioButton
+    Friend WithEvents groupBoxRouteType As System.Windows.Forms.GroupBox
+    Friend WithEvents radioButtonFastestRoute As System.Windows.Forms.RadioButton
+    Friend WithEvents radioButtonShortestRoute As System.Windows.Forms.RadioButton
+    Friend WithEvents ButtonSlot6 As System.Windows.Forms.Button
+    Friend WithEvents SixthSlot As System.Windows.Forms.TabPage
+    Friend WithEvents ButtonSlot7 As System.Windows.Forms.Button
+    Friend WithEvents SeventhSlot As System.Windows.Forms.TabPage
+    Friend WithEvents groupBoxAttributeRemove As System.Windows.Forms.GroupBox
+    Friend WithEvents buttonAttributeRemove As System.Windows.Forms.Button
+    Friend WithEvents buttonAttributeClear As System.Windows.Forms.Button
+    Friend WithEvents buttonAttributeSelect As System.Windows.Forms.Button
+    Friend WithEvents listBoxAttributes As System.Windows.Forms.ListBox
+    Friend WithEvents groupBoxCostsAttributeRemove As System.Windows.Forms.GroupBox
+    Friend WithEvents buttonCostAttrFromAppliedList As System.Windows.Forms.Button
+    Friend WithEvents buttonCostAttrFromList As System.Windows.Forms.Button
+    Friend WithEvents buttonCostAttrSelect As System.Windows.Forms.Button
+    Friend WithEvents listBoxCostAttributes As System.Windows.Forms.ListBox
+    Friend WithEvents ButtonSlot8 As System.Windows.Forms.Button
 
 End Class

@@ -9,14 +9,14 @@ Partial Public Class FormSettings
 
 #Region "Form Events"
 
-    Private Sub OnSaveClick(sender As Object, e As EventArgs)
+    Private Sub OnSaveClick(sender As Object, e As EventArgs) Handles ButtonSlot11.Click
         ' IsValidName shows its own message, so a failed check just ends here.
         If IsValidName(TextSlot) Then
             ' Save writes to the local file, so the file is created first when missing.
             If Not File.Exists(Loader.LocalRoutingNol) Then
                 Loader.SetUpLocalNol(_gisDesktop)
             End If
-            Dim expression As RoutingExpression = CType(EditExpressionCombo.SelectedItem, RoutingExpression)
+            Dim expression As RoutingExpression = CType(comboBoxAttrName.SelectedItem, RoutingExpression)
             If expression IsNot Nothing Then
                 expression.Expression = BuildExpressionFromGrid(GridSlot)
                 expression.ExpressionName = TextSlot.Text
@@ -25,10 +25,10 @@ Partial Public Class FormSettings
                 ' The profile records the saved expression's FullName so it can be selected
                 ' again.
                 _gisDesktop.SetProfileStr(ResourceStrings.fb(480920654), expression.FullName)
-                RefreshEditExpressions()
+                LoadExpressions()
                 Return
             End If
-            ' Reached only when no expression is picked in EditExpressionCombo.
+            ' Reached only when no expression is picked in comboBoxAttrName.
             _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922354))
         End If
     End Sub
@@ -53,17 +53,17 @@ Partial Public Class FormSettings
     ''' With a handler attached, the grid skips its default DataError dialog and the error is
     ''' ignored.
     ''' </summary>
-    Private Sub OnGridDataError(sender As Object, e As DataGridViewDataErrorEventArgs)
+    Private Sub OnGridDataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles GridSlot.DataError
     End Sub
 
-    Private Sub OnCloseClick(sender As Object, e As EventArgs)
+    Private Sub OnCloseClick(sender As Object, e As EventArgs) Handles ButtonSlot2.Click, ButtonSlot3.Click, ButtonSlot4.Click, ButtonSlot5.Click, ButtonSlot6.Click, ButtonSlot7.Click, ButtonSlot8.Click
         Close()
     End Sub
 
 #End Region
 
     Private Sub LoadExpressionNames()
-        RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, LocusCombo, False, String.Empty)
+        RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, comboBoxDefaultNetwork, False, String.Empty)
     End Sub
 
     Private Sub LoadSettings()
@@ -72,8 +72,8 @@ Partial Public Class FormSettings
         ' -1 means the stored overlay name was not found, and the name box and field list are
         ' then left as they were.
         If _selectedIndex > -1 Then
-            OverlayNameText.Text = overlayName
-            RoutingHelpers.SelectSchemaField(_gisDesktop, FieldCombo, _selectedIndex, _gisDesktop.GetProfileStr(ResourceStrings.fb(480922220), String.Empty))
+            textBoxCostLines.Text = overlayName
+            RoutingHelpers.SelectSchemaField(_gisDesktop, comboBoxCostLinesAttribute, _selectedIndex, _gisDesktop.GetProfileStr(ResourceStrings.fb(480922220), String.Empty))
         End If
         ' The default equals the compared value, so a missing profile entry selects
         ' RadioSlot2.
@@ -83,13 +83,13 @@ Partial Public Class FormSettings
             RadioSlot.Checked = True
         End If
         TextSlot5.Text = _gisDesktop.GetProfileStr(ResourceStrings.fb(480922607), String.Empty)
-        ' The stored text must be an integer that is a valid OptionCombo index; otherwise
+        ' The stored text must be an integer that is a valid comboBoxSpecialCostType index; otherwise
         ' Convert.ToInt32 or SelectedIndex throws.
-        OptionCombo.SelectedIndex = Convert.ToInt32(_gisDesktop.GetProfileStr(ResourceStrings.fb(480922411), ResourceStrings.fb(480912789)))
-        LoadSavedExpressions()
+        comboBoxSpecialCostType.SelectedIndex = Convert.ToInt32(_gisDesktop.GetProfileStr(ResourceStrings.fb(480922411), ResourceStrings.fb(480912789)))
+        LoadMatrixSettings()
     End Sub
 
-    Private Sub OnExportClick(sender As Object, e As EventArgs)
+    Private Sub OnExportClick(sender As Object, e As EventArgs) Handles ButtonSlot10.Click
         If TextSlot2.Text = String.Empty Then
             _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922474))
             Return
@@ -114,7 +114,7 @@ Partial Public Class FormSettings
                 _gisDesktop.NolSave(nolIndex)
                 _gisDesktop.SetStr(2, 0, ResourceStrings.fb(480922769), previousNol)
                 ' Refilling the combo makes the new entry available to import straight away.
-                RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, LocusCombo, False, String.Empty)
+                RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, comboBoxDefaultNetwork, False, String.Empty)
                 _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922852))
             Catch ex As Exception
                 _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922674))
@@ -128,8 +128,8 @@ Partial Public Class FormSettings
         _gisDesktop.SetInt(4, 0, ResourceStrings.fb(480912979), previousOverlay)
     End Sub
 
-    Private Sub OnImportClick(sender As Object, e As EventArgs)
-        Dim locusName As String = CStr(LocusCombo.SelectedItem)
+    Private Sub OnImportClick(sender As Object, e As EventArgs) Handles ButtonSlot9.Click
+        Dim locusName As String = CStr(comboBoxDefaultNetwork.SelectedItem)
         ' CStr of no selection gives Nothing, and Nothing = String.Empty is True in Visual
         ' Basic, so an empty combo also shows this message.
         If locusName = String.Empty Then
@@ -160,8 +160,8 @@ Partial Public Class FormSettings
         Return valid
     End Function
 
-    Private Sub OnViewExpressionClick(sender As Object, e As EventArgs)
-        If EditExpressionCombo.SelectedIndex = -1 Then
+    Private Sub OnViewExpressionClick(sender As Object, e As EventArgs) Handles ButtonSlot.Click
+        If comboBoxAttrName.SelectedIndex = -1 Then
             _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922978))
             Return
         End If
@@ -173,22 +173,22 @@ Partial Public Class FormSettings
         End If
     End Sub
 
-    Private Sub OnEditPrefixClick(sender As Object, e As EventArgs)
+    Private Sub OnEditPrefixClick(sender As Object, e As EventArgs) Handles ButtonSlot12.Click
         Dim overlayName As String = String.Empty
         ' The stored field name is reapplied to the schema of the newly picked overlay.
-        If RoutingHelpers.TryGetPickedOverlay(_gisDesktop, ResourceStrings.fb(480908443), OverlayNameText.Text, 0, _selectedIndex, overlayName) Then
-            OverlayNameText.Text = overlayName
+        If RoutingHelpers.TryGetPickedOverlay(_gisDesktop, ResourceStrings.fb(480908443), textBoxCostLines.Text, 0, _selectedIndex, overlayName) Then
+            textBoxCostLines.Text = overlayName
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480922165), overlayName)
-            RoutingHelpers.SelectSchemaField(_gisDesktop, FieldCombo, _selectedIndex, _gisDesktop.GetProfileStr(ResourceStrings.fb(480922220), String.Empty))
+            RoutingHelpers.SelectSchemaField(_gisDesktop, comboBoxCostLinesAttribute, _selectedIndex, _gisDesktop.GetProfileStr(ResourceStrings.fb(480922220), String.Empty))
         End If
     End Sub
 
-    Private Sub OnSelectedItemChanged(sender As Object, e As EventArgs)
-        If FieldCombo.SelectedIndex = -1 Then
+    Private Sub OnSelectedItemChanged(sender As Object, e As EventArgs) Handles comboBoxCostLinesAttribute.SelectedIndexChanged
+        If comboBoxCostLinesAttribute.SelectedIndex = -1 Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480922220), String.Empty)
             Return
         End If
-        _gisDesktop.SetProfileStr(ResourceStrings.fb(480922220), CStr(FieldCombo.SelectedItem))
+        _gisDesktop.SetProfileStr(ResourceStrings.fb(480922220), CStr(comboBoxCostLinesAttribute.SelectedItem))
         RebuildColumnItems()
     End Sub
 
@@ -196,7 +196,7 @@ Partial Public Class FormSettings
     ''' RadioSlot2 is the simple mode, with the grid and its group disabled. The other mode
     ''' re-enables them and reloads the column items.
     ''' </summary>
-    Private Sub OnModeChecked(sender As Object, e As EventArgs)
+    Private Sub OnModeChecked(sender As Object, e As EventArgs) Handles RadioSlot.CheckedChanged, RadioSlot2.CheckedChanged
         If RadioSlot2.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480922540), ResourceStrings.fb(480935395))
             GroupSlot3.Enabled = False
@@ -215,17 +215,17 @@ Partial Public Class FormSettings
         Dim matches As MatchCollection
         ' Runs only with a found overlay, a picked field and the grid mode selected; otherwise
         ' the column items stay unchanged.
-        If Not (_selectedIndex = -1) And Not (FieldCombo.SelectedIndex = -1) And RadioSlot.Checked Then
-            result = _gisDesktop.Execute(String.Format(ResourceStrings.fb(480923300), FieldCombo.SelectedItem.ToString(), OverlayNameText.Text))
+        If Not (_selectedIndex = -1) And Not (comboBoxCostLinesAttribute.SelectedIndex = -1) And RadioSlot.Checked Then
+            result = _gisDesktop.Execute(String.Format(ResourceStrings.fb(480923300), comboBoxCostLinesAttribute.SelectedItem.ToString(), textBoxCostLines.Text))
             ' An empty result keeps the previous items in the list.
             If Not String.IsNullOrWhiteSpace(result) Then
-                GridSlot2.Columns(0).HeaderText = FieldCombo.SelectedItem.ToString()
+                GridSlot2.Columns(0).HeaderText = comboBoxCostLinesAttribute.SelectedItem.ToString()
                 ' Column 0 is renamed to the field name first, so the lookup by that name on
                 ' the next line finds it.
-                GridSlot2.Columns(0).Name = FieldCombo.SelectedItem.ToString()
-                column = CType(GridSlot2.Columns(FieldCombo.SelectedItem.ToString()), DataGridViewComboBoxColumn)
+                GridSlot2.Columns(0).Name = comboBoxCostLinesAttribute.SelectedItem.ToString()
+                column = CType(GridSlot2.Columns(comboBoxCostLinesAttribute.SelectedItem.ToString()), DataGridViewComboBoxColumn)
                 column.Items.Clear()
-                matches = Regex.Matches(result, String.Format(ResourceStrings.fb(480923365), FieldCombo.SelectedItem.ToString()))
+                matches = Regex.Matches(result, String.Format(ResourceStrings.fb(480923365), comboBoxCostLinesAttribute.SelectedItem.ToString()))
                 For Each found As Match In matches
                     column.Items.Add(found.Groups(ResourceStrings.fb(480923329)).Value)
                 Next
@@ -233,10 +233,10 @@ Partial Public Class FormSettings
         End If
     End Sub
 
-    Private Sub OnEditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs)
+    Private Sub OnEditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles GridSlot2.EditingControlShowing
     End Sub
 
-    Private Sub OnCellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs)
+    Private Sub OnCellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs) Handles GridSlot2.CellValidating
         If e.ColumnIndex = 0 Then
             Dim column As DataGridViewComboBoxColumn = CType(GridSlot2.Columns(0), DataGridViewComboBoxColumn)
             ' A combo cell's value has to be one of its column's Items. A typed value not yet
@@ -251,10 +251,10 @@ Partial Public Class FormSettings
         End If
     End Sub
 
-    Private Sub OnGridDataErrorHandled(sender As Object, e As DataGridViewDataErrorEventArgs)
+    Private Sub OnGridDataErrorHandled(sender As Object, e As DataGridViewDataErrorEventArgs) Handles GridSlot2.DataError
     End Sub
 
-    Private Sub OnAddExpressionClick(sender As Object, e As EventArgs)
+    Private Sub OnAddExpressionClick(sender As Object, e As EventArgs) Handles ButtonSlot13.Click
         If IsValidName(TextSlot4) Then
             If Not File.Exists(Loader.LocalRoutingNol) Then
                 Loader.SetUpLocalNol(_gisDesktop)
@@ -270,7 +270,7 @@ Partial Public Class FormSettings
                 ' Same profile key that OnSavedExpressionSelected writes, so the new
                 ' expression is the one remembered as selected.
                 _gisDesktop.SetProfileStr(ResourceStrings.fb(480921071), expression.FullName)
-                LoadSavedExpressions()
+                LoadMatrixSettings()
             End If
         End If
     End Sub
@@ -303,7 +303,7 @@ Partial Public Class FormSettings
                 Return result
             End If
         End If
-        fieldName = RoutingHelpers.GetSchemaFieldValue(_gisDesktop, _selectedIndex, CStr(FieldCombo.SelectedItem))
+        fieldName = RoutingHelpers.GetSchemaFieldValue(_gisDesktop, _selectedIndex, CStr(comboBoxCostLinesAttribute.SelectedItem))
         If fieldName = String.Empty Then
             _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480923151))
             Return result
@@ -316,7 +316,7 @@ Partial Public Class FormSettings
             Else
                 builder.AppendFormat(ResourceStrings.fb(480923568), fieldName, limit)
             End If
-            If OptionCombo.SelectedIndex = 1 Then
+            If comboBoxSpecialCostType.SelectedIndex = 1 Then
                 builder.Append(ResourceStrings.fb(480923546))
             Else
                 builder.Append(ResourceStrings.fb(480923634))
@@ -335,7 +335,7 @@ Partial Public Class FormSettings
                 builder.AppendFormat(ResourceStrings.fb(480923406), ResourceStrings.fb(480916221), ResourceStrings.fb(480908307), limit)
             End If
             builder.AppendFormat(ResourceStrings.fb(480923494), ResourceStrings.fb(480916221), ResourceStrings.fb(480908307))
-            If OptionCombo.SelectedIndex = 1 Then
+            If comboBoxSpecialCostType.SelectedIndex = 1 Then
                 builder.Append(ResourceStrings.fb(480923546))
             Else
                 builder.Append(ResourceStrings.fb(480923634))
@@ -345,7 +345,21 @@ Partial Public Class FormSettings
         Return result
     End Function
 
-    Private Sub OnViewBuiltExpressionClick(sender As Object, e As EventArgs)
+    ''' <summary>
+    ''' The grid's rows as the terms that LoadIntoDataGrid reads back: one "(attribute value') 'cost')"
+    ''' term per row holding both a value and a cost, under column 0's name.
+    ''' </summary>
+    Private Function BuildExpressionFromGrid(grid As DataGridView) As String
+        Dim terms As New List(Of String)
+        For Each row As DataGridViewRow In grid.Rows
+            If Not row.IsNewRow AndAlso Not IsNothing(row.Cells(0).Value) AndAlso Not IsNothing(row.Cells(2).Value) Then
+                terms.Add(String.Format("({0} {1}') '{2}')", grid.Columns(0).Name, row.Cells(0).Value, row.Cells(2).Value))
+            End If
+        Next
+        Return String.Join(" ", terms)
+    End Function
+
+    Private Sub OnViewBuiltExpressionClick(sender As Object, e As EventArgs) Handles buttonLinestoCost.Click
         Dim expressionText As String = BuildExpression()
         If expressionText <> String.Empty Then
             Dim dialog As New FormExpression(expressionText) With {.StartPosition = FormStartPosition.CenterParent, .TopMost = True}
@@ -353,7 +367,7 @@ Partial Public Class FormSettings
         End If
     End Sub
 
-    Private Sub OnSavedExpressionSelected(sender As Object, e As EventArgs)
+    Private Sub OnSavedExpressionSelected(sender As Object, e As EventArgs) Handles ComboSlot4.SelectedIndexChanged
         ' FillGridFromExpression only adds rows, so the grid is cleared first to avoid
         ' appending to the previous expression's rows.
         GridSlot2.Rows.Clear()
@@ -379,7 +393,7 @@ Partial Public Class FormSettings
             ' six-character match looks up its first five. Length is at least one here because
             ' the empty case was handled above. No match gives -1 and clears the field
             ' selection.
-            FieldCombo.SelectedIndex = FieldCombo.FindStringExact(leadingValue.Substring(0, leadingValue.Length - 1))
+            comboBoxCostLinesAttribute.SelectedIndex = comboBoxCostLinesAttribute.FindStringExact(leadingValue.Substring(0, leadingValue.Length - 1))
             If Regex.IsMatch(expression.Expression, ResourceStrings.fb(480923508), RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
                 RadioSlot.Checked = True
                 ' An empty result leaves TextSlot5 blank, which BuildExpression reads back as
@@ -391,11 +405,11 @@ Partial Public Class FormSettings
                 TextSlot5.Text = ExtractValue(expression.Expression, True)
             End If
             ' Index 1 mirrors BuildExpression, which appends a different ending when
-            ' OptionCombo index is 1.
+            ' comboBoxSpecialCostType index is 1.
             If Regex.IsMatch(expression.Expression, ResourceStrings.fb(480923464), RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
-                OptionCombo.SelectedIndex = 1
+                comboBoxSpecialCostType.SelectedIndex = 1
             Else
-                OptionCombo.SelectedIndex = 0
+                comboBoxSpecialCostType.SelectedIndex = 0
             End If
             loaded = True
         End If
@@ -448,7 +462,7 @@ Partial Public Class FormSettings
         Return filled
     End Function
 
-    Private Sub OnBrowsePrefixClick(sender As Object, e As EventArgs)
+    Private Sub OnBrowsePrefixClick(sender As Object, e As EventArgs) Handles buttonBrowseOutputPath.Click
         ' Any exception is swallowed. Since ShowUI runs first, a failure leaves the profile
         ' and DefaultProfileName unchanged.
         Try
@@ -459,7 +473,7 @@ Partial Public Class FormSettings
         End Try
     End Sub
 
-    Private Sub OnResetPrefixClick(sender As Object, e As EventArgs)
+    Private Sub OnResetPrefixClick(sender As Object, e As EventArgs) Handles ButtonSlot15.Click
         ' Uses the same profile key as the browse button.
         _gisDesktop.SetProfileStr(ResourceStrings.fb(480923753), ResourceStrings.fb(480923723))
         RoutingHelpers.DefaultProfileName = ResourceStrings.fb(480923723)
@@ -468,35 +482,35 @@ Partial Public Class FormSettings
     Private Sub LoadUnitOptions()
         ' 1 selects the format radio; every other value selects the default.
         If RoutingHelpers.TimeFormatMode = 1 Then
-            TimeFormatRadio.Checked = True
+            radioButtonShortestRoute.Checked = True
         Else
-            TimeDefaultRadio.Checked = True
+            radioButtonFastestRoute.Checked = True
         End If
-        ' 0 selects RadioSlot3; every other value selects DistanceUnitRadio.
+        ' 0 selects RadioSlot3; every other value selects radioButtonRoads.
         If RoutingHelpers.DistanceUnitMode = 0 Then
             RadioSlot3.Checked = True
             Return
         End If
-        DistanceUnitRadio.Checked = True
+        radioButtonRoads.Checked = True
     End Sub
 
     ''' <summary>
     ''' Writes "1" or "0"; when neither radio is checked nothing is written.
     ''' </summary>
-    Private Sub OnUnitChanged(sender As Object, e As EventArgs)
-        If TimeFormatRadio.Checked Then
+    Private Sub OnUnitChanged(sender As Object, e As EventArgs) Handles radioButtonShortestRoute.CheckedChanged, radioButtonFastestRoute.CheckedChanged
+        If radioButtonShortestRoute.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480924068), (1).ToString())
             RoutingHelpers.TimeFormatMode = 1
             Return
         End If
-        If TimeDefaultRadio.Checked Then
+        If radioButtonFastestRoute.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480924068), (0).ToString())
             RoutingHelpers.TimeFormatMode = 0
         End If
     End Sub
 
-    Private Sub OnPrecisionChanged(sender As Object, e As EventArgs)
-        If DistanceUnitRadio.Checked Then
+    Private Sub OnPrecisionChanged(sender As Object, e As EventArgs) Handles radioButtonRoads.CheckedChanged, RadioSlot3.CheckedChanged
+        If radioButtonRoads.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480906682), (1).ToString())
             RoutingHelpers.DistanceUnitMode = 1
             Return
@@ -509,75 +523,75 @@ Partial Public Class FormSettings
 
     Private Sub LoadExpressionList()
         _expressionStore = New RoutingExpressions(_gisDesktop)
-        ExpressionSelector.Items.Clear()
+        comboBoxSearch.Items.Clear()
         Dim selectedName As String = _gisDesktop.GetProfileStr(ResourceStrings.fb(480924036), String.Empty)
         Dim selected As Integer = -1
         ' Only expressions with this NodeName are listed. If the stored name matches none,
         ' nothing is selected.
         For Each expression As RoutingExpression In _expressionStore.Expressions
             If expression.NodeName = ResourceStrings.fb(480924157) Then
-                ExpressionSelector.Items.Add(expression)
+                comboBoxSearch.Items.Add(expression)
                 ' When several entries share a FullName, the last one listed is selected.
                 If selectedName = expression.FullName Then
-                    selected = ExpressionSelector.Items.Count - 1
+                    selected = comboBoxSearch.Items.Count - 1
                 End If
             End If
         Next
         If selected <> -1 Then
-            ExpressionSelector.SelectedIndex = selected
+            comboBoxSearch.SelectedIndex = selected
         End If
     End Sub
 
-    Private Sub OnExpressionChanged(sender As Object, e As EventArgs)
-        ExpressionGrid.Rows.Clear()
+    Private Sub OnExpressionChanged(sender As Object, e As EventArgs) Handles comboBoxSearch.SelectedIndexChanged
+        dataGridName.Rows.Clear()
         LabelSlot.Visible = False
-        If ExpressionSelector.SelectedIndex <> -1 Then
-            Dim expression As RoutingExpression = CType(ExpressionSelector.SelectedItem, RoutingExpression)
-            ExpressionNameText.Text = expression.ExpressionName
+        If comboBoxSearch.SelectedIndex <> -1 Then
+            Dim expression As RoutingExpression = CType(comboBoxSearch.SelectedItem, RoutingExpression)
+            textAttrName.Text = expression.ExpressionName
             _initialized = True
-            ExpressionGrid.Columns(0).Name = ResourceStrings.fb(480920835)
-            ExpressionGrid.Columns(1).Name = ResourceStrings.fb(480920846)
+            dataGridName.Columns(0).Name = ResourceStrings.fb(480920835)
+            dataGridName.Columns(1).Name = ResourceStrings.fb(480920846)
             ' The checks run in this order and the first match wins, so an expression
             ' containing several of these markers gets the earlier layout.
             If expression.Expression.Contains(ResourceStrings.fb(480920853)) Then
-                ExpressionGrid.Columns(0).HeaderText = ResourceStrings.fb(480920947)
-                Dim firstColumn As DataGridViewComboBoxColumn = CType(ExpressionGrid.Columns(0), DataGridViewComboBoxColumn)
+                dataGridName.Columns(0).HeaderText = ResourceStrings.fb(480920947)
+                Dim firstColumn As DataGridViewComboBoxColumn = CType(dataGridName.Columns(0), DataGridViewComboBoxColumn)
                 firstColumn.Items.Clear()
                 firstColumn.Items.AddRange(New Object() {ResourceStrings.fb(480920904), ResourceStrings.fb(480920923), ResourceStrings.fb(480921252), ResourceStrings.fb(480921265), ResourceStrings.fb(480921229), ResourceStrings.fb(480921312), ResourceStrings.fb(480921333), ResourceStrings.fb(480921287)})
-                ExpressionGrid.Columns(0).Name = ResourceStrings.fb(480920947)
-                ExpressionGrid.Columns(1).Name = ResourceStrings.fb(480921298)
-                OptionCheck.Visible = True
-                OptionCheck.Checked = expression.Expression.Contains(ResourceStrings.fb(480921122))
+                dataGridName.Columns(0).Name = ResourceStrings.fb(480920947)
+                dataGridName.Columns(1).Name = ResourceStrings.fb(480921298)
+                checkBoxOsmDownloadMethod.Visible = True
+                checkBoxOsmDownloadMethod.Checked = expression.Expression.Contains(ResourceStrings.fb(480921122))
             ElseIf expression.Expression.Contains(ResourceStrings.fb(480924122)) Then
-                ExpressionGrid.Columns(0).HeaderText = ResourceStrings.fb(480923950)
-                Dim firstColumn As DataGridViewComboBoxColumn = CType(ExpressionGrid.Columns(0), DataGridViewComboBoxColumn)
+                dataGridName.Columns(0).HeaderText = ResourceStrings.fb(480923950)
+                Dim firstColumn As DataGridViewComboBoxColumn = CType(dataGridName.Columns(0), DataGridViewComboBoxColumn)
                 firstColumn.Items.Clear()
                 firstColumn.Items.AddRange(New Object() {ResourceStrings.fb(480920904), ResourceStrings.fb(480920923), ResourceStrings.fb(480921252), ResourceStrings.fb(480921156), ResourceStrings.fb(480921173), ResourceStrings.fb(480921514), ResourceStrings.fb(480921474), ResourceStrings.fb(480921569), ResourceStrings.fb(480921287)})
-                ExpressionGrid.Columns(0).Name = ResourceStrings.fb(480923950)
-                ExpressionGrid.Columns(1).Name = ResourceStrings.fb(480921298)
-                OptionCheck.Visible = True
-                OptionCheck.Checked = expression.Expression.Contains(ResourceStrings.fb(480921122))
+                dataGridName.Columns(0).Name = ResourceStrings.fb(480923950)
+                dataGridName.Columns(1).Name = ResourceStrings.fb(480921298)
+                checkBoxOsmDownloadMethod.Visible = True
+                checkBoxOsmDownloadMethod.Checked = expression.Expression.Contains(ResourceStrings.fb(480921122))
             ElseIf expression.Expression.Contains(ResourceStrings.fb(480921122)) Then
-                ExpressionGrid.Columns(0).HeaderText = ResourceStrings.fb(480921298)
-                Dim firstColumn As DataGridViewComboBoxColumn = CType(ExpressionGrid.Columns(0), DataGridViewComboBoxColumn)
+                dataGridName.Columns(0).HeaderText = ResourceStrings.fb(480921298)
+                Dim firstColumn As DataGridViewComboBoxColumn = CType(dataGridName.Columns(0), DataGridViewComboBoxColumn)
                 firstColumn.Items.Clear()
                 firstColumn.Items.AddRange(New Object() {ResourceStrings.fb(480921380), ResourceStrings.fb(480921407), ResourceStrings.fb(480921364), ResourceStrings.fb(480921445), ResourceStrings.fb(480921829), ResourceStrings.fb(480921849), ResourceStrings.fb(480923965), ResourceStrings.fb(480921287)})
-                ExpressionGrid.Columns(0).Name = ResourceStrings.fb(480921298)
-                ExpressionGrid.Columns(1).Name = ResourceStrings.fb(480920846)
-                OptionCheck.Visible = False
-                OptionCheck.Checked = False
+                dataGridName.Columns(0).Name = ResourceStrings.fb(480921298)
+                dataGridName.Columns(1).Name = ResourceStrings.fb(480920846)
+                checkBoxOsmDownloadMethod.Visible = False
+                checkBoxOsmDownloadMethod.Checked = False
             Else
-                OptionCheck.Visible = False
+                checkBoxOsmDownloadMethod.Visible = False
             End If
             ' Column 1 gets the same header and value list whichever branch ran above.
-            ExpressionGrid.Columns(1).HeaderText = ResourceStrings.fb(480921298)
-            ' Both lists are refilled before FillEditorGrid runs, since a combo cell's value
+            dataGridName.Columns(1).HeaderText = ResourceStrings.fb(480921298)
+            ' Both lists are refilled before LoadIntoDataGrid runs, since a combo cell's value
             ' has to be among its column's Items.
-            Dim valueColumn As DataGridViewComboBoxColumn = CType(ExpressionGrid.Columns(1), DataGridViewComboBoxColumn)
+            Dim valueColumn As DataGridViewComboBoxColumn = CType(dataGridName.Columns(1), DataGridViewComboBoxColumn)
             valueColumn.Items.Clear()
             valueColumn.Items.AddRange(New Object() {ResourceStrings.fb(480921380), ResourceStrings.fb(480921407), ResourceStrings.fb(480921364), ResourceStrings.fb(480921445), ResourceStrings.fb(480921829), ResourceStrings.fb(480921849), ResourceStrings.fb(480923965)})
-            ShowExpressionName(ExpressionSourceLabel, expression)
-            FillEditorGrid(ExpressionGrid, expression.Expression)
+            ShowExpressionName(labelQueryAttrSpec, expression)
+            LoadIntoDataGrid(dataGridName, expression.Expression)
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480924036), expression.FullName)
             ' This only warns; the expression stays loaded and remembered.
             If Not expression.Expression.Contains(ResourceStrings.fb(480906318)) Then

@@ -37,7 +37,7 @@ Partial Public Class FormSettings
 
         ' The saved index may point past the tabs that exist now. Any value at or beyond TabCount
         ' falls back to the first group.
-        Dim nTabIndex As Integer = Convert.ToInt32(_gisDesktop.GetProfileStr("r_FRMSETTING", "Tabindex"))
+        Dim nTabIndex As Integer = Convert.ToInt32(_gisDesktop.GetProfileStr("r_FRMSETTING", "0"))
         If nTabIndex >= _tabControlSecond.TabCount Then
             nTabIndex = 0
         End If
@@ -48,7 +48,7 @@ Partial Public Class FormSettings
         Call LoadSettings()
         Call LoadExpressionNames()
         Call LoadUnitOptions()
-        Call LoadRemainingSettings()
+        Call LoadMatrixSettings()
 
     End Sub
     ''' <summary>
@@ -65,7 +65,7 @@ Partial Public Class FormSettings
     ''' Clearing the Selected flag stops DrawBackground from painting the system highlight. The
     ''' selected item gets a light gray back with black text and a focus rectangle instead.
     ''' </summary>
-    Private Sub OnItemListDrawItem(sender As Object, e As DrawItemEventArgs)
+    Private Sub OnItemListDrawItem(sender As Object, e As DrawItemEventArgs) Handles ItemList.DrawItem
         If (e.State And DrawItemState.Selected) <> 0 Then
             e = New DrawItemEventArgs(e.Graphics, e.Font, e.Bounds, e.Index, e.State Xor DrawItemState.Selected, e.ForeColor, Color.LightGray)
             e.DrawBackground()
@@ -79,7 +79,7 @@ Partial Public Class FormSettings
     ''' <summary>
     ''' With no selection the current tab is left as it is.
     ''' </summary>
-    Private Sub OnItemListSelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub OnItemListSelectedIndexChanged(sender As Object, e As EventArgs) Handles ItemList.SelectedIndexChanged
         If ItemList.SelectedIndex = -1 Then
             Return
         End If
@@ -137,22 +137,22 @@ Partial Public Class FormSettings
 
         _expressionStore = New RoutingExpressions(_gisDesktop)
 
-        cmbLinkExpressions.Items.Clear()
+        comboBoxAttrName.Items.Clear()
         Dim strName As String = _gisDesktop.GetProfileStr("r_EXPNAME", String.Empty)
         Dim ncomboindex As Integer = -1
         For Each prmExpression As RoutingExpression In _expressionStore.Expressions
             If prmExpression.NodeName = "RoutingUnitSettingLink" Then
-                cmbLinkExpressions.Items.Add(prmExpression)
+                comboBoxAttrName.Items.Add(prmExpression)
 
                 If strName = prmExpression.FullName Then
-                    ncomboindex = cmbLinkExpressions.Items.Count - 1
+                    ncomboindex = comboBoxAttrName.Items.Count - 1
                 End If
 
             End If
 
         Next prmExpression
         If ncomboindex <> -1 Then
-            cmbLinkExpressions.SelectedIndex = ncomboindex
+            comboBoxAttrName.SelectedIndex = ncomboindex
         End If
 
     End Sub
@@ -185,16 +185,16 @@ Partial Public Class FormSettings
 
     End Sub
 
-    Private Sub OnLinkExpressionChanged(sender As Object, e As EventArgs)
+    Private Sub OnLinkExpressionChanged(sender As Object, e As EventArgs) Handles comboBoxAttrName.SelectedIndexChanged
 
         ' Rows are cleared even when nothing is selected, so an empty selection leaves an empty
         ' grid and a hidden label.
         GridSlot.Rows.Clear()
         LabelSlot.Visible = False
 
-        If cmbLinkExpressions.SelectedIndex <> -1 Then
+        If comboBoxAttrName.SelectedIndex <> -1 Then
 
-            Dim prmExpression As RoutingExpression = DirectCast(cmbLinkExpressions.SelectedItem, RoutingExpression)
+            Dim prmExpression As RoutingExpression = DirectCast(comboBoxAttrName.SelectedItem, RoutingExpression)
 
             TextSlot.Text = prmExpression.ExpressionName
             _initialized = True
@@ -269,7 +269,7 @@ Partial Public Class FormSettings
 
     End Sub
 
-    Private Sub OnCheckSlotCheckedChanged(sender As Object, e As EventArgs)
+    Private Sub OnCheckSlotCheckedChanged(sender As Object, e As EventArgs) Handles CheckSlot.CheckedChanged
         ' Column 1 stays hidden while the checkbox is hidden, even if it is still checked.
         GridSlot.Columns(1).Visible = CheckSlot.Checked And CheckSlot.Visible
     End Sub

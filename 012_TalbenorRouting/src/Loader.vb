@@ -20,6 +20,10 @@ Public Class Loader
     ''' </summary>
     Private Shared s_RouteCostMessage As String = String.Empty
     Private Shared s_showDirections As Boolean = False
+    ''' <summary>Profile keys of the route directions dialog.</summary>
+    Public Const ProfileSelectedRoutingMode As String = "RoutingTools::Directions::Engine$"
+    Public Const ProfileLastRouteExpression As String = "RoutingTools::Directions::Expression$"
+    Public Const ProfileStartPoint As String = "RoutingTools::Directions::StartOverlay$"
 
     ''' <summary>
     ''' Get or set the Route Cost message

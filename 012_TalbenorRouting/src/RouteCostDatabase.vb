@@ -64,7 +64,8 @@ Public Class RouteCostDatabase
 
         Dim RecordsAffected As Integer
 
-        Dim FileName As String = String.Format("{0}\Temp\{1}.sqlite", Loader.AppDataLocalFolder, DbName)
+        Dim FileName As String = Path.Combine(Loader.AppDataLocalFolder, "Temp", DbName & ".sqlite")
+        Directory.CreateDirectory(Path.GetDirectoryName(FileName))
 
         ' Delete the existing database file if it exists.
         Try
@@ -687,6 +688,8 @@ IsClose:
 
 #Region "Loadinterop"
     Public Shared Sub LoadInterop()
+        ' System.Data.SQLite loads its own native library where it is not Windows.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return
         Try
             Dim LibraryPath As String = RoutingHelpers.GetAssemblyPathPart(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
