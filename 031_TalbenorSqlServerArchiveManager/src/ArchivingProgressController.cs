@@ -1,3 +1,4 @@
+using System;
 using System.Linq;
 using System.Threading.Tasks;
 
@@ -52,8 +53,18 @@ namespace Talbenor.SqlServerArchiveManager
             SetStatus(ProgressStatus.ProgressInProgress);
 
             //Archiving will take a while for each table, so create a task to do the work and free up the UI thread
+            // A failure on this thread does not reach BeginProgress's catch, so it is recorded and
+            // reported here for FinishProgress.
             Task task = new Task(() => { 
-                SyncTables();
+                try
+                {
+                    SyncTables();
+                }
+                catch (Exception e)
+                {
+                    _progressFailure = true;
+                    this.HandleMessage(this, e.Message);
+                }
                 FinishProgress();
             });
             task.Start();

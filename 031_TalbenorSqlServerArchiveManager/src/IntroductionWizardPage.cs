@@ -11,7 +11,7 @@ namespace Talbenor.SqlServerArchiveManager
     public class IntroductionWizardPage : GisLinkWizardPage
     {
         private Label m_InfoLabel;
-        public IntroductionWizardPage(string title, string introText): base(title)
+        public IntroductionWizardPage(string title, string introText): base(title, false)
         {
             // Do not allow going back
             AllowBack = false;

@@ -126,7 +126,13 @@ namespace AeroWizard
             buttons.Controls.AddRange(new Control[] { _cancel, _next, _back });
             var footer = new Panel { Dock = DockStyle.Bottom, Height = 44 };
             footer.Controls.AddRange(new Control[] { buttons, _help });
-            Controls.AddRange(new Control[] { _body, header, footer });
+            // The body sits in two frames, so a page's fifth ancestor is the form that holds the
+            // wizard (page, body, frames, wizard, form), where 031's introduction page reads its width.
+            var inner = new Panel { Dock = DockStyle.Fill };
+            inner.Controls.Add(_body);
+            var frame = new Panel { Dock = DockStyle.Fill };
+            frame.Controls.Add(inner);
+            Controls.AddRange(new Control[] { frame, header, footer });
             _back.Click += (s, e) => PreviousPage();
             _next.Click += (s, e) => NextPage();
             _cancel.Click += (s, e) => Cancel();

@@ -118,6 +118,8 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
             // are tested too.
             Talbenor.GisLink.Common.Data.Db.DbConnectionInformation connectionInformation = GetDetailsFromControls(this.m_Controller.GetProvider());
             TestConnectionCommit(connectionInformation);
+            // A failed test has just blocked Next: the wizard stays on this page.
+            e.Cancel = !this.AllowNext;
         }
 
         private void UpdateConnectionInformation()
