@@ -42,19 +42,19 @@ namespace MeldaRen
             _lastDatabase = _sis.GetProfileStr("AVLS::speedDatabase$", String.Empty);
             if (_lastDatabase != String.Empty)
             {
-               // The indexes assume ConfigListDatabases lists Access first and SQL Server second.
-               // A remembered .accdb file that no longer exists leaves nothing selected.
+               // The indexes follow ConfigListDatabases, which lists SQL Server first and Access
+               // second. A remembered .accdb file that no longer exists leaves nothing selected.
                if (_lastDatabase.ToUpper().EndsWith(".ACCDB"))
                {
                     if (File.Exists(_lastDatabase))
                     {
-                        ListDatabaseTypes.SelectedIndex = 0;
+                        ListDatabaseTypes.SelectedIndex = 1;
                     }
                 }
                 else 
                 {
                     //must be SQL Server type
-                    ListDatabaseTypes.SelectedIndex = 1;
+                    ListDatabaseTypes.SelectedIndex = 0;
                 }
             }
 

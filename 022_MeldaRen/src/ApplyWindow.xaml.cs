@@ -37,6 +37,7 @@ namespace MeldaRen {
       InitializeComponent();
       _sis = Sis;
       Application.Current.Properties["Desktop"] = Sis;
+      _mainFrame.Navigate(new ApplyPage1());
     }
 
   }

@@ -163,6 +163,9 @@ namespace MeldaRen
 
     }
 
+#if UNSUFFIXED_PAGES
+   // The unsuffixed pages' database list ("AccessDb", "MSSqlServer"), out of the build with them;
+   // the built pages use the list in LoadPage1.2.xaml.cs.
    public class ConfigListDatabaseItem
     {
         private string _DatabaseType;
@@ -213,5 +216,6 @@ namespace MeldaRen
     }
 
 
+#endif
 
 }

@@ -913,7 +913,7 @@ namespace MeldaRen
 		private List<string> ListTables()
 		{
 			List<string> tables = new List<string>();
-			string query = string.Format ( Settings.Default.SQLStringSchemaTable,Schema );
+			string query = string.Format ( Settings.Default.SQLStringSchemaTable,SqlText(Schema) );
 			foreach ( DataRow r in GetDataTable ( query ).Rows )
 			{
 				tables.Add ( r[0].ToString() );

@@ -77,7 +77,7 @@ namespace MeldaRen
 
         private void NextButton_Click(object sender, RoutedEventArgs e)
         {
-            int snapRadius = LoadWindow.SnapRadius;
+            double snapRadius = LoadWindow.SnapRadius;
             bool useBearings = LoadWindow.UseBearings;
             double bearingTolerance = LoadWindow.BearingTolerance;
 

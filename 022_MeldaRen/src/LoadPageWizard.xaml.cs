@@ -72,6 +72,7 @@ namespace MeldaRen
             // Pages fetch the Desktop from Application.Current.Properties["Desktop"], so it must
             // be set here before any page is constructed.
             Application.Current.Properties["Desktop"] = Sis;
+            _mainFrame.Navigate(new LoadPage1());
         }
     }
 }

@@ -12,6 +12,13 @@ namespace MeldaRen
 
         public static bool ShowTimings = false;
 
+        // Prefix of the staging tables DbSqlServer creates for each load.
+        public static string TempTable = "AVLS_TEMP_";
+        // Tables of the AVLS schema that a new speed table may not be named after.
+        public static string[] ExistingTables = { "SDS_OrgInData", "SDS_RoadLink", "SDS_AVL" };
+        // Columns a table needs to be listed as a speed table.
+        public static System.Collections.Generic.List<string> AVLSFields = new System.Collections.Generic.List<string> { "ZZ_LINKID", "SPEED" };
+
         private Talbenor.SIS.GisLink.Library.SisApplication _SisApplication;
 
         /// <summary>

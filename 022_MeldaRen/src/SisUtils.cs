@@ -22,11 +22,11 @@ namespace MeldaRen
 
             if (!string.IsNullOrWhiteSpace(OverlayName))
             {
-                for (int i = 0; i < Sis.GetInt(4, 0, "Overlay.num"); i++)
+                for (int i = 0; i < Sis.GetInt(4, 0, "_nOverlay&"); i++)
                 {
                     try
                     {
-                        if (Sis.GetStr(5, i, "Overlay.name") == OverlayName)
+                        if (Sis.GetStr(5, i, "_name$") == OverlayName)
                         {
                             x = i;
                             break;
@@ -45,8 +45,9 @@ namespace MeldaRen
         {
             // Works out the overlay kind from its layer query text, which must match exactly, and
             // returns the ID attribute for that kind. An unmatched query, a -1 position, or a
-            // missing handle gives "Not_AVLS" and an empty IdAttribute.
-            string ovType = "Not_AVLS";
+            // missing handle gives "UNKNOWN", the value the overlay pages reject, and an empty
+            // IdAttribute.
+            string ovType = "UNKNOWN";
             IdAttribute = string.Empty;
 
             int _overlayHandle = 0;
