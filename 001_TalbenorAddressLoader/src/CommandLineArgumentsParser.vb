@@ -33,7 +33,8 @@ Public Class CommandLineArgumentsParser
         ' (ie when reading those supplied by a bat file)
         ' Attach to the parent Console
         ' That done any command line args can still be ready in the normal manner.
-        AttachConsole(-1)
+        ' kernel32 exists only on Windows; elsewhere the process already writes to its console.
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then AttachConsole(-1)
         Dim responseBuilder As New Text.StringBuilder
         Dim commandLineArgs As String() = Environment.GetCommandLineArgs
         For argIndex As Integer = 0 To commandLineArgs.GetUpperBound(0)

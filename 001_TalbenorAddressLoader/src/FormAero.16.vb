@@ -393,42 +393,42 @@ Partial Public Class FormAero
         If _databaseType <> databaseType.SqlServer2005 Then
             'Insert point. If splitting linear objects into component points this is the one time where the FID is a straight table.field (otherwise it is table.field.subfield
             'or alternatively the table is a join table which links records in street, crossing and toid number tables.
-            If ((_addressdata = addressBase.standard Or _addressdata = addressBase.standard_v2 Or _addressdata = addressBase.plus Or _addressdata = addressBase.plus_v2) Or ((_addressdata = addressBase.premium Or _addressdata = addressBase.premium_v2) And fields(0) = "21")) AndAlso Not String.IsNullOrWhiteSpace(fields(addressBaseColumnNo.x_coordinate)) AndAlso tbInfo.x1Column <> "" Then
+            If ((_addressdata = addressBase.standard Or _addressdata = addressBase.standard_v2 Or _addressdata = addressBase.plus Or _addressdata = addressBase.plus_v2) Or ((_addressdata = addressBase.premium Or _addressdata = addressBase.premium_v2) And fields(0) = "21")) AndAlso Not String.IsNullOrWhiteSpace(fields(_addressBaseColumnNo.x_coordinate)) AndAlso tbInfo.x1Column <> "" Then
                 ' For standard and plus data every row gets a point. For premium data only record
                 ' type 21 does. In both cases the x coordinate must not be blank and the table
                 ' must define an x1Column. Example: x "437293.00" and y "115542.00" give "POINT
                 ' (437293.00 115542.00)".
                 Dim wkt As New StringBuilder
                 wkt.Append("POINT (")
-                wkt.Append(fields(addressBaseColumnNo.x_coordinate))
+                wkt.Append(fields(_addressBaseColumnNo.x_coordinate))
                 wkt.Append(" ")
-                wkt.Append(fields(addressBaseColumnNo.y_coordinate))
+                wkt.Append(fields(_addressBaseColumnNo.y_coordinate))
                 wkt.Append(")")
                 ' Every geometry built here gets SRID 0.
                 Dim chars As New SqlTypes.SqlChars(New SqlTypes.SqlString(wkt.ToString))
                 newRow("GEOMETRY") = Microsoft.SqlServer.Types.SqlGeometry.STGeomFromText(chars, 0)
             End If
 
-            If (_addressdata = addressBase.premium Or _addressdata = addressBase.premium_v2) And fields(0) = "11" AndAlso Not String.IsNullOrWhiteSpace(fields(addressBaseColumnNo.street_start_x_coordinate)) Then
+            If (_addressdata = addressBase.premium Or _addressdata = addressBase.premium_v2) And fields(0) = "11" AndAlso Not String.IsNullOrWhiteSpace(fields(_addressBaseColumnNo.street_start_x_coordinate)) Then
                 Dim wkt As New StringBuilder
                 ' The coordinates are compared as text, so "100.0" and "100.00" count as
                 ' different. A street whose start and end match is stored as a point rather than a
                 ' zero-length line.
-                If fields(addressBaseColumnNo.street_start_x_coordinate) = fields(addressBaseColumnNo.street_end_x_coordinate) And fields(addressBaseColumnNo.street_start_y_coordinate) = fields(addressBaseColumnNo.street_end_y_coordinate) Then
+                If fields(_addressBaseColumnNo.street_start_x_coordinate) = fields(_addressBaseColumnNo.street_end_x_coordinate) And fields(_addressBaseColumnNo.street_start_y_coordinate) = fields(_addressBaseColumnNo.street_end_y_coordinate) Then
                     wkt.Append("POINT (")
-                    wkt.Append(fields(addressBaseColumnNo.street_start_x_coordinate))
+                    wkt.Append(fields(_addressBaseColumnNo.street_start_x_coordinate))
                     wkt.Append(" ")
-                    wkt.Append(fields(addressBaseColumnNo.street_start_y_coordinate))
+                    wkt.Append(fields(_addressBaseColumnNo.street_start_y_coordinate))
                     wkt.Append(")")
                 Else
                     wkt.Append("LINESTRING (")
-                    wkt.Append(fields(addressBaseColumnNo.street_start_x_coordinate))
+                    wkt.Append(fields(_addressBaseColumnNo.street_start_x_coordinate))
                     wkt.Append(" ")
-                    wkt.Append(fields(addressBaseColumnNo.street_start_y_coordinate))
+                    wkt.Append(fields(_addressBaseColumnNo.street_start_y_coordinate))
                     wkt.Append(", ")
-                    wkt.Append(fields(addressBaseColumnNo.street_end_x_coordinate))
+                    wkt.Append(fields(_addressBaseColumnNo.street_end_x_coordinate))
                     wkt.Append(" ")
-                    wkt.Append(fields(addressBaseColumnNo.street_end_y_coordinate))
+                    wkt.Append(fields(_addressBaseColumnNo.street_end_y_coordinate))
                     wkt.Append(")")
                 End If
                 Dim chars As New SqlTypes.SqlChars(New SqlTypes.SqlString(wkt.ToString))

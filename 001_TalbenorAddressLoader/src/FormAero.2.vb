@@ -23,7 +23,6 @@ Partial Public Class FormAero
     Dim _tablesInSchema As New List(Of String)
     Dim _createPremiumTables As Boolean = False
     Dim _dropPremiumTables As Boolean = False
-    Shared Property createIfaceTableNow As Boolean
     Dim _recordMappings As New List(Of recordMapping)
     Dim _allowFdb As Boolean = True
     Dim _fileDatabaseName As String = ""

@@ -289,8 +289,9 @@ Partial Public Class FormAero
                                             transactionError = True
                                             Exit Do
                                         Else
-                                            ' 23505 is the PostgreSQL unique-violation SQLSTATE.
-                                            If ex.Message.StartsWith("ERROR: 23505:") Then
+                                            ' 23505 is the PostgreSQL unique-violation SQLSTATE; Npgsql 4 starts its
+                                            ' message with it, older Npgsql with "ERROR: " before it.
+                                            If ex.Message.StartsWith("ERROR: 23505:") Or ex.Message.StartsWith("23505:") Then
                                                 errorCount += 1
                                                 dupeCodeOp = True
                                             End If
