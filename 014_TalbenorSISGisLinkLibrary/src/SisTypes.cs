@@ -48,4 +48,31 @@ namespace Talbenor.SIS.GisLink.Library
         public const string FIELD_TYPE_FLOAT = "#";
         public const string FIELD_TYPE_OBJECT = "*";
     }
+
+    /// <summary>
+    /// Object types of the Get/Set property calls: the map window's run-time environment and an
+    /// overlay (by its position).
+    /// </summary>
+    public enum NolAttributeId
+    {
+        RuntimeEnv = 4,
+        Dataset = 5
+    }
+
+    /// <summary>
+    /// Object types of the Get/Set property calls, as constants: the map, which holds the overlays.
+    /// </summary>
+    public static class LibItem
+    {
+        public const int Overlay = 4;
+    }
+
+    /// <summary>
+    /// The set operations of CombineLists: union and difference.
+    /// </summary>
+    public enum SetCombination
+    {
+        Add = 1,
+        Difference = 4
+    }
 }

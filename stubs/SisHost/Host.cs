@@ -30,7 +30,17 @@ namespace SisHost
         public int Kind;
         public string Text;
         public SisApplication Application;
-        public bool Enabled => !(Control.GetType().GetProperty("Enabled")?.GetValue(Control) is false);
+        /// <summary>False when it or a control it hangs under (a button of its sub-items) is disabled.</summary>
+        public bool Enabled
+        {
+            get
+            {
+                for (object c = Control; c != null; c = HostForm.ParentOf(c))
+                    if (c.GetType().GetProperty("Enabled")?.GetValue(c) is false)
+                        return false;
+                return true;
+            }
+        }
     }
 
     public sealed class Host

@@ -82,7 +82,7 @@ namespace SisHost
             m_triggers.DataSource = m_host.Triggers.Keys.ToList();
         }
 
-        static object ParentOf(object control) =>
+        internal static object ParentOf(object control) =>
             control is SisRibbonControl r ? r.ParentControl : (object)((control as SisMenuItem)?.Parent as SisMenuItem);
 
         void Run(Action action)

@@ -5,6 +5,22 @@ namespace GisLinkAddIn
 {
     public static class AssemblyInfo
     {
+        /// <summary>
+        /// The add-in's title (AssemblyTitle): the caption of its messages and part of its data folder's name.
+        /// </summary>
+        public static string Title
+        {
+            get { return GetMetadata<AssemblyTitleAttribute>()?.Title ?? Assembly.GetExecutingAssembly().GetName().Name; }
+        }
+
+        /// <summary>
+        /// The add-in's company (AssemblyCompany), the first part of its data folder's name.
+        /// </summary>
+        public static string Company
+        {
+            get { return GetMetadata<AssemblyCompanyAttribute>()?.Company ?? ""; }
+        }
+
         #region helper methods
 
         /// <summary>

@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using AeroWizard;
 using Talbenor.Routing;
 using Talbenor.SIS.GisLink;
+using Library = Talbenor.SIS.GisLink.Library;
 using Talbenor.SIS.GisLink.Library;
 using GisLinkAddIn;
 

@@ -5,7 +5,6 @@ using System.Text;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using AeroWizard;
-using Talbenor.Com;
 using Talbenor.SIS.GisLink;
 using Talbenor.Routing;
 

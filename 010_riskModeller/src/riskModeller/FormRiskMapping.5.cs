@@ -10,7 +10,6 @@ using System.Data.OleDb;
 using System.Data.Odbc;
 using Talbenor.SIS.GisLink;
 using Talbenor.SIS.GisLink.Library;
-using Talbenor.SIS.GisLink.Add_Ins;
 using TextBox = System.Windows.Forms.TextBox;
 using GisLinkAddIn;
 

@@ -208,7 +208,7 @@ namespace riskModeller
                     valueFormula.Append( "+" );
                 SchemaColumn sisColumn = (SchemaColumn)this.comboBoxLifeRiskRescues.SelectedItem;
                 valueFormula.AppendFormat( "(CalcInterior(Overlay('{0}') ,'{1}',1)", sisOverlay.Name, sisColumn.Formula );
-                if( this.checkBoxLifeRiskCasualties.Checked )
+                if( this.checkBoxLifeRiskRescues.Checked )
                     valueFormula.AppendFormat( "*{0}", textBoxLifeRiskRescues.Text );
                 valueFormula.AppendFormat( ")", new object[ 0 ] );
             }// if( this.comboBoxLifeRiskRescues.SelectedIndex > 0 )

@@ -1,11 +1,8 @@
 using System.Web.Script.Serialization;
-using GisLinkWorkshop;
 using System.Windows;
 using System.Windows.Forms;
 using GisLinkAddIn;
-using Talbenor.SIS.GIS;
 using Talbenor.SIS.GisLink.Library;
-using CommonLibrary.FormsUtils;
 
 
 namespace riskModeller

@@ -1,14 +1,9 @@
-using Talbenor.SIS.Addin.GisLinkWorkshop;
 using Talbenor.SIS.GisLink.Library;
-using Talbenor.SIS.GisLink.UI.Library;
 using GisLinkAddIn;
-using GisLinkWorkshop;
 using System;
 using System.Linq;
 using System.Diagnostics;
 using System.Windows.Forms;
-using Talbenor.SIS.GIS;
-using riskModeller.Configuration;
 using Microsoft.Win32;
 using System.IO;
 using System.Net;
