@@ -287,6 +287,16 @@ namespace Talbenor.WorkloadModeller.Database
         {
             return TryNonQuery($"INSERT INTO {T(VehicleMappingTable)} (VehicleClassId, ExpressionId) VALUES (@p0, @p1)", vehicleClassId, expressionId);
         }
+
+        /// <summary>
+        /// The expression a vehicle class is routed by: its own mapping before the one for every
+        /// class; 0 when there is neither.
+        /// </summary>
+        public int GetRoutingExpressionId(int vehicleClassId)
+        {
+            object value = Scalar($"SELECT ExpressionId FROM {T(VehicleMappingTable)} WHERE VehicleClassId = @p0 OR VehicleClassId = -1 ORDER BY VehicleClassId DESC", vehicleClassId);
+            return value == null || value == DBNull.Value ? 0 : Convert.ToInt32(value);
+        }
         #endregion
 
         #region Calculation schedule

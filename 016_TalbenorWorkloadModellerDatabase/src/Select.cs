@@ -237,7 +237,11 @@ namespace Talbenor.WorkloadModeller.Database
         stIncidentMatchList,
         stIncidentSyntheticMatch,
         stValidIncidentQuery,
-        wmAdditVehInc
+        wmAdditVehInc,
+        // The tables the station prediction form lists (frmPredictStations).
+        StopsToPredict,
+        RidershipProfiles,
+        RidershipTablesWithLUL
     }
     #endregion
 }

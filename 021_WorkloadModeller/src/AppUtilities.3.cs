@@ -199,9 +199,9 @@ internal static partial class AppUtilities {
                 return;
             }
         }
-        // Excel is started by CLSID and gets a new workbook. It is only closed at the end of a
-        // completed run, so the early returns below leave that instance running.
-        workbook = ((Microsoft.Office.Interop.Excel.Application)System.Activator.CreateInstance(System.Runtime.InteropServices.Marshal.GetTypeFromCLSID(new System.Guid(EmbeddedStringLoader.GetString(942357336))))).Workbooks.Add(System.Type.Missing);
+        // Excel is started by its ProgId and gets a new workbook. It is only closed at the end of
+        // a completed run, so the early returns below leave that instance running.
+        workbook = ((Microsoft.Office.Interop.Excel.Application)Microsoft.VisualBasic.Interaction.CreateObject("Excel.Application")).Workbooks.Add(System.Type.Missing);
         var secondRules = new System.Collections.Generic.List<ModellerUtilities.ResponseRule>();
         var firstRules = new System.Collections.Generic.List<ModellerUtilities.ResponseRule>();
         if (UseSecondLimit && !ModellerUtilities.LoadResponseRules(secondRules, EmbeddedStringLoader.GetString(942372177)))
@@ -333,7 +333,7 @@ internal static partial class AppUtilities {
                         int column = 2;
                         foreach (Allocation allocation in Entries) {
                             sheets[day - 1, sheetIndex].Cells[rowOffset, column] = allocation.Caption;
-                            sheets[day - 1, sheetIndex].Cells[rowOffset, column].Font.Colour = ModellerUtilities.ExcelOptions.ChartColourIndexHeading;
+                            sheets[day - 1, sheetIndex].Cells[rowOffset, column].Font.ColorIndex = ModellerUtilities.ExcelOptions.ChartColourIndexHeading;
                             if (ModellerUtilities.ExcelOptions.RotateStationIds) {
                                 sheets[day - 1, sheetIndex].Cells[rowOffset, column].HorizontalAlignment = Microsoft.Office.Interop.Excel.XlHAlign.xlHAlignCenter; sheets[day - 1, sheetIndex].Cells[rowOffset, column].Orientation = Microsoft.Office.Interop.Excel.XlOrientation.xlUpward;
                             } else {
@@ -770,18 +770,18 @@ internal static partial class AppUtilities {
                                         switch (unitCount)
                                         {
                                             case 1:
-                                                sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.Colour = ModellerUtilities.ExcelOptions.ChartColourIndex1;
+                                                sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.ColorIndex = ModellerUtilities.ExcelOptions.ChartColourIndex1;
                                                 break;
                                             case 2:
-                                                sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.Colour = ModellerUtilities.ExcelOptions.ChartColourIndex2;
+                                                sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.ColorIndex = ModellerUtilities.ExcelOptions.ChartColourIndex2;
                                                 break;
                                             case 3:
-                                                sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.Colour = ModellerUtilities.ExcelOptions.ChartColourIndex3;
+                                                sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.ColorIndex = ModellerUtilities.ExcelOptions.ChartColourIndex3;
                                                 break;
                                             case 0:
                                                 break;
                                             default:
-                                                sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.Colour = ModellerUtilities.ExcelOptions.ChartColourIndexHigher;
+                                                sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.ColorIndex = ModellerUtilities.ExcelOptions.ChartColourIndexHigher;
                                                 break;
                                         }
                                     }
@@ -802,7 +802,7 @@ internal static partial class AppUtilities {
                                     if (unallocated > 0) {
                                         // Excel colour index 3 marks hours that had unallocated
                                         // incidents.
-                                        sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.Colour = 3;
+                                        sheets[day - 1, sheetPosition].Cells[hour + rowOffset, dataColumn].Font.ColorIndex = 3;
                                     }
                                     if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(RouteMode, EmbeddedStringLoader.GetString(942362294), System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0) {
                                         dataColumn++;

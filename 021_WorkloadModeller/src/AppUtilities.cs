@@ -8,7 +8,7 @@ using System.Text;
 using System.Windows.Forms;
 using Talbenor.SIS.GisLink.Library;
 using Talbenor.WorkloadModeller.Database;
-using Talbenor.WorkloadModeller.Database.DbGeneric;
+using static Talbenor.WorkloadModeller.Database.DbGeneric;
 using WorkloadModeller;
 
 internal static partial class AppUtilities
@@ -663,7 +663,7 @@ internal static partial class AppUtilities
 		periods = null;
 		additVehicleParams = null;
 		// Releases the run-scoped lookups. Each RunModel call reloads them.
-		attendance.hy();
+		attendance.Clear();
 		Prioritisations.Clear();
 		if (IsTextEqual(RouteMode, EmbeddedStringLoader.GetString(942362294)))
 		{

@@ -58,7 +58,36 @@ static partial class ModellerUtilities
 		ReadOnly = 0,
 		Overwrite = 1,
 		Save = 2,
-		SaveAs = 3
+		SaveAs = 3,
+
+		/// <summary>
+		/// The same values as the operation mode a form opens in: by itself from the ribbon (0),
+		/// run by a batch operation (1), or from the batch list while a row is added (2) or
+		/// edited (3). Each form names the modes its own way.
+		/// </summary>
+		None = 0,
+		Normal = 0,
+		Standard = 0,
+		Data = 0,
+		lmStandAlone = 0,
+		Running_Operation = 1,
+		ExportAndClose = 1,
+		WAE = 1,
+		Paused_WhileAddingRow = 2,
+		Stations = 2,
+		Export = 2,
+		Campaign = 2,
+		Job = 2,
+		FormOnly = 2,
+		lmComparer = 2,
+		Paused_WhileEditingRow = 3,
+		Incidents = 3,
+		Intersections = 3,
+		FTT = 3,
+		FlightPath = 3,
+		Vehicle = 3,
+		Both = 3,
+		lmComparerT2 = 3
 	}
 
 	public static ExportKind ExportMode = ExportKind.ReadOnly;
@@ -3295,7 +3324,7 @@ static partial class ModellerUtilities
 		}
 
 
-		internal sealed class CutItem {
+		internal sealed partial class CutItem {
 			private int id;
 			private string text = String.Empty;
 

@@ -372,8 +372,8 @@ static partial class AppUtilities
 		int vehicleClass,
 		string category,
 		string responseCode,
-		ResponseRule firstRule,
-		ResponseRule secondRule,
+		ModellerUtilities.ResponseRule firstRule,
+		ModellerUtilities.ResponseRule secondRule,
 		string priority,
 		bool searchAllClasses)
 	{

@@ -545,7 +545,7 @@ namespace WorkloadModeller
             return -1;
         }
 
-        private void getShiftDetailsFromShiftName(string s, out int Ndays, out DateTime d1)
+        internal void getShiftDetailsFromShiftName(string s, out int Ndays, out DateTime d1)
         {
             Ndays = 0;
             d1 = new DateTime();

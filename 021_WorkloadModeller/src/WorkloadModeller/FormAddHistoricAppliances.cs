@@ -7,6 +7,7 @@ using System.Data;
 using System.Globalization;
 using System.Linq;
 using System.Windows.Forms;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 namespace WorkloadModeller
 {
@@ -64,8 +65,8 @@ namespace WorkloadModeller
             TopMost = true;
             BringToFront();
             vehicleClasses = new listOfVehicleClasses();
-            hutNames = ModellerUtilities.GetColumnValues(Select.HUTGrid, null, null, false, 0);
-            applianceTypeNames = ModellerUtilities.GetColumnValues(Select.ApplianceTypeNames, null, null, false, 0);
+            hutNames = ModellerUtilities.GetColumnValues(DbSelect.HUTGrid, null, null, false, 0);
+            applianceTypeNames = ModellerUtilities.GetColumnValues(DbSelect.ApplianceTypeNames, null, null, false, 0);
             string selectedType;
             foreach (string typeName in applianceTypeNames)
             {
@@ -78,7 +79,7 @@ namespace WorkloadModeller
             // The staffing column's choices are filled before LoadAppliances adds any rows. The
             // rows, including the empty combo text set for dual-staffed vehicles, are therefore
             // created against a populated column.
-            ModellerUtilities.FillGridComboColumn(Select.ApplianceSizes, GetApplianceGrid(), EmbeddedStringLoader.GetString(942364107), true);
+            ModellerUtilities.FillGridComboColumn(DbSelect.ApplianceSizes, GetApplianceGrid(), EmbeddedStringLoader.GetString(942364107), true);
             LoadAppliances();
         }
 
@@ -101,7 +102,7 @@ namespace WorkloadModeller
             GetApplianceGrid().Rows.Clear();
             int i;
             int rowIndex;
-            DataTable table = ModellerUtilities.Database.GetData(Select.HistoricApplianceService);
+            DataTable table = ModellerUtilities.Database.GetData(DbSelect.HistoricApplianceService);
             {
                 i = 0;
                 string vehicle;

@@ -163,7 +163,7 @@ namespace WorkloadModeller
                     {
                         ToModel = new TurnOutModel(ClassWorkloadModeller.SisDesktop,
                                                      frm.GetFirstTableComboBox().SelectedItem.ToString(),
-                                                     frm.cboMapInformation.SelectedItem.ToString(),
+                                                     frm.cmbCover.SelectedItem.ToString(),
                                                      frm.ThirdTableComboBox.SelectedItem.ToString(),
                                                      frm.FileNameTextBox.Text);
                         this.dgvBatch.Rows[e.RowIndex].Cells[1].Value = ToModel;
@@ -251,7 +251,7 @@ namespace WorkloadModeller
                     if (frm.ShowDialog() == DialogResult.OK)
                     {
                         iModel = new Incidents(ClassWorkloadModeller.SisDesktop,
-                                                 frm.StationComboBox().SelectedItem.ToString(),
+                                                 frm.StationComboBox.SelectedItem.ToString(),
                                                  frm.StatusLabel.Text);
                         this.dgvBatch.Rows[e.RowIndex].Cells[1].Value = iModel;
                         this.dgvBatch.ClearSelection();
@@ -329,7 +329,7 @@ namespace WorkloadModeller
                 {
                     var ToModel = new TurnOutModel(ClassWorkloadModeller.SisDesktop,
                                                      frm.GetFirstTableComboBox().SelectedItem.ToString(),
-                                                     frm.cboMapInformation.SelectedItem.ToString(),
+                                                     frm.cmbCover.SelectedItem.ToString(),
                                                      frm.ThirdTableComboBox.SelectedItem.ToString(),
                                                      frm.FileNameTextBox.Text);
                     // The row count is taken before Rows.Add. AllowUserToAddRows is false, so the
@@ -429,7 +429,7 @@ namespace WorkloadModeller
                 if (frm.ShowDialog() == DialogResult.OK)
                 {
                     var iModel = new Incidents(ClassWorkloadModeller.SisDesktop,
-                                                 frm.StationComboBox().SelectedItem.ToString(),
+                                                 frm.StationComboBox.SelectedItem.ToString(),
                                                  frm.StatusLabel.Text);
                     int idx = this.dgvBatch.RowCount;
                     this.dgvBatch.Rows.Add();

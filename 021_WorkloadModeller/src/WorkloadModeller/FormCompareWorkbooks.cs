@@ -141,6 +141,14 @@ namespace WorkloadModeller
             }
         }
 
+        /// <summary>
+        /// The list of scenario workbooks chosen to compare with the base.
+        /// </summary>
+        public ListBox GetScenarioList()
+        {
+            return lstCompare;
+        }
+
         private wmWorkbook openWorkbook()
         {
             wmWorkbook workbook = new wmWorkbook();
@@ -161,7 +169,7 @@ namespace WorkloadModeller
                 string filename = openFileDialog.FileName;
                 // Remembers the folder of the chosen file for next time. For example,
                 // C:\Data\plan.xlsx stores C:\Data.
-                sis.SetProfileStr(HKCU.sWMLastCaptionDir, filename.Substring(0, filename.LastIndexOf(@"\")));
+                sis.SetProfileStr(HKCU.sWMLastCaptionDir, System.IO.Path.GetDirectoryName(filename));
                 workbook.openWorkbook(filename);
             }
 

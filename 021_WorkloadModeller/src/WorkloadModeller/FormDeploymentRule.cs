@@ -12,6 +12,7 @@ using System.Windows.Forms;
 using Talbenor.WorkloadModeller.UserInterface;
 using Talbenor.WorkloadModeller.Utilities;
 using Talbenor.WorkloadModeller.Database;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 namespace WorkloadModeller
 {
@@ -236,7 +237,7 @@ namespace WorkloadModeller
                 }
                 // Names are unique regardless of case. The existing names are compared with
                 // OrdinalIgnoreCase, so "Rule" and "RULE" clash.
-                if (ModellerUtilities.GetColumnValues(Select.Table_deployment_rule_deployment_rule, null, null, false, 1).Contains(this.NameBox.Text, StringComparer.OrdinalIgnoreCase))
+                if (ModellerUtilities.GetColumnValues(DbSelect.Table_deployment_rule_deployment_rule, null, null, false, 1).Contains(this.NameBox.Text, StringComparer.OrdinalIgnoreCase))
                 {
                     ModellerUtilities.ShowMessage(this.NameBox.Text + EmbeddedStringLoader.GetString(942373899), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     return;
@@ -304,21 +305,21 @@ namespace WorkloadModeller
             // distinct values of that incident column.
             if (CultureInfo.CurrentCulture.CompareInfo.Compare(text, EmbeddedStringLoader.GetString(942374852), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
             {
-                this.valueItems = ModellerUtilities.GetColumnValues(Select.Table_full, null, null, false, 0);
+                this.valueItems = ModellerUtilities.GetColumnValues(DbSelect.Table_full, null, null, false, 0);
             }
             else if (CultureInfo.CurrentCulture.CompareInfo.Compare(text, EmbeddedStringLoader.GetString(942374879), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
             {
-                this.valueItems = ModellerUtilities.GetColumnValues(Select.Table_partial, null, null, false, 0);
+                this.valueItems = ModellerUtilities.GetColumnValues(DbSelect.Table_partial, null, null, false, 0);
             }
             else
             {
-                this.valueItems = ModellerUtilities.GetColumnValues(Select.Table_incident_field_value, this.incidentField, null, false, 0);
+                this.valueItems = ModellerUtilities.GetColumnValues(DbSelect.Table_incident_field_value, this.incidentField, null, false, 0);
             }
             // When editing, values already saved for this rule are added if not already present,
             // ignoring case. A combo cell needs its stored value in its item list to show it.
             if (this.rulePk != -1)
             {
-                foreach (string text2 in ModellerUtilities.GetColumnValues(Select.Table_filtered_incident_field_value, this.rulePk.ToString(), null, false, 0))
+                foreach (string text2 in ModellerUtilities.GetColumnValues(DbSelect.Table_filtered_incident_field_value, this.rulePk.ToString(), null, false, 0))
                 {
                     if (!this.valueItems.Contains(text2, StringComparer.OrdinalIgnoreCase))
                     {
@@ -343,10 +344,10 @@ namespace WorkloadModeller
         /// </summary>
         private void FillLookupColumns()
         {
-            this.targetItems = ModellerUtilities.GetColumnValues(Select.Table_incident_field_value, EmbeddedStringLoader.GetString(942363053), null, false, 0);
+            this.targetItems = ModellerUtilities.GetColumnValues(DbSelect.Table_incident_field_value, EmbeddedStringLoader.GetString(942363053), null, false, 0);
             if (this.rulePk != -1)
             {
-                foreach (string text in ModellerUtilities.GetColumnValues(Select.Table_filtered_incident_field_text, this.rulePk.ToString(), null, false, 0))
+                foreach (string text in ModellerUtilities.GetColumnValues(DbSelect.Table_filtered_incident_field_text, this.rulePk.ToString(), null, false, 0))
                 {
                     if (!this.targetItems.Contains(text, StringComparer.OrdinalIgnoreCase))
                     {
@@ -360,13 +361,13 @@ namespace WorkloadModeller
             {
 	            this.TargetColumn.Items.Add(item);
             }
-            this.resultItems = ModellerUtilities.GetColumnValues(Select.Table_site_names, null, null, false, 1);
+            this.resultItems = ModellerUtilities.GetColumnValues(DbSelect.Table_site_names, null, null, false, 1);
             this.ResultColumn.Items.Clear();
             foreach (string item2 in this.resultItems)
             {
 	            this.ResultColumn.Items.Add(item2);
             }
-            this.scopeItems = ModellerUtilities.GetColumnValues(Select.Table_circuit_types, null, null, false, 1);
+            this.scopeItems = ModellerUtilities.GetColumnValues(DbSelect.Table_circuit_types, null, null, false, 1);
             this.ScopeColumn.Items.Clear();
             // Two fixed scope entries always come first, ahead of the circuit types read from the
             // database.

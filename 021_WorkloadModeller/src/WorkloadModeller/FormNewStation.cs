@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 using Talbenor.WorkloadModeller.Database;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 namespace WorkloadModeller
 {
@@ -415,7 +416,7 @@ namespace WorkloadModeller
             // select second item in the combo box
             directionComboBox.SelectedIndex = 1;
             // set the list
-            List<string> names = ModellerUtilities.GetColumnValues(Select.NetworksTable, null, null, false, 0);
+            List<string> names = ModellerUtilities.GetColumnValues(DbSelect.NetworksTable, null, null, false, 0);
             // insert null value
             typeComboBox.Items.Add(ModellerUtilities.DefaultCaption);
             foreach (string name in names)
@@ -451,7 +452,7 @@ namespace WorkloadModeller
                 return;
             }
             //Exit test if station name already exists
-            DataTable dataTable = ModellerUtilities.Database.GetData(Select.StationsTable);
+            DataTable dataTable = ModellerUtilities.Database.GetData(DbSelect.StationsTable);
             // Duplicate check compares column 0 of every station row to the typed name ignoring
             // case, so "North" and "north" count as the same; the name is compared as typed, with
             // no trimming.

@@ -7,6 +7,7 @@ using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using Talbenor.WorkloadModeller.Database;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 namespace WorkloadModeller
 {
@@ -70,8 +71,8 @@ namespace WorkloadModeller
                 return;
             }
 
-            ModellerUtilities.FillComboBox(IncidentTypeCombo, ModellerUtilities.Database.GetData(Select.WorkloadModellerIncidentStandard));
-            ModellerUtilities.FillComboBox(LifeRiskCombo, ModellerUtilities.Database.GetData(Select.WorkloadModellerIncidentHighestPriority));
+            ModellerUtilities.FillComboBox(IncidentTypeCombo, ModellerUtilities.Database.GetData(DbSelect.WorkloadModellerIncidentStandard));
+            ModellerUtilities.FillComboBox(LifeRiskCombo, ModellerUtilities.Database.GetData(DbSelect.WorkloadModellerIncidentHighestPriority));
 
             if (!string.IsNullOrEmpty(editSetName))
             {

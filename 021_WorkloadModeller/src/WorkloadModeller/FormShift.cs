@@ -44,8 +44,8 @@ namespace WorkloadModeller
         #region Private methods
 
         /// <summary>
-        /// The grid columns are built here rather than in the designer. The cell names "Type",
-        /// "stTimeCol", "endTimeCol", "Column1" and "Max Concurrent" are the keys that every
+        /// The grid columns are built here rather than in the designer. The cell names "dayPeriod",
+        /// "StartTime", "EndTime", "PercentAvailable" and "reactionMinutes" are the keys that every
         /// handler below looks up, so renaming one breaks those lookups.
         /// </summary>
         private void FormShift_Load(object sender, System.EventArgs e)
@@ -68,7 +68,7 @@ namespace WorkloadModeller
             TypeColumn.Items.Add("Saturday");
             TypeColumn.SortMode = DataGridViewColumnSortMode.Automatic;
             TypeColumn.HeaderText = "Type";
-            TypeColumn.Name = "Type";
+            TypeColumn.Name = "dayPeriod";
             gridActivities.Columns.Add(TypeColumn);
 
             //Start time field
@@ -77,28 +77,28 @@ namespace WorkloadModeller
             StartTimeColumn.Width = 80;
 
             StartTimeColumn.HeaderText = "Start Time";
-            StartTimeColumn.Name = "stTimeCol";
+            StartTimeColumn.Name = "StartTime";
             gridActivities.Columns.Add(StartTimeColumn);
             
             GridTimeControl EndTimeColumn = new GridTimeControl();
             EndTimeColumn.SortMode = DataGridViewColumnSortMode.Automatic;
             EndTimeColumn.Width = 80;
             EndTimeColumn.HeaderText = "End Time";
-            EndTimeColumn.Name = "endTimeCol";
+            EndTimeColumn.Name = "EndTime";
             gridActivities.Columns.Add(EndTimeColumn);
 
             DataGridViewTextBoxColumn ExtraColumn = new DataGridViewTextBoxColumn();
             ExtraColumn.SortMode = DataGridViewColumnSortMode.Automatic;
             ExtraColumn.Width = 70;
             ExtraColumn.HeaderText = "Concurrent jobs";
-            ExtraColumn.Name = "Column1";
+            ExtraColumn.Name = "PercentAvailable";
             gridActivities.Columns.Add(ExtraColumn);
 
             DataGridViewTextBoxColumn PosColumn = new DataGridViewTextBoxColumn();
             PosColumn.SortMode = DataGridViewColumnSortMode.Automatic;
             PosColumn.Width = 70;
             PosColumn.HeaderText = "Max Concurrent";
-            PosColumn.Name = "Max Concurrent";
+            PosColumn.Name = "reactionMinutes";
             gridActivities.Columns.Add(PosColumn);
 
             // for existing shifts           
@@ -185,10 +185,10 @@ namespace WorkloadModeller
         private void gridActivities_DefaultValuesNeeded(object sender, DataGridViewRowEventArgs e)
         {
             // Called when the user adds a new row to the shape's table
-            e.Row.Cells["stTimeCol"].Value = "08:30:00";
-            e.Row.Cells["endTimeCol"].Value = "17:00:00";           
-            e.Row.Cells["Max Concurrent"].Value = 0;            
-            e.Row.Cells["Column1"].Value = 100;            
+            e.Row.Cells["StartTime"].Value = "08:30:00";
+            e.Row.Cells["EndTime"].Value = "17:00:00";           
+            e.Row.Cells["reactionMinutes"].Value = 0;            
+            e.Row.Cells["PercentAvailable"].Value = 100;            
         }
 
         /// <summary>
@@ -222,7 +222,7 @@ namespace WorkloadModeller
             {
                 // This is an exact match on the cell text. A Type value that differs only in case
                 // is not found here, although GridContainsDay would have matched it.
-                if (row.Cells["Type"].Value != null && row.Cells["Type"].Value.ToString() == cboNaming.Text)
+                if (row.Cells["dayPeriod"].Value != null && row.Cells["dayPeriod"].Value.ToString() == cboNaming.Text)
                 {
                     rowprsnt = true;
                     break;
@@ -340,7 +340,7 @@ namespace WorkloadModeller
             // 0.
             for (int i = (gridActivities.Rows.Count - 2); i >= 0; i--)
             {
-                if (gridActivities.Rows[i].Cells["Type"].Value != null && gridActivities.Rows[i].Cells["Type"].Value.ToString() == src)
+                if (gridActivities.Rows[i].Cells["dayPeriod"].Value != null && gridActivities.Rows[i].Cells["dayPeriod"].Value.ToString() == src)
                 {                    
                    gridActivities.Rows.RemoveAt(i);
                 }
@@ -363,21 +363,21 @@ namespace WorkloadModeller
 
             foreach (DataGridViewRow row in gridActivities.Rows)
             {
-                if (row.Cells["Type"].Value != null)
+                if (row.Cells["dayPeriod"].Value != null)
                 {
-                    if (row.Cells["Type"].Value.ToString() == dest)
+                    if (row.Cells["dayPeriod"].Value.ToString() == dest)
                     {
                         GridRowData r = new GridRowData();
-                        Match m = reg.Match( Convert.ToString(row.Cells["stTimeCol"].Value));
+                        Match m = reg.Match( Convert.ToString(row.Cells["StartTime"].Value));
                         r.StartTime = m.Groups["Time"].ToString();
 
-                        m = reg.Match(Convert.ToString(row.Cells["endTimeCol"].Value));
+                        m = reg.Match(Convert.ToString(row.Cells["EndTime"].Value));
                         r.EndTime = m.Groups["Time"].ToString();
 
                         // The values are carried as text, so they are copied unchanged, whatever
                         // their type, without any parsing or validation.
-                        r.Percent = Convert.ToString(row.Cells["Max Concurrent"].Value);
-                        r.Weight = Convert.ToString(row.Cells["Column1"].Value);
+                        r.Percent = Convert.ToString(row.Cells["reactionMinutes"].Value);
+                        r.Weight = Convert.ToString(row.Cells["PercentAvailable"].Value);
                         lstRows.Add(r);
                     }
                 }
@@ -484,11 +484,11 @@ namespace WorkloadModeller
                 // the add and the new row is at index 3.
                 int numRws = gridActivities.Rows.Count-2;
 
-                gridActivities.Rows[numRws].Cells["Type"].Value = src;
-                gridActivities.Rows[numRws].Cells["stTimeCol"].Value = r.StartTime ;
-                gridActivities.Rows[numRws].Cells["endTimeCol"].Value = r.EndTime;
-                gridActivities.Rows[numRws].Cells["Max Concurrent"].Value = r.Percent;
-                gridActivities.Rows[numRws].Cells["Column1"].Value = r.Weight;
+                gridActivities.Rows[numRws].Cells["dayPeriod"].Value = src;
+                gridActivities.Rows[numRws].Cells["StartTime"].Value = r.StartTime ;
+                gridActivities.Rows[numRws].Cells["EndTime"].Value = r.EndTime;
+                gridActivities.Rows[numRws].Cells["reactionMinutes"].Value = r.Percent;
+                gridActivities.Rows[numRws].Cells["PercentAvailable"].Value = r.Weight;
 
 
 
@@ -535,9 +535,9 @@ namespace WorkloadModeller
         {
             foreach (DataGridViewRow row in gridActivities.Rows)
             {
-                if (row.Cells["Type"].Value != null)
+                if (row.Cells["dayPeriod"].Value != null)
                 {
-                    if (day.Equals(row.Cells["Type"].Value.ToString(), StringComparison.OrdinalIgnoreCase))
+                    if (day.Equals(row.Cells["dayPeriod"].Value.ToString(), StringComparison.OrdinalIgnoreCase))
                         return true;
                 }
             }

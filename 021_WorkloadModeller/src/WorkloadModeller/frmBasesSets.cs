@@ -13,6 +13,7 @@ namespace WorkloadModeller
     using System.Windows.Forms;
     using Talbenor.SIS.GisLink.Library;
     using Talbenor.WorkloadModeller.Database;
+    using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
     public class frmBasesSets : Form
     {
@@ -78,7 +79,7 @@ namespace WorkloadModeller
                 this.Close();
                 return;
             }
-            ModellerUtilities.FillListView(this.BaseListView, ModellerUtilities.Database.GetData(Select.Bases), 0, -1);
+            ModellerUtilities.FillListView(this.BaseListView, ModellerUtilities.Database.GetData(DbSelect.Bases), 0, -1);
             // A non-empty set name passed to the constructor switches the dialog into edit mode:
             // new title, name locked, comment restored, OK relabelled and stored entries ticked.
             if (!string.IsNullOrEmpty(this.baseSetName))
@@ -172,7 +173,7 @@ namespace WorkloadModeller
         private void CheckExistingEntries()
         {
             string tableName = EmbeddedStringLoader.GetString(942392676) + this.baseSetName;
-            DataTable data = ModellerUtilities.Database.GetData(Select.BaseSetItems, tableName);
+            DataTable data = ModellerUtilities.Database.GetData(DbSelect.BaseSetItems, tableName);
             for (int index1 = 0; index1 <= data.Rows.Count - 1; index1++)
             {
                 string lb = data.Rows[index1][0].ToString();

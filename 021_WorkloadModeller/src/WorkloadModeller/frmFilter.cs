@@ -7,6 +7,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using Talbenor.SIS.GisLink.Library;
 using Talbenor.WorkloadModeller.Database;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 namespace WorkloadModeller
 {
@@ -101,7 +102,7 @@ namespace WorkloadModeller
                     this.Text = "Incident Class Filter";
                     this.FilterListView.Columns.Clear();
                     this.FilterListView.Columns.Add("Class", 290);
-                    ModellerUtilities.FillListView(this.FilterListView, ModellerUtilities.Database.GetData(Select.IncidentClass), 0, -1);
+                    ModellerUtilities.FillListView(this.FilterListView, ModellerUtilities.Database.GetData(DbSelect.IncidentClass), 0, -1);
                     ModellerUtilities.CheckItemsMatching(this.FilterListView, DesktopBridge.GetProfileString(this.sisGIS, "INCIDENT-CLASS-FILTER", string.Empty));
                     break;
                 case 2:
@@ -110,7 +111,7 @@ namespace WorkloadModeller
                     this.Text = "Incident Category Filter";
                     this.FilterListView.Columns.Clear();
                     this.FilterListView.Columns.Add("Category", 290);
-                    ModellerUtilities.FillListView(this.FilterListView, ModellerUtilities.Database.GetData(Select.IncidentCategory), 0, -1);
+                    ModellerUtilities.FillListView(this.FilterListView, ModellerUtilities.Database.GetData(DbSelect.IncidentCategory), 0, -1);
                     ModellerUtilities.CheckItemsMatching(this.FilterListView, DesktopBridge.GetProfileString(this.sisGIS, "INCIDENT-CATEGORY-FILTER", string.Empty));
                     // After these four lines the options box ends up visible and enabled. It is
                     // only shown in category mode, because the designer hides it by default.
@@ -118,7 +119,7 @@ namespace WorkloadModeller
                     this.OptionsGroupBox.Enabled = false;
                     this.OptionsGroupBox.Visible = true;
                     this.OptionsGroupBox.Enabled = true;
-                    ModellerUtilities.FillComboBox(this.cmbDistrict, ModellerUtilities.Database.GetData(Select.DilNames));
+                    ModellerUtilities.FillComboBox(this.cmbDistrict, ModellerUtilities.Database.GetData(DbSelect.DilNames));
                     break;
                 case 3:
                     this.btnSelAllInt.Visible = true;
@@ -129,7 +130,7 @@ namespace WorkloadModeller
                     this.FilterListView.Columns.Add("Type", 150);
                     // Code mode fills two columns, so the fourth argument is 1. The single-column
                     // modes pass -1.
-                    ModellerUtilities.FillListView(this.FilterListView, ModellerUtilities.Database.GetData(Select.IncidentType), 0, 1);
+                    ModellerUtilities.FillListView(this.FilterListView, ModellerUtilities.Database.GetData(DbSelect.IncidentType), 0, 1);
                     ModellerUtilities.CheckItemsMatching(this.FilterListView, DesktopBridge.GetProfileString(this.sisGIS, "INCIDENT-TYPE-FILTER", string.Empty));
                     break;
                 case 4:
@@ -138,7 +139,7 @@ namespace WorkloadModeller
                     this.Text = "Activation Category Filter";
                     this.FilterListView.Columns.Clear();
                     this.FilterListView.Columns.Add("Activation Category", 290);
-                    ModellerUtilities.FillListView(this.FilterListView, ModellerUtilities.Database.GetData(Select.IncidentWorkType), 0, -1);
+                    ModellerUtilities.FillListView(this.FilterListView, ModellerUtilities.Database.GetData(DbSelect.IncidentWorkType), 0, -1);
                     ModellerUtilities.CheckItemsMatching(this.FilterListView, DesktopBridge.GetProfileString(this.sisGIS, "INCIDENT-WORKTYPE-FILTER", string.Empty));
                     break;
                 default:
@@ -190,12 +191,12 @@ namespace WorkloadModeller
         /// </summary>
         private void btnSelAllInt_Click(object sender, EventArgs e)
         {
-            this.SetItemCheckStatus(ModellerUtilities.GetColumnValues(Select.ISIncidents, null, null, false, 0), true);
+            this.SetItemCheckStatus(ModellerUtilities.GetColumnValues(DbSelect.ISIncidents, null, null, false, 0), true);
         }
 
         private void btnSelNone_Click(object sender, EventArgs e)
         {
-            this.SetItemCheckStatus(ModellerUtilities.GetColumnValues(Select.ISIncidents, null, null, false, 0), false);
+            this.SetItemCheckStatus(ModellerUtilities.GetColumnValues(DbSelect.ISIncidents, null, null, false, 0), false);
         }
 
         /// <summary>
@@ -211,7 +212,7 @@ namespace WorkloadModeller
                 ModellerUtilities.ShowMessage("Please select a value from the 'District' list", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                 return;
             }
-            foreach (DataRow row in ModellerUtilities.Database.GetData(Select.DilNamesVsISIncidents, criteria).Rows)
+            foreach (DataRow row in ModellerUtilities.Database.GetData(DbSelect.DilNamesVsISIncidents, criteria).Rows)
             {
                 // Column 0 of each row is compared to the item text with case ignored, the same
                 // rule SetItemCheckStatus uses.

@@ -10,6 +10,7 @@ using System.Drawing;
 using System.Globalization;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 	public class frmModelling : Form
 	{
@@ -130,9 +131,9 @@ using System.Windows.Forms;
 				ResultsLayer = DesktopBridge.GetProfileString(this.sisDesktop, EmbeddedStringLoader.GetString(942354522), string.Empty);
 				this.FileNameTextBox.Text = DesktopBridge.GetProfileString(this.sisDesktop, EmbeddedStringLoader.GetString(942361706), string.Empty);
 			}
-			AppUtilities.FillTableCombo(this.GetFirstTableComboBox(), Select.RESULT_LAYER, PredictionLayer);
-			AppUtilities.FillTableCombo(this.cmbCover, Select.NETWORK_LAYER, NetworkLayer);
-			AppUtilities.FillTableCombo(this.ThirdTableComboBox, Select.NETWORK_LAYER_VALUES, ResultsLayer);
+			AppUtilities.FillTableCombo(this.GetFirstTableComboBox(), DbSelect.RESULT_LAYER, PredictionLayer);
+			AppUtilities.FillTableCombo(this.cmbCover, DbSelect.NETWORK_LAYER, NetworkLayer);
+			AppUtilities.FillTableCombo(this.ThirdTableComboBox, DbSelect.NETWORK_LAYER_VALUES, ResultsLayer);
 			// The panel starts hidden. It is shown only after a prescribed table is picked in the
 			// first combo.
 			this.PrescribedPanel.Visible = false;

@@ -7,6 +7,7 @@ using Talbenor.WorkloadModeller.Database;
 using Talbenor.WorkloadModeller.UserInterface;
 using Talbenor.WorkloadModeller.Utilities;
 using System.Windows.Forms;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 namespace WorkloadModeller
 {
@@ -85,9 +86,9 @@ namespace WorkloadModeller
                 warningLabel.Visible = true;
             }
 
-            AppUtilities.FillTableCombo(firstCombo, Select.ScreenList.StopsToPredict, sStationTableType);
-            AppUtilities.FillTableCombo(secondCombo, Select.ScreenList.RidershipProfiles, sWeightingTableType);
-            AppUtilities.FillTableCombo(thirdCombo, Select.ScreenList.RidershipTablesWithLUL, sDataTableType);
+            AppUtilities.FillTableCombo(firstCombo, DbSelect.StopsToPredict, sStationTableType);
+            AppUtilities.FillTableCombo(secondCombo, DbSelect.RidershipProfiles, sWeightingTableType);
+            AppUtilities.FillTableCombo(thirdCombo, DbSelect.RidershipTablesWithLUL, sDataTableType);
 
             // Each checkbox is set from a profile string that counts as true only when it equals
             // "True", ignoring case, kana type and width; a missing entry falls back to "False",

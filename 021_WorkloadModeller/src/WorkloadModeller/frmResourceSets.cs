@@ -11,6 +11,7 @@ using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using Talbenor.SIS.GisLink.Library;
 using Talbenor.WorkloadModeller.Database;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 namespace WorkloadModeller
 {
@@ -215,11 +216,11 @@ namespace WorkloadModeller
             }
             // Combo lists must be filled before the grid is populated. Otherwise stored values
             // have no matching item and raise DataError.
-            ModellerUtilities.FillGridComboColumn(Select.SelectVClassesFromVClassTable, this.dgvResources, EmbeddedStringLoader.GetString(942363400), false);
-            ModellerUtilities.FillGridComboColumn(Select.SelectSiggnOnsFromResourceTable, this.dgvResources, EmbeddedStringLoader.GetString(942363514), true);
-            ModellerUtilities.FillGridComboColumn(Select.SelectShiftsFromShiftsTable, this.dgvResources, EmbeddedStringLoader.GetString(942364343), false);
-            ModellerUtilities.FillGridComboColumn(Select.ListPrioritisationNames, this.dgvResources, EmbeddedStringLoader.GetString(942406889), true);
-            ModellerUtilities.FillGridComboColumn(Select.SelectPublicDefinition, this.dgvResources, EmbeddedStringLoader.GetString(942375761), true);
+            ModellerUtilities.FillGridComboColumn(DbSelect.SelectVClassesFromVClassTable, this.dgvResources, EmbeddedStringLoader.GetString(942363400), false);
+            ModellerUtilities.FillGridComboColumn(DbSelect.SelectSiggnOnsFromResourceTable, this.dgvResources, EmbeddedStringLoader.GetString(942363514), true);
+            ModellerUtilities.FillGridComboColumn(DbSelect.SelectShiftsFromShiftsTable, this.dgvResources, EmbeddedStringLoader.GetString(942364343), false);
+            ModellerUtilities.FillGridComboColumn(DbSelect.ListPrioritisationNames, this.dgvResources, EmbeddedStringLoader.GetString(942406889), true);
+            ModellerUtilities.FillGridComboColumn(DbSelect.SelectPublicDefinition, this.dgvResources, EmbeddedStringLoader.GetString(942375761), true);
 
             // Edit mode: the name is locked because it identifies the stored table, and the save
             // button is relabelled.
@@ -586,7 +587,7 @@ namespace WorkloadModeller
             string signOff;
             bool isHighlightedOrange = false;
             List<string> rejectedRecords = new List<string>();
-            dataTable = ModellerUtilities.Database.GetData(Select.ResourceSetTemplate,ModellerUtilities.Database.PrefixedTableName(TableType.ResourceSet, this.sCurrentResourceSet));
+            dataTable = ModellerUtilities.Database.GetData(DbSelect.ResourceSetTemplate,ModellerUtilities.Database.PrefixedTableName(TableType.ResourceSet, this.sCurrentResourceSet));
             bool veryMissingVehicle = false;
             bool veryMissingShift = false;
             // This flag stops CellValueChanged from recolouring rows while the colours below are

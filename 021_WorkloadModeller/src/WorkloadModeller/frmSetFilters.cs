@@ -839,7 +839,7 @@ namespace WorkloadModeller
 
             // The filter is read again after the dialog closes, so the box shows whatever the
             // dialog saved, even if nothing changed.
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384077));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentActual);
             this.IncidentActualBox.Text = FilterProperties.IncidentActualFilter;
         }
 
@@ -850,7 +850,7 @@ namespace WorkloadModeller
             FilterForm.StartPosition = FormStartPosition.CenterScreen;
             FilterForm.ShowDialog();
 
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384085));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentOriginal);
             this.IncidentOriginalBox.Text = FilterProperties.IncidentOriginalFilter;
         }
 
@@ -861,7 +861,7 @@ namespace WorkloadModeller
             FilterForm.StartPosition = FormStartPosition.CenterScreen;
             FilterForm.ShowDialog();
 
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384093));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionVehicleType);
             this.VehicleTypeBox.Text = FilterProperties.VehicleTypeFilter;
         }
 
@@ -872,7 +872,7 @@ namespace WorkloadModeller
             FilterForm.StartPosition = FormStartPosition.CenterScreen;
             FilterForm.ShowDialog();
 
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346067));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionStationOwning);
             this.StationOwningBox.Text = FilterProperties.StationOwningFilter;
         }
 
@@ -886,7 +886,7 @@ namespace WorkloadModeller
             LifeRiskForm.StartPosition = FormStartPosition.CenterScreen;
             LifeRiskForm.ShowDialog();
 
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384402));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionLifeRisk);
             this.LifeRiskBox.Text = FilterProperties.LifeRiskFilter;
         }
 
@@ -896,35 +896,35 @@ namespace WorkloadModeller
         /// </summary>
         private void chkIncidentActualFilter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384077));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentActual);
             FilterProperties.ApplyIncidentActual = this.chkIncidentActualFilter.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384077));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentActual);
         }
 
         private void chkVehicleType_CheckedChanged(object sender, EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384093));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionVehicleType);
             FilterProperties.ApplyVehicleType = this.chkVehicleType.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384093));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionVehicleType);
         }
 
         private void chkStationFilter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346067));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionStationOwning);
             FilterProperties.ApplyStationOwning = this.chkStationFilter.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346067));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionStationOwning);
         }
 
         private void chkIncidentOriginalFilter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384085));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentOriginal);
             FilterProperties.ApplyIncidentOriginal = this.chkIncidentOriginalFilter.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384085));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentOriginal);
         }
 
         private void chkDateOnAfter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384101));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateOnAfter);
 
             FilterProperties.ApplyDateOnAFter = this.chkDateOnAfter.Checked;
 
@@ -935,12 +935,12 @@ namespace WorkloadModeller
             {
                 FilterProperties.DateOnAfter = this.dateTimePickerDateOnAfter.Value.ToString(EmbeddedStringLoader.GetString(942384109));
             }
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384101));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateOnAfter);
         }
 
         private void chkDateBefore_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942363182));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateBefore);
 
             FilterProperties.ApplyDateBefore = this.chkDateBefore.Checked;
 
@@ -950,7 +950,7 @@ namespace WorkloadModeller
             {
                 FilterProperties.DateBefore = this.dateTimePickerDateBefore.Value.ToString(EmbeddedStringLoader.GetString(942384109));
             }
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942363182));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateBefore);
         }
 
         /// <summary>
@@ -958,18 +958,18 @@ namespace WorkloadModeller
         /// </summary>
         private void dateTimePickerDateOnAfter_Leave(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384101));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateOnAfter);
 
             FilterProperties.DateOnAfter = this.dateTimePickerDateOnAfter.Value.ToString(EmbeddedStringLoader.GetString(942384109));
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384101));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateOnAfter);
         }
 
         private void dateTimePickerDateBefore_Leave(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942363182));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateBefore);
 
             FilterProperties.DateBefore = this.dateTimePickerDateBefore.Value.ToString(EmbeddedStringLoader.GetString(942384109));
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942363182));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateBefore);
         }
 
         private void cmdCountSelected_Click(System.Object sender, System.EventArgs e)
@@ -1079,9 +1079,9 @@ namespace WorkloadModeller
 
         private void chkIncludeSpatialFilter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384363));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionSpatial);
             FilterProperties.ApplySpatialFilter = this.chkIncludeSpatialFilter.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384363));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionSpatial);
         }
 
         private void cmdUpdateSelected_Click(System.Object sender, System.EventArgs e)
@@ -1262,9 +1262,9 @@ namespace WorkloadModeller
 
         private void chkIgnoreLifeRisk_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384402));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionLifeRisk);
             FilterProperties.ApplyLifeRiskFilter = this.chkIgnoreLifeRisk.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384402));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionLifeRisk);
         }
 
         /// <summary>
@@ -1326,16 +1326,16 @@ namespace WorkloadModeller
 
         private void chkApplyMonth_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346163));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionMonth);
             FilterProperties.ApplyMonth = this.chkApplyMonth.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346163));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionMonth);
         }
 
         private void chkApplyDayOfWeek_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942354283));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDayOfWeek);
             FilterProperties.ApplyDayOfWeek = this.chkApplyDayOfWeek.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942354283));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDayOfWeek);
         }
 
         private void cmdClose_Click(System.Object sender, System.EventArgs e)
@@ -1345,9 +1345,9 @@ namespace WorkloadModeller
 
         private void chkApplyHourOfDay_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942352648));
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionHour);
             FilterProperties.ApplyHourOfDay = this.chkApplyHourOfDay.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942352648));
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionHour);
         }
 
         private void cmdSelectMonths_Click(System.Object sender, System.EventArgs e)
@@ -1356,7 +1356,7 @@ namespace WorkloadModeller
             // The box is refreshed only when the edit reports true.
             if (PluginLoader.EditMonthFilter())
             {
-                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346163));
+                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionMonth);
                 this.MonthsBox.Text = FilterProperties.MonthsAsText;
             }
         }
@@ -1366,7 +1366,7 @@ namespace WorkloadModeller
             Loader PluginLoader = new Loader(ClassWorkloadModeller.SisDesktop, string.Empty, ModellerUtilities.LogWriter);
             if (PluginLoader.EditDayFilter())
             {
-                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942354283));
+                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDayOfWeek);
                 this.DaysBox.Text = FilterProperties.DaysOfWeekAsText;
             }
         }
@@ -1376,7 +1376,7 @@ namespace WorkloadModeller
             Loader PluginLoader = new Loader(ClassWorkloadModeller.SisDesktop, string.Empty, ModellerUtilities.LogWriter);
             if (PluginLoader.EditHourFilter())
             {
-                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942352648));
+                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionHour);
                 this.HoursBox.Text = FilterProperties.HourInDayText(false);
             }
         }

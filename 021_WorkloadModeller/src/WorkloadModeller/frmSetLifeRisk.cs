@@ -9,6 +9,7 @@ using Talbenor.SIS.GisLink.Library;
 using Talbenor.WorkloadModeller.Database;
 using Talbenor.WorkloadModeller.UserInterface;
 using Talbenor.WorkloadModeller.Utilities;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 namespace WorkloadModeller
 {
@@ -460,7 +461,7 @@ namespace WorkloadModeller
             // --------------------------------------------
             // Display the current Life Risk settings values
             // --------------------------------------------
-            ModellerUtilities.FillListView(resultsList, ModellerUtilities.Database.GetData(Select.AddCatgsLifeRiskSettings), 0, -1);
+            ModellerUtilities.FillListView(resultsList, ModellerUtilities.Database.GetData(DbSelect.AddCatgsLifeRiskSettings), 0, -1);
             // The chart caption is added as an extra item after the settings rows, so it can also
             // be checked and saved with them.
             resultsList.Items.Add(ModellerUtilities.ChartCaption);
@@ -607,7 +608,7 @@ namespace WorkloadModeller
         private void ShowResults()
         {
             DataTable records;
-            records = ModellerUtilities.Database.GetData(Select.Display_total_count);
+            records = ModellerUtilities.Database.GetData(DbSelect.Display_total_count);
 
             // The summary lists one line per result row, with the first column, a tab and the
             // second column, followed by a total line.

@@ -4,9 +4,9 @@ using System.Collections;
 using System.Data;
 using System.Windows.Forms;
 using WorkloadModeller;
-using WorkloadModeller.Database;
-using Talbenor.SIS.OrdnanceSurvey.Products.WorkloadModeller.Utilities;
-using Talbenor.SIS.OrdnanceSurvey.Products.WorkloadModeller.UserInterface;
+using Talbenor.WorkloadModeller.Database;
+using Talbenor.WorkloadModeller.Utilities;
+using Talbenor.WorkloadModeller.UserInterface;
 using excel = Microsoft.Office.Interop.Excel;
 using System.Text;
 

@@ -9,6 +9,7 @@ using System.Collections.Generic;
 using System.Data;
 using System.Globalization;
 using System.Windows.Forms;
+using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 
 namespace WorkloadModeller
 {
@@ -400,7 +401,7 @@ namespace WorkloadModeller
 			int index;
 			int lastIndex;
 
-			table = ModellerUtilities.Database.GetData(Select.TLSystemVehicleIDsList, primaryFilter, secondaryFilter);
+			table = ModellerUtilities.Database.GetData(DbSelect.TLSystemVehicleIDsList, primaryFilter, secondaryFilter);
 
 			if (table == null)
 			{

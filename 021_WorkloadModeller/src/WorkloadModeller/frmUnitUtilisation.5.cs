@@ -192,7 +192,7 @@ namespace WorkloadModeller
         /// </summary>
         private void SaveWorkbook(string selection, string caption)
         {
-            Workbook workbook = ((Microsoft.Office.Interop.Excel.Application)Activator.CreateInstance(Marshal.GetTypeFromCLSID(new Guid(EmbeddedStringLoader.GetString(942357336)))))
+            Workbook workbook = ((Microsoft.Office.Interop.Excel.Application)Microsoft.VisualBasic.Interaction.CreateObject("Excel.Application"))
                 .Workbooks.Add(Type.Missing);
             string viewName, tableName, filteredView;
             if (GetOptionThreeRadio().Checked)

@@ -59,7 +59,7 @@ namespace WorkloadModeller
             // DoEvents lets the progress form paint and register Cancel clicks while this method
             // holds the UI thread.
             System.Windows.Forms.Application.DoEvents();
-            ModellerUtilities.IncidentCategories.LoadIncidentCategoryRGB();
+            ModellerUtilities.ExcelOptions.LoadIncidentCategoryRGB();
             filters = new Filters(gisDesktop);
             // TryParse has already accepted this same text, so Parse will not throw here.
             chartDate = DateTime.Parse(GetTimePicker().Text);
@@ -154,7 +154,7 @@ namespace WorkloadModeller
                                 // The defined-category check runs only the first time a category
                                 // is seen. A row with a null category also sets
                                 // hasUndefinedCategory.
-                                if (!ModellerUtilities.IncidentCategories.IncidentCategoryDefined(incidentCategory))
+                                if (!ModellerUtilities.ExcelOptions.IncidentCategoryDefined(incidentCategory))
                                 {
                                     hasUndefinedCategory = true;
                                 }

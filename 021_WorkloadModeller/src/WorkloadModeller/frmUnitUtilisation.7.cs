@@ -159,20 +159,20 @@ namespace WorkloadModeller
 				// Draw the individual colours
 				xs_CatWidth = 50;
 				xs_RectTopIter = ai_IntTopMargin;
-				for (int xi_IncidentCategoryIndex = 0, loopTo = ModellerUtilities.IncidentCategories.IncidentCategoryCount - 1; xi_IncidentCategoryIndex <= loopTo; xi_IncidentCategoryIndex++)
+				for (int xi_IncidentCategoryIndex = 0, loopTo = ModellerUtilities.ExcelOptions.IncidentCategoryCount - 1; xi_IncidentCategoryIndex <= loopTo; xi_IncidentCategoryIndex++)
 				{
 					// Only categories found in xao_exclCats get a key row; every other category is
 					// skipped and takes up no vertical space.
-					if (xao_exclCats.Contains(ModellerUtilities.IncidentCategories.IncidentCategory(xi_IncidentCategoryIndex)))
+					if (xao_exclCats.Contains(ModellerUtilities.ExcelOptions.IncidentCategory(xi_IncidentCategoryIndex)))
 					{
 						// xs_RectTopIter moves down by ai_Y before each row is drawn, so the first
 						// row is one row below the heading box at ai_IntTopMargin.
 						xs_RectTopIter += ai_Y;
 
 						Microsoft.Office.Interop.Excel.Shape shp_Shape = st_Chart.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, ai_X, xs_RectTopIter, xs_CatWidth, ai_RectHeight);
-						string str_incidentCategory = ModellerUtilities.IncidentCategories.IncidentCategory(xi_IncidentCategoryIndex);
-						shp_Shape.Fill.ForeColor.RGB = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(ModellerUtilities.IncidentCategories.IncidentCategoryR(str_incidentCategory), ModellerUtilities.IncidentCategories.IncidentCategoryG(str_incidentCategory), ModellerUtilities.IncidentCategories.IncidentCategoryB(str_incidentCategory)));
-						shp_Shape.Line.ForeColor.RGB = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(ModellerUtilities.IncidentCategories.IncidentCategoryR(str_incidentCategory), ModellerUtilities.IncidentCategories.IncidentCategoryG(str_incidentCategory), ModellerUtilities.IncidentCategories.IncidentCategoryB(str_incidentCategory)));
+						string str_incidentCategory = ModellerUtilities.ExcelOptions.IncidentCategory(xi_IncidentCategoryIndex);
+						shp_Shape.Fill.ForeColor.RGB = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(ModellerUtilities.ExcelOptions.IncidentCategoryR(str_incidentCategory), ModellerUtilities.ExcelOptions.IncidentCategoryG(str_incidentCategory), ModellerUtilities.ExcelOptions.IncidentCategoryB(str_incidentCategory)));
+						shp_Shape.Line.ForeColor.RGB = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(ModellerUtilities.ExcelOptions.IncidentCategoryR(str_incidentCategory), ModellerUtilities.ExcelOptions.IncidentCategoryG(str_incidentCategory), ModellerUtilities.ExcelOptions.IncidentCategoryB(str_incidentCategory)));
 
 						SetShapeName(shp_Shape, string.Format(EmbeddedStringLoader.GetString(942295896), str_incidentCategory));
 
@@ -191,8 +191,8 @@ namespace WorkloadModeller
 					// rows stopped, so their order on the key matches the order of these blocks.
 					xs_RectTopIter += ai_Y;
 					Microsoft.Office.Interop.Excel.Shape shp_SUnInit = st_Chart.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, ai_X, xs_RectTopIter, xs_CatWidth, ai_RectHeight);
-					shp_SUnInit.Fill.ForeColor.RGB = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(ModellerUtilities.IncidentCategories.IncidentCategoryR(EmbeddedStringLoader.GetString(942390288)), ModellerUtilities.IncidentCategories.IncidentCategoryG(EmbeddedStringLoader.GetString(942390288)), ModellerUtilities.IncidentCategories.IncidentCategoryB(EmbeddedStringLoader.GetString(942390288))));
-					shp_SUnInit.Line.ForeColor.RGB = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(ModellerUtilities.IncidentCategories.IncidentCategoryR(EmbeddedStringLoader.GetString(942390288)), ModellerUtilities.IncidentCategories.IncidentCategoryG(EmbeddedStringLoader.GetString(942390288)), ModellerUtilities.IncidentCategories.IncidentCategoryB(EmbeddedStringLoader.GetString(942390288))));
+					shp_SUnInit.Fill.ForeColor.RGB = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(ModellerUtilities.ExcelOptions.IncidentCategoryR(EmbeddedStringLoader.GetString(942390288)), ModellerUtilities.ExcelOptions.IncidentCategoryG(EmbeddedStringLoader.GetString(942390288)), ModellerUtilities.ExcelOptions.IncidentCategoryB(EmbeddedStringLoader.GetString(942390288))));
+					shp_SUnInit.Line.ForeColor.RGB = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(ModellerUtilities.ExcelOptions.IncidentCategoryR(EmbeddedStringLoader.GetString(942390288)), ModellerUtilities.ExcelOptions.IncidentCategoryG(EmbeddedStringLoader.GetString(942390288)), ModellerUtilities.ExcelOptions.IncidentCategoryB(EmbeddedStringLoader.GetString(942390288))));
 					SetShapeName(shp_SUnInit, EmbeddedStringLoader.GetString(942295829));
 
 					Microsoft.Office.Interop.Excel.Shape shp_Shape = st_Chart.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, ai_X + xs_CatWidth + ai_TextWidth, xs_RectTopIter - 2f, 11 * ai_TextWidth, ai_Y - 4);

@@ -82,7 +82,7 @@ namespace WorkloadModeller
             {
                 if (CultureInfo.CurrentCulture.CompareInfo.Compare(vC.name ?? "", name ?? "", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
                 {
-                    return vC.pk;
+                    return vC.ClassKey;
                 }
             }
             // -1 means no class matched.
@@ -93,7 +93,7 @@ namespace WorkloadModeller
         {
             foreach (vehicleClass vC in this.items)
             {
-                if (vC.pk == pk)
+                if (vC.ClassKey == pk)
                 {
                     return vC.name;
                 }

@@ -6,9 +6,8 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using Talbenor.WorkloadModeller.Utilities;
-using ElementNames = Talbenor.WorkloadModeller.Database.AssetExportExcelTemplate;
-using Queries = Talbenor.WorkloadModeller.Database.SchemaQueries;
 using Common = Talbenor.WorkloadModeller.Utilities.Common;
+using Constants = Talbenor.WorkloadModeller.Database.Constants;
 
 namespace WorkloadModeller
 {

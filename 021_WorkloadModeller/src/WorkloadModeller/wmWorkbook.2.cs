@@ -1,10 +1,9 @@
 using System;
 using System.Text;
-using WorkloadModeller.wmDatabase;
-using WorkloadModeller.wmUtilities;
+using Talbenor.WorkloadModeller.Database;
+using Talbenor.WorkloadModeller.Utilities;
 using Microsoft.Office.Interop.Excel;
 using Talbenor.SIS.GisLink.Library;
-using WorkloadModeller.wmCache;
 using File = System.IO.File;
 using System.Resources;
 using System.Reflection;

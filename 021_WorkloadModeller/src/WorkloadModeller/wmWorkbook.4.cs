@@ -223,7 +223,8 @@ namespace WorkloadModeller
 			// finalizer wait between the runs. This frees leftover runtime wrappers so the Excel
 			// process can exit.
 			excelApplication.Quit();
-			Marshal.FinalReleaseComObject(excelApplication);
+			if (Marshal.IsComObject(excelApplication))
+				Marshal.FinalReleaseComObject(excelApplication);
 			excelApplication = null;
 			GC.Collect();
 			GC.WaitForPendingFinalizers();
@@ -297,7 +298,8 @@ namespace WorkloadModeller
 			//release
 			excelWorkbook = null;
 			excelApplication.Quit();
-			Marshal.FinalReleaseComObject(excelApplication);
+			if (Marshal.IsComObject(excelApplication))
+				Marshal.FinalReleaseComObject(excelApplication);
 			excelApplication = null;
 			GC.Collect();
 			GC.WaitForPendingFinalizers();
@@ -358,7 +360,8 @@ namespace WorkloadModeller
 			//release
 			excelWorkbook = null;
 			excelApplication.Quit();
-			Marshal.FinalReleaseComObject(excelApplication);
+			if (Marshal.IsComObject(excelApplication))
+				Marshal.FinalReleaseComObject(excelApplication);
 			excelApplication = null;
 			GC.Collect();
 			GC.WaitForPendingFinalizers();

@@ -151,7 +151,8 @@ namespace WorkloadModeller
                         // the Excel application at once, and the two collections around
                         // WaitForPendingFinalizers then release any wrappers still held for sheets
                         // and ranges reached through dynamic calls, so the Excel process can exit.
-                        _ = Marshal.FinalReleaseComObject(excelApp);
+                        if (Marshal.IsComObject(excelApp))
+                            _ = Marshal.FinalReleaseComObject(excelApp);
                         excelApp = null;
                         GC.Collect();
                         GC.WaitForPendingFinalizers();

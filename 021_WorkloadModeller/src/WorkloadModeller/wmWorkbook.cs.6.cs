@@ -7,6 +7,7 @@ using Excel = Microsoft.Office.Interop.Excel;
 using System.IO;
 using System.Runtime.InteropServices;
 using System.Globalization;
+using WorkloadModeller.Properties;
 
 namespace WorkloadModeller
 {
@@ -230,10 +231,10 @@ namespace WorkloadModeller
                 }
             }
             bool result = true;
-            // Excel is started through its COM class id rather than a typed constructor, so one
-            // fresh instance serves each scenario and is quit again below; workbooks are never
-            // read from an instance shared with the user.
-            Excel.Application excelApp = (Excel.Application)Activator.CreateInstance(Type.GetTypeFromCLSID(new Guid("00024500-0000-0000-C000-000000000046")));
+            // Excel is started through its ProgId rather than a typed constructor, so one fresh
+            // instance serves each scenario and is quit again below; workbooks are never read
+            // from an instance shared with the user.
+            Excel.Application excelApp = (Excel.Application)Microsoft.VisualBasic.Interaction.CreateObject("Excel.Application");
             // The third argument opens the file read-only, so a scenario workbook that is already
             // open elsewhere can still be read and is never modified.
             Excel.Workbook workbook = excelApp.Workbooks.Open(scenario.fileLocation, false, true, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing);
@@ -259,7 +260,8 @@ namespace WorkloadModeller
             // Releasing the COM object and then collecting twice, with finalizers run in between,
             // is what lets the Excel process exit; without it a hidden Excel instance can remain
             // for each scenario read.
-            Marshal.FinalReleaseComObject(excelApp);
+            if (Marshal.IsComObject(excelApp))
+                Marshal.FinalReleaseComObject(excelApp);
             excelApp = null;
             GC.Collect();
             GC.WaitForPendingFinalizers();

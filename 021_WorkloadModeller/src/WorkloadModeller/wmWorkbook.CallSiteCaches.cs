@@ -1,0 +1,26 @@
+using System;
+using System.Runtime.CompilerServices;
+using Microsoft.Office.Interop.Excel;
+
+namespace WorkloadModeller
+{
+    public partial class wmWorkbook
+    {
+        /// <summary>
+        /// The dynamic call sites wmWorkbook.13 binds on first use and then reuses.
+        /// </summary>
+        private static class CallSiteCache2
+        {
+            public static CallSite<Func<CallSite, object, string, object>> bvb, bvc, bvd, bve, bvf, bvg, bvh, bvj, bvl, bvn;
+            public static CallSite<Func<CallSite, object, Constants, object>> bvi, bvk, bvm, bvo;
+        }
+
+        private static class ColumnCallSiteCache
+        {
+            public static CallSite<Func<CallSite, object, object>> cbh;
+            public static CallSite<Func<CallSite, Type, object, object>> cbi;
+            public static CallSite<Func<CallSite, object, int>> cbj;
+            public static CallSite<Func<CallSite, object, object, object>> cbk, cbl;
+        }
+    }
+}

@@ -1,0 +1,97 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using ClosedXML.Excel;
+using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Spreadsheet;
+using SisHost;
+using Talbenor.WorkloadModeller.Database;
+using WorkloadModeller;
+using Xunit;
+
+/// <summary>WM-16: comparing workbooks the add-in exported (here opened from the attendance command).</summary>
+public class CompareJobTests
+{
+    /// <summary>
+    /// An attendance-by-grouped-targets workbook as the add-in writes it: the summary sheet first,
+    /// with its title and filter block, and the results sheet, whose code name marks it.
+    /// </summary>
+    private static string Workbook(string model, int attended)
+    {
+        string file = Reach.TempFile(".xlsx");
+        using (var book = new XLWorkbook())
+        {
+            IXLWorksheet matrix = book.AddWorksheet("Matrix");
+            matrix.Cell("G17").Value = "942379916";
+            matrix.Cell(8, 1).Value = "Scenario";
+            matrix.Cell(9, 2).Value = model;
+            matrix.Cell(15, 2).Value = "01/01/2023 - 31/12/2023";
+            IXLWorksheet results = book.AddWorksheet("Results");
+            results.Cell(1, 1).Value = "Key";
+            results.Cell(2, 1).Value = "Pumps";
+            results.Cell(2, 2).Value = "First pump";
+            results.Cell(2, 3).Value = "8 minutes";
+            results.Cell(2, 4).Value = attended;
+            book.SaveAs(file);
+        }
+        using (SpreadsheetDocument document = SpreadsheetDocument.Open(file, true))
+        {
+            Sheet sheet = document.WorkbookPart.Workbook.Sheets.Elements<Sheet>().First(s => s.Name == "Results");
+            var part = (WorksheetPart)document.WorkbookPart.GetPartById(sheet.Id);
+            part.Worksheet.RemoveAllChildren<SheetProperties>();
+            part.Worksheet.InsertAt(new SheetProperties { CodeName = "942379427" }, 0);
+        }
+        return file;
+    }
+
+    [Fact]
+    public void WorkbooksAreRecognisedAndListedThenComparedInTheWorkingDatabase()
+    {
+        string baseCase = Workbook("Today", 90), option = Workbook("Option 1", 95), output = Reach.TempFile(".xlsx");
+        var database = new GivenDatabase();
+        database.TableNames.Add("Attendance2023");
+        database.Tables[Select.IncidentExtents] = GivenDatabase.Table(new[] { "From", "To", "Count", "Filter", "Made" });
+        string caption = null;
+        bool compared = true;
+        int picks = 0;
+        try
+        {
+            using (var errors = new UserErrors())
+            using (var windows = new Windows(form =>
+            {
+                if (form is frmAttendance)
+                    Reach.Call(form, "OpenCompareButton_Click", null, EventArgs.Empty);
+                else if (form is FormCompareWorkbooks compare)
+                {
+                    Reach.Get<Button>(compare, "btnBrowseBase").PerformClick();
+                    Reach.Get<Button>(compare, "btnBrowseCompare").PerformClick();
+                    caption = compare.baseCaptionLabel.Text;
+                    Reach.Get<Button>(compare, "btnAdd").PerformClick();
+                    // Compare asks for the output file in a save dialog, then compares.
+                    var scenarios = Reach.Get<ListBox>(compare, "lstCompare").Items.Cast<wmWorkbook>().ToList();
+                    compared = compare.BaseCase.Compare(scenarios, output);
+                }
+                else
+                    Reach.ChooseFile(form, picks++ == 0 ? baseCase : option);
+            }))
+            {
+                Host host = AddIn.Start(database);
+                host.Click(AddIn.Attendance);
+                Assert.Empty(windows.Errors);
+                Assert.Equal(new[] { "frmAttendance", "FormCompareWorkbooks" }, windows.FormTypes.Where(t => t != "DialogForm").Distinct());
+                Assert.Contains(windows.Messages, m => m.StartsWith("Error opening working database"));
+            }
+            // The base was read as a grouped-targets workbook of its scenario.
+            Assert.Equal(string.Format(IWMCommon.sWMFormatted_Workbook_Type, "942303120"), caption);
+            Assert.False(compared);
+            Assert.False(File.Exists(output));
+        }
+        finally
+        {
+            File.Delete(baseCase);
+            File.Delete(option);
+        }
+    }
+}

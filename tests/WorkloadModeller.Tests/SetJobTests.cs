@@ -1,0 +1,48 @@
+using System;
+using System.Data.SqlClient;
+using System.Windows.Forms;
+using SisHost;
+using WorkloadModeller;
+using Xunit;
+
+/// <summary>WM-8: managing the shared sets, here the shifts and a new rolling shift.</summary>
+public class SetJobTests
+{
+    [Fact]
+    public void NewRollingShiftNeedsANameThatIsNoNumberThenAskedOfTheDatabase()
+    {
+        Exception stored = null;
+        bool stillOpen = false;
+        using (var errors = new UserErrors())
+        using (var windows = new Windows(form =>
+        {
+            if (form is frmManageModellingSet)
+            {
+                // Add, then the rolling shift item of the menu it opens.
+                Reach.Call(form, "OnMenuRollingShiftClick", null, EventArgs.Empty);
+                return;
+            }
+            Reach.Get<NumericUpDown>(form, "DaysUpDown").Value = 4;
+            Reach.Get<DataGridView>(form, "gridActivities").Rows.Add(2, "08:00:00", "18:00:00", 2, 100);
+            var name = Reach.Get<TextBox>(form, "NameTextBox");
+            name.Text = "4 on 4 off";
+            Reach.Get<Button>(form, "ctlOK").PerformClick();
+            name.Text = "Four on four off";
+            stored = Record.Exception(() => Reach.Get<Button>(form, "ctlOK").PerformClick());
+            stillOpen = form.Visible;
+        }))
+        {
+            Host host = AddIn.Start(AddIn.Unreachable());
+            host.Click(AddIn.SetsView3);
+
+            Assert.Empty(windows.Errors);
+            Assert.Equal(new[] { "frmManageModellingSet", "FormRollingShift" }, windows.FormTypes);
+            Assert.Contains("Name must not begin with a number.", windows.Messages);
+            // The list of shifts failed as the dialog opened: its query is not in the database layer.
+            Assert.Equal("Unknown Select statement 'NamedShifts'", Assert.Single(errors.Errors).Message);
+        }
+        // Whether the name is taken is asked of the database, whose server does not answer.
+        Assert.Contains("SNI_ERROR_40", Assert.IsType<SqlException>(stored).Message);
+        Assert.True(stillOpen);
+    }
+}
