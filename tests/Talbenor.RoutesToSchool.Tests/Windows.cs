@@ -81,9 +81,26 @@ sealed class Windows : IDisposable
         return found;
     }
 
-    /// <summary>Types the file name into an open or save file dialog and confirms it.</summary>
+    /// <summary>
+    /// Types the file name into an open or save file dialog and confirms it, once the dialog has
+    /// listed its folder. Mono lists it on a worker thread that then hands the list to the dialog's
+    /// form, whose handle goes when the dialog closes: a dialog closed before that ends the run with
+    /// an unhandled exception on that thread.
+    /// </summary>
     public static void ChooseFile(Form dialog, string path)
     {
+        object folders = typeof(FileDialog).GetField("vfs", BindingFlags.Instance | BindingFlags.NonPublic)
+            .GetValue(dialog.GetType().GetField("owner", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(dialog));
+        FieldInfo worker = folders.GetType().GetField("worker", BindingFlags.Instance | BindingFlags.NonPublic);
+        System.Threading.Thread listing;
+        do
+        {
+            listing = (System.Threading.Thread)worker.GetValue(folders);
+            listing?.Join();
+            // The list reaches the form from the message loop.
+            Application.DoEvents();
+        }
+        while (listing != worker.GetValue(folders));
         All<ComboBox>(dialog).First(c => c.GetType() == typeof(ComboBox) && c.DropDownStyle == ComboBoxStyle.DropDown).Text = path;
         All<Button>(dialog).First(b => b.Text.Replace("&", "") == "Open" || b.Text.Replace("&", "") == "Save").PerformClick();
     }

@@ -45,9 +45,9 @@ static class AddIn
 
 /// <summary>
 /// Handles the windows the add-in opens while a test runs: each message box is closed and its text
-/// kept; every other form is handed once to the test's step (from the message loop), then closed
-/// if the step left it open. After 60 s every open form is closed, so a test that goes wrong still
-/// ends.
+/// kept; every other form is handed once to the test's step (from the message loop; a file dialog
+/// once it has listed its folder), then closed if the step left it open. After 60 s every open
+/// form is closed, so a test that goes wrong still ends.
 /// </summary>
 sealed class Windows : IDisposable
 {
@@ -80,6 +80,7 @@ sealed class Windows : IDisposable
             {
                 try
                 {
+                    Reach.AwaitListing(form);
                     onForm?.Invoke(form);
                 }
                 catch (Exception e)

@@ -78,6 +78,28 @@ static class Reach
         return found;
     }
 
+    /// <summary>
+    /// Waits until an open or save file dialog has listed its folder. Mono lists it on a worker
+    /// thread that then hands the list to the dialog's form, whose handle goes when the dialog
+    /// closes: a dialog closed before that ends the run with an unhandled exception on that thread.
+    /// </summary>
+    public static void AwaitListing(Form dialog)
+    {
+        if (!(dialog.GetType().GetField("owner", BindingFlags.Instance | BindingFlags.NonPublic)?.GetValue(dialog) is FileDialog owner))
+            return;
+        object folders = typeof(FileDialog).GetField("vfs", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(owner);
+        FieldInfo worker = folders.GetType().GetField("worker", BindingFlags.Instance | BindingFlags.NonPublic);
+        Thread listing;
+        do
+        {
+            listing = (Thread)worker.GetValue(folders);
+            listing?.Join();
+            // The list reaches the form from the message loop.
+            Application.DoEvents();
+        }
+        while (listing != worker.GetValue(folders));
+    }
+
     /// <summary>Types the file name into an open or save file dialog and confirms it.</summary>
     public static void ChooseFile(Form dialog, string path)
     {

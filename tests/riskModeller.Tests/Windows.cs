@@ -35,7 +35,11 @@ static class Windows
         next.PerformClick();
     }
 
-    /// <summary>Shows the form modally, runs the script once it is shown, then closes it; returns the message boxes' texts.</summary>
+    /// <summary>
+    /// Shows the form modally, runs the script once it is shown, then closes it; returns the message
+    /// boxes' texts. Disposes the form and the forms it handled; a form that the dialog leaves open
+    /// and that no step handled (such as a report) stays open for the test.
+    /// </summary>
     public static List<string> Run(Form form, Action script, Action<Form> onOther = null)
     {
         var messages = new List<string>();
@@ -49,15 +53,18 @@ static class Windows
             {
                 if (!f.Visible || seen.Contains(f) || f == form)
                     continue;
-                seen.Add(f);
                 if (f.GetType().Name == "MessageBoxForm")
                 {
+                    seen.Add(f);
                     messages.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(f));
                     Button answer = All<Button>(f).FirstOrDefault(b => b.Text.Replace("&", "") == "Yes" || b.Text.Replace("&", "") == "OK");
                     if (answer != null) answer.PerformClick(); else f.Close();
                 }
                 else if (onOther != null)
+                {
+                    seen.Add(f);
                     f.BeginInvoke(new Action(() => { try { onOther(f); } catch (Exception ex) { errors.Add(ex); f.Close(); } }));
+                }
             }
             if ((DateTime.Now - started).TotalSeconds > 60)
                 foreach (Form f in Application.OpenForms.Cast<Form>().ToList())
