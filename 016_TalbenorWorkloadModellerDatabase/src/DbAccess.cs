@@ -62,24 +62,6 @@ namespace Talbenor.WorkloadModeller.Database
             return "[" + tableName + "]";
         }
 
-        public override bool CanConnectToDatabase()
-        {
-            lastError = null;
-            try
-            {
-                using (DbConnection test = NewConnection())
-                {
-                    test.Open();
-                }
-                return true;
-            }
-            catch (Exception ex)
-            {
-                lastError = ex.Message;
-                return false;
-            }
-        }
-
         public override void CloseConnection()
         {
         }

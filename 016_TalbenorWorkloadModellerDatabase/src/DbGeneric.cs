@@ -101,7 +101,26 @@ namespace Talbenor.WorkloadModeller.Database
         /// </summary>
         public abstract string Description { get; }
 
-        public abstract bool CanConnectToDatabase();
+        /// <summary>
+        /// Opens and closes a new connection; a failure is kept in LastError.
+        /// </summary>
+        public virtual bool CanConnectToDatabase()
+        {
+            lastError = null;
+            try
+            {
+                using (System.Data.Common.DbConnection test = NewConnection())
+                {
+                    test.Open();
+                }
+                return true;
+            }
+            catch (Exception ex)
+            {
+                lastError = ex.Message;
+                return false;
+            }
+        }
 
         /// <summary>
         /// The JSON that reopens this database, kept in the SIS profile.

@@ -105,24 +105,6 @@ namespace Talbenor.WorkloadModeller.Database
             return CanConnectToDatabase();
         }
 
-        public override bool CanConnectToDatabase()
-        {
-            lastError = null;
-            try
-            {
-                using (DbConnection test = NewConnection())
-                {
-                    test.Open();
-                }
-                return true;
-            }
-            catch (Exception ex)
-            {
-                lastError = ex.Message;
-                return false;
-            }
-        }
-
         public override void CloseConnection()
         {
         }
