@@ -60,25 +60,6 @@ Module Desk
     End Sub
 End Module
 
-''' <summary>Closes each message box as soon as it opens and keeps its text (Mono keeps it in a field).</summary>
-Public NotInheritable Class MessageBoxes
-    Implements IDisposable
-
-    Public ReadOnly Texts As New List(Of String)
-    Private WithEvents _timer As New Timer With {.Interval = 50, .Enabled = True}
-
-    Private Sub Tick(sender As Object, e As EventArgs) Handles _timer.Tick
-        For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-            Texts.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box)))
-            box.Close()
-        Next
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _timer.Dispose()
-    End Sub
-End Class
-
 ''' <summary>Runs an action on the first window of type T once it is shown (a modal dialog blocks the test's own call).</summary>
 Public NotInheritable Class WhenShown(Of T As Form)
     Implements IDisposable

@@ -283,7 +283,7 @@ Public Class HousingToolkitTests
         Using w As New Windows(Sub(f)
                                    Dim dialog = TryCast(f, NeighbourNotificationDialog)
                                    If dialog Is Nothing Then
-                                       Windows.FindButton(f, "OK").PerformClick()
+                                       Windows.Find(Of Button)(f, "OK").PerformClick()
                                        Return
                                    End If
                                    dialog.SearchButton.PerformClick()

@@ -27,7 +27,10 @@ Friend NotInheritable Class Windows
                 form.Close()
             ElseIf onForm IsNot Nothing Then
                 Dim f As Form = form
-                f.BeginInvoke(Sub() onForm(f))
+                Try
+                    f.BeginInvoke(Sub() onForm(f))
+                Catch e As InvalidOperationException
+                End Try
             End If
         Next
         If (Date.Now - m_started).TotalSeconds > 30 Then
@@ -37,11 +40,11 @@ Friend NotInheritable Class Windows
         End If
     End Sub
 
-    ''' <summary>The first control of this type and name (any name when empty) at any depth.</summary>
-    Public Shared Function Find(Of T As Control)(ByVal parent As Control, Optional ByVal name As String = "") As T
+    ''' <summary>The first control of this type and caption (any caption when empty) at any depth.</summary>
+    Public Shared Function Find(Of T As Control)(ByVal parent As Control, Optional ByVal text As String = "") As T
         For Each c As Control In parent.Controls
-            If TypeOf c Is T AndAlso (name = "" OrElse c.Name = name) Then Return CType(c, T)
-            Dim inner As T = Find(Of T)(c, name)
+            If TypeOf c Is T AndAlso (text = "" OrElse c.Text = text) Then Return CType(c, T)
+            Dim inner As T = Find(Of T)(c, text)
             If inner IsNot Nothing Then Return inner
         Next
         Return Nothing
