@@ -9,7 +9,9 @@ namespace Talbenor.WorkloadModeller.Database
     /// <summary>
     /// The incident filter of the Workload Modeller, kept in the SIS profile. Each group of
     /// settings is a section: its values are kept under the keys section + "_" + name, so a form
-    /// can load and save one section without touching the others.
+    /// can load and save one section without touching the others. The filter form names its
+    /// sections through hidden strings, which this class doesn't name: there each load and save
+    /// takes the whole filter.
     /// </summary>
     public class WmFilter
     {
@@ -120,11 +122,15 @@ namespace Talbenor.WorkloadModeller.Database
         }
 
         /// <summary>
-        /// One section of the filter kept in the profile; the others stay off.
+        /// One section of the filter kept in the profile; the others stay off. A section this class
+        /// doesn't name stands for the whole filter.
         /// </summary>
         public WmFilter(Desktop Sis, string Section)
         {
-            Load(Sis, Section);
+            foreach (string section in SectionOrAll(Section))
+            {
+                Load(Sis, section);
+            }
         }
 
         #region Profile
@@ -138,10 +144,18 @@ namespace Talbenor.WorkloadModeller.Database
 
         public void Save(Desktop Sis, string Section)
         {
-            foreach (KeyValuePair<string, string> value in SectionValues(Section))
+            foreach (string section in SectionOrAll(Section))
             {
-                Sis.SetProfileStr(Section + "_" + value.Key, value.Value ?? string.Empty);
+                foreach (KeyValuePair<string, string> value in SectionValues(section))
+                {
+                    Sis.SetProfileStr(section + "_" + value.Key, value.Value ?? string.Empty);
+                }
             }
+        }
+
+        private static string[] SectionOrAll(string Section)
+        {
+            return Sections.Contains(Section) ? new[] { Section } : Sections;
         }
 
         private void Load(Desktop Sis, string Section)

@@ -839,7 +839,7 @@ namespace WorkloadModeller
 
             // The filter is read again after the dialog closes, so the box shows whatever the
             // dialog saved, even if nothing changed.
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentActual);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384077));
             this.IncidentActualBox.Text = FilterProperties.IncidentActualFilter;
         }
 
@@ -850,7 +850,7 @@ namespace WorkloadModeller
             FilterForm.StartPosition = FormStartPosition.CenterScreen;
             FilterForm.ShowDialog();
 
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentOriginal);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384085));
             this.IncidentOriginalBox.Text = FilterProperties.IncidentOriginalFilter;
         }
 
@@ -861,7 +861,7 @@ namespace WorkloadModeller
             FilterForm.StartPosition = FormStartPosition.CenterScreen;
             FilterForm.ShowDialog();
 
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionVehicleType);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384093));
             this.VehicleTypeBox.Text = FilterProperties.VehicleTypeFilter;
         }
 
@@ -872,7 +872,7 @@ namespace WorkloadModeller
             FilterForm.StartPosition = FormStartPosition.CenterScreen;
             FilterForm.ShowDialog();
 
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionStationOwning);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346067));
             this.StationOwningBox.Text = FilterProperties.StationOwningFilter;
         }
 
@@ -886,7 +886,7 @@ namespace WorkloadModeller
             LifeRiskForm.StartPosition = FormStartPosition.CenterScreen;
             LifeRiskForm.ShowDialog();
 
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionLifeRisk);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384402));
             this.LifeRiskBox.Text = FilterProperties.LifeRiskFilter;
         }
 
@@ -896,35 +896,35 @@ namespace WorkloadModeller
         /// </summary>
         private void chkIncidentActualFilter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentActual);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384077));
             FilterProperties.ApplyIncidentActual = this.chkIncidentActualFilter.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentActual);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384077));
         }
 
         private void chkVehicleType_CheckedChanged(object sender, EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionVehicleType);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384093));
             FilterProperties.ApplyVehicleType = this.chkVehicleType.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionVehicleType);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384093));
         }
 
         private void chkStationFilter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionStationOwning);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346067));
             FilterProperties.ApplyStationOwning = this.chkStationFilter.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionStationOwning);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346067));
         }
 
         private void chkIncidentOriginalFilter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentOriginal);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384085));
             FilterProperties.ApplyIncidentOriginal = this.chkIncidentOriginalFilter.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionIncidentOriginal);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384085));
         }
 
         private void chkDateOnAfter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateOnAfter);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384101));
 
             FilterProperties.ApplyDateOnAFter = this.chkDateOnAfter.Checked;
 
@@ -935,12 +935,12 @@ namespace WorkloadModeller
             {
                 FilterProperties.DateOnAfter = this.dateTimePickerDateOnAfter.Value.ToString(EmbeddedStringLoader.GetString(942384109));
             }
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateOnAfter);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384101));
         }
 
         private void chkDateBefore_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateBefore);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942363182));
 
             FilterProperties.ApplyDateBefore = this.chkDateBefore.Checked;
 
@@ -950,7 +950,7 @@ namespace WorkloadModeller
             {
                 FilterProperties.DateBefore = this.dateTimePickerDateBefore.Value.ToString(EmbeddedStringLoader.GetString(942384109));
             }
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateBefore);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942363182));
         }
 
         /// <summary>
@@ -958,18 +958,18 @@ namespace WorkloadModeller
         /// </summary>
         private void dateTimePickerDateOnAfter_Leave(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateOnAfter);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384101));
 
             FilterProperties.DateOnAfter = this.dateTimePickerDateOnAfter.Value.ToString(EmbeddedStringLoader.GetString(942384109));
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateOnAfter);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384101));
         }
 
         private void dateTimePickerDateBefore_Leave(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateBefore);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942363182));
 
             FilterProperties.DateBefore = this.dateTimePickerDateBefore.Value.ToString(EmbeddedStringLoader.GetString(942384109));
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDateBefore);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942363182));
         }
 
         private void cmdCountSelected_Click(System.Object sender, System.EventArgs e)
@@ -1079,9 +1079,9 @@ namespace WorkloadModeller
 
         private void chkIncludeSpatialFilter_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionSpatial);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384363));
             FilterProperties.ApplySpatialFilter = this.chkIncludeSpatialFilter.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionSpatial);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384363));
         }
 
         private void cmdUpdateSelected_Click(System.Object sender, System.EventArgs e)
@@ -1262,9 +1262,9 @@ namespace WorkloadModeller
 
         private void chkIgnoreLifeRisk_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionLifeRisk);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384402));
             FilterProperties.ApplyLifeRiskFilter = this.chkIgnoreLifeRisk.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionLifeRisk);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942384402));
         }
 
         /// <summary>
@@ -1326,16 +1326,16 @@ namespace WorkloadModeller
 
         private void chkApplyMonth_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionMonth);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346163));
             FilterProperties.ApplyMonth = this.chkApplyMonth.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionMonth);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346163));
         }
 
         private void chkApplyDayOfWeek_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDayOfWeek);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942354283));
             FilterProperties.ApplyDayOfWeek = this.chkApplyDayOfWeek.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDayOfWeek);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942354283));
         }
 
         private void cmdClose_Click(System.Object sender, System.EventArgs e)
@@ -1345,9 +1345,9 @@ namespace WorkloadModeller
 
         private void chkApplyHourOfDay_CheckedChanged(System.Object sender, System.EventArgs e)
         {
-            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionHour);
+            WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942352648));
             FilterProperties.ApplyHourOfDay = this.chkApplyHourOfDay.Checked;
-            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, WmFilter.SectionHour);
+            FilterProperties.Save(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942352648));
         }
 
         private void cmdSelectMonths_Click(System.Object sender, System.EventArgs e)
@@ -1356,7 +1356,7 @@ namespace WorkloadModeller
             // The box is refreshed only when the edit reports true.
             if (PluginLoader.EditMonthFilter())
             {
-                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionMonth);
+                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942346163));
                 this.MonthsBox.Text = FilterProperties.MonthsAsText;
             }
         }
@@ -1366,7 +1366,7 @@ namespace WorkloadModeller
             Loader PluginLoader = new Loader(ClassWorkloadModeller.SisDesktop, string.Empty, ModellerUtilities.LogWriter);
             if (PluginLoader.EditDayFilter())
             {
-                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionDayOfWeek);
+                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942354283));
                 this.DaysBox.Text = FilterProperties.DaysOfWeekAsText;
             }
         }
@@ -1376,7 +1376,7 @@ namespace WorkloadModeller
             Loader PluginLoader = new Loader(ClassWorkloadModeller.SisDesktop, string.Empty, ModellerUtilities.LogWriter);
             if (PluginLoader.EditHourFilter())
             {
-                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, WmFilter.SectionHour);
+                WmFilter FilterProperties = new Talbenor.WorkloadModeller.Database.WmFilter(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942352648));
                 this.HoursBox.Text = FilterProperties.HourInDayText(false);
             }
         }
