@@ -59,7 +59,7 @@ Public Class FormIsochrones
     End Sub
 
     Private Sub FormIsochrones_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        System.IO.File.WriteAllText("/tmp/closing.txt", Environment.StackTrace) : RoutingHelpers.ClearListSafely(sisDesktop, gslTab)
+        RoutingHelpers.ClearListSafely(sisDesktop, gslTab)
         ' OkButton_Click turns display off. Closing turns it back on, whichever path that handler
         ' took.
         RoutingHelpers.SetDisplayFlag(sisDesktop, True)

@@ -212,7 +212,7 @@ Partial Class FormLinkPoints
         Me.CancelButton.Size = New System.Drawing.Size(78, 24)
         Me.CancelButton.TabIndex = 11
         Me.CancelButton.TabStop = False
-        Me.CancelButton.Text = "&Help"
+        Me.CancelButton.Text = "&Cancel"
         Me.CancelButton.UseVisualStyleBackColor = True
         '
         'OkButton
@@ -224,7 +224,7 @@ Partial Class FormLinkPoints
         Me.OkButton.Name = "OkButton"
         Me.OkButton.Size = New System.Drawing.Size(78, 24)
         Me.OkButton.TabIndex = 10
-        Me.OkButton.Text = "&Cancel"
+        Me.OkButton.Text = "&OK"
         Me.OkButton.UseVisualStyleBackColor = True
         '
         'HintLabel

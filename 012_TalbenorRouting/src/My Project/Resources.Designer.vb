@@ -394,18 +394,6 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend ReadOnly Property strItineraryConfigureMap As String
-            Get
-                Return S("strItineraryConfigureMap")
-            End Get
-        End Property
-
-        Friend ReadOnly Property strItineraryConfigureMapAdvanced As String
-            Get
-                Return S("strItineraryConfigureMapAdvanced")
-            End Get
-        End Property
-
         Friend ReadOnly Property Settings As Icon
             Get
                 Return I("Settings")
