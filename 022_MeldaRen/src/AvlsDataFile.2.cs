@@ -191,7 +191,7 @@ namespace MeldaRen
                                 double speedMps = distance / seconds;
                                 if (_speedUnits != "MPH")
                                 {
-                                    speed = speedMps / 3.6;
+                                    speed = speedMps * 3.6 / 1.60934;
                                 }
                                 else
                                 {

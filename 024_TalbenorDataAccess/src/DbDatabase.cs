@@ -1047,9 +1047,7 @@ namespace Talbenor.DataAccess
             }
             
             DbDataAdapter da = GetDbDataAdapter(connectionString, provider);//Database of type dbType instantiated with ConnString connection string.
-            // This overload passes isQuery false, so the query text is run as a stored procedure
-            // name, unlike the other RunQuery overloads, which run it as text.
-            da.SelectCommand = BuildQueryCommand(query, parameters, connection, false);
+            da.SelectCommand = BuildQueryCommand(query, parameters, connection, true);
             DataTable dt = new DataTable();
             da.Fill(dt);
 

@@ -11,6 +11,7 @@ public class DataAccessTests
     class PgDatabase : DbDatabase
     {
         public DataSet Query(string sql, IDataParameter[] parameters) => RunQuery(Pg, sql, parameters, "t", "Npgsql");
+        public DataTable Table(string sql, IDataParameter[] parameters, out int rows, out int columns) => RunQuery(Pg, sql, parameters, out rows, out columns, "Npgsql");
         public DbResultSet Reader(string sql) => RunQuery(Pg, sql, new IDataParameter[0], "Npgsql");
     }
 
@@ -28,6 +29,8 @@ public class DataAccessTests
         var name = db.GetDBParameterString("n", "Npgsql");
         var set = db.Query($"SELECT x FROM generate_series(1, 5) x WHERE x > {name}", new IDataParameter[] { db.GetParameter("n", 3, "Npgsql") });
         Assert.Equal(new object[] { 4, 5 }, new[] { set.Tables["t"].Rows[0][0], set.Tables["t"].Rows[1][0] });
+        var table = db.Table($"SELECT x, x * 2 FROM generate_series(1, 5) x WHERE x > {name}", new IDataParameter[] { db.GetParameter("n", 2, "Npgsql") }, out var rows, out var columns);
+        Assert.Equal((3, 2, (object)6), (rows, columns, table.Rows[0][1]));
     }
 
     [Fact]
