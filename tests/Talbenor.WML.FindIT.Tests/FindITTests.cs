@@ -5,6 +5,8 @@ using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Net;
+using System.Text;
+using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 using Npgsql;
 using Talbenor.WML.FindIT.ConstraintServiceDefinition.Commands;
@@ -199,6 +201,16 @@ public class ConstraintServiceTests
         Assert.Contains("Constraint features found: 2", text);
         foreach (string found in new[] { "Conservation Areas (features: 1)", "Name: Old Town", "Listed Buildings (features: 1)", "Market Hall", "Page 1 of 4", "Page 4 of 4" })
             Assert.Contains(found, text);
+
+        // Asked of the site as the browser asks it, behind the licence check: the PDF alone.
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Report.ashx"), Path.Combine(m_site.Folder, "Report.ashx"), true);
+        byte[] download;
+        using (var browser = new WebClient())
+            download = browser.UploadData(m_site.SiteUrl + "Report.ashx", Encoding.UTF8.GetBytes(JsonConvert.SerializeObject(results)));
+        Assert.Equal("%PDF", Encoding.ASCII.GetString(download, 0, 4));
+        text = Text(download);
+        foreach (string found in new[] { "Search polygon: 42", "Name: Old Town", "Market Hall", "Page 4 of 4" })
+            Assert.Contains(found, text);
     }
 
     [Fact] // FI-3: a layer too long for a page goes on over the next ones, and none of it is lost
@@ -265,6 +277,11 @@ public class ConstraintServiceTests
         }
         byte[] pdf = template.NewMethodology(results).ToArray();
         pages = PdfSharp.Pdf.IO.PdfReader.Open(new MemoryStream(pdf), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).PageCount;
+        return Text(pdf);
+    }
+
+    static string Text(byte[] pdf)
+    {
         string file = Path.GetTempFileName();
         try
         {

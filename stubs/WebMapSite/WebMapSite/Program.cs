@@ -110,7 +110,9 @@ namespace WebMapSite
         public override string GetUriPath() => m_filePath + m_pathInfo;
         public override string GetFilePathTranslated() => Path.Combine(HttpRuntime.AppDomainAppPath, m_filePath.TrimStart('/'));
         public override string GetHttpVerbName() => m_context.Request.HttpMethod;
-        public override string GetHttpVersion() => $"HTTP/{m_context.Request.ProtocolVersion}";
+        // HTTP/1.0 to ASP.NET, so that a response flushed before its end is not framed in chunks
+        // in its body: HttpListener frames what it sends on.
+        public override string GetHttpVersion() => "HTTP/1.0";
         public override string GetRemoteAddress() => m_context.Request.RemoteEndPoint.Address.ToString();
         public override int GetRemotePort() => m_context.Request.RemoteEndPoint.Port;
         public override string GetLocalAddress() => m_context.Request.LocalEndPoint.Address.ToString();
