@@ -738,6 +738,9 @@ namespace riskModeller
             // keeping column index equal to overlays-grid row index.
             cb.Name = string.Format("Value{0}", e.RowIndex);
             cb.HeaderText = "??";
+            // Mono leaves the new row out of a column insert while its current cell is on it, until
+            // that edit ends.
+            dataGridViewItemDataTests.CancelEdit();
             dataGridViewItemDataTests.Columns.Insert(dataGridViewItemDataTests.ColumnCount - 1, cb);
             setupAliases();
             enablePageAttributeRiskPlusMoveNext();
@@ -748,8 +751,10 @@ namespace riskModeller
             try
             {
                 // The column removed has the same index as the removed overlay row, which relies
-                // on the one-to-one ordering set up when rows are added.
-                dataGridViewItemDataTests.Columns.Remove(dataGridViewItemDataTests.Columns[e.RowIndex]);
+                // on the one-to-one ordering set up when rows are added. A removed row without a
+                // column of its own (the empty new row) leaves the relative-value column in place.
+                if (e.RowIndex < dataGridViewItemDataTests.ColumnCount - 1)
+                    dataGridViewItemDataTests.Columns.Remove(dataGridViewItemDataTests.Columns[e.RowIndex]);
                 setupAliases();
                 enablePageAttributeRiskPlusMoveNext();
             }
