@@ -72,7 +72,7 @@ namespace Talbenor.SIS.GisLink.Library
     /// </summary>
     public enum SetCombination
     {
-        Add = 1,
+        Add = 2,
         Difference = 4
     }
 }

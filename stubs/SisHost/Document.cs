@@ -242,6 +242,9 @@ namespace SisHost
             return Lists[(string)name].Count;
         }
 
+        /// <summary>A cursor's field list: names split on commas or tabs.</summary>
+        static string[] Fields(object list) => ((string)list).Split(',', '\t').Select(f => f.Trim()).Where(f => f != "").ToArray();
+
         object CursorValue(Cursor c, Item row, int field) => field < c.Fields.Length ? ItemProp(row, c.Fields[field]) : null;
 
         /// <summary>
@@ -292,6 +295,34 @@ namespace SisHost
                 case "GisCreateListFromOverlay": FillList(a[1], GetOverlay(a[0]).Items); return null;
                 case "GisCreateListFromSelection": FillList(a[0], Selection); return null;
                 case "GisGetListSize": return GetList(a[0]).Count;
+                case "GisGetListExtent":
+                {
+                    // The bounding box of the list's items: "x1,y1,z1,x2,y2,z2".
+                    List<double[]> points = GetList(a[0]).SelectMany(i => i.Points).ToList();
+                    int[] xyz = { 0, 1, 2 };
+                    return points.Count == 0 ? "" : string.Join(",", xyz.Select(c => points.Min(p => p[c])).Concat(xyz.Select(c => points.Max(p => p[c]))).Select(v => Text(v)));
+                }
+                case "GisCopyListItems":
+                    // Each item is copied into the default overlay; the list then holds the copies.
+                    Lists[(string)a[0]] = GetList(a[0]).Select(i =>
+                    {
+                        Item copy = NewItem(GetOverlay(CurrentOverlay), i.Type, i.Points.Select(p => (double[])p.Clone()));
+                        foreach (var p in i.Props) copy.Props[p.Key] = p.Value;
+                        return copy;
+                    }).ToList();
+                    return null;
+                case "GisCombineLists":
+                {
+                    // The modes the callers use: 1 the items in both lists, 2 in either, 4 in the first only.
+                    List<Item> one = GetList(a[1]), two = GetList(a[2]);
+                    switch (Convert.ToInt32(a[3]))
+                    {
+                        case 1: FillList(a[0], one.Intersect(two)); break;
+                        case 2: FillList(a[0], one.Union(two)); break;
+                        case 4: FillList(a[0], one.Except(two)); break;
+                    }
+                    return null;
+                }
                 case "GisScan": case "GisScanGeometry": return FillList(a[0], Overlays.SelectMany(o => o.Items));
                 case "GisScanOverlay": return FillList(a[0], GetOverlay(a[1]).Items);
                 case "GisScanDataset": return FillList(a[0], Overlays.Where(o => o.Dataset == Convert.ToInt32(a[1])).SelectMany(o => o.Items));
@@ -307,8 +338,8 @@ namespace SisHost
                 case "GisGetNumSel": case "GisGetNumSelEx": return Selection.Count;
 
                 // cursors
-                case "GisOpenListCursor": m_cursors[(string)a[0]] = new Cursor { Rows = GetList(a[1]).ToList(), Fields = ((string)a[2]).Split(',').Select(f => f.Trim()).ToArray() }; return null;
-                case "GisOpenOverlayCursor": m_cursors[(string)a[0]] = new Cursor { Rows = GetOverlay(a[1]).Items.ToList(), Fields = ((string)a[2]).Split(',').Select(f => f.Trim()).ToArray() }; return null;
+                case "GisOpenListCursor": m_cursors[(string)a[0]] = new Cursor { Rows = GetList(a[1]).ToList(), Fields = Fields(a[2]) }; return null;
+                case "GisOpenOverlayCursor": m_cursors[(string)a[0]] = new Cursor { Rows = GetOverlay(a[1]).Items.ToList(), Fields = Fields(a[2]) }; return null;
                 case "GisCloseCursor": m_cursors.Remove((string)a[0]); return null;
                 case "GisMoveCursorToBegin": GetCursor(a[0]).Pos = 0; return null;
                 case "GisMoveCursor":

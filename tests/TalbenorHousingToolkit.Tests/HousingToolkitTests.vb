@@ -77,10 +77,14 @@ Public Class HousingToolkitTests
         End Using
 
         ' The hidden strings read back as their ids, so the schema overlay is named by one; the
-        ' temporary overlay is gone again.
+        ' temporary overlay is gone again. What is selected is the copy of the copy, whose
+        ' attributes were reset; the plot keeps its own.
         Assert.Equal({"-2032971820", "Properties", "Plots"}, host.Document.Overlays.Select(Function(o) o.Name))
-        Assert.Equal(2, host.Calls.Where(Function(c) c.StartsWith("Execute GisCopyListItems(""-2032972167"")")).Count())
-        Assert.Equal({plot}, host.Document.Selection)
+        Dim outline As Item = host.Document.Selection.Single()
+        Assert.NotSame(plot, outline)
+        Assert.Equal(plot.Points, outline.Points)
+        Assert.Equal(0, outline.Props("-2032972253"))
+        Assert.False(plot.Props.ContainsKey("-2032972253"))
         Assert.Empty(host.Document.Lists("-2032972167"))
     End Sub
 
@@ -201,13 +205,12 @@ Public Class HousingToolkitTests
             Assert.Empty(w.Messages)
         End Using
 
-        ' Three points fit the first ring (radius 3, room for 5), at 120 degrees to each other.
+        ' Three points fit the first ring (radius 3, room for 5), at 120 degrees to each other,
+        ' around the middle of the selection's extent, (100, 50).
         Dim dispersed As Overlay = host.Document.Overlays.Single(Function(o) o.Name = SisHousingToolkitEnable)
         Assert.Equal(3, dispersed.Items.Count)
-        Dim cx As Double = dispersed.Items.Average(Function(i) i.Points(0)(0))
-        Dim cy As Double = dispersed.Items.Average(Function(i) i.Points(0)(1))
         For Each p As Item In dispersed.Items
-            Assert.Equal(3.0, Distance(p, cx, cy), 6)
+            Assert.Equal(3.0, Distance(p, 100, 50), 6)
         Next
         Assert.Equal(3.0 * Math.Sqrt(3), Distance(dispersed.Items(0), dispersed.Items(1).Points(0)(0), dispersed.Items(1).Points(0)(1)), 6)
         Assert.Equal(3, addresses.Items.Count)
@@ -277,7 +280,7 @@ Public Class HousingToolkitTests
         host.Document.Profile("NNTLastLayerSelected") = "Properties"
         host.Document.Profile("NNTOutputDirectory") = output
         host.Document.Selection.Add(host.Document.Overlays(1).Items(0))
-        Schema(host, "Name", "Name")
+        Schema(host, "Name", "Name", "Type", "Type")
         Dim count As String = Nothing
 
         Using w As New Windows(Sub(f)
@@ -299,7 +302,7 @@ Public Class HousingToolkitTests
         Dim circles As Overlay = host.Document.Overlays.Last()
         Assert.StartsWith("=OVL_ADD(3~NeighbourNotificationCircles~Metres~60~m~", circles.Name)
         Assert.Equal(-1, circles.Props(OVL_SEARCH_HOST))
-        Assert.Equal({"Name", """No 1""", """No 2""", """No 3"""}, File.ReadAllLines(Path.Combine(output, "List_of_properties_within_notification_zone.csv")))
+        Assert.Equal({"Name,Type", """No 1"",""3""", """No 2"",""3""", """No 3"",""3"""}, File.ReadAllLines(Path.Combine(output, "List_of_properties_within_notification_zone.csv")))
         Assert.True(Called(host, "Execute GisExportJpeg(""" & Path.Combine(output, "Map_within_notification_zone.jpg") & """, 1700, 2200)"))
         Assert.True(Called(host, "Execute GisExportPdf(""" & Path.Combine(output, "Map_within_notification_zone.pdf") & """, ""A3"""))
         Directory.Delete(output, True)
