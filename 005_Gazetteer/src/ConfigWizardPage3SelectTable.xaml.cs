@@ -38,8 +38,9 @@ namespace Gazetteer
         //
         private void bNext_Click(object sender, RoutedEventArgs e)
         {
-            // With no row selected this is null, and the indexing below throws.
+            // With no row selected this is null, and nothing is done.
             System.Data.DataRowView row = (System.Data.DataRowView)tablesGrid.SelectedItem;
+            if (row == null) return;
             // Owner and table are set on the shared connection, so going back and choosing another
             // table overwrites them.
             gazetteer.Database.Owner = row[0].ToString();
