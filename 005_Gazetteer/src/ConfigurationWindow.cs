@@ -111,7 +111,7 @@ namespace Gazetteer
             if (Loader.TempGazetteer != null)
             {
                 int index = _gazetteerDefinitions.GazetteerIndex(Loader.TempGazetteer.Name);
-                if (index == -1 || index >= _gazetteerDefinitions.Gazetteers.Count)
+                if (index < _gazetteerDefinitions.Gazetteers.Count)
                 {
                     // Ohoh...editing an existing gaz???
                     if (index != -1)

@@ -407,13 +407,13 @@ namespace Gazetteer
         }
 
         /// <summary>
-        /// Same case-insensitive lookup over Loader's definitions, returning the position or -1.
+        /// Case-insensitive lookup over this instance's list, returning the position or -1.
         /// </summary>
         public int GazetteerIndex(string GazetteerName)
         {
             int result = -1;
             int index = 0;
-            foreach (Gazetteer gaz in Loader.GazetteerDefinitions.Gazetteers)
+            foreach (Gazetteer gaz in _gazetteers)
             {
                 if (gaz.Name.ToUpper() == GazetteerName.ToUpper())
                 {
