@@ -303,7 +303,12 @@ namespace Gazetteer
         public virtual List<GazetteerField> TableColumnsAsGazetteerFields(string schemaName, string tableName)
         {
             List<GazetteerField> cols = new List<GazetteerField>();
-            foreach (DataRow row in TableColumns(schemaName, tableName).Rows)
+            DataTable dt = TableColumns(schemaName, tableName);
+            if (dt == null)
+            {
+                return cols;
+            }
+            foreach (DataRow row in dt.Rows)
             {
                 GazetteerField f = new GazetteerField(row[0].ToString(), row[1].ToString());
                 cols.Add(f);
