@@ -72,10 +72,10 @@ namespace App.Pages
 
     private void Worker_RunWorkerCompleted(object sender, System.ComponentModel.RunWorkerCompletedEventArgs e)
     {
-      // Added even when DoWork threw, because e.Error is not inspected here.
+      // Shows the error when DoWork threw, otherwise marks the run as completed.
       this.LogList.Items.Add((object) new ListViewItem()
       {
-        Content = (object) "Process Completed"
+        Content = e.Error != null ? (object) ("Process Failed: " + e.Error.Message) : (object) "Process Completed"
       });
       this.ExitButton.IsEnabled = true;
     }
