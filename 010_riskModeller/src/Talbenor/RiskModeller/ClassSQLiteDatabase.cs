@@ -8,6 +8,7 @@ using System.Reflection;
 using Talbenor.SIS.GisLink.Library;
 using GisLinkAddIn;
 using System.Runtime.InteropServices;
+using System.Globalization;
 
 namespace Talbenor.RiskModeller
 {
@@ -117,17 +118,17 @@ namespace Talbenor.RiskModeller
             string folderPath = Utils.GetFolderFromFileName(Assembly.GetExecutingAssembly().Location);
 
             // folderPath is used as it stands and the names are appended directly, so it must
-            // already end with a directory separator. The architecture-specific name and
-            // "SQLite.Interop.dll" are concatenated into one file name, and the library is loaded
-            // only if a file with that combined name exists.
+            // already end with a directory separator. The architecture-specific sub folder and
+            // "SQLite.Interop.dll" are appended to form the path, and the library is loaded
+            // only if that file exists.
             string sqliteInteropPath = folderPath;
             if (Environment.Is64BitProcess)
             {
-                sqliteInteropPath += @"SQLite.Interop.x64.dll";
+                sqliteInteropPath += @"x64\";
             }
             else
             {
-                sqliteInteropPath += @"SQLite.Interop.x86.dll";
+                sqliteInteropPath += @"x86\";
             }
 
             sqliteInteropPath += @"SQLite.Interop.dll";
@@ -435,11 +436,11 @@ namespace Talbenor.RiskModeller
             // are doubled so that they stay inside the SQL string literal. For example, O'Hare
             // becomes O''Hare.
             if (string.IsNullOrWhiteSpace(MainClass))
-                this.ExecuteNonQuery(string.Format(@"INSERT INTO LINKSNAP(ATTRIBUTE,DENSITY,LENGTH) VALUES('NETWORK','{0}','{1}')", Snaps, Length));
+                this.ExecuteNonQuery(string.Format(CultureInfo.InvariantCulture, @"INSERT INTO LINKSNAP(ATTRIBUTE,DENSITY,LENGTH) VALUES('NETWORK','{0}','{1}')", Snaps, Length));
             else if (string.IsNullOrWhiteSpace(SubClass))
-                this.ExecuteNonQuery(string.Format(@"INSERT INTO LINKSNAP(ATTRIBUTE,DENSITY,LENGTH) VALUES('{0}','{1}','{2}')", MainClass.Replace(@"'", @"''"), Snaps, Length));
+                this.ExecuteNonQuery(string.Format(CultureInfo.InvariantCulture, @"INSERT INTO LINKSNAP(ATTRIBUTE,DENSITY,LENGTH) VALUES('{0}','{1}','{2}')", MainClass.Replace(@"'", @"''"), Snaps, Length));
             else
-                this.ExecuteNonQuery(string.Format(@"INSERT INTO LINKSNAP(ATTRIBUTE,SUBATTRIBUTE,DENSITY,LENGTH) VALUES('{0}','{1}','{2}','{3}')", MainClass.Replace(@"'", @"''"), SubClass.Replace(@"'", @"''"), Snaps, Length));
+                this.ExecuteNonQuery(string.Format(CultureInfo.InvariantCulture, @"INSERT INTO LINKSNAP(ATTRIBUTE,SUBATTRIBUTE,DENSITY,LENGTH) VALUES('{0}','{1}','{2}','{3}')", MainClass.Replace(@"'", @"''"), SubClass.Replace(@"'", @"''"), Snaps, Length));
             return;
         }
 
@@ -510,7 +511,7 @@ namespace Talbenor.RiskModeller
                 // Every query reads the whole table and sorts it by DENSITY. The selected columns
                 // differ in each branch, so the reader indexes used below depend on which branch
                 // ran.
-                query = string.Format(@"SELECT DENSITY, LENGTH/1000 *{0} AS LEN FROM LINKSNAP ORDER BY DENSITY ASC", multiplier);
+                query = string.Format(CultureInfo.InvariantCulture, @"SELECT DENSITY, LENGTH/1000 *{0} AS LEN FROM LINKSNAP ORDER BY DENSITY ASC", multiplier);
 
                 if (sw != null)
                     sw.WriteLine(string.Format("GisRiskLINK network density report;;;\nLink attribute;{0}", Units));
@@ -524,7 +525,7 @@ namespace Talbenor.RiskModeller
             }
             else if (string.IsNullOrWhiteSpace(Subclass))
             {
-                query = string.Format(@"SELECT DENSITY, LENGTH/1000 *{0} AS LEN, ATTRIBUTE FROM LINKSNAP ORDER BY DENSITY ASC", multiplier);
+                query = string.Format(CultureInfo.InvariantCulture, @"SELECT DENSITY, LENGTH/1000 *{0} AS LEN, ATTRIBUTE FROM LINKSNAP ORDER BY DENSITY ASC", multiplier);
 
                 if (sw != null)
                     sw.WriteLine(string.Format("GisRiskLINK network density report;;;\nLink attribute;{0}\n{1}", Units, MainClass));
@@ -538,7 +539,7 @@ namespace Talbenor.RiskModeller
             }
             else
             {
-                query = string.Format(@"SELECT DENSITY, SUBATTRIBUTE, LENGTH/1000 *{0} AS LEN, ATTRIBUTE FROM LINKSNAP ORDER BY DENSITY ASC", multiplier);
+                query = string.Format(CultureInfo.InvariantCulture, @"SELECT DENSITY, SUBATTRIBUTE, LENGTH/1000 *{0} AS LEN, ATTRIBUTE FROM LINKSNAP ORDER BY DENSITY ASC", multiplier);
 
                 if (sw != null)
                     sw.WriteLine(string.Format("GisRiskLINK network density report;;;\nLink Attribute;{0}\n{1};{2}", Units, MainClass, Subclass));
@@ -563,13 +564,20 @@ namespace Talbenor.RiskModeller
             //Execute the SQL script
             Command.CommandText = query;
             dataReader = null;
-            // An exception here is swallowed and dataReader stays null, so the HasRows check below
-            // then throws a NullReferenceException. The writer is not closed on that path.
+            // An exception here is reported to the user, the writer is closed and the method returns.
             try
             {
                 dataReader = Command.ExecuteReader();
             }
-            catch (Exception) { }
+            catch (Exception ex)
+            {
+                // Show message to user so that active dialogs can be closed to
+                // allow focus to return to Gis.exe main window.
+                MessageBox.Show(new Form() { TopMost = true }, string.Format(Messages.DatabaseExecuteFailed, ex.Message, query), AssemblyInfo.Title, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                if (sw != null)
+                    sw.Close();
+                return;
+            }
 
             if (dataReader.HasRows == true)
             {
