@@ -808,8 +808,8 @@ namespace Talbenor.RiskModeller
                 }
                 SchemaColumn schemaColumn = (SchemaColumn)this.thirdColumnCombo.SelectedItem;
                 stringBuilder.AppendFormat(StringResources.GetString(1242253915), overlay.Name, schemaColumn.Formula);
-                // The third column's custom factor depends on the second column's checkbox.
-                if (this.secondColumnCustomCheck.Checked)
+                // The third column's custom factor depends on the third column's checkbox.
+                if (this.thirdColumnCustomCheck.Checked)
                 {
                     stringBuilder.AppendFormat(StringResources.GetString(1242253934), this.thirdColumnCustomBox.Text);
                 }
