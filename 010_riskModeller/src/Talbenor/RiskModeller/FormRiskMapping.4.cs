@@ -29,7 +29,7 @@ namespace Talbenor.RiskModeller
             bool processed = false;
             Match match;
 
-            match = Regex.Match(text, @"\s*(?<op1>from|after|over)\s+(?<second>[^\s]+)(\s+(?<op2>[uU]pto|before|to|[uU]nder))(?<first>[^\s]+)", RegexOptions.IgnoreCase);
+            match = Regex.Match(text, @"\s*(?<op1>from|after|over)\s+(?<second>[^\s]+)(\s+(?<op2>[uU]pto|before|to|[uU]nder))\s+(?<first>[^\s]+)", RegexOptions.IgnoreCase);
             string first = match.Groups["first"].Value;
             string second = match.Groups["second"].Value;
             string op1 = match.Groups["op1"].Value;
@@ -52,15 +52,15 @@ namespace Talbenor.RiskModeller
                     sb.Append("(");
 
                 sb.Append(refName);
-                sb.Append(first);
+                sb.Append(ComparisonOperator(op1));
                 sb.Append(second);
 
                 if (isRange2)
                 {
                     sb.Append(" AND ");
                     sb.Append(refName);
-                    sb.Append(op1);
-                    sb.Append(op2);
+                    sb.Append(ComparisonOperator(op2));
+                    sb.Append(first);
                     sb.Append(")");
                 }
 
@@ -82,6 +82,21 @@ namespace Talbenor.RiskModeller
             }
 
             return processed;
+        }
+        ///////////////////////////////////////////////////////////////////////
+        private static string ComparisonOperator(string op)
+        {
+            switch (op.ToLowerInvariant())
+            {
+                case "from": return " >= ";
+                case "after":
+                case "over": return " > ";
+                case "upto":
+                case "to": return " <= ";
+                case "before":
+                case "under": return " < ";
+                default: return string.Empty;
+            }
         }
         ///////////////////////////////////////////////////////////////////////
         private void SaveTheme()
@@ -519,7 +534,7 @@ namespace Talbenor.RiskModeller
             // This overlay name is also used as a property name in the scan and formula
             // expressions below ("{name} > 0" and "{name} = 0"). It has to stay a valid expression
             // term.
-            var dataOverlayName = "Results" + DateTime.Now.ToString("hh:mm:ss");
+            var dataOverlayName = "Results" + DateTime.Now.ToString("hhmmss");
             gs.CreateInternalOverlay(dataOverlayName, resultsOverlayNo);
             var dataOverlayNo = gs.GetInt(4, 0, "lna_number");
 
@@ -823,6 +838,7 @@ namespace Talbenor.RiskModeller
                     settings.DataOverlay = kl.Text;
                     settings.DataId = kv.Text;
                     settings.PenaltyStart = ly.Text;
+                    settings.PenaltyEnd = gs.GetProfileStr("RiskPlus_RouteCostPenaltyEnd", "");
                     settings.SnapDistance = SisRoutingSnapRadius.ToString();
                     settings.RoutingType = RoutingEngine;
                     settings.RoutingExpression = RoutingExpressionName;
