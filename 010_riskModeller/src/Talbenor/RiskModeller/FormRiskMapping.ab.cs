@@ -287,7 +287,7 @@ namespace Talbenor.RiskModeller {
 					this.existingOverlayRadio.Enabled = false;
 				}
 				else {
-					if(selectedOverlay.Status != 3) {
+					if(selectedOverlay.Status == 3) {
 						this.existingOverlayRadio.Enabled = true;
 					}
 				}
