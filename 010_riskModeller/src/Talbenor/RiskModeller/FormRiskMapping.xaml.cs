@@ -698,6 +698,10 @@ namespace Talbenor.RiskModeller
             {
                 // show progress dialog
                 Cursor.Current = Cursors.WaitCursor;
+                if (progressForm != null)
+                {
+                    progressForm.Close();
+                }
                 progressForm = new FormProgress(this, StringResources.GetString(1242257625));
                 progressForm.Show();
                 Application.DoEvents();
