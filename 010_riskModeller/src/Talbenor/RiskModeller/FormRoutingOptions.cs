@@ -64,11 +64,12 @@ namespace Talbenor.RiskModeller
 		private void treeViewRoutingSis_DrawNode(object sender, System.Windows.Forms.DrawTreeNodeEventArgs e)
 		{
 			// When the tree loses focus the default drawing would hide the selection, so a
-			// selected node keeps its blue colour instead of being drawn by default.
+			// selected node is given its blue colour before it is drawn by default.
 			if((e.State & System.Windows.Forms.TreeNodeStates.Selected) != 0 && 
 				!this.expressionTree.Focused)
 			{ 
 				e.Node.ForeColor = System.Drawing.Color.Blue; 
+				e.DrawDefault = true; 
 				return; 
 			}
 			e.DrawDefault = true;
