@@ -116,7 +116,7 @@ namespace Talbenor.RiskModeller
 
             // The match ignores case, so any overlay name containing the PolymanUseFile marker is
             // shown as just the marker.
-            if (this.PolygonOverlay.IndexOf(RiskModellerPlus.PolymanUseFile, StringComparison.OrdinalIgnoreCase) >= 0)           
+            if (this.PolygonOverlay != null && this.PolygonOverlay.IndexOf(RiskModellerPlus.PolymanUseFile, StringComparison.OrdinalIgnoreCase) >= 0)           
             {
                 _sb.Append(RiskModellerPlus.PolymanUseFile);
             }
