@@ -240,7 +240,7 @@ namespace riskModeller
                 int gridX = 0;
                 int gridY = 0;
 
-                if (getGridSize(out gridX, out gridY))
+                if (getGridSize(out gridX, out gridY) && gridX > 0 && gridY > 0)
                 {
                     saveSettings();
 
