@@ -487,7 +487,7 @@ namespace riskModeller
                                     addUpUnprecededSubrules = true;
                                 }
                             }
-                            sbOneSubrule.AppendFormat(",{0},", iifScore);
+                            sbOneSubrule.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, ",{0},", iifScore);
                             sbAllSubRules.Append(sbOneSubrule.ToString());
                             totalApplicable++;
                         }
@@ -578,11 +578,11 @@ namespace riskModeller
                                 // contribute 0 through the Exists test.
                                 if (looksLikeStringValue(sc.Formula))
                                 {
-                                    rowFormula.AppendFormat("(VAL({0}) * {1})", sc.Formula, iifScore);
+                                    rowFormula.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "(VAL({0}) * {1})", sc.Formula, iifScore);
                                 }
                                 else
                                 {
-                                    rowFormula.AppendFormat("(({0}) * {1})", sc.Formula, iifScore);
+                                    rowFormula.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "(({0}) * {1})", sc.Formula, iifScore);
                                 }
                                 rowFormula.Append(",0) ");
                             }
