@@ -299,6 +299,8 @@ namespace riskModeller
 			// This lets the progress form paint before the long calculation blocks the UI thread.
 			Application.DoEvents();
 			GisLinkAddIn.Overlay overlay = null;
+			try
+			{
 			switch (this._formMode)
 			{
 				case RiskType.LifeRisk:
@@ -536,7 +538,7 @@ namespace riskModeller
 								double fromY = this._sis.GetFlt(0, 0, "_oy#");
 								string fromOriginal = _sis.GetProperty(0, 0, "OriginalId@").ToString();
 								string fromGeogId = _sis.GetProperty(0, 0, "GeogId@").ToString();
-								double fromPenalty = Convert.ToDouble(_sis.GetProperty(0, 0, "Penalty@"));
+								double fromPenalty = Convert.ToDouble(_sis.GetProperty(0, 0, "Penalty@"), CultureInfo.InvariantCulture);
 								Stopwatch stopwatch = new System.Diagnostics.Stopwatch();
 								stopwatch.Start();
 								int runtimeExceptionCountLocal = 0;
@@ -566,6 +568,8 @@ namespace riskModeller
 											// measurement again finds one.
 											if (_sis.ScanOverlay("item", (short)temporaryOverlayNo, "", "") == 1)
 											{
+												try
+												{
 												_sis.OpenList("item", 0);
 												double fromDist = this._sis.GetFlt(0, 0, "_length#");
 												// The distance and duration are taken from the JSON
@@ -577,7 +581,7 @@ namespace riskModeller
 												// Duration is divided by 60. For example, a duration
 												// of 125.4 gives a cost of 2.09. The start penalty
 												// is added only when it is positive.
-												double cost = double.Parse(match.Groups["duration"].Value) / 60;
+												double cost = double.Parse(match.Groups["duration"].Value, CultureInfo.InvariantCulture) / 60;
 												if (fromPenalty > 0)
 												{
 													cost += fromPenalty;
@@ -585,10 +589,14 @@ namespace riskModeller
 												// The to-point's OriginalId must convert to an
 												// Int32. If it does not, the exception is caught
 												// below and that route is skipped.
-												_sqlRcDb.InsertRoutecostRecord(fromId, fromGeogId, fromX, fromY, Convert.ToInt32(toOriginal), toGeogId, toX, toY, cost.ToString(), distance, fromPenalty);
+												_sqlRcDb.InsertRoutecostRecord(fromId, fromGeogId, fromX, fromY, Convert.ToInt32(toOriginal), toGeogId, toX, toY, cost.ToString(CultureInfo.InvariantCulture), distance, fromPenalty);
 												insertedRecordCount++;
+												}
+												finally
+												{
 												// clean up to avoid growing memory consumption
 												_sis.Delete("item");
+												}
 											}
 										}
 									}
@@ -617,7 +625,7 @@ namespace riskModeller
 								double fromY = this._sis.GetFlt(0, 0, "_oy#");
 								string fromOriginal = _sis.GetProperty(0, 0, "OriginalId@").ToString();
 								string fromGeogId = _sis.GetProperty(0, 0, "GeogId@").ToString();
-								double fromPenalty = Convert.ToDouble(_sis.GetProperty(0, 0, "Penalty@"));
+								double fromPenalty = Convert.ToDouble(_sis.GetProperty(0, 0, "Penalty@"), CultureInfo.InvariantCulture);
 
 								// The open from-point is added first and then combined with the
 								// ToPoints. GetListIndex then finds where the from-point sits in
@@ -698,7 +706,7 @@ namespace riskModeller
 												// The positive start penalty is added to the parsed
 												// cost before it is stored. For example, a cost of
 												// 12.5 with a penalty of 3 is stored as "15.5".
-												costString = Convert.ToString(double.Parse(costString) + fromPenalty);
+												costString = Convert.ToString(double.Parse(costString, CultureInfo.InvariantCulture) + fromPenalty, CultureInfo.InvariantCulture);
 											}
 											_sqlRcDb.InsertRoutecostRecord(fromId, fromGeogId, fromX, fromY, Convert.ToInt32(toOriginal), toGeogId, toX, toY, costString, distanceString, fromPenalty);
 										}
@@ -853,11 +861,23 @@ namespace riskModeller
 					                                     MessageBoxIcon.Error);
 					break;
 			}
+			}
+			catch (Exception)
+			{
+				columnCreated = false;
+				if (_sqlRcDb != null && _sqlRcDb.Connection != null)
+				{
+					_sqlRcDb.Close();
+				}
+			}
+			finally
+			{
 			// The progress form is closed on every path, because all failures inside the switch
 			// are caught.
 			_formProgress.Close();
 			_formProgress = null;
 			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
+			}
 			return columnCreated;
 		}
 		/// <summary>
