@@ -107,7 +107,7 @@ namespace riskModeller
                 // Throws when the overlay has no filter or locus. The empty catch then leaves the
                 // name as "", so the scan runs unrestricted on that side.
                 _sis.GetOverlayFilter(lifeRiskOverlay.OverlayNo, "dataOverlay.Filter");
-                filterName = "OverlayFilter";
+                filterName = "dataOverlay.Filter";
             }
             catch
             {
@@ -115,7 +115,7 @@ namespace riskModeller
             try
             {
                 _sis.GetOverlayLocus(lifeRiskOverlay.OverlayNo, "dataOverlay.Locus");
-                locusName = "OverlayLocus";
+                locusName = "dataOverlay.Locus";
             }
             catch
             {
@@ -170,7 +170,7 @@ namespace riskModeller
                             double val = 0d;
                             if (listValues[p] != "null")
                             {
-                                val = double.Parse(listValues[p]);
+                                val = double.Parse(listValues[p], System.Globalization.CultureInfo.InvariantCulture);
                             }
                             myList.Add(val);
                             sumValues += val;
@@ -400,10 +400,10 @@ namespace riskModeller
                         entryFile.Write(",");
                     }
                     bFirst = false;
-                    // Values are formatted with the current culture. A comma decimal separator
-                    // would break the JSON numbers. OriginalId holds the internal _id and GeogId
-                    // holds the chosen property.
-                    entryFile.Write(String.Format("{{\"type\":\"Feature\",\"geometry\":{{\"type\":\"Point\",\"coordinates\":[{0},{1}]}},\"properties\":{{\"OriginalId\":\"{2}\",\"GeogId\":\"{3}\",\"Penalty\":\"{4}\"}}}}", x, y, id,poiId, penalty));
+                    // Values are formatted with the invariant culture, so the JSON numbers keep
+                    // a dot. OriginalId holds the internal _id and GeogId holds the chosen
+                    // property.
+                    entryFile.Write(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{{\"type\":\"Feature\",\"geometry\":{{\"type\":\"Point\",\"coordinates\":[{0},{1}]}},\"properties\":{{\"OriginalId\":\"{2}\",\"GeogId\":\"{3}\",\"Penalty\":\"{4}\"}}}}", x, y, id,poiId, penalty));
                 }
                 entryFile.Write("]}");
                 entryFile.Close();
@@ -774,7 +774,7 @@ namespace riskModeller
             {
                 if (values[i] != "null")
                 {
-                    double d = double.Parse(values[i]);
+                    double d = double.Parse(values[i], System.Globalization.CultureInfo.InvariantCulture);
                     if (d < min)
                     {
                         min = d;
@@ -936,15 +936,15 @@ namespace riskModeller
                         {
                             if (comboBoxDivisions.SelectedItem.ToString() == "Equal Range" || comboBoxDivisions.SelectedItem.ToString() == "Equal Count")
                             {
-                                // Edges are written into the filter text with the current culture.
-                                // A comma decimal separator would make the filter fail to parse.
-                                DataRow[] rows = workingData.Select("value >= " + bands[b] + " AND value < " + bands[b + 1]);
+                                // Edges are written into the filter text with the invariant culture,
+                                // as the filter's numbers need a dot.
+                                DataRow[] rows = workingData.Select(string.Format(System.Globalization.CultureInfo.InvariantCulture, "value >= {0} AND value < {1}", bands[b], bands[b + 1]));
                                 totalsPerBand[b] = rows.Length;
                             }
                             else if (comboBoxDivisions.SelectedItem.ToString() == "Percentiles")
                             {
                                 // Band calcs use whole percentages so all data is included in the graph
-                                DataRow[] rows = workingData.Select("percentile >= " + bands[b] + " AND percentile < " + bands[b + 1]);
+                                DataRow[] rows = workingData.Select(string.Format(System.Globalization.CultureInfo.InvariantCulture, "percentile >= {0} AND percentile < {1}", bands[b], bands[b + 1]));
                                 totalsPerBand[b] = rows.Length;
                             }
                             else
