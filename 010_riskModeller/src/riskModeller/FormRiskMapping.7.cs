@@ -231,6 +231,7 @@ namespace riskModeller
                     j.DataId = comboBoxRouteCostFromPointId.Text;
 
                     j.PenaltyStart = comboBoxJourneyPenaltyStart.Text;
+                    j.PenaltyEnd = _sis.GetProfileStr("riskMapping::RouteCostRisk::JourneyPenaltyEnd$", "");
 
                     j.SnapDistance = textBoxRouteCostSnapDistance.Text;          
 
