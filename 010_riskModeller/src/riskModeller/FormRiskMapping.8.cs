@@ -238,9 +238,17 @@ namespace riskModeller
             queryData.lifeRiskData.fatalities = getStringListFromControl(comboBoxLifeRiskFatalities);
             queryData.lifeRiskData.casualties = getStringListFromControl(comboBoxLifeRiskCasualties);
             queryData.lifeRiskData.rescues = getStringListFromControl(comboBoxLifeRiskRescues);
-            queryData.lifeRiskData.fatalityweighting = Convert.ToDouble(textBoxLifeRiskFatalities.Text);
-            queryData.lifeRiskData.casualtyWeighting = Convert.ToDouble(textBoxLifeRiskCasualties.Text);
-            queryData.lifeRiskData.rescueWeighting = Convert.ToDouble(textBoxLifeRiskRescues.Text);
+            if (!double.TryParse(textBoxLifeRiskFatalities.Text, out double fatalityWeighting) ||
+                !double.TryParse(textBoxLifeRiskCasualties.Text, out double casualtyWeighting) ||
+                !double.TryParse(textBoxLifeRiskRescues.Text, out double rescueWeighting))
+            {
+                MessageBox.Show("Weightings must be numbers, cannot proceed to the next page.");
+                e.Cancel = true;
+                return;
+            }
+            queryData.lifeRiskData.fatalityweighting = fatalityWeighting;
+            queryData.lifeRiskData.casualtyWeighting = casualtyWeighting;
+            queryData.lifeRiskData.rescueWeighting = rescueWeighting;
             queryData.lifeRiskData.fatalityWatchOption = (checkBoxLifeRiskFatalities.Checked) ? RiskMappingEnumerations.EnumLifeRiskWatchingOption.WATCH_ATTRIBUTE : RiskMappingEnumerations.EnumLifeRiskWatchingOption.WATCH_NOTHING;
             queryData.lifeRiskData.casualtyWatchOption = (checkBoxLifeRiskCasualties.Checked) ? RiskMappingEnumerations.EnumLifeRiskWatchingOption.WATCH_ATTRIBUTE : RiskMappingEnumerations.EnumLifeRiskWatchingOption.WATCH_NOTHING;
             queryData.lifeRiskData.rescueWatchOption = (checkBoxLifeRiskRescues.Checked) ? RiskMappingEnumerations.EnumLifeRiskWatchingOption.WATCH_ATTRIBUTE : RiskMappingEnumerations.EnumLifeRiskWatchingOption.WATCH_NOTHING;
@@ -375,7 +383,7 @@ namespace riskModeller
             groupBoxResultsColumn.Enabled = radioButtonResultsNewColumn.Checked;
             // Both radio handlers write the same flag, so the last CheckedChanged event decides
             // its value when the selection switches.
-            queryData.addReportOverlays = radioButtonResultsNewColumn.Checked;
+            queryData.addReportOverlays = !radioButtonResultsNewColumn.Checked;
         }
         #endregion overlay, colour and data tab controls
 
@@ -437,8 +445,9 @@ namespace riskModeller
         private void comboBoxQuantityRiskAttribute_SelectedIndexChanged(object sender, EventArgs e)
         {
             int index = comboBoxQuantityRiskAttribute.SelectedIndex;
-            // SelectedIndex is used without checking for -1, so this handler assumes a selection
-            // exists whenever it fires.
+            // With no selection (index -1), nothing is recorded.
+            if (index < 0)
+                return;
             string attrName = comboBoxQuantityRiskAttribute.Items[index].ToString();
             queryData.quantityRisk.attribute = attrName;
             queryData.quantityRisk.dt = queryData.riskOverlay.GetDataSourceFieldType(attrName);
@@ -928,7 +937,7 @@ namespace riskModeller
                 // empty, gets no input restriction.
                 if (dataGridViewOverlays.RowCount <= rowIndex || dataGridViewOverlays.Rows[rowIndex].Cells[0].Value == null)
                     return;
-                var overlayCell = cells["Overlay"];
+                var overlayCell = dataGridViewOverlays.Rows[rowIndex].Cells["Overlay"];
                 IGLOverlay overlay = this.queryData.GetOverlayByName(overlayCell.FormattedValue.ToString());
 
                 // The cell is found by the name of the form's active control, so the editing
@@ -1598,6 +1607,8 @@ namespace riskModeller
 
             foreach (DataGridViewRow row in dataGridTable.Rows)
             {
+                if (row.IsNewRow)
+                    continue;
                 if (row.Cells[columnAttribute.Name] != null)
                 {
                     // get attribute
@@ -1638,8 +1649,14 @@ namespace riskModeller
                         sav, checkBoxes[0].Checked ? (double)row.Cells[columnRelative.Name].Value : 1.0, null, os,
                         ns, rst, queryData.attributeRisk.dt1 // not a score, so no need to define any score values
                         );
-                    // Dictionary.Add throws on a repeated key, so two grid rows with the same
-                    // attribute value cannot both be stored.
+                    // Two grid rows with the same attribute value cannot both be stored, so a
+                    // repeated value stops the commit.
+                    if (newAttributeValues.ContainsKey(sav))
+                    {
+                        queryData.quitCommandString = itemName + " not repeat an attribute value. Repeated value in row [" + (row.Index + 1).ToString() + "].";
+                        MessageBox.Show(queryData.quitCommandString);
+                        return true;
+                    }
                     newAttributeValues.Add(sav, scoreValues);
                 }
             }
