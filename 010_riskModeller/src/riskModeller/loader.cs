@@ -8,6 +8,7 @@ using Microsoft.Win32;
 using System.IO;
 using System.Net;
 using System.Data.SQLite;
+using System.Globalization;
 
 namespace riskModeller
 {
@@ -310,9 +311,8 @@ namespace riskModeller
                 foreach (System.Data.DataRow row in dt.Rows)
                 {
                     // Only the first column of each row is stored, and it is formatted straight
-                    // into the SQL text, so the column must hold a number that the current culture
-                    // writes with a dot for the decimal point.
-                    ExecuteNonQuery(String.Format("INSERT INTO tblValues (value) VALUES ({0});", row.ItemArray[0]));
+                    // into the SQL text with the invariant culture, so the column must hold a number.
+                    ExecuteNonQuery(String.Format(CultureInfo.InvariantCulture, "INSERT INTO tblValues (value) VALUES ({0});", row.ItemArray[0]));
                 }
                 CommitTransaction();
             }
@@ -394,7 +394,7 @@ namespace riskModeller
 
         /// <summary>
         /// RouteCost and RouteDistance are inserted as raw SQL text, so callers must pass a numeric
-        /// literal or null; the doubles are formatted with the current culture.
+        /// literal or null; the doubles are formatted with the invariant culture.
         /// </summary>
         public void InsertRoutecostRecord (int FromItemId, string FromGeogId, double FromX, double FromY, int ToItemId,
             string ToGeogId, double ToX, double ToY, string RouteCost, string RouteDistance, double FromPenalty)
@@ -418,7 +418,7 @@ namespace riskModeller
             
             // Write to table
 
-            ExecuteNonQuery(String.Format("INSERT INTO tblRouteCosts (FromItemId, FromGeogId, FromX, FromY, ToItemId, ToGeogId, ToX, ToY, "+
+            ExecuteNonQuery(String.Format(CultureInfo.InvariantCulture, "INSERT INTO tblRouteCosts (FromItemId, FromGeogId, FromX, FromY, ToItemId, ToGeogId, ToX, ToY, "+
                 "RouteCost, RouteDistance, FromPenalty) VALUES ({0},{1},{2},{3},{4},{5},{6},{7},{8},{9},{10});",FromItemId, geogIdFrom, FromX, FromY,
                 ToItemId, geogIdTo, ToX, ToY, RouteCost, RouteDistance, FromPenalty));
 
@@ -517,7 +517,7 @@ namespace riskModeller
                         {
                             toGeog = string.Format("\"{0}\"", dr[3]);
                         }
-                        string line = string.Format("{0},{1},{2},{3},{4},{5},{6},{7},{8}", fromGeog, dr[1], dr[2], toGeog, dr[4], dr[5], dr[6], dr[7], dr[8]);
+                        string line = string.Format(CultureInfo.InvariantCulture, "{0},{1},{2},{3},{4},{5},{6},{7},{8}", fromGeog, dr[1], dr[2], toGeog, dr[4], dr[5], dr[6], dr[7], dr[8]);
                         fileStream.WriteLine(line);
                     }
                 }
