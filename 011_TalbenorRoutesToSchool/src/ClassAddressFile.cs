@@ -100,12 +100,13 @@ namespace Talbenor.RoutesToSchool
                         (Excel.Application)Interaction.CreateObject("Excel.Application");
                     // The second and third arguments are UpdateLinks false and ReadOnly true, so
                     // the spreadsheet is never modified.
-                    Excel.Workbook wb = excelApp.Workbooks.Open(fileName,
-                        false, true, Type.Missing, Type.Missing, Type.Missing, Type.Missing,
-                        Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing,
-                        Type.Missing, Type.Missing, Type.Missing);
+                    Excel.Workbook wb = null;
                     try
                     {
+                        wb = excelApp.Workbooks.Open(fileName,
+                            false, true, Type.Missing, Type.Missing, Type.Missing, Type.Missing,
+                            Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing,
+                            Type.Missing, Type.Missing, Type.Missing);
                         if (wb.Worksheets.Count > 0)
                         {
                             // Worksheets are indexed from 1 in Excel interop, so this is the first
@@ -154,7 +155,10 @@ namespace Talbenor.RoutesToSchool
                     finally
                     {
                         //  Close the workbook, quit the Excel; otherwise it hangs around in memory
-                        wb.Close(false, Type.Missing, Type.Missing);
+                        if (wb != null)
+                        {
+                            wb.Close(false, Type.Missing, Type.Missing);
+                        }
                         // Quit alone leaves the process alive while runtime wrappers still hold
                         // references; the final release and the two collections around the
                         // finalizer wait drop them so EXCEL.EXE can exit.
@@ -215,7 +219,7 @@ namespace Talbenor.RoutesToSchool
             int ret = -1;
 
             //define the regex to use to parse the string
-            if (Regex.IsMatch(colRef, @"[^A-Za-z]", RegexOptions.IgnoreCase))
+            if (Regex.IsMatch(colRef, @"^[A-Za-z]{1,2}$", RegexOptions.IgnoreCase))
             {
                 // Letters map to values by subtracting 64, so "AB" gives 1 * 26 + 2 = 28 and "D"
                 // gives 0 * 26 + 4.
