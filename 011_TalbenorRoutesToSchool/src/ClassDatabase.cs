@@ -23,8 +23,8 @@ namespace Talbenor.RoutesToSchool
         }
 
         /// <summary>
-        /// Runs a SELECT and returns its rows. Any failure is swallowed and gives an empty or
-        /// partly filled table, so callers cannot tell an error from no results.
+        /// Runs a SELECT and returns its rows. Any failure is passed on to the caller,
+        /// so callers can tell an error from no results.
         /// </summary>
         public DataTable RunQuery(string sqlStmt)
         {
@@ -43,7 +43,7 @@ namespace Talbenor.RoutesToSchool
             }
             catch (Exception)
             {
-
+                throw;
             }
             finally
             {

@@ -711,7 +711,17 @@ namespace Talbenor.RoutesToSchool
             }
             if (!String.IsNullOrWhiteSpace(selectedSchool))
             {
-                DataTable Results = this.database.RunQuery(selectedSchool);
+                DataTable Results;
+                try
+                {
+                    Results = this.database.RunQuery(selectedSchool);
+                }
+                catch (Exception ex)
+                {
+                    MapUtilities.ShowMessageDialog(this.desktop, ex.Message, MessageBoxButtons.OK,
+                      MessageBoxIcon.Warning);
+                    return tmpLocations;
+                }
 
                 if (Results.Rows.Count > 0)
                 {

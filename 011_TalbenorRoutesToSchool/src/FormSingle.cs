@@ -668,7 +668,16 @@ namespace Talbenor.RoutesToSchool
             // school; any other selection leaves it null and an empty list is returned.
             if(!string.IsNullOrWhiteSpace(query))
             {
-                System.Data.DataTable dataTable = this.database.RunQuery(query);
+                System.Data.DataTable dataTable;
+                try
+                {
+                    dataTable = this.database.RunQuery(query);
+                }
+                catch(System.Exception ex)
+                {
+                    MapUtilities.ShowMessageDialog(this.desktop, ex.Message, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
+                    return list;
+                }
                 if(dataTable.Rows.Count > 0)
                 {
                     if(this.directLineRadioButton.Checked)

@@ -191,8 +191,8 @@ namespace Talbenor.RoutesToSchool
         }
 
         /// <summary>
-        /// Runs a SELECT with positional (?) parameters and returns its rows; like RunQuery, a
-        /// failure gives an empty table.
+        /// Runs a SELECT with positional (?) parameters and returns its rows; a failure gives an
+        /// empty table.
         /// </summary>
         private static DataTable Query(ClassDatabase database, string sql, params object[] values)
         {
