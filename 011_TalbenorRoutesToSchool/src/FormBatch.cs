@@ -375,11 +375,11 @@ namespace Talbenor.RoutesToSchool
                     Excel.Application applicationClass = (Excel.Application)Interaction.CreateObject("Excel.Application");
                     Excel.Workbook workBookClass = null;
 
-                    workBookClass = applicationClass.Workbooks.Open(fileName, false, true, Type.Missing, Type.Missing,
-                                        Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing,
-                                        Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing);
                     try
                     {
+                        workBookClass = applicationClass.Workbooks.Open(fileName, false, true, Type.Missing, Type.Missing,
+                                            Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing,
+                                            Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing);
                         Cursor.Current = Cursors.WaitCursor;
                         if (workBookClass.Worksheets.Count > 0)
                         {
@@ -552,10 +552,13 @@ namespace Talbenor.RoutesToSchool
                     }
                     catch (Exception)
                     {
+                        validAddresses = 0;
+                        throw;
                     }
                     finally
                     {
-                        ((Excel._Workbook)workBookClass).Close(false, Type.Missing, Type.Missing);
+                        if (workBookClass != null)
+                            ((Excel._Workbook)workBookClass).Close(false, Type.Missing, Type.Missing);
                         applicationClass.Quit();
 
                         // FinalReleaseComObject plus two GC passes with finalizers in between let
