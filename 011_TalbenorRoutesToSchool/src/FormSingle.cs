@@ -726,6 +726,9 @@ namespace Talbenor.RoutesToSchool
                         this.desktop.SetInt(4, 0, StringTable.GetString(931814715), routeOverlay);
                         this.desktop.CombineLists(StringTable.GetString(931814261), StringTable.GetString(931814172), StringTable.GetString(931814172), 2);
                         string routeResult = null;
+                        this.spatialFilter = string.Empty;
+                        if(this.filterComboBox.SelectedIndex > 0)
+                            this.spatialFilter = this.filterComboBox.SelectedItem.ToString();
                         try
                         {
                             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
@@ -734,8 +737,8 @@ namespace Talbenor.RoutesToSchool
                             // point is not listed as a destination.
                             routeResult = this.desktop.MultiRoute(StringTable.GetString(931814172), originIndex, dataTable.Rows.Count + 1, this.routeLimit, this.maxSearchDistance, StringTable.GetString(931814216), StringTable.GetString(931814239), this.spatialFilter);
                             // Only a result starting with the expected prefix is parsed; any other
-                            // result, or an exception, leaves the list empty or partial with no
-                            // message.
+                            // result leaves the list empty with no message, while an exception
+                            // shows a message.
                             if(routeResult.StartsWith(StringTable.GetString(931814311)))
                             {
                                 System.Text.RegularExpressions.Regex regex = new System.Text.RegularExpressions.Regex(StringTable.GetString(931814335));
@@ -759,6 +762,8 @@ namespace Talbenor.RoutesToSchool
                         }
                         catch(System.Exception)
                         {
+                            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
+                            MapUtilities.ShowMessageDialog(this.desktop, StringTable.GetString(931822955), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
                         }
                         finally
                         {
