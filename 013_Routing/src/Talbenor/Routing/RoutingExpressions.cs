@@ -577,10 +577,10 @@ namespace Talbenor.Routing{
               if (ctrl is TreeView)
               {
                 TreeNode tn = ((TreeView)ctrl).SelectedNode;
-                if (tn != null)
+                if (tn != null && tn.Tag != null)
                 {
-                  // Every node in the SIS tree is assumed to carry a RoutingExpression tag;
-                  // selecting a group node whose Tag is null throws here.
+                  // Every tagged node in the SIS tree carries a RoutingExpression tag;
+                  // a group node whose Tag is null counts as no selection.
                   RoutingExpression expr = (RoutingExpression)tn.Tag;
                   ExpressionName = expr.FullName;
                   RoutingExpressionStr = expr.Expression;
