@@ -43,18 +43,26 @@ namespace Talbenor.WML.FindIT.ConstraintServiceDefinition.Commands
 
             if (Connection == null)
             {
-                // Connection is assigned before disposal and never cleared, so a second Save on
-                // the same instance goes to the else branch.
-                using (var connection = Connection = GetConnection())
+                // Connection is assigned before disposal and cleared afterwards, so a second Save on
+                // the same instance opens its own connection again.
+                try
                 {
-                    using (var transaction = GetTransaction(Connection))
+                    using (var connection = Connection = GetConnection())
                     {
-                        var constraintResultsInsert = GetConstraintResultsInsert(Connection, transaction);
-                            polygonId = constraintResultsInsert.Insert(searchResults);
-                            // The commit happens only after every insert succeeds; an exception
-                            // disposes the transaction without committing.
-                            Transaction.Commit();                        
+                        using (var transaction = GetTransaction(Connection))
+                        {
+                            var constraintResultsInsert = GetConstraintResultsInsert(Connection, transaction);
+                                polygonId = constraintResultsInsert.Insert(searchResults);
+                                // The commit happens only after every insert succeeds; an exception
+                                // disposes the transaction without committing.
+                                Transaction.Commit();                        
+                        }
                     }
+                }
+                finally
+                {
+                    Connection = null;
+                    Transaction = null;
                 }
             }
             else { 
