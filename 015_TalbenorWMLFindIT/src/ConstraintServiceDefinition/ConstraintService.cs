@@ -359,8 +359,13 @@ namespace Talbenor.WML.FindIT.ConstraintServiceDefinition
                     {
                         if (isJson(attribute.Value))
                         {
-                            var parsed = JObject.Parse(attribute.Value);
-                            attribute.Value = ((JValue)((JProperty)parsed.First).Value).Value.ToString();
+                            var parsed = JToken.Parse(attribute.Value) as JObject;
+                            var firstProperty = parsed?.First as JProperty;
+                            var firstValue = firstProperty?.Value as JValue;
+                            if (firstValue?.Value != null)
+                            {
+                                attribute.Value = firstValue.Value.ToString();
+                            }
                         }
                     }
                 }
@@ -579,7 +584,7 @@ namespace Talbenor.WML.FindIT.ConstraintServiceDefinition
 
         private string GetHRefValue(string anchor)
         {
-            string pattern = @"href=""(.*)""";
+            string pattern = @"href=""(.*?)""";
 
             // Instantiate the regular expression object.
             Match m = Regex.Match(anchor, pattern);
