@@ -267,7 +267,7 @@ namespace Talbenor.WML.FindIT.ConstraintsGeognosis
         private string BuildConstraintsQuery(int overlay, string expression, string epsg, string bbox)
         {
             return
-                $"{GeognosisUrl}/Sessions/{SessionId}/Map/Overlays/{overlay}/Features.geojson?f={expression}&CRS={epsg}&BBOX={bbox}&n=20000&start=0";
+                $"{GeognosisUrl}/Sessions/{SessionId}/Map/Overlays/{overlay}/Features.geojson?f={WebUtility.UrlEncode(expression)}&CRS={WebUtility.UrlEncode(epsg)}&BBOX={WebUtility.UrlEncode(bbox)}&n=20000&start=0";
         }
 
         private string BuildIntersectsExpression(string geoJson, string epsg)
@@ -275,7 +275,8 @@ namespace Talbenor.WML.FindIT.ConstraintsGeognosis
             // Single quotes are doubled so the GeoJSON stays inside the quoted literal of the
             // filter expression; a null geoJson yields an empty literal.
             var escapedGeoJson = geoJson?.Replace("'", "''");
-            return $"ST_Intersects(geometry, ST_GeomFromGeoJSON('{escapedGeoJson}', \"{epsg}\"))";
+            var escapedEpsg = epsg?.Replace("\"", "\"\"");
+            return $"ST_Intersects(geometry, ST_GeomFromGeoJSON('{escapedGeoJson}', \"{escapedEpsg}\"))";
         }
 
         private DateTime GetSearchTime()
