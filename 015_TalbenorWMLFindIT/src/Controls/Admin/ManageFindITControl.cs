@@ -197,7 +197,7 @@ namespace Talbenor.WML.FindIT.Controls.Admin
             ", serviceConfig: {31}" +
             ", mapName: '{32}',showAttributesDialogCheckboxId: '{33}',returnFirstAttributeOnlyCheckboxId: '{34}'",
                 base.GetConfig(),
-                Utilities.GetJsonString(String.Format("MainContent_{0}_{1}", ID, m_bodyTextContainerId)),
+                Utilities.GetJsonString(String.Format("MainContent_{0}_{1}", ID, m_textContainerId)),
                 m_bodyTextContainerId,
                 m_contentContainerId,
                 m_buttonsContainerId,
@@ -394,9 +394,8 @@ namespace Talbenor.WML.FindIT.Controls.Admin
             minimumSearchResolutionDropdown.Items.Add(m_naText);
             foreach(decimal resolution in m_mapConfig.Resolutions)
             {
-                // ToString without a culture uses the current culture, so 0.5 shows as "0,5" under
-                // a culture with a comma decimal separator.
-                var itemText = resolution.ToString();
+                // Written with the invariant culture, as the client script reads the text as a number.
+                var itemText = resolution.ToString(CultureInfo.InvariantCulture);
                 minimumSearchResolutionDropdown.Items.Add(itemText);
             }
             minimumSearchResolutionDropdown.SelectedValue = m_naText;

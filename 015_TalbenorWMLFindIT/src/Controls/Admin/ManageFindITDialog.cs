@@ -22,8 +22,7 @@ namespace Talbenor.WML.FindIT.Controls.Admin
         /// <returns>The configuration.</returns>
         public override string GetConfig()
         {
-            // Must build the same MainContent_<ID>_FindItAdminBodyContainer id as the control,
-            // since both point at the one inner body element.
+            // Built from the dialog's ID and the name of the admin control's inner body element.
             string result = string.Format("{0}, textContainerId: {1} ",
                 base.GetConfig(),
                 Utilities.GetJsonString(String.Format("MainContent_{0}_{1}", ID, "FindItAdminBodyContainer")));
