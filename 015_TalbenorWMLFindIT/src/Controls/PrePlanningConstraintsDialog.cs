@@ -125,7 +125,7 @@ namespace Talbenor.WML.FindIT.Controls
         public override string GetConfig()
         {
             return $"{base.GetConfig()}, labels: {GetLabelsJson()}, images: {GetImageUrls()}, searchEndpoint: {Utilities.GetJsonString(ConstraintSearchEndpoint)}, createSessionEndpoint: {Utilities.GetJsonString(CreateSessionEndpoint)}," +
-                $" pingSessionEndpoint: {Utilities.GetJsonString(PingSessionEndpoint)}, getPdfEndpoint:{Utilities.GetJsonString(GetPdfEndpoint)}, minimumSearchResolution: {MinimumSearchResolution}, dialogControllerId: {base.GetJsonString(base.DialogControllerID)}," +
+                $" pingSessionEndpoint: {Utilities.GetJsonString(PingSessionEndpoint)}, getPdfEndpoint:{Utilities.GetJsonString(GetPdfEndpoint)}, minimumSearchResolution: {MinimumSearchResolution.ToString(System.Globalization.CultureInfo.InvariantCulture)}, dialogControllerId: {base.GetJsonString(base.DialogControllerID)}," +
                 $" constraintSearchEnabledProperty:{base.GetJsonString(ConstraintSearchEnabledProperty)}, pingIntervalMs: {base.GetJsonInt(GeognosisPingInterval.ToString())}, mastermapProperty:{Utilities.GetJsonString(MasterMapProperty)}," +
                 $" showAttributesDialog:{ShowAttributesDialog.ToString().ToLower()}, returnFirstAttributeOnly:{ReturnFirstAttributeOnly.ToString().ToLower()}" ;
         }
