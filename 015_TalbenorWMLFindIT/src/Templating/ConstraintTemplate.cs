@@ -189,20 +189,22 @@ namespace Talbenor.WML.FindIT.Templating
                 for (int i = results.Layers.Count - 1; i >= 0; i--)
                 {
                     nCountPages += 1;
-                    resultsDocument.ReplaceText("%PAGE_NUMBER%", $"%PAGE_NUMBER%_{nCountPages}");
 
                     LayerAttributes layer = results.Layers[i];
 
                     Table layerHeaderTable = resultsDocument.AddTable(1, 1);
-                    layerHeaderTable.Xml = layerHeaderXML;
+                    layerHeaderTable.Xml = new XElement(layerHeaderXML);
 
                     InterpolateLayerHeader(layer.LayerName, layer.Features.Count, layerHeaderTable);
 
-                    // A layer with no features gives null here, which the next call dereferences.
+                    // A layer with no features gives null here.
                     FeatureAttributes feature = layer.Features.FirstOrDefault();
 
                     // Second row (1)
-                    InterpolateHeaderFeature(feature, layerHeaderTable);
+                    if (feature != null)
+                    {
+                        InterpolateHeaderFeature(feature, layerHeaderTable);
+                    }
 
                     // Add paragraph to avoid the merge of tables
                     resultsDocument.InsertParagraph("");
@@ -216,7 +218,7 @@ namespace Talbenor.WML.FindIT.Templating
                             foreach (FeatureAttributes feat in layer.Features.Skip(1).Reverse())
                             {
                                 Table featureTable = resultsDocument.AddTable(1, 1);
-                                featureTable.Xml = featureRowsXML;
+                                featureTable.Xml = new XElement(featureRowsXML);
 
                                 InterpolateFeature(feat, featureTable);
                                 p.InsertTableAfterSelf(featureTable);
@@ -224,6 +226,14 @@ namespace Talbenor.WML.FindIT.Templating
                             p.InsertTableAfterSelf(layerHeaderTable);
                             layerHeaderTable.InsertPageBreakBeforeSelf();
                             p.InsertParagraphAfterSelf(" ");
+                        }
+                    }
+
+                    foreach (Paragraph pageParagraph in resultsDocument.Paragraphs)
+                    {
+                        if (pageParagraph.Text.Contains("%PAGE_NUMBER%") && !pageParagraph.Text.Contains("%PAGE_NUMBER%_"))
+                        {
+                            pageParagraph.ReplaceText("%PAGE_NUMBER%", $"%PAGE_NUMBER%_{nCountPages}");
                         }
                     }
                 }
@@ -259,10 +269,10 @@ namespace Talbenor.WML.FindIT.Templating
 
                 table.Rows.Add(columnName);
                 table.Rows.Add(attributeValue);
-
-                table.Rows[2].Remove();
-                table.Rows[1].Remove();
             }
+
+            table.Rows[2].Remove();
+            table.Rows[1].Remove();
         }
 
         private void InterpolateHeaderFeature(FeatureAttributes feature, Table table)
@@ -287,10 +297,10 @@ namespace Talbenor.WML.FindIT.Templating
 
                 table.Rows.Add(columnName);
                 table.Rows.Add(attributeValue);
-
-                table.Rows[3].Remove();
-                table.Rows[2].Remove();
             }
+
+            table.Rows[3].Remove();
+            table.Rows[2].Remove();
         }
 
         private void InterpolateHeader(Xceed.Document.NET.Document resultsTemplate, DateTime searchDate, string polygonId, int nResults)
