@@ -13,6 +13,7 @@ using Talbenor.SIS.GisLink.Library;
 using Talbenor.WorkloadModeller.Utilities;
 using System.Diagnostics;
 using System.ComponentModel;
+using System.Globalization;
 
 namespace Talbenor.WorkloadModeller.Database
 {
@@ -138,7 +139,7 @@ namespace Talbenor.WorkloadModeller.Database
                 if (Node.SelectSingleNode("RowLimit") != null) RowLimit = int.Parse(Node.SelectSingleNode("RowLimit").InnerXml);
                 if (Node.SelectSingleNode("filter") != null) Filter = Node.SelectSingleNode("filter").InnerXml;
                 if (Node.SelectSingleNode("OrderBy") != null) OrderBy = int.Parse(Node.SelectSingleNode("OrderBy").InnerXml);
-                if (Convert.ToInt32(ExecuteScalarQuery(string.Format("SELECT COUNT(*) FROM {0}.Database_Structure WHERE Source_Name='{1}'", Schema, Description))) == 0)
+                if (Convert.ToInt32(ExecuteScalarQuery(string.Format("SELECT COUNT(*) FROM {0}.Database_Structure WHERE Source_Name='{1}'", Schema, TableName))) == 0)
                 {
                     if (InsertBaseRecord(TableName, Description, DataSource.ToLower() == "true",
                         RowLimit, Filter, OrderBy, XOffset, YOffset))
@@ -421,13 +422,11 @@ namespace Talbenor.WorkloadModeller.Database
                                 }
                                 else if (table.Columns[i].DataType.Name == "DateTime")
                                 {
-                                    ValueList.AppendFormat("'{0}-{1}-{2} {3}:{4}:{5}'", Row.ItemArray[i].ToString().Substring(6, 4), Row.ItemArray[i].ToString().Substring(3, 2),
-                                        Row.ItemArray[i].ToString().Substring(0, 2), Row.ItemArray[i].ToString().Substring(11, 2),
-                                        Row.ItemArray[i].ToString().Substring(14, 2), Row.ItemArray[i].ToString().Substring(17, 2));
+                                    ValueList.AppendFormat("'{0}'", ((DateTime)Row.ItemArray[i]).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture));
                                 }
                                 else
                                 {
-                                    ValueList.Append(Row.ItemArray[i]);
+                                    ValueList.Append(Convert.ToString(Row.ItemArray[i], CultureInfo.InvariantCulture));
                                 }
                                 if (FieldList.Length > 0)
                                 {
@@ -743,7 +742,7 @@ namespace Talbenor.WorkloadModeller.Database
                 case Count.SST_CoveredStations:
                     if (Parameter1 == string.Empty)
                     {
-                        sb.AppendFormat("SELECT COUNT(*) FROM (SELECT MO.AreaId FROM {0}.{1} MA, {0}.{2} MO WHERE MA.MapId = MO.MapId GROUP BY MO.AreaId)", Schema, PrefixedTableName(TableType.MA), PrefixedTableName(TableType.MO));
+                        sb.AppendFormat("SELECT COUNT(*) FROM (SELECT MO.AreaId FROM {0}.{1} MA, {0}.{2} MO WHERE MA.MapId = MO.MapId GROUP BY MO.AreaId) AS CoveredAreas", Schema, PrefixedTableName(TableType.MA), PrefixedTableName(TableType.MO));
                     }
                     else
                     {
