@@ -168,7 +168,8 @@ namespace Talbenor.WorkloadModeller.Database
                     }
                     incFilters.AppendFormat(StringLookup.bw(579823162), Schema);
                 }
-                // The life-risk clause opens a group with its own separator text, and that group
+                // The life-risk clause opens a group with its own separator text, or with a bare '('
+                // when it is the first clause, and that group
                 // is closed by the ')' appended below. The group is closed even when neither inner
                 // clause is written.
                 if (xts.ApplyLifeRiskFilter)
@@ -177,6 +178,10 @@ namespace Talbenor.WorkloadModeller.Database
                     if (cnt > 1)
                     {
                         incFilters.Append(StringLookup.bw(579766787));
+                    }
+                    else
+                    {
+                        incFilters.Append('(');
                     }
                     // Categories are listed only when the filter differs from the "not a life
                     // risk" text. Otherwise only the optional not-a-life-risk test below is
@@ -315,6 +320,10 @@ namespace Talbenor.WorkloadModeller.Database
                     if (cnt > 1)
                     {
                         incFilters.Append(StringLookup.bw(579766787));
+                    }
+                    else
+                    {
+                        incFilters.Append('(');
                     }
                     if (xts.NotALifeRiskText != xts.LifeRiskFilter)
                     {
@@ -556,18 +565,18 @@ namespace Talbenor.WorkloadModeller.Database
                 int cnt = 0;
                 // With no open transaction, the update runs on its own through XAction. The catch
                 // below then only covers the code-building step, because XAction reports failure
-                // through its return value, which is ignored here.
+                // through its return value, which is passed back here.
                 if (nonQueryCommand == null)
                 {
-                    XAction(code, true, out cnt);
+                    ok = XAction(code, true, out cnt);
                 }
                 else
                 {
                     // via the transaction
                     nonQueryCommand.CommandText = code;
                     cnt = nonQueryCommand.ExecuteNonQuery();
+                    ok = true;
                 }
-                ok = true;
             }
             catch (Exception vcmd)
             {
