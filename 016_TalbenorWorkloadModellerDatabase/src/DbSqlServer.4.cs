@@ -174,9 +174,9 @@ namespace Talbenor.WorkloadModeller.Database
         {
             List<string> ColumnNames = new List<string>();
             DataTable dt = ExecuteQuery(String.Format("SELECT TOP 1 * FROM [{0}].[{1}]", Schema, TableName.IncidentTable));
-            for (int Col = 0; Col < dt.Rows.Count; Col++)
+            for (int Col = 0; Col < dt.Columns.Count; Col++)
             {
-                ColumnNames.Add((string)dt.Rows[Col][0]);
+                ColumnNames.Add(dt.Columns[Col].ColumnName);
             }
             return ColumnNames;
         }
@@ -457,7 +457,6 @@ namespace Talbenor.WorkloadModeller.Database
 
             System.Text.StringBuilder sb = new System.Text.StringBuilder();
 
-            sb.AppendFormat("INSERT INTO [{0}].[{1}] ", Schema, CalloutsTable, Callouts);
 
             if (String.IsNullOrWhiteSpace(ResourceInfoTable))
             {
@@ -525,7 +524,7 @@ namespace Talbenor.WorkloadModeller.Database
 
             if (ResourceInfo == TableName.ResourceInfoTable)
             {
-                sb.AppendFormat("[{0}].[{1}] T3 ON (T1.VehicleID = T3.VehicleID)", Schema, Callouts);
+                sb.AppendFormat("[{0}].[{1}] T3 ON (T1.VehicleID = T3.VehicleID)", Schema, ResourceInfo);
             }
             else
             {
@@ -643,6 +642,7 @@ namespace Talbenor.WorkloadModeller.Database
             {
                 DateTime DateResult = (DateTime)DateQueryResult;
                 StopDateTime = DateResult.ToString("yyyy-MM-ddTHH:mm:ss");
+                ReturnValue = true;
             }
             return ReturnValue;
         }
