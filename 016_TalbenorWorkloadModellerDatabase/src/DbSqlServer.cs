@@ -32,8 +32,8 @@ namespace Talbenor.WorkloadModeller.Database
                     }
                     else
                     {
-                        builder.AppendFormat("SELECT DISTINCT[Max_Appliances] FROM [{0}].[{1}] INNER JOIN[{0}].[{2}] ON[{1}].[BaseId] = [{2}].[BaseId] WHERE[Base_OverBorder] = 0 ORDER BY[Max_Appliances] DESC", Schema, tableName, viewName);
-                        builder.AppendFormat(" WHERE {0}.BaseId NOT IN (SELECT BaseId FROM [{0}].[BaseSurge])", viewName);
+                        builder.AppendFormat("SELECT DISTINCT[Max_Appliances] FROM [{0}].[{1}] INNER JOIN[{0}].[{2}] ON[{1}].[BaseId] = [{2}].[BaseId] WHERE[Base_OverBorder] = 0", Schema, tableName, viewName);
+                        builder.AppendFormat(" AND [{1}].[BaseId] NOT IN (SELECT BaseId FROM [{0}].[BaseSurge]) ORDER BY[Max_Appliances] DESC", Schema, viewName);
                     }
                     break;
                 case Select.CoverRequests:
@@ -55,7 +55,7 @@ namespace Talbenor.WorkloadModeller.Database
                     builder.AppendFormat("SELECT *,DATEADD(MINUTE, [{0}].[BaseSurge].[DelayMinutes], [{0}].[BaseResponses].[Assigned]) AS AssignedTime FROM [{0}].[BaseResponses]", Schema);
                     if (viewName.StartsWith("Adopt_Atb", System.StringComparison.OrdinalIgnoreCase))
                     {
-                        builder.AppendFormat(" INNER JOIN [{0}].[{2}] ON [{0}].[{1}].IncidentNo = [{0}].[{2}].IncidentNo", Schema, tableName, viewName);
+                        builder.AppendFormat(" INNER JOIN [{0}].[{2}] ON [{0}].[BaseResponses].IncidentNo = [{0}].[{2}].IncidentNo", Schema, tableName, viewName);
                     }
                     else
                     {
@@ -71,7 +71,7 @@ namespace Talbenor.WorkloadModeller.Database
                     // Select all locations                    
                     builder.AppendFormat("SELECT IncidentLocations.IncidentX, IncidentLocations.IncidentY, IncidentLocations.IncidentNo, IncidentLocations.TimeOfReceipt, BaseResponses.BaseName, DATEADD(MINUTE, [{0}].[BaseSurge].[DelayMinutes], [{0}].[BaseResponses].[Assigned]) AS Assigned, AppliancePosition, IsEngine, VehicleId, BaseResponses.BaseX AS BaseX, BaseResponses.BaseY AS BaseY, ActualResponse, DispositionId, DispositionText, Grid_Reference, CrewId FROM [{0}].[BaseResponses]", Schema, viewName);
                     builder.AppendFormat(" INNER JOIN[{0}].[{1}] ON[{0}].[BaseResponses].IncidentNo = [{0}].[{1}].IncidentNo", Schema, tableName);
-                    builder.AppendFormat(" INNER JOIN[{0}].[{1}] ON[{0}].[BaseResponses].VehicleId = {0}IncidentsSpider.VehicleId", Schema, viewName);
+                    builder.AppendFormat(" INNER JOIN[{0}].[{1}] ON[{0}].[BaseResponses].VehicleId = [{0}].[{1}].VehicleId", Schema, viewName);
 
                     // Left-outer join to check against the BaseId in BaseSurge, and nullify AssignedTime if found (as we will ignore it in this case)
                     builder.AppendFormat(" LEFT OUTER JOIN[{0}].[BaseSurge] ON[{0}].[BaseResponses].[BaseId] = [{0}].[BaseSurge].[BaseId]", Schema);
