@@ -66,11 +66,11 @@ namespace Talbenor.WorkloadModeller.Database
                                     + " ignore_dup_key = off, allow_row_locks = on, allow_page_locks = on) on [PRIMARY]) on [PRIMARY]");
                             sb.AppendFormat(" insert into [{0}].[dbo].[{1}] (vehicle_class, mobilisation"
                                                                         + ", reference, service) select VehicleClass"
-                                                                        + ", Mobilisation, reference, service from [{0}].[dbo].[{2}];", Schema, NewViewIn, NewViewOut);
+                                                                        + ", Mobilisation, reference, service from [{0}].[dbo].[{2}];", Schema, PrefixedTableName(tableType, ToTableName), NewViewIn);
 
                             sb.AppendFormat(" insert into [{0}].[dbo].[{2}] (vehicle_class, mobilisation"
                                                                         + ", reference, service) select VehicleClass"
-                                                                        + ", Mobilisation, reference, service from [{0}].[dbo].[{1}];", Schema, NewViewIn, NewViewOut);
+                                                                        + ", Mobilisation, reference, service from [{0}].[dbo].[{1}];", Schema, NewViewOut, PrefixedTableName(tableType, ToTableName));
 
                             //
                             int num_rows;
@@ -121,11 +121,11 @@ namespace Talbenor.WorkloadModeller.Database
                         {
                             sb.AppendFormat(" insert into [{0}].[dbo].[{1}] (vehicle_class, mobilisation"
                                                                         + ", reference, service) select VehicleClass"
-                                                                        + ", Mobilisation, reference, service from [{0}].[dbo].[{2}];", Schema, NewViewIn, NewViewOut);
+                                                                        + ", Mobilisation, reference, service from [{0}].[dbo].[{2}];", Schema, PrefixedTableName(tableType, ToTableName), NewViewIn);
 
                             sb.AppendFormat(" insert into [{0}].[dbo].[{2}] (vehicle_class, mobilisation"
                                                                         + ", reference, service) select VehicleClass"
-                                                                        + ", Mobilisation, reference, service from [{0}].[dbo].[{1}];", Schema, NewViewIn, NewViewOut);
+                                                                        + ", Mobilisation, reference, service from [{0}].[dbo].[{1}];", Schema, NewViewOut, PrefixedTableName(tableType, ToTableName));
                         }
                         else
                         {
@@ -733,11 +733,16 @@ namespace Talbenor.WorkloadModeller.Database
             //
             StringBuilder sb = new StringBuilder();
 
-            // The columns must be added before the updates in the same batch refer to them. The ''
+            // The columns are added in their own batch before the updates refer to them. The ''
             // default lets the NOT NULL column go into a table that already has rows.
             sb.AppendFormat("alter table [{0}] add [VehicleId] varchar(25) NOT NULL DEFAULT '', [AtBaseId] int NULL; ", ResultsTable);
             //
             int num_rows;
+            if (Execute(sb.ToString(), true, out num_rows) == false)
+            {
+                return false;
+            }
+            sb.Clear();
 
             if (string.Equals(SourceTable, "VehicleClassResourcedBy", StringComparison.OrdinalIgnoreCase))
             {
@@ -865,17 +870,25 @@ namespace Talbenor.WorkloadModeller.Database
                     break;
                 case ViewType.PassFailCoalescedOverlay:  //  Supports coalesced polygons for Pass and Fail data
                     sb.AppendFormat("drop table if exists [{0}_df]", (string)Parameter1);
-                    sb.AppendFormat("; select * into [{0}].[dbo].[{1}] from [{0}].[dbo].[{1}_temp]", Schema, (string)Parameter1);
+                    sb.AppendFormat("; select * into [{0}].[dbo].[{1}_df] from [{0}].[dbo].[{1}_temp]", Schema, (string)Parameter1);
                     // Pass rows get a light green fill and fail rows a red fill, appended to the
                     // existing symbol properties.
                     sb.AppendFormat("; update [{0}_df] set symbol_properties = symbol_properties + iif(fail = 1, ';FillColourMap:Colour1:Red', ';FillColourMap:Colour1:Light Green')", (string)Parameter1);
+                    int pfRows;
+                    if (this.Execute(sb.ToString(), true, out pfRows) == false)
+                    {
+                        return false;
+                    }
+                    sb.Clear();
+                    sb.AppendFormat("select * from [{0}].[dbo].[{1}_df]", Schema, (string)Parameter1);
                     break;
                 case ViewType.PassFailOverlay:  //  Take the results and makes it ready as a pass or fail overlay
                     sb.AppendFormat("SELECT LocationX as MI_PRINX, (LocationX + Lateness) AS x, LocationY AS y, LocationX AS x1, LocationY AS y1 FROM [{0}].[dbo].[{1}]", Schema, (string)Parameter1);
                     // fail is 1 when Lateness is above 0, 2 when it is exactly 0, and 0 otherwise.
                     // Time9999 flags a Lateness of exactly 60000001.
-                    sb.AppendFormat("; update [{0}].[dbo].[{1}_temp] set symbol_properties = '#PointSymbol:{1}', fail = iif(Lateness > 0, 1, iif(Lateness = 0, 2, 0))"
-                        + ", Time9999 = iif(Lateness = 60000001, 1, 0)", Schema, (string)Parameter1);
+                    int pfoRows;
+                    this.Execute(string.Format("update [{0}].[dbo].[{1}_temp] set symbol_properties = '#PointSymbol:{1}', fail = iif(Lateness > 0, 1, iif(Lateness = 0, 2, 0))"
+                        + ", Time9999 = iif(Lateness = 60000001, 1, 0)", Schema, (string)Parameter1), true, out pfoRows);
                     break;
                 case ViewType.UnitUtilisationSlot:
                     DbGeneric.UuSlot slot = (DbGeneric.UuSlot)Parameter1;
