@@ -45,8 +45,8 @@ internal sealed class XmlValidator {
         XmlSchema schema;
         string schemaPath = AppDomain.CurrentDomain.BaseDirectory + @"Schema.xsd";
 
-        // When the schema file is missing, isValid stays true and the method returns true, so the
-        // document is reported VALID without any validation.
+        // When the schema file is missing, isValid is cleared and the method returns false, so the
+        // document is not reported VALID without validation.
         if (File.Exists(schemaPath)) {
             using (XmlReader reader = XmlReader.Create(schemaPath)) {
                 // Errors while reading the schema itself go to the same callback and mark the
@@ -84,6 +84,7 @@ internal sealed class XmlValidator {
         }
         else {
             Console.WriteLine(string.Format("Could not find the XSD for validation at this path: {0}", schemaPath));
+            isValid = false;
         }
         
         return isValid;
