@@ -282,6 +282,8 @@ namespace Talbenor.WorkloadModeller.UserInterface
             // Success? Create table, including a call to a setup stored procedure
             if (ok && CloneDb.CreateWorkloadModellerTables())
             {
+                e.Result = true;
+
                 // Load a dataset, optional event
                 if (wmDataFile != null)
                 {
@@ -318,6 +320,22 @@ namespace Talbenor.WorkloadModeller.UserInterface
         // Successful background call
         private void wBgw_RunWorkerCompletedCreateWorkloadModeller(object sender, RunWorkerCompletedEventArgs e)
         {
+            if (e.Error != null || !(e.Result is bool && (bool)e.Result))
+            {
+                if (e.Error != null)
+                {
+                    ListViewItem errorItem = new ListViewItem() { Content = e.Error.Message };
+                    logList.Items.Add(errorItem);
+                    logList.ScrollIntoView(errorItem);
+                }
+
+                backButton.IsEnabled = true;
+                nextButton.IsEnabled = true;
+                finishButton.IsEnabled = true;
+                Mouse.OverrideCursor = null;
+                return;
+            }
+
             // Update visual status
             ListViewItem item = new ListViewItem() { Content = UserInterfaceConstants.TextHelpDatabaseOk };
             logList.Items.Add(item);
@@ -341,6 +359,19 @@ namespace Talbenor.WorkloadModeller.UserInterface
         /// </summary>
         private void wBgw_RunWorkerCompletedCreateRouteCost(object sender, RunWorkerCompletedEventArgs e)
         {
+            if (e.Error != null)
+            {
+                ListViewItem errorItem = new ListViewItem() { Content = e.Error.Message };
+                logList.Items.Add(errorItem);
+                logList.ScrollIntoView(errorItem);
+
+                backButton.IsEnabled = true;
+                nextButton.IsEnabled = true;
+                finishButton.IsEnabled = true;
+                Mouse.OverrideCursor = null;
+                return;
+            }
+
             // Update visual status
             ListViewItem item = new ListViewItem() { Content = UserInterfaceConstants.TextHelpRouteCostOk };
             logList.Items.Add(item);
