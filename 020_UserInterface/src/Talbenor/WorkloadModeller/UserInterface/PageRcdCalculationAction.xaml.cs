@@ -218,6 +218,11 @@ namespace Talbenor.WorkloadModeller.UserInterface
             if (this.calculationComboBox.Text == this.previousRcDbFilename) // If the filename is the same as for the last calculation just loaded
             {
                 openDatabase = AppHelpers.OpenDatabaseConnection(this.previousRcDbConnection);
+                if (openDatabase == null)
+                {
+                    _ = AppHelpers.ShowMessage("Cannot locate calculation", MessageBoxButton.OK, MessageBoxImage.Warning);
+                    return;
+                }
 
             }
             else if (!AppHelpers.TryLoadDatabase(this.calculationComboBox.Text, out openDatabase))
