@@ -158,7 +158,7 @@ internal static partial class AppUtilities
             if (oDBC != string.Empty)
             {
                 secondaryDatabase = ConnectDatabase(oDBC);
-                database = secondaryDatabase != null;
+                database = database && secondaryDatabase != null;
             }
         }
 
