@@ -37,9 +37,9 @@ static partial class AppUtilities
                     wait = 0;
                 }
 
-                // This is a quick pre-filter on wait alone. The real choice below compares wait
-                // plus travel.
-                if (wait <= bestWait)
+                // This is a quick pre-filter on wait against the best wait plus travel. The real
+                // choice below compares wait plus travel.
+                if (wait <= bestWait + bestTravel)
                 {
                     travel = 0;
                     bool inShift = false;
