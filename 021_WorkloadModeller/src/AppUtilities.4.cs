@@ -538,10 +538,15 @@ internal static partial class AppUtilities
 
         // Types, Available and Required share one index. Slot types fill it first, and record
         // types with no slot are appended after them with Available left at 0. The arrays hold
-        // only LastSlot + 1 distinct types in total.
-        int[] Types = new int[LastSlot + 1];
-        int[] Available = new int[LastSlot + 1];
-        int[] Required = new int[LastSlot + 1];
+        // one place for every slot of every entry and for every record.
+        int Size = (LastSlot + 1) * Entries.Count;
+        foreach (Incident Record in Records)
+        {
+            Size++;
+        }
+        int[] Types = new int[Size];
+        int[] Available = new int[Size];
+        int[] Required = new int[Size];
         int Last = -1;
         bool OverCapacity = false;
 
@@ -859,13 +864,18 @@ internal static partial class AppUtilities
         string Desc = Field + EmbeddedStringLoader.GetString(942303364) + Value + EmbeddedStringLoader.GetString(942353123);
         string Original = Selection;
         // The term is removed together with its leading separator first. Only when that changes
-        // nothing is the bare term removed, which covers a term standing first in the string.
+        // nothing is the term removed with its following separator, which covers a term standing
+        // first in the string, and failing that the bare term is removed.
         Selection = Selection.Replace(EmbeddedStringLoader.GetString(942303473) + Desc, string.Empty);
         // The comparison ignores case, so a replace that only changed letter case counts as no
         // change.
         if (CultureInfo.CurrentCulture.CompareInfo.Compare(Selection ?? string.Empty, Original ?? string.Empty, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
         {
-            Selection = Selection.Replace(Desc, string.Empty);
+            Selection = Selection.Replace(Desc + EmbeddedStringLoader.GetString(942303473), string.Empty);
+            if (CultureInfo.CurrentCulture.CompareInfo.Compare(Selection ?? string.Empty, Original ?? string.Empty, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+            {
+                Selection = Selection.Replace(Desc, string.Empty);
+            }
         }
     }
 
