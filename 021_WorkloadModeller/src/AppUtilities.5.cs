@@ -740,8 +740,7 @@ internal static partial class AppUtilities
     }
 
     /// <summary>
-    /// The outer loop runs up to and including itemCount, so it opens one more index than the scan
-    /// returned.
+    /// The outer loop opens each index the scan returned, from 0 to itemCount - 1.
     /// </summary>
     private static void GetResourceStatus(List<BoundingBox> segments, int overlay)
     {
@@ -750,7 +749,7 @@ internal static partial class AppUtilities
       int itemCount = DesktopBridge.ScanOverlay(desktop, EmbeddedStringLoader.GetString(942351856), (short)overlay, EmbeddedStringLoader.GetString(942294371), string.Empty);
       int item;
       double previousX, previousY, x, y;
-      for (item = 0; item <= itemCount; item++)
+      for (item = 0; item <= itemCount - 1; item++)
       {
         DesktopBridge.OpenList(desktop, EmbeddedStringLoader.GetString(942351856), item);
         int geometryCount = DesktopBridge.GetGeometryCount(desktop);
