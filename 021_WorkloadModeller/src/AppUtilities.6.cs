@@ -1036,10 +1036,10 @@ internal static partial class AppUtilities
                     RemoveCoverRequest(releaseTime, replacement);
                 }
 
-                // The duration argument is releaseTime - time, a span in days. Example: if time is
-                // 0.5 and releaseTime is 0.5625, the record lasts 0.0625 days, which is 90
-                // minutes.
-                WriteRecordSimple(currentIncidentNo, replacementGroup, groupX, groupY, name, x, y, incidents[replacementIndex].Id, time, releaseTime - time, (int)incidents[replacementIndex].Size, delay);
+                // The duration argument is releaseTime, the absolute time at which the cover ends.
+                // Example: if time is 0.5 and releaseTime is 0.5625, the record lasts 0.0625 days,
+                // which is 90 minutes.
+                WriteRecordSimple(currentIncidentNo, replacementGroup, groupX, groupY, name, x, y, incidents[replacementIndex].Id, time, releaseTime, (int)incidents[replacementIndex].Size, delay);
             }
         }
     }
