@@ -122,6 +122,18 @@ internal static partial class AppUtilities
 		return IsTextEqual(DesktopBridge.GetProfileString(desktop, key, EmbeddedStringLoader.GetString(942360668)), EmbeddedStringLoader.GetString(942360601));
 	}
 
+	private static void ReleaseRouteOverlay(int routeOverlay)
+	{
+		if (IsTextEqual(RouteMode, EmbeddedStringLoader.GetString(942362294)))
+		{
+			RestoreSlotValues();
+		}
+		if (routeOverlay != -1)
+		{
+			DesktopBridge.RemoveOverlayIfValid(desktop, (short)routeOverlay);
+		}
+	}
+
 	/// <summary>
 	/// Runs one turnout model from start to finish. It validates inputs and settings, replays
 	/// incidents in call-time order, writes results to outputTable, and restores desktop state.
@@ -326,6 +338,7 @@ internal static partial class AppUtilities
 		ModelSelection secondSelection = default(ModelSelection);
 		if (!LoadAndValidateShifts(resourceTable, Records, ref firstSelection, ref secondSelection))
 		{
+			ReleaseRouteOverlay(routeOverlay);
 			return;
 		}
 		// The check is repeated now that Records holds the loaded shifts. In export mode this path
@@ -337,11 +350,13 @@ internal static partial class AppUtilities
 			{
 				if (ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942299161), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.No)
 				{
+					ReleaseRouteOverlay(routeOverlay);
 					return;
 				}
 			}
 			else {
 				ShowAlert(EmbeddedStringLoader.GetString(942299646), MessageBoxIcon.Exclamation);
+				ReleaseRouteOverlay(routeOverlay);
 				return;
 			}
 		}
@@ -368,19 +383,23 @@ internal static partial class AppUtilities
 		}
 		if (!ValidateIncidentNames(Records))
 		{
+			ReleaseRouteOverlay(routeOverlay);
 			return;
 		}
 		GetShiftDuration(Entries, shiftTable);
 		if (!ConfirmCostWarnings())
 		{
+			ReleaseRouteOverlay(routeOverlay);
 			return;
 		}
 		if (!ConfirmUnknownLocations(Records, Entries))
 		{
+			ReleaseRouteOverlay(routeOverlay);
 			return;
 		}
 		if (!CheckCapacity())
 		{
+			ReleaseRouteOverlay(routeOverlay);
 			return;
 		}
 		if (shifts == null)
@@ -389,12 +408,14 @@ internal static partial class AppUtilities
 		}
 		if (!shifts.loadShifts())
 		{
+			ReleaseRouteOverlay(routeOverlay);
 			return;
 		}
 		// The output table is created only after all validation passes, so an abandoned run
 		// creates no output table.
 		if (!ModellerUtilities.Database.CreateTable(null, TableType.TURNOUT_MODEL_OUTPUT, outputTable, string.Empty))
 		{
+			ReleaseRouteOverlay(routeOverlay);
 			return;
 		}
 		// The event and log table names reuse the output name without its prefix. They differ only
@@ -413,9 +434,11 @@ internal static partial class AppUtilities
 		List<ModellerUtilities.ResponseRule> firstRules = new List<ModellerUtilities.ResponseRule>();
 
 		if (UseSecondLimit && !ModellerUtilities.LoadResponseRules(secondRules, EmbeddedStringLoader.GetString(942372177))) {
+			ReleaseRouteOverlay(routeOverlay);
 			return;
 		}
 		if (UseFirstLimit && !ModellerUtilities.LoadResponseRules(firstRules, EmbeddedStringLoader.GetString(942372162))) {
+			ReleaseRouteOverlay(routeOverlay);
 			return;
 		}
 
