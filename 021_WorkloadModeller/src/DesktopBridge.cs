@@ -2607,8 +2607,8 @@ internal static class DesktopBridge
     // SplitPos is called directly, so an exception from it reaches the caller. An empty centre
     // text from GetExtentCentreText is passed through unchanged.
     desktop.SplitPos(out xPos, out yPos, out zPos, GetExtentCentreText(desktop));
-    double offsetX = xPos - deltaX;
-    double offsetY = yPos - deltaY;
+    double offsetX = deltaX;
+    double offsetY = deltaY;
     SetPhotoWorldCentre(desktop, xPos + offsetX, yPos + offsetY, zPos);
   }
 
@@ -2811,8 +2811,8 @@ internal static class DesktopBridge
     // and makes the result false.
     if (TryCreateBoolean(desktop, EmbeddedStringLoader.GetString(942302927), 2))
     {
-      // refType 1 refers to an overlay. Here the userData value passed is the literal 2, not the
-      // index of the overlay created above.
+      // The desktop's CreateLocusFromItem takes a geometry test and a geometry mode, so the last
+      // argument 2 is the mode, not an overlay index.
       if (!TryCreateLocusFromItem(desktop, locusName, 1, 2))
       {
         ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942302959), MessageBoxButtons.OK, MessageBoxIcon.Error);
