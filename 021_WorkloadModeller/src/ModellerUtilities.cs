@@ -2950,6 +2950,7 @@ static partial class ModellerUtilities
 				desktop.CloseCursor(EmbeddedStringLoader.GetString(942357386));
 				writer.Close();
 				writer.Dispose();
+				exported = true;
 			} else {
 				// Excel chosen
 
