@@ -733,9 +733,9 @@ static partial class AppUtilities
 				double shiftDuration = GetDurationByShiftId(Records, Math.Abs(classId));
 				List<Candidate> classCandidates = new List<Candidate>();
 				AssignRoutes(allocations, resources, (int)incidentId, incidentEasting, incidentNorthing, VehicleClass, classId, incidentTime, classCandidates);
-				// When no candidate of the class is within the limits, standby bases are appended
-				// to the same list. The chosen base is then relabelled with the standby vehicle so
-				// it wins under that id.
+				// When no candidate of the class is within the limits, PassesLimits has emptied the
+				// list and standby bases fill it. The chosen base is then relabelled with the
+				// standby vehicle so it wins under that id.
 				if (!PassesLimits(classCandidates, firstRule.Weight, secondRule.Weight, shiftDuration))
 				{
 					double standbyShiftValue = 0;
@@ -800,6 +800,7 @@ static partial class AppUtilities
 						fallbackCandidateId = candidateId;
 						fallbackShiftValue = shiftOffset;
 						fallbackClass = classId;
+						fallbackDistance = routeDistance;
 					}
 				}
 			}
