@@ -254,10 +254,11 @@ namespace WorkloadModeller
             /// <param name="name">name to look for</param>
             public prioritisationSet(string name)
             {
+                list = new List<prioritisationSetElement>();
                 DataTable setData = ModellerUtilities.Database.GetData(Select.PrioritisationSetFromName, name);
                 // The set is filled in only when exactly one row matches the name. Otherwise pk
-                // stays -1, list stays null and limit stays -1. CopySet relies on that pk of -1,
-                // and elements returns null for such a set.
+                // stays -1, list stays empty and limit stays -1. CopySet relies on that pk of -1,
+                // and elements returns an empty list for such a set.
                 if (setData.Rows.Count == 1)
                 {
                     pkSetId = Convert.ToInt32(setData.Rows[0][0]);
@@ -554,7 +555,7 @@ namespace WorkloadModeller
         public void LoadSet(string name)
         {
             // The set is added even when the name was not found. It then sits in Sets with pk -1
-            // and no element list.
+            // and an empty element list.
             sets.Add(new prioritisationSet(name));
         }
 
@@ -582,7 +583,7 @@ namespace WorkloadModeller
             // empty each prioritisation's list of elements
             foreach (prioritisationSet set in sets)
             {
-                // Clear() on a set that was never found throws, because its elements list is null.
+                // Clear() on a set that was never found does nothing, because its elements list is empty.
                 set.elements.Clear();
             }
 
