@@ -785,6 +785,14 @@ namespace WorkloadModeller
 
             newShiftId = createNewShiftInDatabase(shiftName, comment, shiftType, numDays, day1);
 
+            foreach (ShiftHeader sd in defns)
+            {
+                if (sd.ShiftId == -1)
+                {
+                    sd.ShiftId = newShiftId;
+                }
+            }
+
             foreach (ShiftElement b in bits)
             {
                 if (b.ShiftId == -1)
