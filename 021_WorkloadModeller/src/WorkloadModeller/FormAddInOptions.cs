@@ -69,7 +69,7 @@ namespace WorkloadModeller
 			}
 			if (folderBrowserDialog.ShowDialog() == DialogResult.OK)
 			{
-				string path = folderBrowserDialog.SelectedPath + EmbeddedStringLoader.GetString(942366364);
+				string path = Path.Combine(folderBrowserDialog.SelectedPath, EmbeddedStringLoader.GetString(942366364));
 				// The new folder is saved and made current before the read, so it stays selected
 				// even when no settings file is found there.
 				DesktopBridge.SetProfileString(this.sisDesktop, EmbeddedStringLoader.GetString(942368822), folderBrowserDialog.SelectedPath);
