@@ -116,7 +116,7 @@ namespace WorkloadModeller
                     }
                     // Compare needs a typed base and at least one scenario. The same rule is
                     // re-evaluated after every add or remove.
-                    btnCompare.Enabled = (workbookBase.workbookType != (int)eExcelFileType.mwbNone) && (lstCompare.Items.Count > 0);
+                    btnCompare.Enabled = (workbookBase != null) && (workbookBase.workbookType != (int)eExcelFileType.mwbNone) && (lstCompare.Items.Count > 0);
                 }
             }
         }
@@ -292,7 +292,7 @@ namespace WorkloadModeller
                 ModellerUtilities.ShowMessage(IWMCommon.sWMListItemNotSelected, MessageBoxButtons.OK, MessageBoxIcon.Warning);
             }
 
-            btnCompare.Enabled = (workbookBase.workbookType != (int)eExcelFileType.mwbNone) && (lstCompare.Items.Count > 0);
+            btnCompare.Enabled = (workbookBase != null) && (workbookBase.workbookType != (int)eExcelFileType.mwbNone) && (lstCompare.Items.Count > 0);
         }
 
         private void btnCompare_Click(object sender, EventArgs e)
