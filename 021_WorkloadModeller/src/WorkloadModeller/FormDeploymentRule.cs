@@ -211,20 +211,23 @@ namespace WorkloadModeller
 
         private void SaveButton_Click(object sender, EventArgs e)
         {
-            // Edit path. The stored rule with this name is deleted before the new rows are loaded
-            // and inserted. If loading or inserting then fails, the form stays open so the user
-            // can correct the grid.
+            // Edit path. The new rows are loaded from the grid first, and the stored rule with this
+            // name is deleted only once they load, before they are inserted. If loading or
+            // inserting fails, the form stays open so the user can correct the grid.
             if (!string.IsNullOrEmpty(this.ruleName))
             {
                 DeploymentRule deploymentRule = new DeploymentRule(string.Empty, null);
                 deploymentRule.Name = this.NameBox.Text;
                 deploymentRule.Comment = this.CommentBox.Text;
                 deploymentRule.incidentField = this.incidentField;
-                ModellerUtilities.Database.Delete(Delete.Table_deployment_rule_deployment_rule, deploymentRule.Name, null);
                 bool flag = true;
-                if (deploymentRule.loadFromGrid(this.GetRulesGrid(), ref flag) && deploymentRule.InsertIntoDatabase())
+                if (deploymentRule.loadFromGrid(this.GetRulesGrid(), ref flag))
                 {
-                    this.Close();
+                    ModellerUtilities.Database.Delete(Delete.Table_deployment_rule_deployment_rule, deploymentRule.Name, null);
+                    if (deploymentRule.InsertIntoDatabase())
+                    {
+                        this.Close();
+                    }
                 }
             }
             else
@@ -283,7 +286,7 @@ namespace WorkloadModeller
             }
             if (num != -1)
             {
-                this.GetIncidentCombo().SelectedIndex = num;
+                this.GetIncidentCombo().SelectedIndex = this.GetIncidentCombo().Items.IndexOf(list[num]);
             }
         }
 
