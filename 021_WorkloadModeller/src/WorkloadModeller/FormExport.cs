@@ -243,9 +243,8 @@ namespace WorkloadModeller
 		}
 		private void OnCheckedChangedWorkloadMethodRadioButtons(object sender, EventArgs e)
 		{
-			// The profile is written only when the stored method differs from data source routing;
-			// once routing is stored, later radio changes here leave it unchanged.
-			if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(ClassWorkloadModeller.SisDesktop.GetProfileStr("REG_OP_SCHEDULED_FORCED_EXPORT", "REG_OP_DATA_SOURCE_ROUTING_FORCED_EXPORT"), "REG_OP_DATA_SOURCE_ROUTING_FORCED_EXPORT", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
+			// The profile is written only when the stored method differs from the one now selected.
+			if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(ClassWorkloadModeller.SisDesktop.GetProfileStr("REG_OP_SCHEDULED_FORCED_EXPORT", String.Empty), this.radioButtonDataSourceRouting.Checked ? "REG_OP_DATA_SOURCE_ROUTING_FORCED_EXPORT" : "REG_OP_BIG_QUEUE_FORCED_EXPORT", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
 			{
 				if (this.radioButtonDataSourceRouting.Checked)
 				{
@@ -283,9 +282,9 @@ namespace WorkloadModeller
 			Filters filters = new Filters(ClassWorkloadModeller.SisDesktop);
 
 			string strApplicationToolTip = String.Empty;
-			// The flag passed is true only when "No Filters" is unchecked and at least one filter
-			// is on; otherwise the suggested name carries "(no filter)".
-			string strOutputFileName = this.FormatOutputFileName(!(this.radioButtonFiltersOff.Checked | filters.AllFiltersAreOff), ref strApplicationToolTip);
+			// The flag passed is true when "No Filters" is checked or every filter is off, and
+			// then the suggested name carries "(no filter)".
+			string strOutputFileName = this.FormatOutputFileName(this.radioButtonFiltersOff.Checked | filters.AllFiltersAreOff, ref strApplicationToolTip);
 			saveFileDialog = new SaveFileDialog();
 			saveFileDialog.Title = strOutputFileName;
 			saveFileDialog.OverwritePrompt = true;
@@ -343,7 +342,7 @@ namespace WorkloadModeller
 			Cursor.Current = Cursors.WaitCursor;
 
 			// Filters switched off here are restored by SetFilters at the end. The early returns
-			// above, taken when response rules fail to load, skip that restore.
+			// below, taken when response rules fail to load, restore them first.
 			if (this.radioButtonFiltersOff.Checked)
 			{
 				filters.SetFiltersOff();
@@ -385,6 +384,8 @@ namespace WorkloadModeller
 				{
 					if (ModellerUtilities.LoadResponseRules(listExtraOverlayFields, "FilteredDatasets") == false)
 					{
+						filters.SetFilters();
+						Cursor.Current = Cursors.Default;
 						return;
 					}
 					ModellerUtilities.LoadResponseCategories(al);
@@ -393,6 +394,8 @@ namespace WorkloadModeller
 				{
 					if (ModellerUtilities.LoadResponseRules(listExtraOverlayFields, "RemainingDatasets") == false)
 					{
+						filters.SetFilters();
+						Cursor.Current = Cursors.Default;
 						return;
 					}
 				}
@@ -668,12 +671,12 @@ namespace WorkloadModeller
 				{
 					if(noFilter == false)
 					{
-						outpuptFileName = "Workload Animation: " + this.comboBoxWorkloadOverlays.SelectedItem?.ToString();
+						outpuptFileName = "Workload Animation - " + this.comboBoxWorkloadOverlays.SelectedItem?.ToString();
 						strApplicationToolTip = Convert.ToString(this.comboBoxWorkloadOverlays.SelectedItem);
 					}
 					else
 					{
-						outpuptFileName = "Workload Animation (no filter): " + this.comboBoxWorkloadOverlays.SelectedItem?.ToString();
+						outpuptFileName = "Workload Animation (no filter) - " + this.comboBoxWorkloadOverlays.SelectedItem?.ToString();
 						strApplicationToolTip = Convert.ToString(this.comboBoxWorkloadOverlays.SelectedItem);
 					}
 				}
@@ -681,12 +684,12 @@ namespace WorkloadModeller
 				{
 					if(noFilter == false)
 					{
-						outpuptFileName = "Workload Events: " + this.comboBoxWorkloadOverlays.SelectedItem?.ToString();
+						outpuptFileName = "Workload Events - " + this.comboBoxWorkloadOverlays.SelectedItem?.ToString();
 						strApplicationToolTip = Convert.ToString(this.comboBoxWorkloadOverlays.SelectedItem);
 					}
 					else
 					{
-						outpuptFileName = "Workload Events (no filter): " + this.comboBoxWorkloadOverlays.SelectedItem?.ToString();
+						outpuptFileName = "Workload Events (no filter) - " + this.comboBoxWorkloadOverlays.SelectedItem?.ToString();
 						strApplicationToolTip = Convert.ToString(this.comboBoxWorkloadOverlays.SelectedItem);
 					}
 				}
