@@ -317,16 +317,15 @@ namespace WorkloadModeller
 		#region Methods - Event Handlers
 		#region OnParametersFormClosing
 		/// <summary>
-		/// Moves the focus off the grid when the form is closing.
+		/// Ends any cell edit in progress when the form is closing.
 		/// </summary>
 		/// <param name="sender">The source of the event.</param>
 		/// <param name="e">Event data.</param>
 		private void OnParametersFormClosing(object sender, FormClosingEventArgs e)
 		{
-			// Moving focus to the label takes it off the grid, which ends any cell edit in
-			// progress. That edit can then raise CellValueChanged and be saved before the form
-			// closes.
-			errorLabel.Select();
+			// Ending the edit commits any cell edit in progress. That edit can then raise
+			// CellValueChanged and be saved before the form closes.
+			GetGrid().EndEdit();
 		}
 		#endregion
 		#endregion
