@@ -217,7 +217,7 @@ namespace WorkloadModeller
             radioManageSetThree.Size = new Size(51, 17);
             radioManageSetThree.TabIndex = 6;
             radioManageSetThree.TabStop = true;
-            radioManageSetThree.Text = "Batch";
+            radioManageSetThree.Text = "Utility";
             radioManageSetThree.UseVisualStyleBackColor = true;
             //
             //rbUtilities
@@ -228,7 +228,7 @@ namespace WorkloadModeller
             radioBatch.Size = new Size(53, 17);
             radioBatch.TabIndex = 7;
             radioBatch.TabStop = true;
-            radioBatch.Text = "Utility";
+            radioBatch.Text = "Batch";
             radioBatch.UseVisualStyleBackColor = true;
             //
             //Form1
