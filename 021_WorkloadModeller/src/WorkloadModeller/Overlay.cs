@@ -219,8 +219,8 @@ namespace WorkloadModeller
 
                     _sis.SetOverlaySchema(_overlayNo, EmbeddedStringLoader.GetString(942358202));
                     // Clear is called on the list from the last load. For an overlay whose list
-                    // was never loaded this field is null and the call throws.
-                    _schemaColumns.Clear();
+                    // was never loaded this field is null and the clear is skipped.
+                    _schemaColumns?.Clear();
                     LoadSchemaColumns(_overlayNo);
                 }
 
