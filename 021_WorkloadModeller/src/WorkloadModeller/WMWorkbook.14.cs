@@ -194,12 +194,12 @@ namespace WorkloadModeller
             // seems to redefine to days etc
             TimeSpan timeSpan = TimeSpan.FromDays(Value);
 
-            // Only the Hours component of the TimeSpan is tested, so the format switches at one
+            // The total hours of the TimeSpan are tested, so the format switches at one
             // hour. For example, 0.05 days is 1:12:00 and uses the hour format.
-            if (timeSpan.Hours > 0)
+            if (timeSpan.TotalHours >= 1)
             {
                 worksheet.Cells[r_, c_].NumberFormat = "[hh]:mm:ss";
-                worksheet.Cells[r_, c_] = string.Format(resWMResxLocalisations.wmWorkbook_CopyTimeSpan___02_00__01_00__02, timeSpan.Hours, timeSpan.Minutes, timeSpan.Seconds);
+                worksheet.Cells[r_, c_] = string.Format(resWMResxLocalisations.wmWorkbook_CopyTimeSpan___02_00__01_00__02, (int)timeSpan.TotalHours, timeSpan.Minutes, timeSpan.Seconds);
             }
             else
             {
