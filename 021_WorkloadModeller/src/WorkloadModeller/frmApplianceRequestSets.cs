@@ -117,12 +117,19 @@ namespace WorkloadModeller
           // Both views are temporary and are dropped once the set has been filled.
           string invalidView = ModellerUtilities.Database.CreateFilteredView(ClassWorkloadModeller.SisDesktop, string.Empty, true, string.Empty);
           string validView = ModellerUtilities.Database.CreateFilteredView(ClassWorkloadModeller.SisDesktop, string.Empty, false, string.Empty);
-          AddFilteredRecordsToApplicanceRequestSet(validView, invalidView, ModellerUtilities.Database.PrefixedTableName(TableType.tt_ApplianceSet, NameTextBox.Text), cmblssDeploymentRule.Text);
+          bool filled = AddFilteredRecordsToApplicanceRequestSet(validView, invalidView, ModellerUtilities.Database.PrefixedTableName(TableType.tt_ApplianceSet, NameTextBox.Text), cmblssDeploymentRule.Text);
           // The filtered path registers the prefixed table name, while the all-records path
           // registers the bare name.
-          ModellerUtilities.Database.TableSetAddEntry(TableType.tt_ApplianceSet, ModellerUtilities.Database.PrefixedTableName(TableType.tt_ApplianceSet, NameTextBox.Text), ValueTextBox.Text);
+          if (filled) { ModellerUtilities.Database.TableSetAddEntry(TableType.tt_ApplianceSet, ModellerUtilities.Database.PrefixedTableName(TableType.tt_ApplianceSet, NameTextBox.Text), ValueTextBox.Text); }
           ModellerUtilities.Database.DropView(invalidView);
           ModellerUtilities.Database.DropView(validView);
+          if (!filled)
+          {
+            ImportProgress.Visible = false;
+            Cursor.Current = Cursors.Default;
+            ModellerUtilities.ShowMessage("Appliance Set '" + NameTextBox.Text + "' could not be completed.", MessageBoxButtons.OK, MessageBoxIcon.Error);
+            return;
+          }
         }
       }
       // Logged on every path past validation, including when the table could not be created.
@@ -334,8 +341,8 @@ namespace WorkloadModeller
               requestMobilisedOverride = requestPreparedOverride + (artMobilisedTime[0] - artPreparedTime[0]);
               requestArrivedOverride = requestMobilisedOverride + (artArrivedTime[0] - artMobilisedTime[0]);
             }
-            // The first failed insert returns false at once. Rows already inserted stay, the
-            // spatial refresh and summary are skipped and the progress bar stays visible.
+            // The first failed insert returns false at once. Rows already inserted stay, and the
+            // spatial refresh and summary are skipped.
             if (!(ModellerUtilities.Database.InsertPrescribedARTRecord(appliance_set_table, innerId, Convert.ToDouble(incidents_data.Rows[irow]["XCoordinate"]), Convert.ToDouble(incidents_data.Rows[irow]["YCoordinate"]), resRequired, Convert.ToString(incidents_data.Rows[irow]["IncidentPriority"]), devRequired, matchedAppliancesList[i], requestReceivedOverride, requestPreparedOverride, requestMobilisedOverride, requestArrivedOverride))) { return false; }
             completedCount += 1L;
           }
