@@ -1450,8 +1450,8 @@ namespace WorkloadModeller
 
 			// Stop the spatial index from being modified with each record (avoid triggers creating indices for every record)
 			if (attendanceOnly) {
-				// Disabled for the bulk load and restored after commit or rollback. Returning
-				// early on a failed insert skips the restore.
+				// Disabled for the bulk load and restored after commit or rollback, including
+				// when a failed insert ends the load early.
 				ModellerUtilities.Database.IncidentTableSpatialIndex(false);
 			}
 
@@ -1567,16 +1567,17 @@ namespace WorkloadModeller
 								// Manage Integer remainder lengths and start points
 								if (leftPadChrs > 0) {
 									//Remove trailing characters
-									incidentNumOrg = incidentNumOrg.Substring(0, incidentNumOrg.Length - leftPadChrs);
+									incidentNumOrg = incidentNumOrg.Substring(0, Math.Max(0, incidentNumOrg.Length - leftPadChrs));
 								}
 								if (rightPadChrs > 0) {
 									//Remove leading characters
-									incidentNumOrg = incidentNumOrg.Substring(rightPadChrs);
+									incidentNumOrg = incidentNumOrg.Substring(Math.Min(rightPadChrs, incidentNumOrg.Length));
 								}
+								bool yearOk = true;
 								if (reqIncYear > 0) {
-									incidentYear = Convert.ToInt32(reqArray[reqIncYear - 1]);
+									yearOk = int.TryParse(reqArray[reqIncYear - 1], out incidentYear);
 								}
-								incNo = BuildIncidentNumber(incidentYear, incidentNumOrg);
+								incNo = yearOk ? BuildIncidentNumber(incidentYear, incidentNumOrg) : -1;
 							}
 							// The long key is stored as an int.
 							saveWorkload.IncidentNo =(int) incNo;
@@ -1626,18 +1627,23 @@ namespace WorkloadModeller
 								// profile minutes, capped at the attendance time or, failing that,
 								// at the release time, so it never comes after them.
 								oadtMobilised = lOADate + mobiliseMinutes / (double)1440;
-								if (!string.IsNullOrEmpty(reqArray[reqAttField - 1])) {
-									// Do not go past the attendance time
-									double tTime = ModellerUtilities.ParseDateTimeText(reqArray[reqAttField - 1]);
-									if (oadtMobilised > tTime) {
-										oadtMobilised = tTime;
-									}
-								} else if (!string.IsNullOrEmpty(reqArray[reqTstopField - 1])) {
-									double testTim = ModellerUtilities.ParseDateTimeText(reqArray[reqTstopField - 1]);
-									if (oadtMobilised > testTim) {
-										oadtMobilised = testTim;
-									}
+								try {
+									if (!string.IsNullOrEmpty(reqArray[reqAttField - 1])) {
+										// Do not go past the attendance time
+										double tTime = ModellerUtilities.ParseDateTimeText(reqArray[reqAttField - 1]);
+										if (oadtMobilised > tTime) {
+											oadtMobilised = tTime;
+										}
+									} else if (!string.IsNullOrEmpty(reqArray[reqTstopField - 1])) {
+										double testTim = ModellerUtilities.ParseDateTimeText(reqArray[reqTstopField - 1]);
+										if (oadtMobilised > testTim) {
+											oadtMobilised = testTim;
+										}
 
+									}
+								} catch {
+									bRecErr = true;
+									errFld = 2;
 								}
 								dtTempDate = System.DateTime.FromOADate(oadtMobilised);
 								saveWorkload.Mobilised = dtTempDate.ToString(EmbeddedStringLoader.GetString(942351966));
@@ -1739,6 +1745,9 @@ namespace WorkloadModeller
 								// invariant culture.
 								if (lookupIncidentStop == true && ModellerUtilities.Database.GetIncidentStop(incNo, out oadtSave)) {
 									dtTempDate = System.DateTime.ParseExact(oadtSave, EmbeddedStringLoader.GetString(942351966), CultureInfo.InvariantCulture);
+									if (oadtReleased == 0) {
+										oadtReleased = dtTempDate.ToOADate();
+									}
 									dow = dtTempDate.DayOfWeek;
 									dow.ToString();
 									oadtSave.Substring(0, 10);
@@ -1789,16 +1798,18 @@ namespace WorkloadModeller
 									if (!mayNotChangeIncidentNumber) {
 										// An empty easting, or one equal to the configured
 										// placeholder, is treated as not usable.
-										if ((!string.IsNullOrEmpty(reqArray[eastingField - 1]) & string.Compare(reqArray[eastingField - 1], EmbeddedStringLoader.GetString(942345695), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)) {
-											incidentUpdateStruct.Easting = Convert.ToDouble(reqArray[eastingField - 1]);
+										double coordValue;
+										if ((!string.IsNullOrEmpty(reqArray[eastingField - 1]) & string.Compare(reqArray[eastingField - 1], EmbeddedStringLoader.GetString(942345695), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0) && double.TryParse(reqArray[eastingField - 1], out coordValue)) {
+											incidentUpdateStruct.Easting = coordValue;
 										} else {
 											// Easting not usable
 											mayNotChangeIncidentNumber = true;
 										}
 									}
 									if (!mayNotChangeIncidentNumber) {
-										if ((!string.IsNullOrEmpty(reqArray[northingField - 1]) & string.Compare(reqArray[northingField - 1], EmbeddedStringLoader.GetString(942345695), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)) {
-											incidentUpdateStruct.Northing = Convert.ToDouble(reqArray[northingField - 1]);
+										double coordValue;
+										if ((!string.IsNullOrEmpty(reqArray[northingField - 1]) & string.Compare(reqArray[northingField - 1], EmbeddedStringLoader.GetString(942345695), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0) && double.TryParse(reqArray[northingField - 1], out coordValue)) {
+											incidentUpdateStruct.Northing = coordValue;
 										} else {
 											// Northing not usable
 											mayNotChangeIncidentNumber = true;
@@ -1871,13 +1882,22 @@ namespace WorkloadModeller
 									}
 								}
 							} else {
-								// A failed callout insert ends the load at once. The transaction
-								// is neither committed nor rolled back here, and the counts are
-								// read back from the table.
+								// A failed callout insert ends the load at once. The file is
+								// closed, the transaction is ended as at the end of a load, and
+								// the counts are read back from the table.
 								System.Windows.Forms.Cursor.Current = Cursors.Default;
                                 ModellerUtilities.ShowMessage(string.Format(EmbeddedStringLoader.GetString(942403470) + ModellerUtilities.Database.ExceptionMessage), MessageBoxButtons.OK, MessageBoxIcon.Hand);
                                 ModellerUtilities.WriteLogLine(EmbeddedStringLoader.GetString(942403491) + ModellerUtilities.Database.ExceptionMessage, true);
                                 ModellerUtilities.WriteLogLine(EmbeddedStringLoader.GetString(942403519) + updCount.ToString(), true);
+								objReader.Close();
+								if (updCount > 0) {
+									ModellerUtilities.Database.TransactionCommit();
+								} else {
+									ModellerUtilities.Database.TransactionRollBack();
+								}
+								if (attendanceOnly) {
+									ModellerUtilities.Database.IncidentTableSpatialIndex(true);
+								}
 								CalloutCountLabel.Text = ModellerUtilities.Database.Count(DbCount.Table, EmbeddedStringLoader.GetString(942362110), string.Empty).ToString();
 								return;
 							}
@@ -2335,10 +2355,11 @@ namespace WorkloadModeller
 
 						if (!bRecErr) {
 							// Easting
-							if (!string.IsNullOrEmpty(reqArray[eastingField - 1]) & string.Compare(reqArray[eastingField - 1], EmbeddedStringLoader.GetString(942345695), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0) {
+							double coordValue;
+							if (!string.IsNullOrEmpty(reqArray[eastingField - 1]) & string.Compare(reqArray[eastingField - 1], EmbeddedStringLoader.GetString(942345695), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0 && double.TryParse(reqArray[eastingField - 1].Replace(EmbeddedStringLoader.GetString(942400888), string.Empty), out coordValue)) {
 								// A configured character is removed before conversion. An empty
-								// value or the placeholder is error 3.
-								saveWorkload.Easting = Convert.ToDouble(reqArray[eastingField - 1].Replace(EmbeddedStringLoader.GetString(942400888), string.Empty));
+								// value, the placeholder or a non-numeric value is error 3.
+								saveWorkload.Easting = coordValue;
 							} else {
 								bRecErr = true;
 								errFld = 3;
@@ -2347,8 +2368,9 @@ namespace WorkloadModeller
 
 						if (!bRecErr) {
 							// Northing
-							if (!string.IsNullOrEmpty(reqArray[northingField - 1]) & string.Compare(reqArray[northingField - 1], EmbeddedStringLoader.GetString(942345695), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0) {
-								saveWorkload.Northing = Convert.ToDouble(reqArray[northingField - 1].Replace(EmbeddedStringLoader.GetString(942400888), string.Empty));
+							double coordValue;
+							if (!string.IsNullOrEmpty(reqArray[northingField - 1]) & string.Compare(reqArray[northingField - 1], EmbeddedStringLoader.GetString(942345695), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0 && double.TryParse(reqArray[northingField - 1].Replace(EmbeddedStringLoader.GetString(942400888), string.Empty), out coordValue)) {
+								saveWorkload.Northing = coordValue;
 							} else {
 								bRecErr = true;
 								errFld = 3;
@@ -2439,14 +2461,21 @@ namespace WorkloadModeller
 									LogIncidentError(reqArray[0], 4);
 								} else {
                                     ModellerUtilities.WriteLogLine(EmbeddedStringLoader.GetString(942403555) + ModellerUtilities.Database.ExceptionMessage, true);
-                                    // Answering No leaves the load without ending the transaction
-                                    // or restoring the spatial index.
+                                    // Answering No closes the file, ends the transaction and
+                                    // restores the spatial index before leaving the load.
                                     if (ModellerUtilities.ShowMessage(string.Format(EmbeddedStringLoader.GetString(942400768), ModellerUtilities.Database.ExceptionMessage), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.No) {
 										IncidentProgressCaptionLabel.Visible = false;
 										IncidentProgressLabel.Visible = false;
 										Cursor.Current = Cursors.Default;
                                         ModellerUtilities.WriteLogLine(EmbeddedStringLoader.GetString(942400829), true);
                                         ModellerUtilities.WriteLogLine(EmbeddedStringLoader.GetString(942399633) + updCount.ToString(), true);
+										objReader.Close();
+										if (updCount > 0) {
+											ModellerUtilities.Database.TransactionCommit();
+										} else {
+											ModellerUtilities.Database.TransactionRollBack();
+										}
+										ModellerUtilities.Database.IncidentTableSpatialIndex(true);
 										IncidentCountLabel.Text = ModellerUtilities.Database.Count(DbCount.Table, EmbeddedStringLoader.GetString(942395828), string.Empty).ToString();
 										return;
 									}
