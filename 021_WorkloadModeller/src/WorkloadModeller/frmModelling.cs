@@ -118,13 +118,13 @@ using DbSelect = Talbenor.WorkloadModeller.Database.Select;
 			if (ModellerUtilities.ExportMode == ModellerUtilities.ExportKind.FormOnly)
 			{
 				this.GetHelpLinkLabel().Visible = false;
-				this.GetApplyButton().Text = "Form results layer :";
+				this.FirstTableLabel.Text = "Form results layer :";
 				this.Text = "Start a new form model";
 			}
 			else if (ModellerUtilities.ExportMode == ModellerUtilities.ExportKind.Both)
 			{
 				this.GetHelpLinkLabel().Visible = false;
-				this.GetApplyButton().Text = "Form results layer :";
+				this.FirstTableLabel.Text = "Form results layer :";
 				this.Text = "Start a new model";
 				NetworkLayer = DesktopBridge.GetProfileString(this.sisDesktop, EmbeddedStringLoader.GetString(942354676), string.Empty);
 				PredictionLayer = DesktopBridge.GetProfileString(this.sisDesktop, EmbeddedStringLoader.GetString(942354604), string.Empty);
