@@ -529,9 +529,9 @@ namespace WorkloadModeller
                 }
 
                 // dual staff checks
-                string col_A =  Convert.ToString(this.dgvResources.Rows[intCounter].Cells[0].Value);
+                string col_A =  Convert.ToString(this.dgvResources.Rows[intCounter].Cells[1].Value);
                 bool isDualStaff = vehicleClasses.isDualStaffed(col_A);
-                string col_B = Convert.ToString(this.dgvResources.Rows[intCounter].Cells[1].Value);
+                string col_B = Convert.ToString(this.dgvResources.Rows[intCounter].Cells[2].Value);
                 if (isDualStaff && (string.Compare(col_B ?? string.Empty, ModellerUtilities.EmptyComboText ?? string.Empty, CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0))
                 {
                     isValid = false;
