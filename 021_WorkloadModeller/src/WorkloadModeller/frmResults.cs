@@ -7,6 +7,7 @@ using System.Drawing;
 using System.Globalization;
 using System.IO;
 using System.Linq;
+using System.Runtime.InteropServices;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
@@ -188,17 +189,14 @@ namespace WorkloadModeller
                         // flushed each time the route name changes.
                         for ( int rowNo = 0; rowNo <= routeTable.Rows.Count - 1; rowNo++ )
                         {
-                            // The end coordinates are converted before the null check, so a null
-                            // in them throws instead of being skipped.
-                            double toX = Convert.ToDouble( routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381802 )] );
-                            double toY = Convert.ToDouble( routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381818 )] );
-
-                            // A row with no route name or no start coordinate is not drawn; it is
-                            // only reported when the route name is present, and each message is
-                            // logged once.
+                            // A row with no route name or no start or end coordinate is not drawn;
+                            // it is only reported when the route name is present, and each message
+                            // is logged once.
                             if ( routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942364032 )] == DBNull.Value ||
                                 routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381706 )] == DBNull.Value ||
-                                routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381726 )] == DBNull.Value )
+                                routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381726 )] == DBNull.Value ||
+                                routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381802 )] == DBNull.Value ||
+                                routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381818 )] == DBNull.Value )
                             {
                                 if ( routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942364032 )] != DBNull.Value )
                                 {
@@ -214,6 +212,8 @@ namespace WorkloadModeller
                                 string routeName = Convert.ToString( routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942364032 )] );
                                 double fromX = Convert.ToDouble( routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381706 )] );
                                 double fromY = Convert.ToDouble( routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381726 )] );
+                                double toX = Convert.ToDouble( routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381802 )] );
+                                double toY = Convert.ToDouble( routeTable.Rows[rowNo][EmbeddedStringLoader.GetString( 942381818 )] );
 
                                 // On a route change the lines collected so far are tagged with the
                                 // previous route name before the list is emptied; on the first row
@@ -736,9 +736,10 @@ namespace WorkloadModeller
 
             Cursor.Current = Cursors.WaitCursor;
 
-            // The Excel application instance is never quit or released here; only the workbook is
-            // closed at the end.
-            workbook = new Excel.Application().Workbooks.Add( Type.Missing );
+            // The Excel application instance is quit and released after the workbook is closed at
+            // the end.
+            Excel.Application excelApp = new Excel.Application();
+            workbook = excelApp.Workbooks.Add( Type.Missing );
             Excel.Worksheet informationSheet = (Excel.Worksheet)workbook.Worksheets.Add( Type.Missing, Type.Missing, Type.Missing, Type.Missing );
             string information = null;
             formatInformation( informationSheet, ref information );
@@ -769,8 +770,8 @@ namespace WorkloadModeller
                     if ( ModellerUtilities.SpareCounter == 3 )
                     {
                         int assignedRows = countChartRows( 1 );
-                        int elapsedRows = countChartRows( 2 );
-                        int allocationRows = countChartRows( 3 );
+                        int elapsedRows = countChartRows( 3 );
+                        int allocationRows = countChartRows( 5 );
 
                         // Each chart range is capped at 1000 data rows, and a warning is added to
                         // the returned message for each cap applied.
@@ -871,6 +872,12 @@ namespace WorkloadModeller
 
             ( (Excel._Workbook)workbook ).Close( Type.Missing, Type.Missing, Type.Missing );
             workbook = null;
+            excelApp.Quit();
+            if ( Marshal.IsComObject( excelApp ) )
+            {
+                Marshal.ReleaseComObject( excelApp );
+            }
+            excelApp = null;
 
             return message;
         }
@@ -1799,9 +1806,7 @@ namespace WorkloadModeller
                     }
 
                     int categoryTotal = ModellerUtilities.Database.XCountRecords( attendanceTable + EmbeddedStringLoader.GetString( 942385289 ) + quotedCategory + EmbeddedStringLoader.GetString( 942360100 ) );
-                    // The summary row's total adds the category's whole count on top of the
-                    // per-rule counts already summed in the loop.
-                    totalCount += categoryTotal;
+                    // The summary row's total is the sum of the per-rule counts from the loop.
                     ListViewItem totalItem = new ListViewItem();
                     totalItem.Text = lifeRiskCategory;
                     totalItem.SubItems.Add( ModellerUtilities.ChartCaption );
@@ -2302,7 +2307,6 @@ namespace WorkloadModeller
                     }
 
                     int categoryTotal = ModellerUtilities.Database.XCountRecords( attendanceTable + EmbeddedStringLoader.GetString( 942385289 ) + quotedCategory + EmbeddedStringLoader.GetString( 942360100 ) );
-                    totalCount += categoryTotal;
                     ListViewItem totalItem = new ListViewItem();
                     totalItem.Text = lifeRiskCategory;
                     totalItem.SubItems.Add( EmbeddedStringLoader.GetString( 942385847 ) );
