@@ -529,7 +529,7 @@ namespace WorkloadModeller
             }
 
             // A category must be chosen, because its index picks the list that the run works on.
-            if (string.IsNullOrEmpty(GetCategoryBox().Text))
+            if (string.IsNullOrEmpty(GetCategoryBox().Text) || GetCategoryBox().SelectedIndex < 0)
             {
                 ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942390339), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                 return;
