@@ -263,9 +263,9 @@ namespace WorkloadModeller
             }
             DateTime clampedEnd = end;
             // An end at 45001.2 is at or past dayStart + 1, so it becomes 45001.0 minus one
-            // second, 23:59:59 on the chart day. A default (missing) end is below the limit and is
-            // left unchanged.
-            if (clampedEnd.ToOADate() >= dayStart + 1d)
+            // second, 23:59:59 on the chart day. A default (missing) end, for a unit still active,
+            // is also set to 23:59:59 on the chart day.
+            if (clampedEnd == default(DateTime) || clampedEnd.ToOADate() >= dayStart + 1d)
             {
                 clampedEnd = System.DateTime.FromOADate(dayStart + 1d).AddSeconds(-1d);
             }
@@ -277,12 +277,12 @@ namespace WorkloadModeller
             sheet.Cells[1, 1] = "unit_id";
             sheet.Cells[1, 2] = "vehicle_type";
             sheet.Cells[1, 3] = "duty_number";
-            sheet.Cells[1, 4] = "work_number";
-            sheet.Cells[1, 5] = "start_time";
-            sheet.Cells[1, 6] = "start_date";
-            sheet.Cells[1, 7] = "end_time";
-            sheet.Cells[1, 8] = "end_time";
-            sheet.Cells[1, 9] = "incident_category";
+            sheet.Cells[1, 4] = "start_time";
+            sheet.Cells[1, 5] = "duration";
+            sheet.Cells[1, 6] = "end_time";
+            sheet.Cells[1, 7] = "depot_code";
+            sheet.Cells[1, 8] = "incident_category";
+            sheet.Cells[1, 9] = "location";
         }
 
         private void WriteDataRow(Worksheet sheet, ref int row, String unitId, String vehicleType, DateTime start, DateTime end, String depotCode,
