@@ -206,7 +206,7 @@ namespace WorkloadModeller
 					xs_RectTopIter += ai_Y;
 					// The off-shift swatch is the same grey as the shift break bars in
 					// DrawShiftBars, so the key matches the chart.
-					Microsoft.Office.Interop.Excel.Shape shp_SOffShift = st_Chart.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, ai_X, xs_RectTopIter, xs_CatWidth, ai_RectWidth);
+					Microsoft.Office.Interop.Excel.Shape shp_SOffShift = st_Chart.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, ai_X, xs_RectTopIter, xs_CatWidth, ai_RectHeight);
 					shp_SOffShift.Fill.ForeColor.RGB =System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(192, 192, 192));
 					shp_SOffShift.Line.ForeColor.RGB = System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(192, 192, 192));
 					SetShapeName(shp_SOffShift, EmbeddedStringLoader.GetString(942296308));
