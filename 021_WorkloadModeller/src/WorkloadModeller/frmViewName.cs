@@ -178,9 +178,8 @@ namespace WorkloadModeller
 
         /// <summary>
         /// Validates workName, asks before replacing an existing table, builds the table and
-        /// optionally adds it as an overlay. Returns false only when validation fails, the user
-        /// declines, or the in-attendance table cannot be created. A failed populate or create
-        /// still returns true.
+        /// optionally adds it as an overlay. Returns false when validation fails, the user
+        /// declines, or the table cannot be created or populated.
         /// </summary>
         private bool SaveFuturework(string workName, bool saveWork, bool inAttendance, bool viewWork)
         {
@@ -251,7 +250,7 @@ namespace WorkloadModeller
                     ModellerUtilities.BuildHotSpotGrid(ClassWorkloadModeller.SisDesktop, mask);
                 }
             }
-            return true;
+            return flag2;
         }
 
         /// <summary>
