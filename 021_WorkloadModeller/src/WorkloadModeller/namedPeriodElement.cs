@@ -53,11 +53,11 @@ namespace WorkloadModeller
             dtTest = Convert.ToDateTime(Dr[1]);
             fEndTime = dtTest.ToOADate();
 
-            // A DBNull column keeps the field default: empty day letters or -1. Stored values are
+            // A DBNull column keeps the field default: empty day letters or -1. Stored numbers are
             // taken as they are, without the range checks the properties apply.
             if (Dr[2] != DBNull.Value)
             {
-                fDays = Dr[2].ToString();
+                this.daysFlag = Dr[2].ToString();
             }
 
             if (Dr[3] != DBNull.Value)
@@ -106,7 +106,7 @@ namespace WorkloadModeller
 
             if (oledatareader[2] != DBNull.Value)
             {
-                fDays = oledatareader[2].ToString();
+                this.daysFlag = oledatareader[2].ToString();
             }
 
             if (oledatareader[3] != DBNull.Value)
@@ -412,9 +412,15 @@ namespace WorkloadModeller
 
             set
             {
-                // Stored as given. A value of "+" is not expanded, so it sets none of the day
-                // letters.
-                this.fDays = value;
+                // Stored as given, except that "+" is expanded to all seven day letters.
+                if (value == "+")
+                {
+                    this.fDays = "MTWHFSU";
+                }
+                else
+                {
+                    this.fDays = value;
+                }
             }
         }
 
@@ -717,12 +723,16 @@ namespace WorkloadModeller
                     fFromMonth = ModellerUtilities.ParseMonthNumber(Convert.ToString(dgvr.Cells["clmFromMonth"].Value));
                 }
 
-                // Only a null cell is skipped. An empty-string year fails TryParse and is reported
-                // as invalid, unlike an empty day cell.
+                // Only a null cell is skipped. An empty year cell clears the year back to the
+                // wildcard -1.
                 if(dgvr.Cells["clmFromYear"].Value != null)
                 {
                     var testFromYear = -1;
-                    if (!int.TryParse(Convert.ToString(dgvr.Cells["clmFromYear"].Value), out testFromYear))
+                    if (string.IsNullOrWhiteSpace(Convert.ToString(dgvr.Cells["clmFromYear"].Value)))
+                    {
+                        fFromYear = -1;
+                    }
+                    else if (!int.TryParse(Convert.ToString(dgvr.Cells["clmFromYear"].Value), out testFromYear))
                     {
                         ModellerUtilities.ShowMessage("From Year not valid.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         return false;
@@ -754,7 +764,11 @@ namespace WorkloadModeller
                 if(dgvr.Cells["clmToYear"].Value != null)
                 {
                     int testToYear = -1;
-                    if (!int.TryParse(Convert.ToString(dgvr.Cells["clmToYear"].Value), out testToYear))
+                    if (string.IsNullOrWhiteSpace(Convert.ToString(dgvr.Cells["clmToYear"].Value)))
+                    {
+                        fToYear = -1;
+                    }
+                    else if (!int.TryParse(Convert.ToString(dgvr.Cells["clmToYear"].Value), out testToYear))
                     {
                         ModellerUtilities.ShowMessage("To Year not valid.", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                         return false;
