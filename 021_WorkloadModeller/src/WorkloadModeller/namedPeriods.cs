@@ -198,9 +198,9 @@ namespace WorkloadModeller
             {
                 var testDateTime = new DateTime(element.fromYear, element.fromMonth, element.fromDay);
                 // & binds tighter than |, so this reads (same or later year and a later day of
-                // year) or a later year. The comparison is strict, so the from date itself passes
-                // only in a later year.
-                if (incidentDateTime.DayOfYear > testDateTime.DayOfYear & incidentDateTime.Year >= element.fromYear | incidentDateTime.Year > element.fromYear)
+                // year) or a later year. The comparison is inclusive, so the from date itself
+                // passes.
+                if (incidentDateTime.DayOfYear >= testDateTime.DayOfYear & incidentDateTime.Year >= element.fromYear | incidentDateTime.Year > element.fromYear)
                 {
                     return true;
                 }
