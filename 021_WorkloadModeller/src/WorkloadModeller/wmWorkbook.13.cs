@@ -23,13 +23,13 @@ namespace WorkloadModeller
       int blockWidth = 9;
       if (showExtraColumn)
         ++blockWidth;
-      // Compact mode replaces all three values, so the earlier widening of blockWidth for
-      // showExtraColumn does not apply in compact mode.
+      // Compact mode replaces all three values, and blockWidth still gains one column for
+      // showExtraColumn in compact mode.
       if (compact)
       {
         firstColumn = 3;
         firstBlockWidth = 3;
-        blockWidth = 6;
+        blockWidth = showExtraColumn ? 7 : 6;
       }
       string header = EmbeddedStringLoader.GetString(942366260);
       if (compact)
@@ -212,7 +212,7 @@ namespace WorkloadModeller
           ++column;
         }
         // Compact mode drops this column and the one after it. This leaves compact block 0 with
-        // three columns and later compact blocks with six.
+        // three columns and later compact blocks with six, or seven with the extra column.
         if (!compact)
         {
           sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942386122);
@@ -286,7 +286,7 @@ namespace WorkloadModeller
       {
         firstColumn = 3;
         firstBlockWidth = 3;
-        blockWidth = 6;
+        blockWidth = showExtraColumn ? 7 : 6;
       }
       // Block start columns are computed exactly as in WriteDataRow. This way each border encloses
       // the header cells written there.
