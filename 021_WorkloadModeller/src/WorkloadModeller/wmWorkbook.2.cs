@@ -38,7 +38,7 @@ namespace WorkloadModeller
                 // When the month, day and hour rows are present, @do is set to 3 so that the
                 // output limit is looked for three rows further down.
                 var @do = 0;
-                if (GetCellValue(al.Cells[by + 7, 1]) == "Output Filename")
+                if (GetCellValue(al.Cells[by + 7, 1]) != "Output Filename")
                 {
                     monthFilter = Convert.ToString(GetCellValue(al.Cells[by + 7, 2]));
                     dayFilter = Convert.ToString(GetCellValue(al.Cells[by + 8, 2]));
