@@ -34,9 +34,9 @@ namespace WorkloadModeller
 			{
 				firstDataRow = 3;
 			}
-			// The check needs at least 25 used rows, one header row plus hours 0 to 23, so a
+			// The check needs the rows up to the header plus hours 0 to 23, so a
 			// partial day is rejected before anything is written.
-			if (usedRange.Rows.Count < 25)
+			if (usedRange.Rows.Count < firstDataRow + 23)
 			{
 				LastError = EmbeddedStringLoader.GetString(942306539);
 				return false;
@@ -191,10 +191,10 @@ namespace WorkloadModeller
 						break;
 					}
 				}
-				if (!string.IsNullOrWhiteSpace(matchedBase))
+				if (!string.IsNullOrWhiteSpace(matchedBase) && body.Length >= matchedBase.Length + 3)
 				{
 					// Body is taken to hold the base name, a three-character separator, then the
-					// rest; a body no longer than the base plus three makes Substring throw.
+					// rest; a body shorter than the base plus three is not parsed.
 					string rest = body.Substring(matchedBase.Length + 3, body.Length - matchedBase.Length - 3);
 					string matchedDistrict = null;
 					foreach (string name in DistrictNames)
@@ -205,9 +205,13 @@ namespace WorkloadModeller
 							break;
 						}
 					}
-					// matchedDistrict is null when no district prefixes the rest, so this length
-					// check fails with a null reference; it is not caught here.
-					if (rest.Length > matchedDistrict.Length + 3)
+					// matchedDistrict is null when no district prefixes the rest, and the entry
+					// is then not parsed.
+					if (matchedDistrict == null)
+					{
+						result = false;
+					}
+					else if (rest.Length > matchedDistrict.Length + 3)
 					{
 						string remainder = rest.Substring(matchedDistrict.Length + 3, rest.Length - matchedDistrict.Length - 3);
 						string matchedVehicle = null;
