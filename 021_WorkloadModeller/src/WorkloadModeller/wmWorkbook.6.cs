@@ -143,7 +143,7 @@ namespace WorkloadModeller
             maxVisits = -999;
 
             SQLiteDataReader poolTimingReader = null;
-            StringBuilder QueryBuilder = new StringBuilder(string.Format(EmbeddedStringLoader.GetString(942279710), scaleId, poolName, workload.GetTitle()));
+            StringBuilder QueryBuilder = new StringBuilder(string.Format(EmbeddedStringLoader.GetString(942279710), scaleId, poolName.Replace(EmbeddedStringLoader.GetString(942360100), EmbeddedStringLoader.GetString(942360108)), workload.GetTitle().Replace(EmbeddedStringLoader.GetString(942360100), EmbeddedStringLoader.GetString(942360108))));
             if (workload.GetCount() > 0)
             {
                 QueryBuilder.Append(string.Format(EmbeddedStringLoader.GetString(942280117), workload.GetCount()));
