@@ -30,9 +30,8 @@ namespace WorkloadModeller
 
             workSheet.Name = "Parameters";
             rowOut = 1;
-            // The title depends on the workbook type. Any type not listed writes only the
-            // "Performance Analysis" title and returns, so none of the sections below are written
-            // for it.
+            // The title depends on the workbook type. Any type not listed gets the
+            // "Performance Analysis" title, and the sections below are still written for it.
             switch (workbookType)
             {
                 case wmWorkbookType.AnalysisAttendanceByTargets:
@@ -46,7 +45,7 @@ namespace WorkloadModeller
                     break;
                 default:
                     workSheet.Cells[rowOut, 1] = "Performance Analysis";
-                    return;
+                    break;
             }
             // The title cell is merged across all maxCol columns. Changing maxCol widens or
             // narrows every merged row on this sheet.
