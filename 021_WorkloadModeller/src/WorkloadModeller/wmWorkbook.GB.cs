@@ -140,8 +140,10 @@ namespace WorkloadModeller
                             }
                         }
                     }
-                    catch (Exception)
+                    catch (Exception ex)
                     {
+                        currentWorkbookType = wmWorkbookType.NotRecognized;
+                        LastError = ex.Message;
                     }
                     finally
                     {
@@ -170,6 +172,7 @@ namespace WorkloadModeller
             catch (Exception)
             {
             }
+            result = currentWorkbookType;
             return result;
         }
     }
