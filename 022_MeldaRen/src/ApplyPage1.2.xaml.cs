@@ -72,6 +72,7 @@ namespace MeldaRen
             bool moveOn = false;
             // These strings must match the DatabaseType values in ConfigListDatabases; any other
             // value throws.
+            if (ListDatabaseTypes.SelectedItem == null) return;
             switch (((ConfigListDatabaseItem)ListDatabaseTypes.SelectedItem).DatabaseType)
             {
                 case "Microsoft Access":
