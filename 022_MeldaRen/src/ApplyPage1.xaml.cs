@@ -76,7 +76,11 @@ namespace MeldaRen
             DbAccess oDb;
             bool bBrowseCompleted = false;
 
-            // Throws if nothing is selected, since SelectedItem is then null.
+            // Does nothing if nothing is selected, since SelectedItem is then null.
+            if (this.databaseListBox.SelectedItem == null)
+            {
+                return;
+            }
             string DbActionType = ((ConfigListDatabaseItem)this.databaseListBox.SelectedItem).DatabaseType;
 
             switch (DbActionType)
