@@ -116,7 +116,7 @@ namespace MeldaRen
 
             // Set the alternative road network usage option.
             if (this._desktop.GetProfileStr(Loader.WholeDatasetPropertyText,
-                Loader.DefaultFalseStub).ToUpper() == Loader.DefaultFalseStub)
+                Loader.DefaultFalseStub).ToUpper() == Loader.DefaultTrueStub)
             {
                 this.wholeDatasetRadio.IsChecked = true;
             }
