@@ -216,7 +216,7 @@ namespace MeldaRen
                   double metresPerSecond = distance / duration;
                   if (_speedUnits != TextCatalog.GetString(-1079091922))
                   {
-                    speed = metresPerSecond / 3.6;
+                    speed = metresPerSecond * 3.6 / 1.60934;
                   }
                   else
                   {
@@ -335,8 +335,9 @@ namespace MeldaRen
           }
         }
       }
-      // The reader is closed at end of file but not set to null.
+      // The reader is closed at end of file and set to null.
       _csvReader.Close();
+      _csvReader = null;
       return false;
 		}
 
@@ -519,6 +520,7 @@ namespace MeldaRen
         string statusRegex = null;
         string bearingRegex = null;
         string dateRegex = null;
+        string dateFormatString = null;
         List<String> allRegExes = new List<string>();
 
         bool csvFormat = true;
@@ -700,9 +702,9 @@ namespace MeldaRen
             && !String.IsNullOrEmpty(formatNode.SelectSingleNode(TextCatalog.GetString(-1079093382)).InnerText))
           {
             string DateFormatString = formatNode.SelectSingleNode(TextCatalog.GetString(-1079093382)).InnerText;
-            // The date format string is written to the instance field at once, even when this
-            // format is later rejected.
-            _dateFormatString = DateFormatString;
+            // The date format string is kept for this format and written to the instance field
+            // only when this format is selected.
+            dateFormatString = DateFormatString;
             // The date format is turned into a pattern by two regular expression replacements, so
             // the same string drives both finding the date and parsing it.
             dateRegex = Regex.Replace(DateFormatString, TextCatalog.GetString(-1079093994), TextCatalog.GetString(-1079093913));
@@ -747,7 +749,7 @@ namespace MeldaRen
               bool ticked = (tickStatus.ToUpper().StartsWith(TextCatalog.GetString(-1079093875)));
               if (!allStatuses.Contains(status))
                 allStatuses.Add(status);
-              if (ticked && !tickedStatuses.Contains(status))
+              if (ticked && !defaultTickedStatuses.Contains(status))
                 defaultTickedStatuses.Add(status);
             }
           }
@@ -993,6 +995,7 @@ namespace MeldaRen
               _speedRegex = speedRegex;
               _bearingRegex = bearingRegex;
               _dateRegex = dateRegex;
+              _dateFormatString = dateFormatString;
             }
 
             // The status lists are replaced as a whole with this format's lists, and statuses
