@@ -203,8 +203,7 @@ namespace MeldaRen
                 {
                     _exceptionMessage = e.Message;
                     MessageBox.Show(string.Format("Error filling adapter\n{0}\n{1}", SqlStatement, e.Message), Loader.AddInName, MessageBoxButton.OK, MessageBoxImage.Hand);
-                    // Callers receive null on failure; CountRoadIds indexes the result without
-                    // checking for that.
+                    // Callers receive null on failure.
                     results = null;
                 }
                 finally
@@ -570,6 +569,10 @@ namespace MeldaRen
             DataTable results = GetDataTable("SELECT Count(*) AS NumRows FROM (SELECT DISTINCT TOID FROM tblAVLSDATA)");
             // The Access count comes back as a 32-bit integer, which is why the direct cast to int
             // works.
+            if (results == null)
+            {
+                return 0;
+            }
             return (int)results.Rows[0][0];
         }
 
