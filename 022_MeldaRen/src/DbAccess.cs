@@ -488,7 +488,7 @@ namespace MeldaRen
             int overlay = -1;
             try
             {
-                Sis.DefineRecordset("RECORDSET0", "PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source="+_dbConnection.ConnectionString, dataSource, tableName, idCol, string.Empty);
+                Sis.DefineRecordset("RECORDSET0", "PROVIDER=Microsoft.ACE.OLEDB.12.0;Data Source="+_dbFilePath, dataSource, tableName, idCol, string.Empty);
 
                 // MaxIndex is used as the new overlay's index, and overlay + 1 becomes the next
                 // free slot.
@@ -545,12 +545,17 @@ namespace MeldaRen
 
 
         /// <summary>
-        /// Assumes the query returns one row whose first column is an Int32. A null table or a
-        /// different type throws.
+        /// Assumes the query returns one row whose first column is an Int32; a failed query gives
+        /// 0, and a different type throws.
         /// </summary>
         public override int CountRoadIds()
         {
-            return (int)GetDataTable(Sql.SelectRecordCountForJoin).Rows[0][0];
+            DataTable results = GetDataTable(Sql.SelectRecordCountForJoin);
+            if (results == null)
+            {
+                return 0;
+            }
+            return (int)results.Rows[0][0];
 
         }
 
