@@ -346,7 +346,11 @@ namespace MeldaRen
 				{
 					conn.Close();
 				}
-				Schema=GetDataTable("SELECT sys.schemas.name FROM sys.schemas WHERE principal_id = 1 AND schema_id = 1").Rows[0][0].ToString();
+				DataTable oldSchema = GetDataTable("SELECT sys.schemas.name FROM sys.schemas WHERE principal_id = 1 AND schema_id = 1");
+				if ( oldSchema != null )
+				{
+					Schema=oldSchema.Rows[0][0].ToString();
+				}
 				conn.Dispose();
 				conn = null;
 			}
@@ -477,9 +481,6 @@ namespace MeldaRen
 			{
 				success = true;
 			}
-
-			int affectedRows;
-			InternalExecuteCommand(string.Format(@"DELETE FROM sys.syscomments FROM sys.syscomments LEFT OUTER JOIN sys.views ON sys.syscomments.id = sys.views.object_id WHERE (sys.syscomments.encrypted = '0') AND (sys.views.type = 'V')",Schema, TableName,string.Empty),false,out affectedRows);
 
 			return success;
 		}
@@ -648,7 +649,12 @@ namespace MeldaRen
 		}
 		public override int CountRoadIds ()
 		{
-			return (int)GetDataTable(string.Format(@"SELECT COUNT (DISTINCT sds_roadlink_id) AS roadidcount FROM [{0}].[{1}]",SqlName(Schema),SqlName(TableName))).Rows[0][0];
+			DataTable dt = GetDataTable(string.Format(@"SELECT COUNT (DISTINCT sds_roadlink_id) AS roadidcount FROM [{0}].[{1}]",SqlName(Schema),SqlName(TableName)));
+			if ( dt == null )
+			{
+				return 0;
+			}
+			return (int)dt.Rows[0][0];
 		}
 
 		/// <summary>
@@ -765,8 +771,6 @@ namespace MeldaRen
 				// A failed index creation shows a message but does not change the result, which is
 				// already true.
 				InternalExecuteCommand(string.Format(@"CREATE INDEX [IX_{1}_sds_roadlink_id] ON [{0}].[{1}] ([sds_roadlink_id])", SqlName(Schema), SqlName(SpeedTableName.ToUpper())), true, out affectedrows);
-				int affectedRows;
-				InternalExecuteCommand(string.Format(@"DELETE FROM sys.syscomments FROM sys.syscomments LEFT OUTER JOIN sys.views ON sys.syscomments.id = sys.views.object_id WHERE (sys.syscomments.encrypted = '0') AND (sys.views.type = 'V')",Schema, SpeedTableName.ToUpper(),string.Empty),false,out affectedRows);
 
 			}
 			return success;
@@ -827,7 +831,7 @@ namespace MeldaRen
 				resultantlist=dt.Clone();
 				foreach(DataRow r in dt.Rows)
 				{
-					string query=string.Format(@"SELECT     count(*)
+					string query=string.Format(@"SELECT     syscolumns.name
 							FROM         [{0}].sysobjects INNER JOIN
 												  [{0}].syscolumns ON [{0}].sysobjects.id = [{0}].syscolumns.id
 							WHERE     ([{0}].sysobjects.name = '{1}') AND syscolumns.name IN ('ZZ_LINKID','SPEED')",SqlName(r.ItemArray[0].ToString()),SqlText(r.ItemArray[1].ToString()));
@@ -1008,11 +1012,11 @@ namespace MeldaRen
 			{ builder.AppendFormat ( " ([{0}] >= '{1}')", SqlName(DateTime1), SqlText(MinDate));}
 
 			if ( !string.IsNullOrWhiteSpace ( MaxDate ) )
-			{ if ( builder.Length > 0 ) { builder.Append ( " OR" ); } builder.AppendFormat ( " ([{0}] <= '{1}')", SqlName(DateTime1), SqlText(MaxDate) );}
+			{ if ( builder.Length > 0 ) { builder.Append ( " AND" ); } builder.AppendFormat ( " ([{0}] <= '{1}')", SqlName(DateTime1), SqlText(MaxDate) );}
 
 			if(Statuses!=null && Statuses.Count>0)
 			{
-			if ( builder.Length > 0 ) { builder.Append ( " OR" ); } builder.AppendFormat ( "([{0}]<> ANY", SqlName(Status));
+			if ( builder.Length > 0 ) { builder.Append ( " AND" ); } builder.AppendFormat ( "([{0}] IN (", SqlName(Status));
 
 			bool first = true;
 			foreach(string s in Statuses)
@@ -1021,7 +1025,7 @@ namespace MeldaRen
 				builder .AppendFormat("'{0}'",SqlText(s));
 				first=false;
 			}
-			builder.Append(")");
+			builder.Append("))");
 			}
 
 			if ( builder.Length > 0 )
@@ -1092,8 +1096,8 @@ namespace MeldaRen
 				}
 				else
 				{
-					m_DistanceColumn = m_Reader.GetOrdinal ( "speedrecordtime" );
-					m_DateTimeColumn2 = m_Reader.GetOrdinal ( "orgindatabearing" );
+					m_DistanceColumn = m_Reader.GetOrdinal ( "orgindatatype" );
+					m_DateTimeColumn2 = m_Reader.GetOrdinal ( "speedrecordtime" );
 					m_SpeedColumn = -1;
 				}
 
@@ -1261,23 +1265,27 @@ namespace MeldaRen
 				{
 					reference=m_Reader.GetDouble(ordinal);found=true;
 				}
-				else if ( String.Equals ( datatype, "float", StringComparison.OrdinalIgnoreCase ) )
+				else if ( String.Equals ( datatype, "single", StringComparison.OrdinalIgnoreCase ) )
 				{
 					reference=m_Reader.GetFloat( ordinal);found=true;
 				}
-				else if ( String.Equals ( datatype, "int", StringComparison.OrdinalIgnoreCase ) )
+				else if ( String.Equals ( datatype, "int32", StringComparison.OrdinalIgnoreCase ) )
 				{
 					reference=m_Reader.GetInt32( ordinal);found=true;
 				}
-				else if ( String.Equals ( datatype, "smallint", StringComparison.OrdinalIgnoreCase ) )
+				else if ( String.Equals ( datatype, "int16", StringComparison.OrdinalIgnoreCase ) )
 				{
 					reference=m_Reader.GetInt16( ordinal);found=true;
 				}
-				else if ( String.Equals ( datatype, "bigint", StringComparison.OrdinalIgnoreCase ) )
+				else if ( String.Equals ( datatype, "int64", StringComparison.OrdinalIgnoreCase ) )
 				{
 					reference=m_Reader.GetInt64( ordinal);found=true;
 				}
-				else if ( String.Equals ( datatype, "nvarchar", StringComparison.OrdinalIgnoreCase ) )
+				else if ( String.Equals ( datatype, "decimal", StringComparison.OrdinalIgnoreCase ) )
+				{
+					reference=(double)m_Reader.GetDecimal( ordinal);found=true;
+				}
+				else if ( String.Equals ( datatype, "string", StringComparison.OrdinalIgnoreCase ) )
 				{
 					if ( Double.TryParse ( m_Reader.GetString ( ordinal ),out reference ) )
 					{
@@ -1336,19 +1344,19 @@ namespace MeldaRen
 			{
 				string datatype = m_Reader[ordinal].GetType().Name;
 
-				if ( String.Equals ( datatype, "nvarchar", StringComparison.OrdinalIgnoreCase ) )
+				if ( String.Equals ( datatype, "string", StringComparison.OrdinalIgnoreCase ) )
 				{
 					reference = m_Reader.GetString ( ordinal );found=true;
 				}
-				else if ( String.Equals ( datatype, "int", StringComparison.OrdinalIgnoreCase ) )
+				else if ( String.Equals ( datatype, "int32", StringComparison.OrdinalIgnoreCase ) )
 				{
 					reference = m_Reader.GetInt32 ( ordinal ).ToString();found=true;
 				}
-				else if ( String.Equals ( datatype, "smallint", StringComparison.OrdinalIgnoreCase ) )
+				else if ( String.Equals ( datatype, "int16", StringComparison.OrdinalIgnoreCase ) )
 				{
 					reference = m_Reader.GetInt16 ( ordinal ).ToString();found=true;
 				}
-				else if ( String.Equals ( datatype, "bigint", StringComparison.OrdinalIgnoreCase ) )
+				else if ( String.Equals ( datatype, "int64", StringComparison.OrdinalIgnoreCase ) )
 				{
 					reference = Convert.ToInt32(m_Reader.GetInt64 ( ordinal )).ToString();found=true;
 				}
