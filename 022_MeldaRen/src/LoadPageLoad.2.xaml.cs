@@ -93,18 +93,24 @@ namespace MeldaRen
             Mouse.OverrideCursor = Cursors.Wait;
             _loading = true;
             _cancelled = false;
-            // check the load type
-            if (LoadWindow.AvlsSqlData == null)
+            try
             {
-                LoadAvlsDataOriginal(LoadWindow.RoadOverlayNo, LoadWindow.RoadIdAttribute, snapRadius, useBearings, bearingTolerance);
+                // check the load type
+                if (LoadWindow.AvlsSqlData == null)
+                {
+                    LoadAvlsDataOriginal(LoadWindow.RoadOverlayNo, LoadWindow.RoadIdAttribute, snapRadius, useBearings, bearingTolerance);
+                }
+                else
+                {
+                    LoadAvlsFromSql();
+                }
             }
-            else
+            finally
             {
-                LoadAvlsFromSql();
+                Mouse.OverrideCursor = null;
+                CancelButton.Content = "Close";
+                _loading = false;
             }
-            Mouse.OverrideCursor = null;
-            CancelButton.Content = "Close";
-            _loading = false;
         }
 
         void LoadAvlsFromSql()
@@ -203,7 +209,7 @@ namespace MeldaRen
                         AddToLog(string.Format("{0} new records added", recordsAdded));
                     }
                     // The temporary table is dropped whether the load completed or was cancelled.
-                    // It is not dropped if an exception jumps to the catch block.
+                    // It is also dropped if an exception jumps to the catch block.
                     LoadWindow.SpeedDatabase.DropTable(sqlTableName);
                     if (_cancelled)
                     {
@@ -213,6 +219,9 @@ namespace MeldaRen
                 catch (Exception ex)
                 {
                     MessageBox.Show(ex.Message, Loader.AddInName, MessageBoxButton.OK, MessageBoxImage.Exclamation);
+                    try { LoadWindow.SpeedDatabase.TransactionRollBack(); } catch { }
+                    try { LoadWindow.AvlsSqlData.CloseAvslDataReader(); } catch { }
+                    try { LoadWindow.SpeedDatabase.DropTable(sqlTableName); } catch { }
                 }
             }
             else
@@ -371,9 +380,7 @@ namespace MeldaRen
 
         /// <summary>
         /// Matches one position to a road link within radius of (x, y) and returns the link's
-        /// IdAttribute value, or null when no link is found or none passes the bearing check. Note
-        /// that callers pass the speed as the last argument, so the bearing test compares against
-        /// that value.
+        /// IdAttribute value, or null when no link is found or none passes the bearing check.
         /// </summary>
         string FindToid(int overlayNo, string IdAttribute, double radius, bool useBearing, double bearingTolerance, double x, double y, double bearing)
         {
@@ -535,17 +542,17 @@ namespace MeldaRen
         {
             // Links can be travelled in either direction, so the heading is compared both with the
             // segment bearing and with its reverse, and the smaller gap is returned. For example,
-            // 10° against 200° gives a direct gap of 190, reduced to 10, and a reverse gap of 10
+            // 10° against 200° gives a direct gap of 190, reduced to 170, and a reverse gap of 10
             // (against 20°), so the result is 10.
             double bearingOpposite = (bearing2 + 180);
             if (bearingOpposite > 360) bearingOpposite -= 360;
             double difference = Math.Abs(bearing1 - bearing2);
             double differenceOpposite = Math.Abs(bearing1 - bearingOpposite);
-            // Folds gaps above 180 back by 180 rather than taking 360 minus the gap. Because both
+            // Gaps above 180 are taken the short way round, as 360 minus the gap. Because both
             // directions are tested, the smaller of the two results still reflects how well the
             // heading lines up with the link.
-            if (difference > 180) difference = difference - 180;
-            if (differenceOpposite > 180) differenceOpposite = differenceOpposite - 180;
+            if (difference > 180) difference = 360 - difference;
+            if (differenceOpposite > 180) differenceOpposite = 360 - differenceOpposite;
             return Math.Min(difference, differenceOpposite);
         }
 
