@@ -93,22 +93,27 @@ namespace MeldaRen
                 LoadingInProgress = true;
                 CancelLoading = false;
 
-                if (LoadWindow.AvlsSqlData == null)
+                try
                 {
-                    LoadFromAvlsFiles(LoadWindow.RoadOverlayNo,
-                        LoadWindow.RoadIdAttribute,
-                        snapRadius, useBearing, bearingTol);
+                    if (LoadWindow.AvlsSqlData == null)
+                    {
+                        LoadFromAvlsFiles(LoadWindow.RoadOverlayNo,
+                            LoadWindow.RoadIdAttribute,
+                            snapRadius, useBearing, bearingTol);
+                    }
+                    else
+                    {
+                        LoadFromAvlsSql();
+                    }
                 }
-                else
+                finally
                 {
-                    LoadFromAvlsSql();
+                    Mouse.OverrideCursor = null;
+                    // After any load, whether finished, cancelled or failed, Cancel becomes Close and
+                    // the next click closes the window.
+                    CancelButton.Content = "Close";
+                    LoadingInProgress = false;
                 }
-
-                Mouse.OverrideCursor = null;
-                // After any load, whether finished, cancelled or failed, Cancel becomes Close and
-                // the next click closes the window.
-                CancelButton.Content = "Close";
-                LoadingInProgress = false;
             }
 
         private void LoadFromAvlsSql()
@@ -137,6 +142,7 @@ namespace MeldaRen
                 sw.Start();
                 if (LoadWindow.AvlsSqlData.OpenAvlsDataReader(TheSis))
                 {
+                    bool readerClosed = false;
                     try
                     {
                         LoadWindow.SpeedDatabase.TransactionStart();
@@ -209,6 +215,7 @@ namespace MeldaRen
                         }
 
                         LoadWindow.AvlsSqlData.CloseAvslDataReader();
+                        readerClosed = true;
 
                         sw.Stop();
                         if (Loader.ShowTimings)
@@ -254,7 +261,7 @@ namespace MeldaRen
                         }
 
                         // The temporary table is dropped whether the load finished or was
-                        // cancelled. If an exception was thrown earlier, this line is skipped.
+                        // cancelled. If an exception was thrown earlier, the catch drops it.
                         LoadWindow.SpeedDatabase.DropTable(tempTableName);
 
                         if (CancelLoading)
@@ -267,6 +274,14 @@ namespace MeldaRen
                     {
                         MessageBox.Show(ex.Message, Loader.AddInName,
                             MessageBoxButton.OK, MessageBoxImage.Warning);
+
+                        if (!readerClosed)
+                        {
+                            LoadWindow.SpeedDatabase.TransactionRollBack();
+                            LoadWindow.AvlsSqlData.CloseAvslDataReader();
+                        }
+
+                        LoadWindow.SpeedDatabase.DropTable(tempTableName);
                     }
                 }
                 else
