@@ -222,6 +222,8 @@ namespace MeldaRen
                     bldr.Append(fileName);
                     bldr.Append(" (*.");
                     bldr.Append(fileName);
+                    bldr.Append(")|*.");
+                    bldr.Append(fileName);
                 }
             }
 
