@@ -220,10 +220,11 @@ namespace MeldaRen
         {
             serverComboBox.Text = _sis.GetProfileStr(Profile_DB_Server, string.Empty);
 
-            // Only the stored text "Yes" (any case) selects Windows authentication. OnNext stores
-            // bool.ToString() ("True"/"False"), so a value saved by this page reads back as SQL
-            // Server authentication.
-            if (string.Equals(_sis.GetProfileStr(Profile_DB_Trusted, string.Empty), "Yes", StringComparison.OrdinalIgnoreCase))
+            // The stored text "Yes" or "True" (any case) selects Windows authentication. OnNext stores
+            // bool.ToString() ("True"/"False"), so a value saved by this page reads back as the
+            // authentication that was chosen.
+            string trusted = _sis.GetProfileStr(Profile_DB_Trusted, string.Empty);
+            if (string.Equals(trusted, "Yes", StringComparison.OrdinalIgnoreCase) || string.Equals(trusted, "True", StringComparison.OrdinalIgnoreCase))
             {
                 authenticationComboBox.SelectedIndex = 0;
             }
@@ -240,7 +241,8 @@ namespace MeldaRen
         {
             serverComboBox.Text = _sis.GetProfileStr(Profile_LOAD_DB_Server, string.Empty);
 
-            if (string.Equals(_sis.GetProfileStr(Profile_LOAD_DB_Trusted, string.Empty), "Yes", StringComparison.OrdinalIgnoreCase))
+            string loadTrusted = _sis.GetProfileStr(Profile_LOAD_DB_Trusted, string.Empty);
+            if (string.Equals(loadTrusted, "Yes", StringComparison.OrdinalIgnoreCase) || string.Equals(loadTrusted, "True", StringComparison.OrdinalIgnoreCase))
             {
                 authenticationComboBox.SelectedIndex = 0;
             }
