@@ -257,7 +257,7 @@ namespace Talbenor.GisLink.Common.Data.Db
 
             List<T> retVal = new List<T>(ret.Rows.Count);
             foreach (DataRow row in ret.Rows)
-                retVal.Add((T)row[0]);
+                retVal.Add(row.IsNull(0) ? default(T) : (T)row[0]);
             return retVal;
 
         }
