@@ -1,5 +1,6 @@
 using Talbenor.DataAccess;
 using Talbenor.GisLink.Common.Utility.Geo;
+using System;
 using System.Data;
 using System.Data.Common;
 using System.Linq;
@@ -46,8 +47,10 @@ namespace Talbenor.GisLink.Common.Data.Db.Metadata
             // cancelled.
             DataTable spatialExtents = await Task.Run(() => executor.Execute(), token);
 
-            // EXTENT_OF with ordinate 1 gives X and 2 gives Y; an empty table gives nulls, which
-            // fail the cast to double.
+            // EXTENT_OF with ordinate 1 gives X and 2 gives Y; an empty table gives nulls, and then
+            // the default extents are returned.
+            if (spatialExtents.Rows[0].IsNull(lowerX))
+                return new SpatialExtents();
             return SpatialExtentsFactory.Instantiate(spatialExtents.Rows[0], lowerX, lowerY, upperX, upperY);
         }
 
@@ -104,9 +107,9 @@ namespace Talbenor.GisLink.Common.Data.Db.Metadata
             while (string.IsNullOrEmpty(srid) && attemptNum <= nRetries)
             {
                 var sql = GetSQLSridFromGeom(m_tableName, m_geomColumn, attemptNum.ToString());
-                // A query that returns no row or a null SRID yields null, which the loop treats as
-                // empty and retries with the next row number.
-                srid = new ScalarExecutor<string>(db.GetDbCommand(sql), db.GetDbExceptionInterpreter()).Execute();
+                // A query that returns no row or a null SRID yields an empty string, and the loop
+                // retries with the next row number.
+                srid = Convert.ToString(new ScalarExecutor<object>(db.GetDbCommand(sql), db.GetDbExceptionInterpreter()).Execute());
                 attemptNum++;
             }
 
@@ -120,7 +123,7 @@ namespace Talbenor.GisLink.Common.Data.Db.Metadata
             table = CheckIdentifier(table);
             // The names are spliced in as identifiers rather than literals, so they must pass
             // CheckIdentifier; rownum comes only from the integer loop counter.
-            requestBuilder.AppendFormat("SELECT t.{0}.SDO_SRID from {1} t where rownum={2}", geomColumn, table, rownum);
+            requestBuilder.AppendFormat("SELECT s.SRIDVAL from (SELECT t.{0}.SDO_SRID SRIDVAL, rownum rn from {1} t where rownum<={2}) s where s.rn={2}", geomColumn, table, rownum);
 
             return requestBuilder.ToString();
         }
