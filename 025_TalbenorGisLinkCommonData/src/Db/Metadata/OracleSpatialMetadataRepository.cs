@@ -359,7 +359,7 @@ namespace Talbenor.GisLink.Common.Data.Db.Metadata
         }
 
         /// <summary>
-        /// These parameter values are not upper-cased, unlike the ones used for lookup and removal.
+        /// These parameter values are upper-cased, like the ones used for lookup and removal.
         /// </summary>
         private void SetOracleSrid( SpatialTableMetadata updateItem )
         {
@@ -387,8 +387,8 @@ namespace Talbenor.GisLink.Common.Data.Db.Metadata
             DbParameter[] parameters    = new DbParameter[]
                                           {
                                               db.GetParameter(m_sridParam,   updateItem.SRID,                db.Provider),
-                                              db.GetParameter(m_tableParam,  updateItem.TableName,           db.Provider),
-                                              db.GetParameter(m_geomParam,   updateItem.GeometryColumn,      db.Provider)
+                                              db.GetParameter(m_tableParam,  updateItem.TableName.ToUpper(), db.Provider),
+                                              db.GetParameter(m_geomParam,   updateItem.GeometryColumn.ToUpper(), db.Provider)
                                           };
 
             //Execute
@@ -415,8 +415,8 @@ namespace Talbenor.GisLink.Common.Data.Db.Metadata
             SQLCommand              = GetSQLSetDimInfo(updateItem.Extents, tolerance);
             parametersCollection    = new DbParameter[]
                                           {
-                                              db.GetParameter(m_tableParam,      updateItem.TableName,               db.Provider ),
-                                              db.GetParameter(m_geomColumn,     updateItem.GeometryColumn,          db.Provider ),
+                                              db.GetParameter(m_tableParam,      updateItem.TableName.ToUpper(),     db.Provider ),
+                                              db.GetParameter(m_geomParam,      updateItem.GeometryColumn.ToUpper(), db.Provider ),
                                           };
 
             //Execute
@@ -481,8 +481,8 @@ namespace Talbenor.GisLink.Common.Data.Db.Metadata
             commandText     = GetSQLToleranceFromGeom();
             parameters      = new DbParameter[]
                               {
-                                  db.GetParameter( m_tableParam, tableName,     db.Provider ),
-                                  db.GetParameter( m_geomParam,  geometryColumn,db.Provider )
+                                  db.GetParameter( m_tableParam, tableName.ToUpper(),     db.Provider ),
+                                  db.GetParameter( m_geomParam,  geometryColumn.ToUpper(),db.Provider )
                               };
 
             //Return the scalar output of the query.
