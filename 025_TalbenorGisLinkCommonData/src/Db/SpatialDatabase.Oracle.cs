@@ -214,9 +214,10 @@ namespace Talbenor.GisLink.Common.Data.Db
 			{
 				while (await reader.ReadAsync())
 				{
-					// If EXTENT_OF yields null, for example on an empty table, ToString gives an
-					// empty string and double.Parse throws. Parsing uses the current culture, so a
+					// If EXTENT_OF yields null, for example on an empty table, the row is skipped
+					// and the default extents are returned. Parsing uses the current culture, so a
 					// culture with a comma decimal separator can misread the values.
+					if (reader["LOWERX"] is DBNull) continue;
 					newExtents.LowerX = double.Parse(reader["LOWERX"].ToString());
 					newExtents.LowerY = double.Parse(reader["LOWERY"].ToString());
 					newExtents.UpperX = double.Parse(reader["UPPERX"].ToString());
@@ -392,7 +393,7 @@ namespace Talbenor.GisLink.Common.Data.Db
 			// uses the same SRID.
 			string sqlCommand = String.Format("SELECT t.{0}.SDO_SRID from {1} t where rownum=1", checkedColumn, checkedTable);
 			var command = GetCommand(sqlCommand) as OracleCommand;
-			var value = command.ExecuteScalar().ToString();
+			var value = Convert.ToString(command.ExecuteScalar());
 			return value;
 		}
 	}
