@@ -108,8 +108,9 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbLogin
         {
             (this.m_Controller as SqlServerLoginController).ClearCatalogs();
 
-            this.DatabaseChoiceComboBox = null;
-            CreateDatabaseChoiceComboBox();
+            this.DatabaseChoiceComboBox.DataSource = null;
+            this.DatabaseChoiceComboBox.Items.Clear();
+            this.DatabaseChoiceComboBox.Text = string.Empty;
         }
 
         private void SqlServerLoginWizardPage_Commit(object sender, AeroWizard.WizardPageConfirmEventArgs e)
