@@ -491,15 +491,25 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbSetExtents
         }
 
         /// <summary>
-        /// Treats any failure as the selected table being missing and offers to remove it from the
-        /// metadata list.
+        /// Shows the failure's message, or, when the selected table is missing, offers to remove it
+        /// from the metadata list. A calculation stopped by the wizard's Cancel is not reported.
         /// </summary>
         public void OnCalculateExtentsFailure(object sender, EventArgs e)
         {
+            if (tokenSource != null && tokenSource.IsCancellationRequested)
+            {
+                return;
+            }
+            string error = ((IDbSetExtentsModel)sender).CalculateExtentsError;
             //Set all the textboxes back into write enabled state.
             Invoke((MethodInvoker)(() =>
             {
                 this.CalculateStateToggle(false);
+                if (error != null)
+                {
+                    MessageBox.Show(this, error, this.Parent.Parent.Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    return;
+                }
 
                 // The selected item is formatted with its ToString, not the TableName display
                 // member.

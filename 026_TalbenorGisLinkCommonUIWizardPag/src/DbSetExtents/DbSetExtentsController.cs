@@ -76,10 +76,18 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbSetExtents
             }
             catch (Exception e)
             {
-                // Only a missing table sets ERROR; other failures leave progress at ONGOING.
+                // Every failure sets ERROR. A missing table also closes the connection here and
+                // leaves no message, so the view offers to remove it from the metadata; any other
+                // failure carries its message.
                 if (e.Message.ToUpper().Contains("TABLE OR VIEW DOES NOT EXIST"))
                 {
                     Db.Connection.Close();
+                    SetExtentsModel.CalculateExtentsError = null;
+                    SetExtentsModel.CalculateExtentsProgress = ProgressStatus.ERROR;
+                }
+                else
+                {
+                    SetExtentsModel.CalculateExtentsError = e.Message;
                     SetExtentsModel.CalculateExtentsProgress = ProgressStatus.ERROR;
                 }
             }

@@ -66,6 +66,8 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbSetExtents
             }
         }
 
+        public string CalculateExtentsError { get; set; }
+
         public bool ExtentsValid
         {
             get

@@ -20,6 +20,11 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.DbSetExtents
         ProgressStatus CalculateExtentsProgress { get; set; }
 
         /// <summary>
+        /// The message of the last failed calculation; null when its table is missing.
+        /// </summary>
+        string CalculateExtentsError { get; set; }
+
+        /// <summary>
         /// Whether the saved or calculated extents passed validation. The ValidateExtents events
         /// report the outcome.
         /// </summary>
