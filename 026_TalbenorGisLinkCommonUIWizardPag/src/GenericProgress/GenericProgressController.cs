@@ -48,8 +48,8 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.GenericProgress
         #region -Public Methods-
 
         /// <summary>
-        /// Any exception from DoProgress is swallowed and recorded only in _progressFailure; the
-        /// status is not changed here.
+        /// Any exception from DoProgress is recorded in _progressFailure and the status is set to
+        /// Failed.
         /// </summary>
         public virtual void BeginProgress()
         {
@@ -61,6 +61,7 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.GenericProgress
             catch
             {
                 _progressFailure = true;
+                SetStatus(ProgressStatus.Failed);
             }
         }
 
