@@ -56,8 +56,8 @@ namespace Talbenor.GisLink.Common.UI.WizardPageControls.SisValidateGeom
         /// <param name="e"> The event data containing the list of the overlays </param>
         public void OnOverlayListChanged(object sender, SisValidateGeomModelChangeEventArgs e)
         {
-            // The incoming items are added to the existing ones without clearing the list box
-            // first.
+            // The list box is cleared and then filled with the incoming items.
+            this.OverlaysListBox.Items.Clear();
             foreach (var overlay in e.Overlays)
             {
                 this.OverlaysListBox.Items.Add(overlay);
