@@ -448,7 +448,13 @@ namespace riskModeller
 
             SQLiteDataReader r = null;
             try { r = Command.ExecuteReader(); }
-            catch (Exception) {   }
+            catch (Exception e)
+            {
+                MessageBox.Show(new Form { TopMost = true }, string.Format("Error executing statement:\n{0}\n{1}", e.Message, sql), GisLinkAddIn.AssemblyInfo.Title,
+                    MessageBoxButtons.OK, MessageBoxIcon.Error);
+                if (csvWriter != null) csvWriter.Close();
+                return;
+            }
 
 
             if (r.HasRows)
@@ -473,11 +479,11 @@ namespace riskModeller
                         // CSV column order is class columns first, then Length, Events, and the
                         // per-unit value, matching the header written above.
                         if (string.IsNullOrWhiteSpace(MainClass))
-                            csvWriter.WriteLine(string.Format("{0},{1},{2}",r[1],r[0],r[2]));
+                            csvWriter.WriteLine(string.Format(CultureInfo.InvariantCulture, "{0},{1},{2}",r[1],r[0],r[2]));
                         else if (string.IsNullOrWhiteSpace(Subclass))
-                            csvWriter.WriteLine(string.Format("{3},{0},{1},{2}", r[1], r[0], r[2], r[3]));
+                            csvWriter.WriteLine(string.Format(CultureInfo.InvariantCulture, "{3},{0},{1},{2}", r[1], r[0], r[2], r[3]));
                         else
-                            csvWriter.WriteLine(string.Format("{3},{4},{0},{1},{2}", r[1], r[0], r[2], r[3], r[4]));
+                            csvWriter.WriteLine(string.Format(CultureInfo.InvariantCulture, "{3},{4},{0},{1},{2}", r[1], r[0], r[2], r[3], r[4]));
                     }
 
                 }
