@@ -575,7 +575,7 @@ namespace riskModeller
             {
                 // Column 1 holds each band's lower value. The leading 0 comes from the first row,
                 // and 100 is added to close the last band.
-                savedBandValues.Append( this.dataGridViewTheme.Rows[ i ].Cells[ 1 ].Value.ToString() );
+                savedBandValues.Append( Convert.ToString( Convert.ToDouble( this.dataGridViewTheme.Rows[ i ].Cells[ 1 ].Value ), System.Globalization.CultureInfo.InvariantCulture ) );
                 savedBandValues.Append( "," );
             }
 
@@ -895,7 +895,7 @@ namespace riskModeller
             string[] percentilePointsSplit = percentilePoints.Split(',');
             for( int k = 0; k <= percentilePointsSplit.GetUpperBound(0); k++ )
             {
-                BandVals[ k ] = Double.Parse( percentilePointsSplit[ k ] );
+                BandVals[ k ] = Double.Parse( percentilePointsSplit[ k ], System.Globalization.CultureInfo.InvariantCulture );
             }
         }// private void GetPercentileBands( int numBands, ref double[] BandVals )
 
