@@ -326,6 +326,8 @@ namespace Talbenor.RiskModeller
 										{
 											if (desktop.ScanOverlay(StringResources.GetString(1242252169), centerlineTmpOverlayNo, string.Empty, string.Empty) == 1)
 											{
+												try
+												{
 												// Record the result into SQLITE database
 												desktop.OpenList(StringResources.GetString(1242252169), 0);
 												desktop.GetFlt(0, 0, StringResources.GetString(1242252210));
@@ -334,15 +336,19 @@ namespace Talbenor.RiskModeller
 												Match matchResult = Regex.Match(desktop.GetStr(0, 0, StringResources.GetString(1242252195)), StringResources.GetString(1242252230), RegexOptions.IgnoreCase);
 
 												string routeID = matchResult.Groups[StringResources.GetString(1242252040)].Value;
-												double totalTime = double.Parse(matchResult.Groups[StringResources.GetString(1242252089)].Value) / 60d;
+												double totalTime = double.Parse(matchResult.Groups[StringResources.GetString(1242252089)].Value, System.Globalization.CultureInfo.InvariantCulture) / 60d;
 												if (distanceJudgment > 0)
 												{
 													totalTime += distanceJudgment;
 												}
-												this.riskDatabase.InsertRecord(targetId, destPc, oriLon, oriLat, Convert.ToInt32(id), id2, destLon, destLat, totalTime.ToString(), routeID, distanceJudgment);
+												this.riskDatabase.InsertRecord(targetId, destPc, oriLon, oriLat, Convert.ToInt32(id), id2, destLon, destLat, totalTime.ToString(System.Globalization.CultureInfo.InvariantCulture), routeID, distanceJudgment);
 
 												numberOfLinks++;
+												}
+												finally
+												{
 												desktop.Delete(StringResources.GetString(1242252169));
+												}
 											}
 										}
 									}
@@ -470,7 +476,7 @@ namespace Talbenor.RiskModeller
 
 										if (distanceJudgment > 0)
 										{
-											totalTime = Convert.ToString(double.Parse(totalTime) + distanceJudgment);
+											totalTime = Convert.ToString(double.Parse(totalTime, System.Globalization.CultureInfo.InvariantCulture) + distanceJudgment, System.Globalization.CultureInfo.InvariantCulture);
 										}
 
 										// Record the route result into the SQLITE database
