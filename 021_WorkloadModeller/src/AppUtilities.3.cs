@@ -128,8 +128,8 @@ internal static partial class AppUtilities {
         additVehicleParams = new WorkloadModeller.ClassAdditVehIncParas();
         attendance = ModellerUtilities.LoadCutCollection();
         // Overlay routing needs a named layer and a field. Slot values are saved and cleared
-        // before SetSlotValue, and RestoreSlotValues puts them back at the end, but only on the
-        // normal path through the loop.
+        // before SetSlotValue, and RestoreSlotValues puts them back at the end, or when a check
+        // below stops the run.
         if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(RouteMode, EmbeddedStringLoader.GetString(942362294), System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0) {
             routeLabel = EmbeddedStringLoader.GetString(942363887);
             overlayName = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362178), string.Empty);
@@ -167,13 +167,16 @@ internal static partial class AppUtilities {
         // The shifts are validated once here, and again after every class-hour, because allocation
         // changes their state.
         if (!LoadAndValidateShifts(stationTable, Records, ref firstSelection, ref secondSelection)) {
+            ReleaseRouteOverlay(-1);
             return;
         }
         if (!ValidateIncidentNames(Records)) {
+            ReleaseRouteOverlay(-1);
             return;
         }
         GetShiftDuration(Entries, resourceTable);
         if (!ConfirmCostWarnings()) {
+            ReleaseRouteOverlay(-1);
             return;
         }
         // Paired class ids are removed before sheetCount is reread. A sheet is only created for
@@ -181,12 +184,14 @@ internal static partial class AppUtilities {
         RemovePairedIds(classIds);
         sheetCount = classIds.Count;
         if (!CheckCapacity()) {
+            ReleaseRouteOverlay(-1);
             return;
         }
         if (shifts == null) {
             shifts = new WorkloadModeller.ClassShifts();
         }
         if (!shifts.loadShifts()) {
+            ReleaseRouteOverlay(-1);
             return;
         }
         // An existing output file is deleted first so that SaveAs at the end does not hit an
@@ -196,6 +201,7 @@ internal static partial class AppUtilities {
                 System.IO.File.Delete(outputPath);
             } catch (System.Exception ex) {
                 ShowAlert(EmbeddedStringLoader.GetString(942383049) + ex.Message, System.Windows.Forms.MessageBoxIcon.Exclamation);
+                ReleaseRouteOverlay(-1);
                 return;
             }
         }
@@ -206,10 +212,12 @@ internal static partial class AppUtilities {
         var firstRules = new System.Collections.Generic.List<ModellerUtilities.ResponseRule>();
         if (UseSecondLimit && !ModellerUtilities.LoadResponseRules(secondRules, EmbeddedStringLoader.GetString(942372177)))
         {
+            ReleaseRouteOverlay(-1);
             return;
         }
         if (UseFirstLimit && !ModellerUtilities.LoadResponseRules(firstRules, EmbeddedStringLoader.GetString(942372162)))
         {
+            ReleaseRouteOverlay(-1);
             return;
         }
         string limitTable = string.Empty;
@@ -220,6 +228,7 @@ internal static partial class AppUtilities {
             limitTable = CreateTempTable();
             if (string.IsNullOrEmpty(limitTable))
             {
+                ReleaseRouteOverlay(-1);
                 return;
             }
         }
