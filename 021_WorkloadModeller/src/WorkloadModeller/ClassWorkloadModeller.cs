@@ -87,7 +87,7 @@ namespace WorkloadModeller
             // Run outside the try block, so a SettingsFolder that was never set only makes the
             // path shorter and does not stop the add-in loading. The result decides whether
             // IsReadyToRun lets any action start.
-            SetingsFileRead = ModellerUtilities.ReadConfigFile(SettingsFolder + EmbeddedStringLoader.GetString(942366364));
+            SetingsFileRead = ModellerUtilities.ReadConfigFile(System.IO.Path.Combine(SettingsFolder ?? String.Empty, EmbeddedStringLoader.GetString(942366364)));
 
             settingsRibbonGroup = SisApplication.RibbonGroup;
             settingsRibbonGroup.Text = EmbeddedStringLoader.GetString(942366376);
