@@ -359,6 +359,7 @@ namespace MeldaRen
             // End of file: the reader is closed and false tells the caller there are no more
             // records.
             _sr.Close();
+            _sr = null;
             return false;
         }
         public string FormatName
@@ -500,6 +501,7 @@ namespace MeldaRen
                         string tagSpeed = null;
                         string tagBearing = null;
                         string tagDateTime = null;
+                        string tagDateTimeFormat = null;
 
                         List<string> tags = new List<string>();
                         bool dataInColumns = true;
@@ -729,7 +731,7 @@ namespace MeldaRen
                                 if (!string.IsNullOrEmpty(format.SelectSingleNode("fields/datetime").InnerText))
                                 {
                                     string datetimetag = format.SelectSingleNode("fields/datetime").InnerText;
-                                    _tagDateTimeFormat = datetimetag;
+                                    tagDateTimeFormat = datetimetag;
                                     // The date format itself becomes the pattern: every d, y, M,
                                     // H, m, s turns into one digit and each space into optional
                                     // whitespace; e.g. "dd/MM/yyyy HH:mm:ss" becomes
@@ -1099,6 +1101,7 @@ namespace MeldaRen
                                     _tagSpeedPattern = tagSpeed;
                                     _tagBearingPattern = tagBearing;
                                     _tagDateTimePattern = tagDateTime;
+                                    _tagDateTimeFormat = tagDateTimeFormat;
                                 }
                                 this.statuses = statuses;
                                 this.tickedStatuses = tickedStatuses;
