@@ -173,6 +173,10 @@ public class RoutingExpressionsTests
             Assert.Equal(("SIS", Expr, "speed", "metres"), (engine, name, expression, units));
             RoutingExpressions.GetSisRoutingParameters(tabs, out string noGo, out string overlay, out double snap, out bool in2D);
             Assert.Equal(("NoGo", "Roads", 25.0, true), (noGo, overlay, snap, in2D));
+            // a group node whose expressions have sub-names holds no expression: nothing is selected
+            TreeView tree = tabs.TabPages[0].Controls.OfType<TreeView>().Single();
+            tree.SelectedNode = tree.Nodes.Cast<TreeNode>().Single(n => n.Text == "RoutingUnitSettingLink");
+            Assert.False(RoutingExpressions.GetSelectedRoutingExpression(tabs, out engine, out name, out expression, out units));
         }
     }
 
