@@ -108,6 +108,9 @@ public class DefinitionsTests : IDisposable
         Assert.True(sqlServer.WindowsAuthentication);
         Assert.Equal("Address", definitions.Gazetteers[2].ResultFields[0].DisplayName);
         Assert.Equal("float8", definitions.Gazetteers[2].EastingField.DataType);
+        // As the definitions window looks up a name in its own copy, after deleting two there.
+        definitions.Gazetteers.RemoveRange(0, 2);
+        Assert.Equal(0, definitions.GazetteerIndex("streets"));
     }
 
     private static GazetteerDefinitions LoadAsTheButtonDoes(Host host)
