@@ -248,6 +248,22 @@ public class ConstraintServiceTests
             Assert.Contains($"Zone: Z{i}\n", text);
     }
 
+    [Fact] // FI-1 and FI-3 behind the licence: JSON and link values of the results become plain values
+    public void JsonAndLinkValuesBecomePlain()
+    {
+        var feature = new FeatureAttributes();
+        foreach (string value in new[] { "{\"Grade\":\"II\"}", "[\"II\",\"II*\"]", "{}", "<a href=\"http://example.org/1\" target=\"_blank\">1</a>" })
+            feature.AddAttribute(new SisAttribute { Key = "Key" + feature.Attributes.Count, Value = value });
+        var layer = new LayerAttributes { LayerName = "Listed Buildings" };
+        layer.Features.Add(feature);
+        var results = new ConstraintSearchResults();
+        results.Layers.Add(layer);
+        object service = Activator.CreateInstance(typeof(Talbenor.WML.FindIT.ConstraintServiceDefinition.ConstraintService));
+        foreach (string step in new[] { "fixJsonValues", "RemoveAnchorTags" })
+            service.GetType().GetMethod(step, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(service, new object[] { results });
+        Assert.Equal(new[] { "II", "[\"II\",\"II*\"]", "{}", "http://example.org/1" }, feature.Attributes.Select(a => a.Value));
+    }
+
     static IEnumerable<int> Occurrences(string text, string value)
     {
         for (int i = text.IndexOf(value); i >= 0; i = text.IndexOf(value, i + 1))
