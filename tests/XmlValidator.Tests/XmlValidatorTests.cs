@@ -4,11 +4,13 @@ using Xunit;
 
 public class XmlValidatorTests
 {
-    static string Run(string xml)
+    static readonly string Exe = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(XmlValidatorTests).Assembly.Location), "../XmlValidator/XmlValidator.exe"));
+
+    static string Run(string xml, string exe = null)
     {
         var path = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".xml");
         if (xml != null) File.WriteAllText(path, xml);
-        var exe = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(XmlValidatorTests).Assembly.Location), "../XmlValidator/XmlValidator.exe"));
+        exe = exe ?? Exe;
         var start = new ProcessStartInfo("mono", $"\"{exe}\" \"{path}\"") { UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardInput = true };
         using (var p = Process.Start(start))
         {
@@ -37,5 +39,10 @@ public class XmlValidatorTests
         Assert.Contains("Project XML is INVALID", Run("<project><operations><operation id='o1' name='Triage'/></operations></project>"));
         Assert.Contains("Project XML is INVALID", Run("<project><events><event id='e' name='x'><priority>high</priority></event></events></project>"));
         Assert.Contains("There is no file at this path", Run(null));
+
+        // Without Schema.xsd beside the program, nothing is validated.
+        var alone = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName;
+        File.Copy(Exe, Path.Combine(alone, "XmlValidator.exe"));
+        Assert.Contains("Project XML is INVALID", Run("<project/>", Path.Combine(alone, "XmlValidator.exe")));
     }
 }
