@@ -125,6 +125,10 @@ namespace Talbenor.WorkloadModeller.Database.Tests
             Assert.False(db.CreateWorkloadModellerTables());
             Assert.Contains(messages, m => !string.IsNullOrEmpty(m));
 
+            // Outside a model transaction a failed update is reported as failed.
+            Assert.False(db.TransactionUpdate(Update.Incidents_SpatialInclusion, true, null));
+            Assert.False(string.IsNullOrEmpty(db.ExceptionMessage));
+
             using (Desktop desktop = new Host(null, folder).NewDesktop())
             {
                 Assert.Equal(string.Empty, db.CreateFilteredView(desktop, string.Empty, true, "Filtered1"));
