@@ -51,6 +51,11 @@ sealed class GivenDatabase : DbGeneric
     public override string CreateFilteredView(Desktop sis, string tableName, bool viewOfCallSigns, string nameOfView) => string.Empty;
     public override void DropView(string viewName) => Calls.Add("DropView " + viewName);
     public override void DropTable(string tableName) => Calls.Add("DropTable " + tableName);
+    public override int Delete(Delete delete, object parameter1 = null, object parameter2 = null)
+    {
+        Calls.Add("Delete " + delete + " " + parameter1);
+        return 1;
+    }
     public override bool CreateTable(string newTable, string existingViewOrTable)
     {
         Calls.Add("CreateTable " + newTable);

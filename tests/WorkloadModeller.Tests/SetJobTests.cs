@@ -45,4 +45,25 @@ public class SetJobTests
         Assert.Contains("SNI_ERROR_40", Assert.IsType<SqlException>(stored).Message);
         Assert.True(stillOpen);
     }
+
+    /// <summary>
+    /// An edited deployment rule is saved from its grid: a grid that does not load (here no row)
+    /// is refused and the stored rule stays.
+    /// </summary>
+    [Fact]
+    public void EditedDeploymentRuleIsKeptWhenItsGridDoesNotLoad()
+    {
+        var database = new GivenDatabase();
+        using (new UserErrors())
+        using (var windows = new Windows())
+        using (var rule = new FormDeploymentRule("Dwelling fire", "Two pumps"))
+        {
+            ModellerUtilities.Database = database;
+            // As Load shows the rule being edited.
+            Reach.Get<TextBox>(rule, "NameBox").Text = "Dwelling fire";
+            Reach.Call(rule, "SaveButton_Click", null, EventArgs.Empty);
+            Assert.Equal(new[] { "942362729" }, windows.Messages);
+        }
+        Assert.DoesNotContain(database.Calls, call => call.StartsWith("Delete"));
+    }
 }
