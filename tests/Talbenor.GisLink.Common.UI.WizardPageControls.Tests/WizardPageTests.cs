@@ -182,6 +182,13 @@ public class WizardPageTests
             Assert.Equal(ProgressStatus.ERROR, model.CalculateExtentsProgress);
             Assert.Equal(3, boxes.Texts.Count);
             Assert.Equal(ConnectionState.Closed, db.Connection.State);
+
+            // Any other failure is shown as it is, and the page is free again.
+            db.CalculateFailure = new Exception("ORA-03113: end-of-file on communication channel");
+            controller.CalculateSpatialExtents();
+            Assert.Equal(ProgressStatus.ERROR, model.CalculateExtentsProgress);
+            Assert.Equal("ORA-03113: end-of-file on communication channel", boxes.Texts.Last().Split('|')[1]);
+            Assert.True(Ui.Find<ListBox>(page).Enabled);
         }
     }
 
