@@ -284,6 +284,7 @@ public class WizardPageTests
                 controller.Fail = true;
                 controller.BeginProgress();
                 Assert.True(controller.Failed);
+                Assert.Equal(ProgressStatus.Failed, model.ProgressStatus);
             }
         }
         finally
