@@ -23,7 +23,7 @@ Friend Module LoaderHost
     Friend Function NewLoaderForm(Optional ByVal ownProcess As Boolean = False) As FormAero
         Dim form = CType(FormatterServices.GetUninitializedObject(GetType(FormAero)), FormAero)
         GetType(Form).GetConstructor(Type.EmptyTypes).Invoke(form, Nothing)
-        ' The field initialisers of FormAero.2.vb, which run in the constructor.
+        ' The field initialisers of FormAero.StartAndDataFiles.vb, which run in the constructor.
         Dim initial As New Dictionary(Of String, Object) From {
             {"_appName", "Talbenor Address Loader"}, {"_selectedCsvFiles", New List(Of String)}, {"_connectionString", ""},
             {"_exceptionMessage", ""}, {"_colIndexChangeType", -1}, {"_colIndexXcoord", -1}, {"_colIndexYcoord", -1},
