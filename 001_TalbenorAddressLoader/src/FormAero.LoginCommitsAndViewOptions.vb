@@ -209,7 +209,7 @@ Partial Public Class FormAero
     ''' Runs on every change to the user name or password. It only ever enables Next; clearing a
     ''' field does not disable it here.
     ''' </summary>
-    Private Sub TextBoxSqlUsername_Leave(sender As Object, e As EventArgs) Handles TextBoxSqlUsername.TextChanged, TextBoxSqlUserPassword.TextChanged
+    Private Sub TextBoxSqlLogin_TextChanged(sender As Object, e As EventArgs) Handles TextBoxSqlUsername.TextChanged, TextBoxSqlUserPassword.TextChanged
 
         If RadioButtonSqlLogin.Checked Then
             If Not TextBoxSqlUsername.Text = "" _
