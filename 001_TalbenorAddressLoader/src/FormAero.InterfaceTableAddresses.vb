@@ -47,7 +47,6 @@ Partial Public Class FormAero
                 'open the access database
                 If openAccessConnection() = False Then Return False
 
-                sourceReader = CType(sourceReader, OleDb.OleDbDataReader)
                 Try
                     Dim sourceCommand1 As New OleDb.OleDbCommand(strSQL, _oledbConnection)
                     ' A timeout of 0 makes the command wait without limit, which a select over the
@@ -81,7 +80,6 @@ Partial Public Class FormAero
 
                 Dim cmd As New Npgsql.NpgsqlCommand(strSQL, _postgisConnection)
                 cmd.CommandTimeout = 0
-                sourceReader = CType(sourceReader, Npgsql.NpgsqlDataReader)
                 Try
                     sourceReader = cmd.ExecuteReader
                 Catch exconvert As Exception
@@ -94,7 +92,6 @@ Partial Public Class FormAero
                 sourceConnection = New Npgsql.NpgsqlConnection(_connectionString)
                 sourceConnection.Open()
                 If intValue > 0 Then
-                    transaction = CType(transaction, Npgsql.NpgsqlTransaction)
                     transaction = sourceConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
                 End If
                 targetConnection = New Npgsql.NpgsqlCommand
@@ -129,7 +126,6 @@ Partial Public Class FormAero
 
                 Dim cmd As New System.Data.SqlClient.SqlCommand(strSQL, _sqlConnection)
                 cmd.CommandTimeout = 0
-                sourceReader = CType(sourceReader, System.Data.SqlClient.SqlDataReader)
                 Try
                     sourceReader = cmd.ExecuteReader
                 Catch exSQL As Exception
@@ -150,7 +146,6 @@ Partial Public Class FormAero
                 'issue where a connection cannot be used for more than one purpose
                 Dim cmd As New Oracle.ManagedDataAccess.Client.OracleCommand(strSQL, _oracleConnection)
                 cmd.CommandTimeout = 0
-                sourceReader = CType(sourceReader, Oracle.ManagedDataAccess.Client.OracleDataReader)
                 Try
                     sourceReader = cmd.ExecuteReader
                 Catch exora As Exception
@@ -161,7 +156,6 @@ Partial Public Class FormAero
                 sourceConnection = New Oracle.ManagedDataAccess.Client.OracleConnection(_connectionString)
                 sourceConnection.open()
                 If intValue > 0 Then
-                    transaction = CType(transaction, Oracle.ManagedDataAccess.Client.OracleTransaction)
                     transaction = sourceConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
                 End If
                 targetConnection = New Oracle.ManagedDataAccess.Client.OracleCommand
