@@ -1,6 +1,6 @@
 Imports Talbenor.AddressLoader
 
-''' <summary>AL-2: the data folder's first file decides the edition; the file names decide the chunking.</summary>
+''' <summary>The data folder's first file decides the edition; the file names decide the chunking.</summary>
 Public Class DataFolderTests
     <Theory>
     <InlineData("SX9292.csv", "AddressBaseColumns.csv", Nothing, "standard", "Data Model: AddressBase", "Geographic chunks (Tiles)")>

@@ -1,4 +1,4 @@
-''' <summary>AL-4 to AL-8: loads into the test PostGIS database, run unattended behind the licence check.</summary>
+''' <summary>Loads into the test PostGIS database, run unattended behind the licence check.</summary>
 Public Class LoadTests
     Private Const Std As String = "AddressBaseColumns.csv"
 
@@ -13,21 +13,21 @@ Public Class LoadTests
             Record(Std, Nothing, "uprn=400000000003", "postcode=EX1 1AB", "x_coordinate=ABC", "y_coordinate=92000.00", "change_type=I"),
             Record(Std, Nothing, "uprn=400000000001", "building_number=12", "thoroughfare_name=HIGH STREET", "post_town=EXETER", "postcode=EX1 1AZ",
                    "x_coordinate=292000.00", "y_coordinate=92000.00", "change_type=U", "class=RD04")})
-        Dim run = LoadIntoPostgis(data, work, "-table:al4_std", "-gazetteerView:al4_gaz")
+        Dim run = LoadIntoPostgis(data, work, "-table:tile_std", "-gazetteerView:tile_gaz")
         Assert.Equal(0, run.Item1)
         Assert.Contains("Invalid coordinates: ABC, 92000.00", LastLog(work))
-        Dim found = Rows("SELECT uprn, address, feature_code, tilename, ST_AsText(geometry), ST_SRID(geometry), start_date::text FROM al4_std ORDER BY uprn")
+        Dim found = Rows("SELECT uprn, address, feature_code, tilename, ST_AsText(geometry), ST_SRID(geometry), start_date::text FROM tile_std ORDER BY uprn")
         Assert.Equal(2, found.Count)
         Assert.Equal({400000000001L, "12 HIGH STREET, EXETER, EX1 1AZ", 7006, "SX9292", "POINT(292000 92000)", 27700, "2010-03-12"}, found(0))
         Assert.Equal({400000000002L, "ACME LTD, ROSE HOUSE, LOW ROAD, EXETER, EX2 2BB", 7011, "SX9292", "POINT(292100.5 92100.25)", 27700, DBNull.Value}, found(1))
-        Assert.Equal(2L, Scalar("SELECT count(*) FROM al4_gaz WHERE address_vector @@ to_tsquery('exeter')"))
-        Assert.Equal(5L, Scalar("SELECT count(*) FROM pg_indexes WHERE tablename = 'al4_std' AND indexname IN ('al4_std_geometry_sidx', 'al4_std_tilename_idx', 'al4_std_postcode_idx', 'al4_std_class_idx', 'al4_std_address_vector_gin')"))
+        Assert.Equal(2L, Scalar("SELECT count(*) FROM tile_gaz WHERE address_vector @@ to_tsquery('exeter')"))
+        Assert.Equal(5L, Scalar("SELECT count(*) FROM pg_indexes WHERE tablename = 'tile_std' AND indexname IN ('tile_std_geometry_sidx', 'tile_std_tilename_idx', 'tile_std_postcode_idx', 'tile_std_class_idx', 'tile_std_address_vector_gin')"))
 
         ' The same tile again: its earlier rows go before it is loaded.
-        run = LoadIntoPostgis(data, work, "-table:al4_std")
+        run = LoadIntoPostgis(data, work, "-table:tile_std")
         Assert.Equal(0, run.Item1)
-        Assert.Contains("2 records deleted from al4_std for SX9292", LastLog(work))
-        Assert.Equal(2L, Scalar("SELECT count(*) FROM al4_std"))
+        Assert.Contains("2 records deleted from tile_std for SX9292", LastLog(work))
+        Assert.Equal(2L, Scalar("SELECT count(*) FROM tile_std"))
     End Sub
 
     Private Shared Function PremiumRecords(ByVal definition As String, ByVal locality As String) As String()
@@ -51,32 +51,32 @@ Public Class LoadTests
     Public Sub PremiumLoadsIntoItsTablesWithGeometryAndThePafAndLpiViews()
         Dim data As String = NewFolder(), work As String = NewFolder()
         WriteCsv(data, "AB_COU_1.csv", PremiumLines("1.0", PremiumRecords("AddressBasePremiumColumns.csv", "locality_name")))
-        Dim run = LoadIntoPostgis(data, work, "-prefix:al5_", "-gazetteerView:al5_paf_gaz", "-lpiGazetteerView:al5_lpi_gaz")
+        Dim run = LoadIntoPostgis(data, work, "-prefix:prem_", "-gazetteerView:prem_paf_gaz", "-lpiGazetteerView:prem_lpi_gaz")
         Assert.Equal(0, run.Item1)
         Assert.Contains("Unrecognised CHANGE_TYPE_CODE: X", run.Item2)
-        Assert.Equal("LINESTRING(291900 91900,292200 92200)", Scalar("SELECT ST_AsText(geometry) FROM al5_street"))
-        Assert.Equal("POINT(292100 92100)", Scalar("SELECT ST_AsText(geometry) FROM al5_blpu WHERE uprn = 500000000002 AND ST_SRID(geometry) = 27700"))
-        Assert.Equal("12 HIGH STREET, EXETER, EX1 1AA", Scalar("SELECT dpaddress FROM al5_dpaddress WHERE dpaddress_vector @@ to_tsquery('exeter')"))
-        Assert.Equal({"RD04", 7006}, Rows("SELECT classification_code, feature_code FROM al5_classification").Single())
-        Assert.Equal(2L, Scalar("SELECT count(*) FROM al5_lpi"))
-        Assert.Equal(1L, Scalar("SELECT count(*) FROM al5_organisation"))
-        Assert.Equal(1L, Scalar("SELECT count(*) FROM al5_crossref"))
-        Assert.Equal({"12 HIGH STREET, EXETER, EX1 1AA", 500000000001L}, Rows("SELECT dpaddress, al5_blpu_uprn FROM al5_paf_gaz WHERE dpaddress IS NOT NULL").Single())
-        Assert.Equal({"ACME LTD", "ROSE HOUSE", "HIGH STREET"}, Rows("SELECT al5_organisation_organisation_name, al5_lpi_pao_text, al5_street_descriptor_street_description FROM al5_lpi_gaz WHERE al5_blpu_uprn = 500000000002").Single())
+        Assert.Equal("LINESTRING(291900 91900,292200 92200)", Scalar("SELECT ST_AsText(geometry) FROM prem_street"))
+        Assert.Equal("POINT(292100 92100)", Scalar("SELECT ST_AsText(geometry) FROM prem_blpu WHERE uprn = 500000000002 AND ST_SRID(geometry) = 27700"))
+        Assert.Equal("12 HIGH STREET, EXETER, EX1 1AA", Scalar("SELECT dpaddress FROM prem_dpaddress WHERE dpaddress_vector @@ to_tsquery('exeter')"))
+        Assert.Equal({"RD04", 7006}, Rows("SELECT classification_code, feature_code FROM prem_classification").Single())
+        Assert.Equal(2L, Scalar("SELECT count(*) FROM prem_lpi"))
+        Assert.Equal(1L, Scalar("SELECT count(*) FROM prem_organisation"))
+        Assert.Equal(1L, Scalar("SELECT count(*) FROM prem_crossref"))
+        Assert.Equal({"12 HIGH STREET, EXETER, EX1 1AA", 500000000001L}, Rows("SELECT dpaddress, prem_blpu_uprn FROM prem_paf_gaz WHERE dpaddress IS NOT NULL").Single())
+        Assert.Equal({"ACME LTD", "ROSE HOUSE", "HIGH STREET"}, Rows("SELECT prem_organisation_organisation_name, prem_lpi_pao_text, prem_street_descriptor_street_description FROM prem_lpi_gaz WHERE prem_blpu_uprn = 500000000002").Single())
     End Sub
 
     <Fact>
     Public Sub PremiumInterfaceTableJoinsTheRecordsWithAddressesAndCrossReferences()
         Dim data As String = NewFolder(), work As String = NewFolder()
         WriteCsv(data, "AB_COU_1.csv", PremiumLines("2.0", PremiumRecords("AddressBasePremiumColumnsV2.csv", "locality")))
-        Dim run = LoadIntoPostgis(data, work, "-prefix:al6_", "-interfaceTable")
+        Dim run = LoadIntoPostgis(data, work, "-prefix:prem2_", "-interfaceTable")
         Assert.Equal(0, run.Item1)
         Assert.Contains("Interface table created", LastLog(work))
-        Dim found = Rows("SELECT blpu_uprn, lpiaddress, dpaddress, x7666mt, feature_code, ST_AsText(geometry) FROM al6_interface ORDER BY blpu_uprn")
+        Dim found = Rows("SELECT blpu_uprn, lpiaddress, dpaddress, x7666mt, feature_code, ST_AsText(geometry) FROM prem2_interface ORDER BY blpu_uprn")
         Assert.Equal(2, found.Count)
         Assert.Equal({500000000001L, "12 HIGH STREET, ST THOMAS, EXETER, EX1 1AA", "12 HIGH STREET, EXETER, EX1 1AA", "E04003123", 7006, "POINT(292000 92000)"}, found(0))
         Assert.Equal({500000000002L, "ACME LTD, 1A FLAT, ROSE HOUSE, 14-16 HIGH STREET, ST THOMAS, EXETER, EX1 1AB", DBNull.Value, DBNull.Value, DBNull.Value, "POINT(292100 92100)"}, found(1))
-        Assert.Equal(2L, Scalar("SELECT count(*) FROM al6_interface WHERE lpiaddress_vector @@ to_tsquery('exeter')"))
+        Assert.Equal(2L, Scalar("SELECT count(*) FROM prem2_interface WHERE lpiaddress_vector @@ to_tsquery('exeter')"))
     End Sub
 
     <Fact>
@@ -86,21 +86,21 @@ Public Class LoadTests
                                                "start_date=2010-03-12", "process_date=2012-01-01", "postcode=EX1 1AA")})
         WriteCsv(data2, "AB_COU_2.csv", {Record("AddressBaseColumnsV2.csv", Nothing, "uprn=700000000002", "change_type=I", "x_coordinate=292100",
                                                "y_coordinate=92100", "latitude=50.72", "la_start_date=2011-05-06", "postcode=EX1 1AB")})
-        Assert.Equal(0, LoadIntoPostgis(data1, work, "-table:al7_std").Item1)
-        Dim columns As String = "SELECT string_agg(column_name, ',' ORDER BY column_name) FROM information_schema.columns WHERE table_name = 'al7_std' AND column_name IN ('start_date', 'la_start_date', 'process_date', 'latitude')"
+        Assert.Equal(0, LoadIntoPostgis(data1, work, "-table:versions_std").Item1)
+        Dim columns As String = "SELECT string_agg(column_name, ',' ORDER BY column_name) FROM information_schema.columns WHERE table_name = 'versions_std' AND column_name IN ('start_date', 'la_start_date', 'process_date', 'latitude')"
         Assert.Equal("process_date,start_date", Scalar(columns))
 
         ' Version 2 data into the version 1 table: the table is altered.
-        Assert.Equal(0, LoadIntoPostgis(data2, work, "-table:al7_std").Item1)
+        Assert.Equal(0, LoadIntoPostgis(data2, work, "-table:versions_std").Item1)
         Assert.Contains("Upgrade successful", LastLog(work))
         Assert.Equal("la_start_date,latitude", Scalar(columns))
 
         ' Version 1 data into the (now) version 2 table: the data is mapped.
         WriteCsv(data1, "AB_COU_1.csv", {Record(Std, Nothing, "uprn=700000000003", "change_type=I", "start_date=2009-01-02", "process_date=2012-01-01")})
-        Assert.Equal(0, LoadIntoPostgis(data1, work, "-table:al7_std").Item1)
+        Assert.Equal(0, LoadIntoPostgis(data1, work, "-table:versions_std").Item1)
         Assert.Contains("Mapping successful", LastLog(work))
-        Assert.Equal({"2010-03-12", "2011-05-06", "2009-01-02"}, Rows("SELECT la_start_date::text FROM al7_std ORDER BY uprn").Select(Function(r) r(0)))
-        Assert.Equal(50.72, Scalar("SELECT latitude FROM al7_std WHERE uprn = 700000000002"))
+        Assert.Equal({"2010-03-12", "2011-05-06", "2009-01-02"}, Rows("SELECT la_start_date::text FROM versions_std ORDER BY uprn").Select(Function(r) r(0)))
+        Assert.Equal(50.72, Scalar("SELECT latitude FROM versions_std WHERE uprn = 700000000002"))
     End Sub
 
     <Fact>
@@ -115,22 +115,22 @@ Public Class LoadTests
         WriteCsv(data, "AB_COU_1.csv", records)
 
         ' In batches of 2: the duplicate in the last batch discards it and fails the run.
-        Dim run = LoadIntoPostgis(data, work, "-table:al8_plus", "-transactionSize:2")
+        Dim run = LoadIntoPostgis(data, work, "-table:batch_plus", "-transactionSize:2")
         Assert.Equal(1, run.Item1)
         Assert.Contains("*** transaction/batch discarded", LastLog(work))
-        Assert.Equal(4L, Scalar("SELECT count(*) FROM al8_plus"))
-        Assert.Equal("1 HIGH STREET, EXETER, EX1 1AA", Scalar("SELECT address FROM al8_plus WHERE uprn = 600000000001 AND feature_code = 7002"))
+        Assert.Equal(4L, Scalar("SELECT count(*) FROM batch_plus"))
+        Assert.Equal("1 HIGH STREET, EXETER, EX1 1AA", Scalar("SELECT address FROM batch_plus WHERE uprn = 600000000001 AND feature_code = 7002"))
 
         ' Without transactions the rows already there are counted as duplicates.
-        run = LoadIntoPostgis(data, work, "-table:al8_plus")
+        run = LoadIntoPostgis(data, work, "-table:batch_plus")
         Assert.Equal(0, run.Item1)
         Assert.Contains("Inserts:" & vbTab & "0" & vbTab & "(5 duplicates)", LastLog(work))
 
         ' -truncate empties the table first; -dropIndexes rebuilds its indexes.
-        run = LoadIntoPostgis(data, work, "-table:al8_plus", "-truncate", "-dropIndexes")
+        run = LoadIntoPostgis(data, work, "-table:batch_plus", "-truncate", "-dropIndexes")
         Assert.Equal(0, run.Item1)
         Assert.Contains("Inserts:" & vbTab & "4" & vbTab & "(1 duplicates)", LastLog(work))
-        Assert.Equal(4L, Scalar("SELECT count(*) FROM al8_plus"))
-        Assert.Equal(1L, Scalar("SELECT count(*) FROM pg_indexes WHERE indexname = 'al8_plus_postcode_idx'"))
+        Assert.Equal(4L, Scalar("SELECT count(*) FROM batch_plus"))
+        Assert.Equal(1L, Scalar("SELECT count(*) FROM pg_indexes WHERE indexname = 'batch_plus_postcode_idx'"))
     End Sub
 End Class

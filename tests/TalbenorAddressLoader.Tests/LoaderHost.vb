@@ -6,7 +6,7 @@ Imports Talbenor.AddressLoader
 ''' <summary>
 ''' Makes the loader's form as its constructor does, less the licence check that the constructor
 ''' holds (the licence client here always refuses), so that the tests begin behind the check. Its
-''' Main runs the unattended load (AL-8) in a process of its own, since that run ends its process.
+''' Main runs the unattended load in a process of its own, since that run ends its process.
 ''' </summary>
 Friend Module LoaderHost
     Private Const AnyInstance As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic

@@ -3,7 +3,7 @@ Imports System.IO
 ' The unattended runs share the loader's settings file and the test database: one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>AL-1 (the start and its licence check) and AL-8's arguments.</summary>
+''' <summary>The start and its licence check, and the unattended load's arguments.</summary>
 Public Class StartAndArgumentTests
     <Fact>
     Public Sub StartEndsInTheLicenceRefusalAndExitCode2()
@@ -29,10 +29,10 @@ Public Class StartAndArgumentTests
         Dim data As String = NewFolder(), work As String = NewFolder(), db = TestDatabase
         WriteCsv(data, "AB_COU_1.csv", {Record("AddressBaseColumns.csv", Nothing, "uprn=800000000001", "change_type=I", "x_coordinate=292000", "y_coordinate=92000", "postcode=EX1 1AA")})
         Dim run = RunUnattended(Host, "-dataF:""" & data & """", "-WORKF:" & work, "-tar:post", "-serv:" & db.Host, "-po:" & db.Port,
-                                "-datab:" & db.Database, "-us:" & db.Username, "-pa:" & db.Password, "-tab:al8_short", "-p:x")
+                                "-datab:" & db.Database, "-us:" & db.Username, "-pa:" & db.Password, "-tab:short_args", "-p:x")
         Assert.Equal(0, run.Item1)
         Assert.Contains("Not recognised: -p:x", run.Item2)
-        Assert.Equal(1L, Scalar("SELECT count(*) FROM al8_short WHERE postcode = 'EX1 1AA'"))
+        Assert.Equal(1L, Scalar("SELECT count(*) FROM short_args WHERE postcode = 'EX1 1AA'"))
     End Sub
 
     <Theory>
@@ -43,7 +43,7 @@ Public Class StartAndArgumentTests
     Public Sub ABadArgumentEndsTheRunWithExitCode2(ByVal badArgument As String, ByVal message As String)
         Dim data As String = NewFolder()
         WriteCsv(data, "AB_COU_1.csv", {Record("AddressBaseColumns.csv", Nothing, "uprn=800000000002", "change_type=I")})
-        Dim args As New List(Of String) From {"-dataFolder:" & data, "-workFolder:" & NewFolder(), "-table:al8_bad", "-transactionSize:None"}
+        Dim args As New List(Of String) From {"-dataFolder:" & data, "-workFolder:" & NewFolder(), "-table:bad_args", "-transactionSize:None"}
         args.RemoveAll(Function(a) a.Split(":"c)(0) = badArgument.Split(":"c)(0))
         args.Add(badArgument)
         If Not badArgument.StartsWith("-targetDatabase") Then args.Add("-targetDatabase:PostGIS")

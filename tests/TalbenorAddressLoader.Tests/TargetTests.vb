@@ -2,7 +2,7 @@ Imports System.IO
 Imports AeroWizard
 Imports Talbenor.AddressLoader
 
-''' <summary>AL-3: each target's login page builds its connection string and connects, or ends in its own error path.</summary>
+''' <summary>Each target's login page builds its connection string and connects, or ends in its own error path.</summary>
 Public Class TargetTests
     <Fact>
     Public Sub PostgisLoginBuildsTheConnectionAndConnects()
