@@ -24,7 +24,7 @@ Public Class ArchiveWizardTests
         Return w
     End Function
 
-    <Fact> ' OS-1: every refusal, and a failing check, stops the start
+    <Fact> ' Every refusal, and a failing check, stops the start
     Public Sub LicenceRefusalStopsTheStart()
         Dim previous As String = Environment.GetEnvironmentVariable("TALBENOR_LICENCE_SERVER_LIST")
         Using w As ArchiveWizardAero = Wizard.Open(), boxes As New MessageBoxes()
@@ -42,7 +42,7 @@ Public Class ArchiveWizardTests
         End Using
     End Sub
 
-    <Fact> ' OS-2: the owner's login test ends in the connection error; nothing is saved
+    <Fact> ' The owner's login test ends in the connection error; nothing is saved
     Public Sub OwnerLoginTestEndsInTheConnectionError()
         Dim saved As String = Global.OracleSpatialArchiveManager.My.MySettings.Default.OracleService
         Using boxes As New MessageBoxes(), w As ArchiveWizardAero = OwnerLoginTested(boxes)
@@ -54,7 +54,7 @@ Public Class ArchiveWizardTests
         End Using
     End Sub
 
-    <Fact> ' OS-2: the login saved after a successful test is read back, its password decrypted
+    <Fact> ' The login saved after a successful test is read back, its password decrypted
     Public Sub SavedOwnerLoginIsReadBackDecrypted()
         Dim settings = Global.OracleSpatialArchiveManager.My.MySettings.Default
         Dim before() As String = {settings.OracleService, settings.OracleSpatialOwnerUserName, settings.OracleSpatialOwnerPassword}
@@ -84,7 +84,7 @@ Public Class ArchiveWizardTests
         End Try
     End Sub
 
-    <Fact> ' OS-3: without the management login the owner page leads to the DBA login, which ends in the connection error; so does creating the management user
+    <Fact> ' Without the management login the owner page leads to the DBA login, which ends in the connection error; so does creating the management user
     Public Sub DbaLoginEndsInTheConnectionError()
         Using boxes As New MessageBoxes(), w As ArchiveWizardAero = OwnerLoginTested(boxes)
             w.WizardControl1.NextPage() ' as after a successful test
@@ -103,7 +103,7 @@ Public Class ArchiveWizardTests
         End Using
     End Sub
 
-    <Fact> ' OS-4: the archive user must differ from the owner; its check and its creation end in the connection error
+    <Fact> ' The archive user must differ from the owner; its check and its creation end in the connection error
     Public Sub ArchiveUserEndsInTheConnectionError()
         Using boxes As New MessageBoxes(), w As ArchiveWizardAero = OwnerLoginTested(boxes)
             w.WizardControl1.NextPage()
@@ -129,7 +129,7 @@ Public Class ArchiveWizardTests
         End Using
     End Sub
 
-    <Fact> ' OS-5: listing the spatial tables ends in the connection error; a failed management login returns to the archive user page
+    <Fact> ' Listing the spatial tables ends in the connection error; a failed management login returns to the archive user page
     Public Sub TableListEndsInTheConnectionError()
         Using boxes As New MessageBoxes(), w As ArchiveWizardAero = OwnerLoginTested(boxes)
             w.WizardControl1.NextPage()
@@ -145,7 +145,7 @@ Public Class ArchiveWizardTests
         End Using
     End Sub
 
-    <Fact> ' OS-6: switching archiving on logs the failed column steps, then stops at the archive table
+    <Fact> ' Switching archiving on logs the failed column steps, then stops at the archive table
     Public Sub ActivatingArchivingEndsInTheConnectionError()
         Using w As ArchiveWizardAero = Wizard.Open()
             w.TextBoxOracleSpatialOwnerUserName.Text = "GIS"
@@ -163,7 +163,7 @@ Public Class ArchiveWizardTests
         End Using
     End Sub
 
-    <Fact> ' OS-7: switching archiving off stops at dropping the first trigger
+    <Fact> ' Switching archiving off stops at dropping the first trigger
     Public Sub DeactivatingArchivingEndsInTheConnectionError()
         Using w As ArchiveWizardAero = Wizard.Open()
             Wizard.SetField(w, "_archiveManager", New Oracle(Service, "archive_manager", "pw"))
