@@ -3,7 +3,7 @@ using Xunit;
 
 public class SentinelTests
 {
-    [Fact] // AL-1, as 009 and 001 ask for their feature
+    [Fact] // As 009 and 001 ask for their feature
     public void FeatureRequestIsRefused()
     {
         var sentinel = new Sentinel();
