@@ -9,7 +9,7 @@ public class SentinelLicenceTests
 {
     const LicCheckResultEnum NotFound = LicCheckResultEnum.eLicCheckResulFailLicNotFound;
 
-    [Fact] // LC-1
+    [Fact]
     public void ServerListCheckIsRefused()
     {
         var features = new[] { new FeatureLicence("SIS|OCX|Mdl|ADBASE", "9.0"), new FeatureLicence("SIS|AVLS", "9.0") };
@@ -22,7 +22,7 @@ public class SentinelLicenceTests
         Assert.Throws<ArgumentException>(() => SentinelLicence.IsLicenced(new[] { new FeatureLicence("SIS|AVLS", null) }, "localhost"));
     }
 
-    [Fact] // LC-3
+    [Fact]
     public void CachedResultIsServedUntilTheCacheIsCleared()
     {
         SentinelLicence.IsLicenced(new[] { new FeatureLicence("SIS|GL|Cache", "9.0") }, "localhost");
@@ -39,13 +39,13 @@ public class SentinelLicenceTests
         Assert.Equal(NotFound, asked.LicCheckResult);
     }
 
-    [Fact] // LC-2, through the licence file beside the assembly: its answer is final
+    [Fact] // Through the licence file beside the assembly: its answer is final
     public void LocalLicenceFileIsRefused()
     {
         Assert.Equal(Refused, CheckInFreshDomain(localFile: true, sisFolder: false, serverList: null));
     }
 
-    [Fact] // LC-2, the SIS folder's file, then the network fallback
+    [Fact] // The SIS folder's file, then the network fallback
     public void SisFolderRefusalFallsBackToTheServerList()
     {
         Assert.Equal(Refused, CheckInFreshDomain(localFile: false, sisFolder: true, serverList: "localhost"));
@@ -54,7 +54,7 @@ public class SentinelLicenceTests
         Assert.EndsWith("Talbenor.lservrc\" was unsuccessful, and the TALBENOR_LICENCE_SERVER_LIST environment variable was not set, so cannot fall-back to network licensing.", message);
     }
 
-    [Fact] // LC-2 with no licence file and no server to fall back to
+    [Fact] // With no licence file and no server to fall back to
     public void NoLicenceFileNorServerThrowsItsExplanation()
     {
         const string noFile = "No local licence file was found (in this application folder), and the ";
