@@ -6,7 +6,7 @@ using Xunit;
 
 public class GisLinkLicensingTests
 {
-    [Fact] // GL-1, as 006 (out) and 031 (ref) call it, with the server list pointing at this machine
+    [Fact] // As 006 (out) and 031 (ref) call it, with the server list pointing at this machine
     public void LicenceCheckReportsLicenceNotFound()
     {
         Environment.SetEnvironmentVariable("TALBENOR_LICENCE_SERVER_LIST", "localhost");
@@ -26,7 +26,7 @@ public class GisLinkLicensingTests
         }
     }
 
-    [Fact] // GL-2
+    [Fact]
     public void FailureMessageBoxShowsTheReasonUnderTheTitle()
     {
         string caption = null, text = null;
