@@ -21,7 +21,7 @@ public class DataAccessTests
         public int Number { get; }
     }
 
-    [Fact] // DA-1
+    [Fact]
     public void RunsAParameterisedQueryThroughTheNamedProvider()
     {
         var db = new PgDatabase();
@@ -40,7 +40,7 @@ public class DataAccessTests
         Assert.False(string.IsNullOrEmpty(message));
     }
 
-    [Fact] // DA-2
+    [Fact]
     public void FindsTheInterpreterOfTheConfiguredProvider()
     {
         Assert.IsType<SqlServerExceptionInterpreter>(new PgDatabase().GetExceptionInterpreter("System.Data.SqlClient"));
@@ -59,7 +59,7 @@ public class DataAccessTests
         Assert.IsType<NumberedException>(other.InnerException);
     }
 
-    [Fact] // DA-3
+    [Fact]
     public void ResultSetGivesTypedValuesAndNulls()
     {
         var rs = new PgDatabase().Reader("SELECT 7 AS i, '2.5'::float8 AS d, NULL::int AS n, 'abc' AS s, true AS b");
