@@ -5,7 +5,7 @@ using Xunit;
 
 public class StringProtectionTests
 {
-    [Fact] // MI-1
+    [Fact]
     public void ProtectedConnectionStringReadsBack()
     {
         var protection = new StringProtection();
