@@ -171,7 +171,7 @@ namespace Talbenor.RoutesToSchool
             this.comboBoxAddress.Name = StringTable.GetString(931811659);
             this.comboBoxAddress.Size = new System.Drawing.Size(160, 21);
             this.comboBoxAddress.TabIndex = 0;
-            this.comboBoxAddress.SelectedIndexChanged += new System.EventHandler(this.stateSelected);
+            this.comboBoxAddress.SelectedIndexChanged += new System.EventHandler(this.addressSelected);
             // 
             // labelEasting
             // 
@@ -190,7 +190,7 @@ namespace Talbenor.RoutesToSchool
             this.comboBoxEasting.Name = StringTable.GetString(931811761);
             this.comboBoxEasting.Size = new System.Drawing.Size(160, 21);
             this.comboBoxEasting.TabIndex = 1;
-            this.comboBoxEasting.SelectedIndexChanged += new System.EventHandler(this.addressSelected);
+            this.comboBoxEasting.SelectedIndexChanged += new System.EventHandler(this.eastingSelected);
             // 
             // groupBoxGazetteer
             // 

@@ -269,7 +269,7 @@ namespace Talbenor.RoutesToSchool
             comboBoxAddressFields.SelectedIndex = ic;
         }
 
-        private void addressSelected(object sender, EventArgs e)
+        private void eastingSelected(object sender, EventArgs e)
         {
             string s = string.Empty;
 
@@ -307,7 +307,7 @@ namespace Talbenor.RoutesToSchool
             mySis.SetProfileStr("RTS-ImportNewAddressesPostcode", s);
         }
 
-        private void stateSelected(object sender, EventArgs e)
+        private void addressSelected(object sender, EventArgs e)
         {
             string s = string.Empty;
 

@@ -298,7 +298,7 @@ namespace Talbenor.RoutesToSchool
 
             if (this.locations.Count > 0)
             {
-                int addressOverlayID = this.FindAdddressOverlayByName(this.addressFile.FileName);
+                int addressOverlayID = this.CreateAddressOverlay(this.addressFile.FileName);
                 if (addressOverlayID >= 0)
                 {
                     this.desktop.CreateListFromOverlay(addressOverlayID, StringTable.GetString(931811990));
@@ -352,7 +352,7 @@ namespace Talbenor.RoutesToSchool
         /// Reads the address workbook and creates a new internal overlay holding one point per data
         /// row. It returns that overlay's ID, or -1 when the file is missing or no row was added.
         /// </summary>
-        private int FindAdddressOverlayByName(
+        private int CreateAddressOverlay(
       string fileName)
         {
             int addressOverlayID = -1;
@@ -399,11 +399,11 @@ namespace Talbenor.RoutesToSchool
                                         double xc = 0.0;
                                         double yc = 0.0;
                                         bool validExcelAddress = false;
-                                        string postCode = null;
+                                        string addressText = null;
                                         string matchedAddress = null;
                                         if (worksheet.Cells[rowIndex, addressFile.AddressColumn].Value != null)
                                         {
-                                            postCode = worksheet.Cells[rowIndex, addressFile.AddressColumn].Value.ToString();
+                                            addressText = worksheet.Cells[rowIndex, addressFile.AddressColumn].Value.ToString();
                                         }
                                         // Coordinates taken straight from the sheet win over any
                                         // postcode lookup. Both the X and Y columns must be
@@ -441,17 +441,17 @@ namespace Talbenor.RoutesToSchool
                                                 }
                                                 else
                                                 {
-                                                    matchedAddress = ParsePostcode(postCode);
+                                                    matchedAddress = ParsePostcode(addressText);
                                                 }
                                             }
                                             else
                                             {
-                                                matchedAddress = ParsePostcode(postCode);
+                                                matchedAddress = ParsePostcode(addressText);
                                             }
                                             // Both a postcode and the raw address text are needed.
                                             // The address text is what the candidate addresses are
                                             // scored against.
-                                            if (!String.IsNullOrWhiteSpace(matchedAddress) && !String.IsNullOrWhiteSpace(postCode))
+                                            if (!String.IsNullOrWhiteSpace(matchedAddress) && !String.IsNullOrWhiteSpace(addressText))
                                             {
                                                 DataTable result = Loader.AddressGaz.Database.FindAddressesForPostCode(Loader.AddressGaz, Loader.AddressField.Name, matchedAddress, false);
                                                 // This is cleared so that a lookup with no scoring
@@ -465,23 +465,23 @@ namespace Talbenor.RoutesToSchool
                                                     string label = null;
 
                                                     // Split the input so it can be checked by street, number etc.
-                                                    List<string> testTokens = this.TokensFromAddress(postCode);
+                                                    List<string> testTokens = this.TokensFromAddress(addressText);
 
                                                     // Loop through all matched addresses and count
                                                     // the number of matches for the address splits
                                                     int matchMax = 0;
-                                                    string findXc;
+                                                    string candidateAddress;
                                                     // Each candidate row is read positionally: item 0 is
                                                     // easting, item 1 is northing, item 2 is the address
                                                     // text.
                                                     for (int i = 0; i < result.Rows.Count; i++)
                                                     {
-                                                        findXc = null;
+                                                        candidateAddress = null;
                                                         double newEasting = Convert.ToDouble(result.Rows[i].ItemArray[0]);
                                                         double newNorthing = Convert.ToDouble(result.Rows[i].ItemArray[1]);
-                                                        findXc = result.Rows[i].ItemArray[2].ToString();
+                                                        candidateAddress = result.Rows[i].ItemArray[2].ToString();
 
-                                                        List<string> resultTokens = this.TokensFromAddress(findXc);
+                                                        List<string> resultTokens = this.TokensFromAddress(candidateAddress);
                                                         int matches = this.MatchCount(resultTokens, testTokens);
                                                         // The comparison is strictly greater, so on a tie
                                                         // the earliest candidate row is kept. A candidate
@@ -490,7 +490,7 @@ namespace Talbenor.RoutesToSchool
                                                         {
                                                             xcMax = newEasting;
                                                             ycMax = newNorthing;
-                                                            label = findXc;
+                                                            label = candidateAddress;
                                                             matchMax = matches;
                                                         }
                                                     }
@@ -515,9 +515,9 @@ namespace Talbenor.RoutesToSchool
                                         {
                                             desktop.CreatePoint(xc, yc, 0.0, String.Empty, 0.0, 1.0);
                                             desktop.SetInt(0, 0, StringTable.GetString(931814675), rowIndex);
-                                            if (!String.IsNullOrWhiteSpace(postCode))
+                                            if (!String.IsNullOrWhiteSpace(addressText))
                                             {
-                                                desktop.SetStr(0, 0, StringTable.GetString(931814758), postCode);
+                                                desktop.SetStr(0, 0, StringTable.GetString(931814758), addressText);
                                             }
                                             if (!String.IsNullOrWhiteSpace(matchedAddress))
                                             {
@@ -534,9 +534,9 @@ namespace Talbenor.RoutesToSchool
                                             // zero-coordinate test.
                                             desktop.CreatePoint(0.0, 0.0, 0.0, String.Empty, 0.0, 1.0);
                                             desktop.SetInt(0, 0, StringTable.GetString(931814675), rowIndex);
-                                            if (!String.IsNullOrWhiteSpace(postCode))
+                                            if (!String.IsNullOrWhiteSpace(addressText))
                                             {
-                                                desktop.SetStr(0, 0, StringTable.GetString(931814758), postCode);
+                                                desktop.SetStr(0, 0, StringTable.GetString(931814758), addressText);
                                             }
                                             desktop.SetStr(0, 0, StringTable.GetString(931814773), StringTable.GetString(931814723));
                                             desktop.UpdateItem();
