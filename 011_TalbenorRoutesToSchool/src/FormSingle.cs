@@ -602,20 +602,20 @@ namespace Talbenor.RoutesToSchool
         private List<ClassLocation> FindAllLocations()
         {
             List<ClassLocation> list = new List<ClassLocation>();
-            string queryPart1 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814800));
-            string queryPart2 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814850));
-            string queryPart3 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814410));
-            string queryPart4 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814515));
-            string queryPart5 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814584));
-            string queryPart6 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814627));
-            string queryPart7 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815201));
-            string queryPart8 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815274));
-            string queryPart9 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815340));
-            string queryPart10 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815324));
-            string queryPart11 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815374));
-            string queryPart12 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814973));
-            string queryPart13 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815022));
-            string queryPart14 = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814997));
+            string locationTypesTable = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814800));
+            string schoolLocationTable = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814850));
+            string schoolTable = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814410));
+            string schoolLocationTypeField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814515));
+            string schoolReferenceField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814584));
+            string schoolNameField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814627));
+            string locationNameField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815201));
+            string referenceField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815274));
+            string locationTypeAssignField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815340));
+            string postCodeField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815324));
+            string xField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815374));
+            string yField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814973));
+            string locationTypeNameField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931815022));
+            string locationTypeIdField = MapUtilities.GetXmlNodeText(settings, StringTable.GetString(931814997));
             string query = null;
             // Both combos are read by SelectedIndex, so this must only run with a valid selection
             // in each; a -1 index would throw.
@@ -629,20 +629,20 @@ namespace Talbenor.RoutesToSchool
                 string value = System.Text.RegularExpressions.Regex.Match(classSchool.SchoolName, StringTable.GetString(931812370), System.Text.RegularExpressions.RegexOptions.IgnoreCase).Groups[StringTable.GetString(931812465)].ToString();
                 query = string.Format(StringTable.GetString(931815040), new object[]
                 {
-                    queryPart1, 
-                    queryPart2, 
-                    queryPart3, 
-                    queryPart4, 
-                    queryPart5, 
-                    queryPart6, 
-                    queryPart7, 
-                    queryPart8, 
-                    queryPart9, 
-                    queryPart10, 
-                    queryPart11, 
-                    queryPart12, 
-                    queryPart13, 
-                    queryPart14, 
+                    locationTypesTable, 
+                    schoolLocationTable, 
+                    schoolTable, 
+                    schoolLocationTypeField, 
+                    schoolReferenceField, 
+                    schoolNameField, 
+                    locationNameField, 
+                    referenceField, 
+                    locationTypeAssignField, 
+                    postCodeField, 
+                    xField, 
+                    yField, 
+                    locationTypeNameField, 
+                    locationTypeIdField, 
                     value.Replace("'", "''")
                 });
             }
@@ -652,14 +652,14 @@ namespace Talbenor.RoutesToSchool
                 {
                     query = string.Format(StringTable.GetString(931813816), new object[]
                     {
-                        queryPart1, 
-                        queryPart2, 
-                        queryPart3, 
-                        queryPart4, 
-                        queryPart5, 
-                        queryPart6, 
-                        queryPart7, 
-                        queryPart8, 
+                        locationTypesTable, 
+                        schoolLocationTable, 
+                        schoolTable, 
+                        schoolLocationTypeField, 
+                        schoolReferenceField, 
+                        schoolNameField, 
+                        locationNameField, 
+                        referenceField, 
                         (classSchool.SchoolReference ?? string.Empty).Replace("'", "''")
                     });
                 }
