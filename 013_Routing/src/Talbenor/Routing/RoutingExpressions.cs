@@ -597,10 +597,10 @@ namespace Talbenor.Routing{
             {
               if (ctrl.Name == "lbOsrmExpression")
               {
-                RoutingExpression HABC = (RoutingExpression)((ListBox)ctrl).SelectedItem;
-                if (HABC == null) break;
-                ExpressionName = HABC.FullName;
-                RoutingExpressionStr = HABC.Expression;
+                RoutingExpression expr = (RoutingExpression)((ListBox)ctrl).SelectedItem;
+                if (expr == null) break;
+                ExpressionName = expr.FullName;
+                RoutingExpressionStr = expr.Expression;
                 RoutingEngine = "OSRM";
                 retval = true;
                 break;
@@ -612,10 +612,10 @@ namespace Talbenor.Routing{
             {
               if (ctrl.Name == "lbValhallaExpression")
               {
-                RoutingExpression HABC = (RoutingExpression)((ListBox)ctrl).SelectedItem;
-                if (HABC == null) break;
-                ExpressionName = HABC.FullName;
-                RoutingExpressionStr = HABC.Expression;
+                RoutingExpression expr = (RoutingExpression)((ListBox)ctrl).SelectedItem;
+                if (expr == null) break;
+                ExpressionName = expr.FullName;
+                RoutingExpressionStr = expr.Expression;
                 RoutingEngine = "VALHALLA";
                 retval = true;
                 break;
