@@ -74,7 +74,7 @@ public class RoutingExpressionsTests
         tabs.TabPages.Cast<TabPage>().First(p => (string)p.Tag == tag).Controls.OfType<ListBox>().Single().Items.Cast<object>().Select(o => o.ToString()).ToArray();
 
     [Fact]
-    public void RX1_ReadsTheExpressionsThatStartUpSaves()
+    public void ReadsTheExpressionsThatStartUpSaves()
     {
         var (host, sis, nol) = Start();
         // 012's start-up: one expression, named and saved twice.
@@ -95,7 +95,7 @@ public class RoutingExpressionsTests
     }
 
     [Fact]
-    public void RX1_TheFirstListThatHoldsAKeyWins()
+    public void TheFirstListThatHoldsAKeyWins()
     {
         var (host, sis, nol) = Start();
         string second = Path.Combine(Path.GetTempPath(), "r13-" + Guid.NewGuid().ToString("N") + ".nol");
@@ -110,7 +110,7 @@ public class RoutingExpressionsTests
     }
 
     [Fact]
-    public void RX2_FillsTheDialogsTabsFromTheNolsFoldersAndProfile()
+    public void FillsTheDialogsTabsFromTheNolsFoldersAndProfile()
     {
         var (host, sis, nol) = Start();
         host.Document.Profile["RoutingEngineSelected"] = "SIS";
@@ -140,7 +140,7 @@ public class RoutingExpressionsTests
     }
 
     [Fact]
-    public void RX2_CommandsWithoutManyToManyLoseTheValhallaTab()
+    public void CommandsWithoutManyToManyLoseTheValhallaTab()
     {
         var (host, sis, nol) = Start();
         host.Document.Profile["RoutingEngineSelected"] = "VALHALLA";
@@ -157,7 +157,7 @@ public class RoutingExpressionsTests
     }
 
     [Fact]
-    public void RX3_ReadsTheSelectionAndSisParametersBack()
+    public void ReadsTheSelectionAndSisParametersBack()
     {
         var (host, sis, nol) = Start();
         host.Document.Profile["RoutingEngineSelected"] = "SIS";
@@ -181,7 +181,7 @@ public class RoutingExpressionsTests
     }
 
     [Fact]
-    public void RX3_ReadsAThirdPartyChoiceAndRefusesAnUntaggedTab()
+    public void ReadsAThirdPartyChoiceAndRefusesAnUntaggedTab()
     {
         var (host, sis, nol) = Start();
         host.Document.Profile["RoutingEngineSelected"] = "OSRM";
@@ -203,7 +203,7 @@ public class RoutingExpressionsTests
     }
 
     [Fact]
-    public void RX4_SavesAndDeletesThirdPartyEntries()
+    public void SavesAndDeletesThirdPartyEntries()
     {
         var (host, sis, nol) = Start();
         RoutingExpression.Add3rdPartyFileName(sis, nol, "Network Builder", "/data/CAD/Network.dwg");
@@ -223,7 +223,7 @@ public class RoutingExpressionsTests
     }
 
     [Fact]
-    public void RX4_SaveInsertsAClosedNolAndRestoresTheCurrentOne()
+    public void SaveInsertsAClosedNolAndRestoresTheCurrentOne()
     {
         var (host, sis, nol) = Start();
         string local = Path.Combine(Path.GetTempPath(), "r13-" + Guid.NewGuid().ToString("N") + ".nol");
@@ -237,7 +237,7 @@ public class RoutingExpressionsTests
     }
 
     [Fact]
-    public void RX5_FindsOverlaysFiltersAndSavedExpressions()
+    public void FindsOverlaysFiltersAndSavedExpressions()
     {
         var (host, sis, nol) = Start();
         var hidden = new Overlay { Name = "Hidden" };
