@@ -631,7 +631,7 @@ namespace riskModeller
 								// ToPoints. GetListIndex then finds where the from-point sits in
 								// the combined list, and MultiRoute routes from that index.
 								_sis.AddToList("multiRoute");
-								_sis.CombineLists("multiRoute", "multiRoute", "ToPoints", 2);
+								_sis.CombineLists("multiRoute", "multiRoute", "ToPoints", (int)Talbenor.SIS.GisLink.Library.SetCombination.Add);
 								_sis.CombineLists("multiRoute_ReturnAdvancedResults", "multiRoute", "multiRoute", 1);
 
 								int index = GisLinkAddIn.Utils.GetListIndex(_sis, "multiRoute_ReturnAdvancedResults", fromId, fromPointsSetValueName);
