@@ -803,7 +803,7 @@ namespace Talbenor.RoutesToSchool
                 this.desktop.SetProfileStr(StringTable.GetString(931814177), this.spatialFilter);
                 // The combined list holds the addresses plus the location point. listRouteID is
                 // the location's position in it and is passed to MultiRoute as the route origin.
-                this.desktop.CombineLists(StringTable.GetString(931814172), listName, StringTable.GetString(931813522), 2);
+                this.desktop.CombineLists(StringTable.GetString(931814172), listName, StringTable.GetString(931813522), (int)SetCombination.Add);
                 int listRouteID = MapUtilities.FindListIndex(this.desktop, StringTable.GetString(931814172),
                   addressID, xActive);
                 string routeResults = null;
@@ -814,7 +814,7 @@ namespace Talbenor.RoutesToSchool
                 // removed in the finally block, and the previous current overlay is restored.
                 this.desktop.CreateInternalOverlay(StringTable.GetString(931814253), (short)xGenNetworkID);
                 this.desktop.SetInt(4, 0, StringTable.GetString(931814715), xGenNetworkID);
-                this.desktop.CombineLists(StringTable.GetString(931814261), StringTable.GetString(931814172), StringTable.GetString(931814172), 2);
+                this.desktop.CombineLists(StringTable.GetString(931814261), StringTable.GetString(931814172), StringTable.GetString(931814172), (int)SetCombination.Add);
                 try
                 {
                     routeResults = this.desktop.MultiRoute(StringTable.GetString(931814172), listRouteID,

@@ -724,7 +724,7 @@ namespace Talbenor.RoutesToSchool
                         int routeOverlay = this.desktop.GetInt(4, 0, StringTable.GetString(931814698));
                         this.desktop.CreateInternalOverlay(StringTable.GetString(931814253), (short)routeOverlay);
                         this.desktop.SetInt(4, 0, StringTable.GetString(931814715), routeOverlay);
-                        this.desktop.CombineLists(StringTable.GetString(931814261), StringTable.GetString(931814172), StringTable.GetString(931814172), 2);
+                        this.desktop.CombineLists(StringTable.GetString(931814261), StringTable.GetString(931814172), StringTable.GetString(931814172), (int)Talbenor.SIS.GisLink.Library.SetCombination.Add);
                         string routeResult = null;
                         this.spatialFilter = string.Empty;
                         if(this.filterComboBox.SelectedIndex > 0)
