@@ -772,8 +772,8 @@ namespace Talbenor.RoutesToSchool
 
             // The new item's ID and dataset are captured before AddToList so that FindListIndex
             // can locate this location inside the combined list afterwards.
-            int addressID = this.desktop.GetInt(0, 0, StringTable.GetString(931813535));
-            int xActive = this.desktop.GetDataset();
+            int originId = this.desktop.GetInt(0, 0, StringTable.GetString(931813535));
+            int dataset = this.desktop.GetDataset();
             this.desktop.AddToList(StringTable.GetString(931813522));
 
             if (rdoOneWay.Checked)
@@ -805,15 +805,15 @@ namespace Talbenor.RoutesToSchool
                 // the location's position in it and is passed to MultiRoute as the route origin.
                 this.desktop.CombineLists(StringTable.GetString(931814172), listName, StringTable.GetString(931813522), (int)SetCombination.Add);
                 int listRouteID = MapUtilities.FindListIndex(this.desktop, StringTable.GetString(931814172),
-                  addressID, xActive);
+                  originId, dataset);
                 string routeResults = null;
 
-                int xCurrent = this.desktop.GetInt(4, 0, StringTable.GetString(931814715));
-                int xGenNetworkID = this.desktop.GetInt(4, 0, StringTable.GetString(931814698));
+                int previousOverlay = this.desktop.GetInt(4, 0, StringTable.GetString(931814715));
+                int routeOverlay = this.desktop.GetInt(4, 0, StringTable.GetString(931814698));
                 // A temporary overlay is created and made current for the routing run. It is
                 // removed in the finally block, and the previous current overlay is restored.
-                this.desktop.CreateInternalOverlay(StringTable.GetString(931814253), (short)xGenNetworkID);
-                this.desktop.SetInt(4, 0, StringTable.GetString(931814715), xGenNetworkID);
+                this.desktop.CreateInternalOverlay(StringTable.GetString(931814253), (short)routeOverlay);
+                this.desktop.SetInt(4, 0, StringTable.GetString(931814715), routeOverlay);
                 this.desktop.CombineLists(StringTable.GetString(931814261), StringTable.GetString(931814172), StringTable.GetString(931814172), (int)SetCombination.Add);
                 try
                 {
@@ -829,13 +829,13 @@ namespace Talbenor.RoutesToSchool
                         Regex linestring = new Regex(StringTable.GetString(931814335));
                         foreach (Match match in linestring.Matches(routeResults))
                         {
-                            int tmpID = Convert.ToInt32(match.Groups[StringTable.GetString(931814398)].Value);
+                            int index = Convert.ToInt32(match.Groups[StringTable.GetString(931814398)].Value);
                             // The entry for the location itself is skipped, so only address items
                             // receive a cost.
-                            if (tmpID != listRouteID)
+                            if (index != listRouteID)
                             {
                                 string cost = match.Groups[StringTable.GetString(931814391)].Value;
-                                this.desktop.OpenList(StringTable.GetString(931814261), tmpID);
+                                this.desktop.OpenList(StringTable.GetString(931814261), index);
                                 // The cost text is parsed with the current culture, so it must use
                                 // the same decimal separator that MultiRoute writes.
                                 this.desktop.SetFlt(0, 0, String.Format(StringTable.GetString(931813589), fieldID), Double.Parse(cost));
@@ -854,12 +854,12 @@ namespace Talbenor.RoutesToSchool
                     this.desktop.EmptyList(StringTable.GetString(931814172));
                     this.desktop.EmptyList(StringTable.GetString(931813522));
                     this.desktop.EmptyList(StringTable.GetString(931814261));
-                    this.desktop.RemoveOverlay(xGenNetworkID);
+                    this.desktop.RemoveOverlay(routeOverlay);
                     // The previous current overlay is restored only if one was recorded; a
                     // negative value means there was none.
-                    if (xCurrent >= 0)
+                    if (previousOverlay >= 0)
                     {
-                        this.desktop.SetInt(4, 0, StringTable.GetString(931814715), xCurrent);
+                        this.desktop.SetInt(4, 0, StringTable.GetString(931814715), previousOverlay);
                     }
                 }
             }
@@ -1051,59 +1051,59 @@ namespace Talbenor.RoutesToSchool
 
         /// <summary>
         /// The overlay name depends on the routing mode and on the school and location text from
-        /// SchoolName.
+        /// GetDestinationDescription.
         /// </summary>
         private string GetOverlayName()
         {
-            string criteria = null;
+            string result = null;
             ClassSchool school = (ClassSchool)this.cboSchools.Items[this.cboSchools.SelectedIndex];
             ClassLocation location = (ClassLocation)this.cboLocations.Items[this.cboLocations.SelectedIndex];
 
-            StringBuilder sqlString = new StringBuilder();
-            string sqlStringTable = this.SchoolName();
+            StringBuilder stringBuilder = new StringBuilder();
+            string destination = this.GetDestinationDescription();
 
             if (rdoRoundTrip.Checked)
             {
-                sqlString.AppendFormat(StringTable.GetString(931808412),
-                  sqlStringTable
+                stringBuilder.AppendFormat(StringTable.GetString(931808412),
+                  destination
                 );
             }
             else
             {
-                sqlString.AppendFormat(StringTable.GetString(931808488),
-                 sqlStringTable
+                stringBuilder.AppendFormat(StringTable.GetString(931808488),
+                 destination
                 );
             }
 
-            if (sqlString.Length > 0)
+            if (stringBuilder.Length > 0)
             {
-                criteria = sqlString.ToString();
+                result = stringBuilder.ToString();
             }
-            return criteria;
+            return result;
         }
 
-        private string SchoolName()
+        private string GetDestinationDescription()
         {
-            StringBuilder sqlString = new StringBuilder();
+            StringBuilder stringBuilder = new StringBuilder();
             ClassSchool school = (ClassSchool)this.cboSchools.Items[this.cboSchools.SelectedIndex];
             if (school.SchoolReference == StringTable.GetString(931812383))
             {
                 // For this special school reference, the first two characters of the name are
                 // dropped. A 12-character name gives the 10 characters from index 2 on.
-                sqlString.Append(school.SchoolName, 2, school.SchoolName.Length - 2);
+                stringBuilder.Append(school.SchoolName, 2, school.SchoolName.Length - 2);
             }
             else
             {
-                sqlString.Append(school.SchoolName);
+                stringBuilder.Append(school.SchoolName);
                 ClassLocation location = (ClassLocation)this.cboLocations.Items[this.cboLocations.SelectedIndex];
                 // A single location's name is appended. The all-locations choice leaves just the
                 // school name.
                 if (location.LocationReference != StringTable.GetString(931811975))
                 {
-                    sqlString.AppendFormat(StringTable.GetString(931808463), location.LocationName);
+                    stringBuilder.AppendFormat(StringTable.GetString(931808463), location.LocationName);
                 }
             }
-            return sqlString.ToString();
+            return stringBuilder.ToString();
         }
 
         /// <summary>
