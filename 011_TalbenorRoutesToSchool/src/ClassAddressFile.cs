@@ -181,8 +181,8 @@ namespace Talbenor.RoutesToSchool
         }
 
         /// <summary>
-        /// Converts a 1-based column number to letters, e.g. 28 gives num 1 and num1 2, so "AB"; 26
-        /// gives num 0, num1 26, so "Z". Out-of-range numbers give an empty string.
+        /// Converts a 1-based column number to letters, e.g. 28 gives first 1 and second 2, so "AB";
+        /// 26 gives first 0, second 26, so "Z". Out-of-range numbers give an empty string.
         /// </summary>
         public string ExcelColRef(int colno)
         {
@@ -195,16 +195,16 @@ namespace Talbenor.RoutesToSchool
             {
                 // Subtracting 1 before dividing keeps multiples of 26 on the single letter, so 52
                 // is "AZ" and not "B" followed by a character past Z.
-                int num = Convert.ToInt32((colno-1)/26);
-                int num1 = colno - (num * 26);
-                string str1 = string.Empty;
-                if (num > 0)
+                int first = Convert.ToInt32((colno-1)/26);
+                int second = colno - (first * 26);
+                string firstLetter = string.Empty;
+                if (first > 0)
                 {
                     // Adding 64 maps 1 to 'A' in ASCII.
-                    str1 = Convert.ToString((char)(num + 64));
+                    firstLetter = Convert.ToString((char)(first + 64));
                 }
-                string str2 = Convert.ToString((char)(num1 + 64));
-                return str1 + str2;
+                string secondLetter = Convert.ToString((char)(second + 64));
+                return firstLetter + secondLetter;
             }
         }
 
