@@ -566,7 +566,7 @@ namespace riskModeller
         /// <summary>
         /// Saves the band values of the theme grid as the percentile preferences for this number of bands.
         /// </summary>
-        private void SavePercentilesToOptionsDb()
+        private void SavePercentilesToProfile()
         {
 
             StringBuilder savedBandValues = new StringBuilder();
@@ -614,7 +614,7 @@ namespace riskModeller
                         SpatialOverlay.AddSchemaColumn(this._columnNameStub + "_lessThanThis&");
                     }
 
-                    SavePercentilesToOptionsDb();
+                    SavePercentilesToProfile();
                 }
 
                 this.outputJsonSummary();
