@@ -6,28 +6,23 @@ namespace Talbenor.Routing {
         public Common() {
         }
         public static string GetExeFolder() {
-            string ExeFolder = GetFolderFromFileName(Assembly.GetExecutingAssembly().Location);
-            return ExeFolder;
+            return GetFolderFromFileName(Assembly.GetExecutingAssembly().Location);
         }
         public static string GetFolderFromFileName(string Filename) {
             int position = Filename.LastIndexOfAny(new[] { '\\', '/' });
-            string theOutput = Filename.Substring(0, position);
-            return theOutput;
+            return Filename.Substring(0, position);
         }
         public static string GetFileExtensionFromFullPath(string FileName) {
             Match m = Regex.Match(FileName, @"(.*)[\\/](.*)\.(?<Extension>.*)", RegexOptions.IgnoreCase);
-            string File_Extension = m.Groups["Extension"].ToString();
-            return File_Extension;
+            return m.Groups["Extension"].ToString();
         }
         public static string GetFileNameFirstPartFromFullPath(string FileName) {
             Match group1_result_match = Regex.Match(FileName, @"(.*)[\\/](?<Group1>.*)\.(.*)", RegexOptions.IgnoreCase);
-            string group1_result = group1_result_match.Groups["Group1"].ToString();
-            return group1_result;
+            return group1_result_match.Groups["Group1"].ToString();
         }
         public static string GetLastFolderFromPath(string Path) {
             int position = Path.LastIndexOfAny(new[] { '\\', '/' });
-            string theOutput = Path.Substring(position+1);
-            return theOutput;
+            return Path.Substring(position+1);
         }
     }
 }
