@@ -43,7 +43,7 @@ namespace riskModeller
                 // Any failure leaves licenced false, so every button below is disabled.
                 if (desktop != null)
                 {
-                    ((SisProduct)desktop).Dispose();
+                    desktop.Dispose();
                 }
             }
 
