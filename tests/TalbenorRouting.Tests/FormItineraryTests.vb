@@ -3,7 +3,7 @@ Imports SisHost
 Imports Talbenor.Routing
 
 ''' <summary>
-''' RT-7, the Itinerary wizard, run as SIS runs it: the add-in is loaded into the SIS stand-in and
+''' The Itinerary wizard, run as SIS runs it: the add-in is loaded into the SIS stand-in and
 ''' its Itinerary button shows the wizard beside the map; each test walks the wizard's pages. The
 ''' hidden strings read back as their ids: the map-click trigger is "480904744", the route overlay's
 ''' themes are NOL objects of class "480905219", and the stops grid's columns are named by id.

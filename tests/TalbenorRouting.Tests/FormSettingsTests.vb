@@ -3,7 +3,7 @@ Imports SisHost
 Imports Talbenor.Routing
 
 ''' <summary>
-''' RT-2, the routing unit settings pages, run as SIS runs them: the add-in is loaded into the SIS
+''' The routing unit settings pages, run as SIS runs them: the add-in is loaded into the SIS
 ''' stand-in and its Settings button opens FormSettings modally; each test works the form from the
 ''' message loop, then closes it. The hidden strings read back as their ids, so the profile keys
 ''' and messages that the form hides are checked by id.
