@@ -5,14 +5,14 @@ Imports SisHost
 Imports Talbenor.BookPlotter
 
 ''' <summary>
-''' BP-1, the book plot wizard, behind its product-licence check (which the stand-in refuses, see
+''' The book plot wizard, behind its product-licence check (which the stand-in refuses, see
 ''' LoaderTests): the form is made with a desktop as Book Plot makes it after that check, and each
 ''' page is filled in and passed with the wizard's own Next button.
 ''' </summary>
 Public Class BookPlotTests
 
     <Fact>
-    Public Sub BP1_PagePerSelectedItemExportsOnePdfEachAndMergesThem()
+    Public Sub PagePerSelectedItemExportsOnePdfEachAndMergesThem()
         Dim host As Host = Start(Map("{'overlays':[{'name':'Parcels','items':[" &
             "{'type':'point','points':[[100,200]]},{'type':'point','points':[[500,200]]}]}]}"))
         host.Document.Selection.AddRange(host.Document.Overlays(0).Items)

@@ -2,7 +2,7 @@ Imports SisHost
 Imports Talbenor.BookPlotter
 
 ''' <summary>
-''' BP-6 (save grid, from the context menu) and BP-7 (recall grid). Both open a file dialog whose
+''' Save grid (from the context menu) and recall grid. Both open a file dialog whose
 ''' filter is a hidden string; with the placeholder (the id as text) that filter is not a valid
 ''' filter, so both jobs end there, before a file is written or read.
 ''' </summary>
@@ -13,7 +13,7 @@ Public Class GridFileTests
     End Function
 
     <Fact>
-    Public Sub BP6_SaveGridScansEachCellOfTheSelectedGridThenAsksForTheFile()
+    Public Sub SaveGridScansEachCellOfTheSelectedGridThenAsksForTheFile()
         Dim host As Host = Start(Map("{'overlays':[{'name':'Grid','items':[" & Cell(1, 1, "A1") & "," & Cell(1, 2, "A2") & "," & Cell(2, 2, "B2") & "]}]}"))
         host.Document.Selection.Add(host.Document.Overlays(0).Items(0))
         ' SIS evaluates the property filters; the stand-in does not, so the test plays the cell filter
@@ -37,7 +37,7 @@ Public Class GridFileTests
     End Sub
 
     <Fact>
-    Public Sub BP7_RecallGridAsksForTheFileBeforeMakingAnOverlay()
+    Public Sub RecallGridAsksForTheFileBeforeMakingAnOverlay()
         Dim host As Host = Start(Map("{'overlays':[{'name':'Streets','items':[]}]}"))
 
         Assert.Throws(Of ArgumentException)(Sub() host.Click(Id(-268128931)))

@@ -1,11 +1,11 @@
 Imports SisHost
 Imports Talbenor.BookPlotter
 
-''' <summary>BP-4 (overlap styles) and BP-5 (user grid): the dialogs the ribbon opens, filled in and confirmed.</summary>
+''' <summary>Overlap styles and user grid: the dialogs the ribbon opens, filled in and confirmed.</summary>
 Public Class GridTests
 
     <Fact>
-    Public Sub BP5_UserGridMakesOneNumberedRectanglePerCellOnANewOverlay()
+    Public Sub UserGridMakesOneNumberedRectanglePerCellOnANewOverlay()
         Dim host As Host = Start(Map("{'overlays':[{'name':'Streets','items':[]}]}"))
         Using boxes As New MessageBoxes(),
               dialog As New WhenShown(Of FormUserGrid)(
@@ -36,7 +36,7 @@ Public Class GridTests
     End Sub
 
     <Fact>
-    Public Sub BP4_OverlapStylesSavesTheStyleFoldersToTheProfile()
+    Public Sub OverlapStylesSavesTheStyleFoldersToTheProfile()
         Dim host As Host = Start()
         host.Document.Profile("PixieStyles") = "Old pens"
         host.Document.Profile("PixieFillStyles") = "Old brushes"

@@ -2,11 +2,11 @@ Imports SisHost
 Imports Talbenor.BookPlotter
 Imports Talbenor.SIS.GisLink.Library
 
-''' <summary>BP-0 (load), BP-3 (key map square) and BP-1's licence refusal, through the loader as SIS starts it.</summary>
+''' <summary>Load, the key map square and Book Plot's licence refusal, through the loader as SIS starts it.</summary>
 Public Class LoaderTests
 
     <Fact>
-    Public Sub BP0_LoadBuildsTheRibbonTheContextMenuAndTheGridFilter()
+    Public Sub LoadBuildsTheRibbonTheContextMenuAndTheGridFilter()
         Dim host As Host = Start()
 
         Dim buttons = host.Controls.Where(Function(c) c.Kind = 1).Select(Function(c) c.Text).ToList()
@@ -23,7 +23,7 @@ Public Class LoaderTests
     End Sub
 
     <Fact>
-    Public Sub BP1_BookPlotIsRefusedWithoutTheProductLicence()
+    Public Sub BookPlotIsRefusedWithoutTheProductLicence()
         Dim host As Host = Start()
         Dim shown As New List(Of Object())
         host.Answers("GisShowUI$") = Function(a)
@@ -39,7 +39,7 @@ Public Class LoaderTests
     End Sub
 
     <Fact>
-    Public Sub BP3_KeyMapPlacesTheIndexSquareAndItsTriggerDeselectsOnce()
+    Public Sub KeyMapPlacesTheIndexSquareAndItsTriggerDeselectsOnce()
         Dim host As Host = Start(Map("{'overlays':[{'name':'Template','items':[]}]}"))
 
         Click(host, Id(-268128268))

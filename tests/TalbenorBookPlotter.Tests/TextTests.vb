@@ -1,11 +1,11 @@
 Imports SisHost
 Imports Talbenor.BookPlotter
 
-''' <summary>BP-2: the Add Text window places a page number marker and labels the item SIS selects next.</summary>
+''' <summary>The Add Text window places a page number marker and labels the item SIS selects next.</summary>
 Public Class TextTests
 
     <Fact>
-    Public Sub BP2_PageNumberMarkerIsPlacedThenWrittenIntoTheSelectedItem()
+    Public Sub PageNumberMarkerIsPlacedThenWrittenIntoTheSelectedItem()
         Dim host As Host = Start(Map("{'overlays':[{'name':'Template','items':[]}]}"))
         Click(host, Id(-268128509))
         Dim form As FormTextAndPageNumbers = OpenForm(Of FormTextAndPageNumbers)()
