@@ -62,7 +62,7 @@ public class GisLinkLibraryTests
         return (host, program);
     }
 
-    [Fact] // GL-1
+    [Fact]
     public void FinalConstructRegistersControlsMenuAndTriggersAndTheirDelegatesReachTheAddIn()
     {
         var (host, program) = Start();
@@ -93,7 +93,7 @@ public class GisLinkLibraryTests
         Assert.Equal("9 CANCEL", host.Calls.Last().Kind + " " + host.Calls.Last().Subject);
     }
 
-    [Fact] // GL-2
+    [Fact]
     public void DesktopCommandsReachTheHostAsExecuteOrRequestWithTheMarkersReplyType()
     {
         var host = new Recorder { OnRequest = (name, args) => name == "GisGetStr$" ? "Roads" : name == "GisGetInt&" ? (object)3 : 2.5 };
@@ -133,7 +133,7 @@ public class GisLinkLibraryTests
         Assert.Equal(2, host.Calls.Last().Kind);
     }
 
-    [Fact] // GL-3
+    [Fact]
     public void GetPosExSkipsOtherArgumentsReadsThePickedPositionAndEndsOnCancel()
     {
         var host = new Recorder { OnRequest = (name, args) => name == "GisGetStr$" && (string)args[2] == "_ArgPos$" ? "10.5,20,1" : null };
@@ -160,7 +160,7 @@ public class GisLinkLibraryTests
         Assert.Equal(0, desktop.SplitPos(out x1, out y1, out z1, null));
     }
 
-    [Fact] // GL-4
+    [Fact]
     public void AHostErrorReachesTheAddInAsGisLinkExceptionWithItsCode()
     {
         var host = new Recorder { OnRequest = (name, args) => throw new GisLinkException(Errors.SIS_ERROR_LIST_NOT_FOUND, "No list " + args[0]) };
