@@ -24,91 +24,91 @@ Public Class BookPlotter
         ribg.Icon = Resources2.GetIcon1()
 
 
-        Dim rTrig As New SisRibbonButton(ResourceStrings.GetString(-268128417), AddressOf Trig)
-        rTrig.LargeImage = True
-        rTrig.AlwaysLargeImage = True
-        rTrig.Description = ResourceStrings.GetString(-268128401)
-        rTrig.Help = ResourceStrings.GetString(-268128417)
-        rTrig.Icon = Resources2.GetIcon1()
+        Dim bookPlotButton As New SisRibbonButton(ResourceStrings.GetString(-268128417), AddressOf OnBookPlotClick)
+        bookPlotButton.LargeImage = True
+        bookPlotButton.AlwaysLargeImage = True
+        bookPlotButton.Description = ResourceStrings.GetString(-268128401)
+        bookPlotButton.Help = ResourceStrings.GetString(-268128417)
+        bookPlotButton.Icon = Resources2.GetIcon1()
 
-        ribg.Controls.Add(rTrig)
+        ribg.Controls.Add(bookPlotButton)
 
-        Dim r_help As New SisRibbonButton(ResourceStrings.GetString(-268128509), AddressOf TG)
-        r_help.LargeImage = True
-        r_help.AlwaysLargeImage = True
-        r_help.Description = ResourceStrings.GetString(-268128494)
-        r_help.Help = ResourceStrings.GetString(-268128509)
-        r_help.Icon = Resources2.GetIcon5()
+        Dim addTextButton As New SisRibbonButton(ResourceStrings.GetString(-268128509), AddressOf OnAddTextClick)
+        addTextButton.LargeImage = True
+        addTextButton.AlwaysLargeImage = True
+        addTextButton.Description = ResourceStrings.GetString(-268128494)
+        addTextButton.Help = ResourceStrings.GetString(-268128509)
+        addTextButton.Icon = Resources2.GetIcon5()
 
-        ribg.Controls.Add(r_help)
+        ribg.Controls.Add(addTextButton)
 
-        Dim r_plotText As New SisRibbonButton(ResourceStrings.GetString(-268128268), AddressOf PageParameters)
-        r_plotText.LargeImage = False
-        r_plotText.Description = ResourceStrings.GetString(-268128382)
-        r_plotText.Help = ResourceStrings.GetString(-268128268)
-        r_plotText.Icon = Resources2.GetIcon6()
+        Dim keyMapButton As New SisRibbonButton(ResourceStrings.GetString(-268128268), AddressOf OnKeyMapClick)
+        keyMapButton.LargeImage = False
+        keyMapButton.Description = ResourceStrings.GetString(-268128382)
+        keyMapButton.Help = ResourceStrings.GetString(-268128268)
+        keyMapButton.Icon = Resources2.GetIcon6()
 
-        ribg.Controls.Add(r_plotText)
+        ribg.Controls.Add(keyMapButton)
 
 
 
-        Dim r_params As New SisRibbonButton(ResourceStrings.GetString(-268128642), AddressOf ShowOverlapStyles)
-        r_params.LargeImage = False
-        r_params.Description = ResourceStrings.GetString(-268128766)
-        r_params.Help = ResourceStrings.GetString(-268128642)
-        r_params.Icon = Resources2.GetIcon7()
+        Dim overlapStyleButton As New SisRibbonButton(ResourceStrings.GetString(-268128642), AddressOf ShowOverlapStyles)
+        overlapStyleButton.LargeImage = False
+        overlapStyleButton.Description = ResourceStrings.GetString(-268128766)
+        overlapStyleButton.Help = ResourceStrings.GetString(-268128642)
+        overlapStyleButton.Icon = Resources2.GetIcon7()
 
-        ribg.Controls.Add(r_params)
+        ribg.Controls.Add(overlapStyleButton)
 
-        Dim r_tg As New SisRibbonButton(ResourceStrings.GetString(-268128713), AddressOf PlotText)
-        r_tg.LargeImage = False
-        rTrig.AlwaysLargeImage = False
-        r_tg.Description = ResourceStrings.GetString(-268128574)
-        r_tg.Help = ResourceStrings.GetString(-268128713)
-        r_tg.Icon = Resources2.GetIcon2()
+        Dim gridButton As New SisRibbonButton(ResourceStrings.GetString(-268128713), AddressOf OnGridClick)
+        gridButton.LargeImage = False
+        bookPlotButton.AlwaysLargeImage = False
+        gridButton.Description = ResourceStrings.GetString(-268128574)
+        gridButton.Help = ResourceStrings.GetString(-268128713)
+        gridButton.Icon = Resources2.GetIcon2()
 
-        Dim r_tg2 As New SisRibbonButton(ResourceStrings.GetString(-268128713), AddressOf PlotText)
-        r_tg2.LargeImage = False
-        r_tg2.AlwaysLargeImage = False
-        r_tg2.Description = ResourceStrings.GetString(-268128574)
-        r_tg2.Help = ResourceStrings.GetString(-268128713)
-        r_tg2.Icon = Resources2.GetIcon2()
+        Dim gridSubButton As New SisRibbonButton(ResourceStrings.GetString(-268128713), AddressOf OnGridClick)
+        gridSubButton.LargeImage = False
+        gridSubButton.AlwaysLargeImage = False
+        gridSubButton.Description = ResourceStrings.GetString(-268128574)
+        gridSubButton.Help = ResourceStrings.GetString(-268128713)
+        gridSubButton.Icon = Resources2.GetIcon2()
 
         ' The first sub-item repeats the parent's caption and handler, so the parent action is
         ' also in its drop-down list.
-        r_tg.SubItems.Add(r_tg2)
+        gridButton.SubItems.Add(gridSubButton)
 
-        Dim r_tg3 As New SisRibbonButton(ResourceStrings.GetString(-268128537), AddressOf PageRef)
-        r_tg3.LargeImage = False
-        r_tg3.Description = ResourceStrings.GetString(-268128526)
-        r_tg3.Help = ResourceStrings.GetString(-268128947)
-        r_tg3.Icon = Resources2.GetIcon4()
+        Dim saveGridButton As New SisRibbonButton(ResourceStrings.GetString(-268128537), AddressOf OnSaveGridClick)
+        saveGridButton.LargeImage = False
+        saveGridButton.Description = ResourceStrings.GetString(-268128526)
+        saveGridButton.Help = ResourceStrings.GetString(-268128947)
+        saveGridButton.Icon = Resources2.GetIcon4()
 
-        r_tg.SubItems.Add(r_tg3)
+        gridButton.SubItems.Add(saveGridButton)
 
-        Dim r_tg4 As New SisRibbonButton(ResourceStrings.GetString(-268128931), AddressOf PolygonOverlays)
-        r_tg4.LargeImage = False
-        r_tg4.Description = ResourceStrings.GetString(-268128918)
-        r_tg4.Help = ResourceStrings.GetString(-268128984)
-        r_tg4.Icon = Resources2.GetIcon3()
+        Dim recallGridButton As New SisRibbonButton(ResourceStrings.GetString(-268128931), AddressOf OnRecallGridClick)
+        recallGridButton.LargeImage = False
+        recallGridButton.Description = ResourceStrings.GetString(-268128918)
+        recallGridButton.Help = ResourceStrings.GetString(-268128984)
+        recallGridButton.Icon = Resources2.GetIcon3()
 
-        r_tg.SubItems.Add(r_tg4)
+        gridButton.SubItems.Add(recallGridButton)
 
-        ribg.Controls.Add(r_tg)
+        ribg.Controls.Add(gridButton)
 
         ' Shown only when exactly one item is selected, and only for items passing the filter
         ' named below.
-        Dim m_PageRef As New SisMenuItem(ResourceStrings.GetString(-268128966), AddressOf PageRef)
-        m_PageRef.Help = ResourceStrings.GetString(-268128966)
-        m_PageRef.MinStatus = 3
-        m_PageRef.MinSelection = 1
-        m_PageRef.MaxSelection = 1
-        m_PageRef.Filter = ResourceStrings.GetString(-268128817)
-        m_PageRef.Locus = String.Empty
-        m_PageRef.Class = ResourceStrings.GetString(-268128793)
-        m_PageRef.Image = Resources2.GetBitmap()
+        Dim saveGridMenuItem As New SisMenuItem(ResourceStrings.GetString(-268128966), AddressOf OnSaveGridClick)
+        saveGridMenuItem.Help = ResourceStrings.GetString(-268128966)
+        saveGridMenuItem.MinStatus = 3
+        saveGridMenuItem.MinSelection = 1
+        saveGridMenuItem.MaxSelection = 1
+        saveGridMenuItem.Filter = ResourceStrings.GetString(-268128817)
+        saveGridMenuItem.Locus = String.Empty
+        saveGridMenuItem.Class = ResourceStrings.GetString(-268128793)
+        saveGridMenuItem.Image = Resources2.GetBitmap()
 
-        SISAppnp.ContextMenu.MenuItems.Add(m_PageRef)
+        SISAppnp.ContextMenu.MenuItems.Add(saveGridMenuItem)
 
 
         ' Must come before setCustomParams, which clears and fills the lists on gvars.
@@ -146,7 +146,7 @@ Public Class BookPlotter
     End Sub
 
 
-    Private Sub Trig(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+    Private Sub OnBookPlotClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         ' Each early exit disposes the desktop, as the path after the dialog does.
         If e.Desktop.GetStr(4, 0, ResourceStrings.GetString(-268129277)) <> ResourceStrings.GetString(-268129263) Then
             e.Desktop.ShowUI(ResourceStrings.GetString(-268129243), ResourceStrings.GetString(-268129225))
@@ -168,7 +168,7 @@ Public Class BookPlotter
     Private Sub help(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         MsgBox(ResourceStrings.GetString(-268129429))
     End Sub
-    Private Sub PlotText(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+    Private Sub OnGridClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         If IsNothing(e.Desktop) Then
             MsgBox(ResourceStrings.GetString(-268129527), MsgBoxStyle.Information, gvars.appTitle)
             Exit Sub
@@ -179,15 +179,15 @@ Public Class BookPlotter
         bp_SISAppnp.StartPosition = FormStartPosition.CenterScreen
         bp_SISAppnp.ShowDialog()
     End Sub
-    Private Sub PageParameters(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+    Private Sub OnKeyMapClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         If IsNothing(e.Desktop) Then
             MsgBox(ResourceStrings.GetString(-268129332), MsgBoxStyle.Information, gvars.appTitle)
             Exit Sub
         End If
 
-        ' The trigger is added before the item is created, and GLPageParameterTg removes itself on
+        ' The trigger is added before the item is created, and OnKeyMapTrigger removes itself on
         ' its first run, so it fires once per click.
-        SISAppnp.AddTrigger(ResourceStrings.GetString(-268129282), AddressOf GLPageParameterTg)
+        SISAppnp.AddTrigger(ResourceStrings.GetString(-268129282), AddressOf OnKeyMapTrigger)
 
         Dim sis As Talbenor.SIS.GisLink.Library.Desktop = e.Desktop
         DesktopCalls.CreateGroup(sis, String.Empty)
@@ -200,15 +200,15 @@ Public Class BookPlotter
         sis.Dispose()
     End Sub
 
-    Private Sub GLPageParameterTg(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+    Private Sub OnKeyMapTrigger(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         Dim Sis As Talbenor.SIS.GisLink.Library.Desktop = SISAppnp.TakeoverDesktop()
         DesktopCalls.DeselectAll(Sis)
         Sis.Dispose()
 
         ' Removal must match the handler passed to AddTrigger.
-        SISAppnp.RemoveTrigger(ResourceStrings.GetString(-268129282), AddressOf GLPageParameterTg)
+        SISAppnp.RemoveTrigger(ResourceStrings.GetString(-268129282), AddressOf OnKeyMapTrigger)
     End Sub
-    Private Sub TG(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+    Private Sub OnAddTextClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         If IsNothing(e.Desktop) Then
             MsgBox(ResourceStrings.GetString(-268129332), MsgBoxStyle.Information, gvars.appTitle)
             Exit Sub
@@ -230,7 +230,7 @@ Public Class BookPlotter
         bp_SIS.ShowDialog()
     End Sub
 
-    Private Sub PageRef(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+    Private Sub OnSaveGridClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         If IsNothing(e.Desktop) Then
             DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268129527), MessageBoxButtons.OK, MessageBoxIcon.Asterisk, gvars.appTitle)
             Exit Sub
@@ -432,7 +432,7 @@ Public Class BookPlotter
 
     End Sub
 
-    Private Sub PolygonOverlays(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
+    Private Sub OnRecallGridClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         If IsNothing(e.Desktop) Then
             MsgBox(ResourceStrings.GetString(-268129527), MsgBoxStyle.Information, gvars.appTitle)
             Exit Sub
