@@ -23,7 +23,7 @@ Public Class Loader
             rbGroup.Text = "SIS|GL|Tools"
 
             Dim TB_AutoOutlineButton As New SisRibbonButton("SIS|GL|AutoOutline",
-                                                           New SisClickHandler(AddressOf TOOL_RenameAndFiles))
+                                                           New SisClickHandler(AddressOf TOOL_AutoOutlineWithoutSchema))
 
             TB_AutoOutlineButton.Help = "SIS|GL|AutoOutline"
             TB_AutoOutlineButton.Description = "SIS|GL|HT_TXT_AutoOutline"
@@ -37,7 +37,7 @@ Public Class Loader
 
             ' Shares its handler with the ribbon button above, so both run the outline without the
             ' schema dialog.
-            Dim outlinemenu As New SisMenuItem("SIS|GL|AutoOutline", New SisClickHandler(AddressOf TOOL_RenameAndFiles))
+            Dim outlinemenu As New SisMenuItem("SIS|GL|AutoOutline", New SisClickHandler(AddressOf TOOL_AutoOutlineWithoutSchema))
             outlinemenu.MinSelection = 1
             APP.ContextMenu.MenuItems.Add(outlinemenu)
 
@@ -86,7 +86,7 @@ Public Class Loader
             TB_PlotSubAreas.Class = "SIS|GL|ACCComAttrib"
             OutlineGroup.Controls.Add(TB_PlotSubAreas)
 
-            Dim Tb_LabelSubArea As New SisRibbonButton("SIS|GL|LabelSubArea", New SisClickHandler(AddressOf Tool_LabelSubArea))
+            Dim Tb_LabelSubArea As New SisRibbonButton("SIS|GL|LabelSubArea", New SisClickHandler(AddressOf TOOL_DisperseAllPoints))
             Tb_LabelSubArea.Help = "SIS|Gl|LabelSubArea"
             Tb_LabelSubArea.Description = "SIS|GL|LabelSubArea_Desc"
             Tb_LabelSubArea.Icon = ResourceHelper.GetIcon05()
@@ -100,7 +100,7 @@ Public Class Loader
 
             Dim DrawingSheet As New SisRibbonControlGroup
 
-            Dim TB_CreateLayout As New SisRibbonButton("SIS|GL|ArrangeSheets", New SisClickHandler(AddressOf TOOL_HT_AnnotateAdvanced))
+            Dim TB_CreateLayout As New SisRibbonButton("SIS|GL|ArrangeSheets", New SisClickHandler(AddressOf TOOL_NeighbourNotification))
             TB_CreateLayout.Help = "SIS|GL|ArrangeSheets"
             TB_CreateLayout.Description = "SIS|GL|HT_ArrangeSheets_Desc"
             TB_CreateLayout.Icon = ResourceHelper.GetIcon08()
@@ -111,7 +111,7 @@ Public Class Loader
             TB_CreateLayout.Class = "SIS|GL|ACCComAttrib"
             DrawingSheet.Controls.Add(TB_CreateLayout)
 
-            Dim TB_Annotate As New SisRibbonButton("SIS|GL|HT_AutoAnalyse", New SisClickHandler(AddressOf TOOL_HT_LegalAreas))
+            Dim TB_Annotate As New SisRibbonButton("SIS|GL|HT_AutoAnalyse", New SisClickHandler(AddressOf TOOL_PolyCentroid))
             TB_Annotate.Help = "SIS|GL|HT_AutoAnalyse"
             TB_Annotate.Description = "SIS|GL|HT_AutoAnl_Desc1"
             TB_Annotate.Icon = ResourceHelper.GetIcon04()
@@ -121,7 +121,7 @@ Public Class Loader
             TB_Annotate.Class = "SIS|GL|ACCComAttrib"
             DrawingSheet.Controls.Add(TB_Annotate)
 
-            Dim TB_AnnotateAdvanced As New SisRibbonButton("SIS|GL|HT_AutoAnalyse3DVF", New SisClickHandler(AddressOf TOOL_NeighbouringNotices))
+            Dim TB_AnnotateAdvanced As New SisRibbonButton("SIS|GL|HT_AutoAnalyse3DVF", New SisClickHandler(AddressOf TOOL_NewRotatedArea))
             TB_AnnotateAdvanced.Help = "SIS|GL|HT_AutoAnalyse3DVF"
             TB_AnnotateAdvanced.Description = "SIS|GL|HT_AutoAdvAnno_Desc"
             TB_AnnotateAdvanced.Icon = ResourceHelper.GetIcon03()
@@ -131,7 +131,7 @@ Public Class Loader
             TB_AnnotateAdvanced.Class = "SIS|GL|ACCComAttrib"
             DrawingSheet.Controls.Add(TB_AnnotateAdvanced)
 
-            Dim TB_LegalAreas As New SisRibbonButton("SIS|GL|HT_LegalAreas", New SisClickHandler(AddressOf TOOL_PlotSubAreas))
+            Dim TB_LegalAreas As New SisRibbonButton("SIS|GL|HT_LegalAreas", New SisClickHandler(AddressOf TOOL_DisperseSelectedPoints))
             TB_LegalAreas.Help = "SIS|GL|HT_LegalAreas"
             TB_LegalAreas.Description = "SIS|GL|HT_LegalAreas_Desc"
             TB_LegalAreas.Icon = ResourceHelper.GetIcon06()
@@ -253,7 +253,7 @@ Public Class Loader
         End Try
     End Sub
 
-    Private Sub TOOL_RenameAndFiles(ByVal sender As Object, ByVal e As SisClickArgs)
+    Private Sub TOOL_AutoOutlineWithoutSchema(ByVal sender As Object, ByVal e As SisClickArgs)
         Try
             SIS = e.Desktop
             Dim AO As New AutoOutline()
@@ -264,7 +264,7 @@ Public Class Loader
         End Try
     End Sub
 
-    Private Sub TOOL_HT_AnnotateAdvanced(ByVal sender As Object, ByVal e As SisClickArgs)
+    Private Sub TOOL_NeighbourNotification(ByVal sender As Object, ByVal e As SisClickArgs)
         ' The dialog runs between the two disposals, so it works with whatever SIS holds while it
         ' is open.
         e.Desktop.Dispose()
@@ -274,7 +274,7 @@ Public Class Loader
         SIS = Nothing
     End Sub
 
-    Private Sub TOOL_HT_LegalAreas(ByVal sender As Object, ByVal e As SisClickArgs)
+    Private Sub TOOL_PolyCentroid(ByVal sender As Object, ByVal e As SisClickArgs)
         e.Desktop.Dispose()
         SIS.DoCommand("SIS|GL|PolyCentroid")
         SIS.Dispose()
@@ -282,7 +282,7 @@ Public Class Loader
     End Sub
 
     ''' <summary> begin process </summary>
-    Private Sub TOOL_NeighbouringNotices(ByVal sender As Object, ByVal e As SisClickArgs)
+    Private Sub TOOL_NewRotatedArea(ByVal sender As Object, ByVal e As SisClickArgs)
         ' Guards against a second run while the two picks or the new-area command are pending;
         ' every exit path clears it, or RemoveCursor does.
         If Not m_doingnewareaworld Then
@@ -359,7 +359,7 @@ Public Class Loader
 
     End Sub
 
-    Private Sub TOOL_PlotSubAreas(ByVal sender As Object, ByVal e As SisClickArgs)
+    Private Sub TOOL_DisperseSelectedPoints(ByVal sender As Object, ByVal e As SisClickArgs)
         ' The form is given the click's desktop, so it is disposed only after the dialog closes.
         Dim frm As New FormDispersePoints(e.Desktop, False)
         frm.StartPosition = FormStartPosition.CenterScreen
@@ -368,8 +368,8 @@ Public Class Loader
         SIS = Nothing
     End Sub
 
-    Private Sub Tool_LabelSubArea(ByVal sender As Object, ByVal e As SisClickArgs)
-        ' Same dialog as TOOL_PlotSubAreas; only the second constructor argument differs.
+    Private Sub TOOL_DisperseAllPoints(ByVal sender As Object, ByVal e As SisClickArgs)
+        ' Same dialog as TOOL_DisperseSelectedPoints; only the second constructor argument differs.
         Dim frm As New FormDispersePoints(e.Desktop, True)
         frm.StartPosition = FormStartPosition.CenterScreen
         frm.ShowDialog()
