@@ -55,7 +55,7 @@ Partial Public Class FormBookPlotter
 
         'if we are doing a grid-relative plot
         '=========================
-        If gvars.extentOption = 2 AndAlso Not gvars.IsMultiGrid() Then
+        If gvars.extentOption = ExtentOption.UserDefinedGrid AndAlso Not gvars.IsMultiGrid() Then
             ' Missing neighbours are still looked up, as centres(0). So centres must have entries
             ' for every index from 0 to matrixHeight * matrixWidth, and the userMatrix found there
             ' replaces the 0.
@@ -74,7 +74,7 @@ Partial Public Class FormBookPlotter
 
         '=========================
 
-        If gvars.extentOption = 2 Then 'ALternate Page Ref
+        If gvars.extentOption = ExtentOption.UserDefinedGrid Then 'ALternate Page Ref
             'left
             lefttext = gvars.altPageRef(left)
 

@@ -43,15 +43,15 @@ Partial Public Class FormBookPlotter
     'Get last extent option
     Dim extentOptionUsed As Integer = CInt(_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127188), CInt(0)))
     Select Case extentOptionUsed
-      Case -1
+      Case ExtentOption.None
         WizardPageSelectData.AllowNext = False
-      Case 0
+      Case ExtentOption.CurrentViewExtent
         RadioButtonPrintAsWMF.Checked = True
-      Case 1
+      Case ExtentOption.SelectedItems
         A2Option.Checked = True
-      Case 2
+      Case ExtentOption.UserDefinedGrid
         A3Option.Checked = True
-      Case 3
+      Case ExtentOption.PagePerItem
         A4Option.Checked = True
       Case Else
         ' An unknown stored option stops loading here. The colour, frame, display extent, title,
@@ -118,16 +118,16 @@ Partial Public Class FormBookPlotter
   Private Sub OnExtentOptionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonPrintAsWMF.CheckedChanged, A2Option.CheckedChanged, A3Option.CheckedChanged, A4Option.CheckedChanged
     ' The blocks run in order, so when more than one box is ticked the later one wins: A4, then
     ' A3, then A2, then Centre. Only -1 means nothing usable is selected.
-    Dim selOption As Integer = -1
+    Dim selOption As Integer = ExtentOption.None
     If RadioButtonPrintAsWMF.Checked = True Then
-      selOption = 0
+      selOption = ExtentOption.CurrentViewExtent
       WizardPageSelectData.NextPage = PreviewPage
     End If
     If A2Option.Checked = True Then
       ' Extent from selection needs a selected item. If the selection has gone, the option is
       ' unticked and disabled, and selOption keeps any value set above.
       If _gisDesktop.GetNumSel() > 0 Then
-        selOption = 1
+        selOption = ExtentOption.SelectedItems
         WizardPageSelectData.NextPage = PreviewPage
       Else
         A2Option.Enabled = False
@@ -135,7 +135,7 @@ Partial Public Class FormBookPlotter
       End If
     End If
     If A3Option.Checked = True Then
-      selOption = 2
+      selOption = ExtentOption.UserDefinedGrid
       WizardPageSelectData.NextPage = PreviewPage
       BrowseButton.Enabled = True
       FrameCheck.Enabled = True
@@ -145,20 +145,20 @@ Partial Public Class FormBookPlotter
       FrameCheck.Enabled = False
     End If
     If A4Option.Checked = True Then
-      selOption = 3
+      selOption = ExtentOption.PagePerItem
       WizardPageSelectData.NextPage = PrintPage
       GroupBoxBackground.Enabled = True
     Else
       GroupBoxBackground.Enabled = False
     End If
-    If selOption = -1 Then
+    If selOption = ExtentOption.None Then
       WizardPageSelectData.AllowNext = False
     Else
       WizardPageSelectData.AllowNext = True
     End If
     ' A3 also needs a grid file. That file is set at load only when the stored path still exists,
     ' and otherwise only by browsing.
-    If selOption = 2 And gvars.gridFile = String.Empty Then WizardPageSelectData.AllowNext = False
+    If selOption = ExtentOption.UserDefinedGrid And gvars.gridFile = String.Empty Then WizardPageSelectData.AllowNext = False
     gvars.extentOption = selOption
     ' This is stored on every change, including -1, which blocks Next on the next load.
     _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127188), selOption.ToString)

@@ -43,7 +43,7 @@ Partial Public Class FormBookPlotter
 
         ' In extent option 2 scale is hidden and not required, so Next depends only on
         ' template and overlap.
-        If BookPlotter.gvars.extentOption = 2 Then
+        If BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid Then
             Me.PaperSizeCombo.Visible = False
             Me.TitleLabel.Visible = True
 
@@ -89,7 +89,7 @@ Partial Public Class FormBookPlotter
 
         ' Option 3 only adds the footer label. It otherwise follows the branch above that
         ' requires a scale.
-        If BookPlotter.gvars.extentOption = 3 Then
+        If BookPlotter.gvars.extentOption = ExtentOption.PagePerItem Then
             FooterLabel.Visible = True
         End If
     End Sub

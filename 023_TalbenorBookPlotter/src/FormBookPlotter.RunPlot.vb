@@ -29,7 +29,7 @@ Partial Public Class FormBookPlotter
 
       ' Pages whose area ScanOverlays rejects are marked to skip here. The main loop still walks
       ' them, so rowIndex counts every centre while pageNumber counts only printed pages.
-      If RadioButtonByRanges().Checked = True And BookPlotter.gvars.extentOption <> 3 Then
+      If RadioButtonByRanges().Checked = True And BookPlotter.gvars.extentOption <> ExtentOption.PagePerItem Then
 
          Dim minX As Double, minY As Double, maxX As Double, maxY As Double
 
@@ -103,7 +103,7 @@ Partial Public Class FormBookPlotter
       _gisDesktop.SwdNew()
       _gisDesktop.SetViewPrj(ResourceStrings.GetString(-268136941))
 
-      If (BookPlotter.gvars.extentOption = 2) And (_hasMatrixSuffix = False) Then
+      If (BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid) And (_hasMatrixSuffix = False) Then
 
          'calculate the print scale from the proportions of the photo and the user grid cell
          Dim photoRatio As Double
@@ -133,7 +133,7 @@ Partial Public Class FormBookPlotter
 
       End If
 
-      If BookPlotter.gvars.extentOption <> 3 Then
+      If BookPlotter.gvars.extentOption <> ExtentOption.PagePerItem Then
 
          _gisDesktop.PlacePrintTemplate(BookPlotter.gvars.printTemplate, 0, CDbl(BookPlotter.gvars.printScale))
 
@@ -149,7 +149,7 @@ Partial Public Class FormBookPlotter
 
          ' In option 3 each page gets its own document. The window is closed and rebuilt, and the
          ' template is placed again for every centre.
-         If BookPlotter.gvars.extentOption = 3 Then
+         If BookPlotter.gvars.extentOption = ExtentOption.PagePerItem Then
             _gisDesktop.SwdClose(0)
             _plotter.Takeover(_gisDesktop)
             If IsDocumentOpen(String.Empty) = False Then _gisDesktop.ShowUI(ResourceStrings.GetString(-268136913), ResourceStrings.GetString(-268136897))
@@ -246,7 +246,7 @@ Partial Public Class FormBookPlotter
 
                Select Case BookPlotter.gvars.extentOption
 
-                  Case 2
+                  Case ExtentOption.UserDefinedGrid
 
 
                      ' A per-centre scale is applied only for matrix-suffixed grids with a
@@ -269,7 +269,7 @@ Partial Public Class FormBookPlotter
 
                      GoTo TIDY_UP
 
-                  Case 3
+                  Case ExtentOption.PagePerItem
 
                      Dim pageScale As Double = CalculateScale(centre.xSize, centre.ySize)
 
@@ -291,7 +291,7 @@ Partial Public Class FormBookPlotter
                      ApplyAttributePairs(centre.ppiAttributes)
                      GoTo TIDY_UP
 
-                  Case 0, 1
+                  Case ExtentOption.CurrentViewExtent, ExtentOption.SelectedItems
 
                      SetSheetNumber(pageNumber, BookPlotter.gvars.numPagesCalculated(), String.Empty)
                      LabelAdjacent(rowIndex, String.Empty)
@@ -319,7 +319,7 @@ TIDY_UP:
 
             ' Shading is skipped in option 3 and when printOverlap equals the given resource
             ' value.
-            If ShowLegendCheck().Checked = True And BookPlotter.gvars.printOverlap <> ResourceStrings.GetString(-268130905) And BookPlotter.gvars.extentOption <> 3 Then
+            If ShowLegendCheck().Checked = True And BookPlotter.gvars.printOverlap <> ResourceStrings.GetString(-268130905) And BookPlotter.gvars.extentOption <> ExtentOption.PagePerItem Then
 
                _gisDesktop.OpenList(ResourceStrings.GetString(-268137458), 0)
 
@@ -376,7 +376,7 @@ TIDY_UP:
 
                   End If
 
-                  If BookPlotter.gvars.extentOption = 2 Then
+                  If BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid Then
 
                      If BookPlotter.gvars.altPageRef(centre.userMatrix) = String.Empty Then
 
@@ -456,7 +456,7 @@ TIDY_UP:
 
          ' Per-page cleanup applies only to option 3 with an orientation chosen and a PPI list
          ' named. These are the pages that added filters or overlays.
-         If BookPlotter.gvars.extentOption = 3 And (PortraitOption().Checked = True Or LandscapeOption().Checked = True) Then
+         If BookPlotter.gvars.extentOption = ExtentOption.PagePerItem And (PortraitOption().Checked = True Or LandscapeOption().Checked = True) Then
 
             If centre.ppiItemListName <> String.Empty Then
 
@@ -593,11 +593,11 @@ TIDY_UP:
 
       Select Case BookPlotter.gvars.extentOption
 
-         Case 0
+         Case ExtentOption.CurrentViewExtent
 
             extent = _gisDesktop.GetDisplayExtent()
 
-         Case 1
+         Case ExtentOption.SelectedItems
 
             ' A temporary list holds the selection just long enough to read its extent, then it is
             ' emptied.
@@ -639,7 +639,7 @@ TIDY_UP:
       BookPlotter.gvars.photoWidth = _gisDesktop.GetFlt(0, 0, ResourceStrings.GetString(-268137863))
       BookPlotter.gvars.photoHeight = _gisDesktop.GetFlt(0, 0, ResourceStrings.GetString(-268137868))
 
-      If (BookPlotter.gvars.extentOption = 2) Then
+      If (BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid) Then
 
          If BookPlotter.gvars.IsMultiGrid() Then
 
@@ -651,7 +651,7 @@ TIDY_UP:
 
          End If
 
-      ElseIf BookPlotter.gvars.extentOption = 3 Then
+      ElseIf BookPlotter.gvars.extentOption = ExtentOption.PagePerItem Then
 
          Dim ppiLabel As String
          _gisDesktop.CreatePropertyFilter(ResourceStrings.GetString(-268137921), ResourceStrings.GetString(-268137748))
