@@ -462,7 +462,7 @@ Partial Public Class FormItinerary
                         Gis.LineTo(_locationPoints(0).locationX, _locationPoints(0).locationY, 0.0)
                     End If
                     Gis.StoreAsLine()
-                    Gis.SetInt(0, 0, ResourceStrings.GetString(480907216), CInt(-1))
+                    Gis.SetInt(0, 0, ResourceStrings.GetString(480907216), -1)
                     LabelLocatorStyle.Text = ResourceStrings.GetString(480907051)
                 Else
                     LabelLocatorStyle.Text = ResourceStrings.GetString(480907023)
