@@ -41,7 +41,7 @@ Partial Public Class FormBookPlotter
       gvars.gridFile = gridFileUsed
     End If
     'Get last extent option
-    Dim extentOptionUsed As Integer = CInt(_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127188), CInt(0)))
+    Dim extentOptionUsed As Integer = CInt(_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127188), 0))
     Select Case extentOptionUsed
       Case ExtentOption.None
         WizardPageSelectData.AllowNext = False
