@@ -1096,9 +1096,7 @@ Public Class FormDispersePoints
 
         Dim xD As Double = x2 - x1
         Dim yD As Double = y2 - y1
-        Dim result As Double = Math.Sqrt(xD * xD + yD * yD)
-
-        Return result
+        Return Math.Sqrt(xD * xD + yD * yD)
 
     End Function
 

@@ -496,13 +496,11 @@ Public Class Loader
     End Function
 
     Private Function PointsDistance(ByVal dX1 As Double, ByVal dY1 As Double, ByVal dX2 As Double, ByVal dY2 As Double) As Double
-        Dim dDistance As Double = Math.Sqrt(Math.Pow((dX2 - dX1), 2) + Math.Pow((dY2 - dY1), 2))
-        Return dDistance
+        Return Math.Sqrt(Math.Pow((dX2 - dX1), 2) + Math.Pow((dY2 - dY1), 2))
     End Function
 
     Private Function NormalizeAngle(ByRef dAngle As Double) As Double
-        Dim rads As Double = dAngle / 180 * Math.PI
-        Return rads
+        Return dAngle / 180 * Math.PI
     End Function
 
     ''' <summary>
@@ -553,14 +551,11 @@ Public Class Loader
     ''' gives "C:\Addins". No separator, or one at index 0 or 1, gives an empty string.
     ''' </summary>
     Public Function GetFolderFromFileName(path As String) As String
-        Dim folder As String
-
         Dim delimiter As Integer = path.LastIndexOf(IO.Path.DirectorySeparatorChar)
         If delimiter <= 1 Then
             Return String.Empty
         End If
-        folder = path.Substring(0, delimiter)
-        Return folder
+        Return path.Substring(0, delimiter)
     End Function
 
 End Class
