@@ -23,7 +23,7 @@ Partial Public Class FormItinerary
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     '''--------------------------------------------------------------------------------
-    Private Sub FormLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonFindStartAddress.Click
+    Private Sub HandlePickStartOverlay(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonFindStartAddress.Click
 
         '------------------------------------------------------------
         ' Initialise

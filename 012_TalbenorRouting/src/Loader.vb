@@ -64,7 +64,7 @@ Public Class Loader
             .Icon = My.Resources.Settings
             .Text = My.Resources.RoutingTools_RibbonGroup
 
-            Dim settingsButton As New SisRibbonButton(My.Resources.Settings_RibbonButton, AddressOf AllocateStraightRoutesCost)
+            Dim settingsButton As New SisRibbonButton(My.Resources.Settings_RibbonButton, AddressOf ShowSettings)
                 settingsButton.LargeImage = True
                 settingsButton.AlwaysLargeImage = True
                 settingsButton.Icon = My.Resources.Settings
@@ -184,7 +184,7 @@ Public Class Loader
     ''' This shows the settings form, which is designed to show any saved settings,
     ''' and settings that need to be saved from the loaded GisLink application
     ''' </remarks>
-    Private Sub AllocateStraightRoutesCost(ByVal sender As Object, ByVal e As SisClickArgs)
+    Private Sub ShowSettings(ByVal sender As Object, ByVal e As SisClickArgs)
         Dim settingsDialog As New FormSettings(e.Desktop)
         settingsDialog.StartPosition = FormStartPosition.CenterScreen
         settingsDialog.ShowDialog()
