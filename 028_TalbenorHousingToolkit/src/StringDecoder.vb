@@ -1,5 +1,5 @@
 ' Placeholder for the add-in's hidden string table, which the first commit does not hold: each
-' call hands back the id as text (no table, no decoder; see shared/GUIDE.md, "Hidden strings").
+' call hands back the id as text (no table, no decoder).
 Friend NotInheritable Class StringDecoder
 
     Private Sub New()
