@@ -584,7 +584,7 @@ Public Class FormDispersePoints
                 If KeepSpacingRadio.Checked Then
                     DisperseLinesPointsForPoints(MapScatterPoints, useMyWrapper, dispersionCode, dispersionCodePosn)
                 Else
-                    Dim distance1 As Integer = setActiveAddress(MapScatterPoints, useMyWrapper, dispersionCode, dispersionCodePosn)
+                    Dim distance1 As Integer = DisperseOnGrid(MapScatterPoints, useMyWrapper, dispersionCode, dispersionCodePosn)
 
                     If distance1 <> 0 Then
                         Dim errmsg As String = Nothing
@@ -674,13 +674,13 @@ Public Class FormDispersePoints
                         ' cntr runs across all rings, so list order decides which item lands on
                         ' which ring.
                         _sisApp.OpenList(sisList, cntr)
-                        setActiveAddress(CStr(XFieldBox.SelectedItem), x2)
-                        setActiveAddress(CStr(YFieldBox.SelectedItem), y2)
+                        SetFieldValue(CStr(XFieldBox.SelectedItem), x2)
+                        SetFieldValue(CStr(YFieldBox.SelectedItem), y2)
                         _sisApp.UpdateItem()
                     Else
                         _sisApp.CreatePoint(x2, y2, 0.0, labelType, 0.0, 1.0)
                         _sisApp.AddToList(dispersedPoints)
-                        setActiveAddress(sisList, cntr, dispersedPoints, 0)
+                        CopyItemFields(sisList, cntr, dispersedPoints, 0)
 
                         _sisApp.EmptyList(dispersedPoints)
                     End If
@@ -699,7 +699,7 @@ Public Class FormDispersePoints
     ''' separated by spaces and end in a type character. An empty Fields string copies nothing and
     ''' skips UpdateItem.
     ''' </summary>
-    Private Sub setActiveAddress(ByVal sourceList As String, ByVal sourceIndex As Integer, ByVal targetList As String, ByVal targetIndex As Integer)
+    Private Sub CopyItemFields(ByVal sourceList As String, ByVal sourceIndex As Integer, ByVal targetList As String, ByVal targetIndex As Integer)
 
         _sisApp.OpenList(sourceList, sourceIndex)
 
@@ -756,7 +756,7 @@ Public Class FormDispersePoints
     ''' Writes one value to a field of the item that is already open, with the setter chosen by the
     ''' last character of the field name. The caller opens the item and calls UpdateItem afterwards.
     ''' </summary>
-    Private Sub setActiveAddress(ByVal field As String, ByVal value As Double)
+    Private Sub SetFieldValue(ByVal field As String, ByVal value As Double)
         Dim type As String = field.Substring(field.Length - 1, 1)
         Select Case type
             Case Library.UserData.FIELD_TYPE_STRING
@@ -793,7 +793,7 @@ Public Class FormDispersePoints
     ''' run, and -2 when the grid has fewer points than items or building it failed. A single item
     ''' goes straight to the origin, and an empty list returns 0 without changes.
     ''' </summary>
-    Private Function setActiveAddress(ByVal overlayWithTheseCoordinates As String, ByVal otherList As Boolean, ByVal originX As Double, ByVal originY As Double) As Integer
+    Private Function DisperseOnGrid(ByVal overlayWithTheseCoordinates As String, ByVal otherList As Boolean, ByVal originX As Double, ByVal originY As Double) As Integer
         Const labelType As String = "Map Label Point"
 
         Dim xMin As Double
@@ -1067,14 +1067,14 @@ Public Class FormDispersePoints
             If otherList = True Then
 
                 _sisApp.OpenList(overlayWithTheseCoordinates, count)
-                setActiveAddress(CStr(XFieldBox.SelectedItem), x2)
-                setActiveAddress(CStr(YFieldBox.SelectedItem), y2)
+                SetFieldValue(CStr(XFieldBox.SelectedItem), x2)
+                SetFieldValue(CStr(YFieldBox.SelectedItem), y2)
                 _sisApp.UpdateItem()
             Else
 
                 _sisApp.CreatePoint(x2, y2, 0.0, labelType, 0.0, 1.0)
                 _sisApp.AddToList(dispersedPoints)
-                setActiveAddress(overlayWithTheseCoordinates, count, dispersedPoints, 0)
+                CopyItemFields(overlayWithTheseCoordinates, count, dispersedPoints, 0)
 
                 _sisApp.EmptyList(dispersedPoints)
 
