@@ -7,7 +7,7 @@ Partial Public Class FormBookPlotter
 
 #Region " Book Plot Tab "
 
-    Private Sub OnFormLoad2(ByVal sender As Object, ByVal e As EventArgs) Handles SetupPage.Initialize
+    Private Sub OnPlotSettingsPageInit(ByVal sender As Object, ByVal e As EventArgs) Handles SetupPage.Initialize
         ' Next stays off until every visible required selection has a value.
         Me.SetupPage.AllowNext = False
         DesktopExtensions.FillComboBoxFromCatalog(_gisDesktop, Me.QualityCombo)
