@@ -50,7 +50,7 @@ namespace Talbenor.WorkloadModeller.Database
         #region State
         protected string lastError;
         protected string databaseName;
-        protected string dr;
+        protected string createdTableOrView;
         protected string addOn;
         protected string dtIncidentsTable;
         protected string predictSourceQuery;
@@ -85,7 +85,7 @@ namespace Talbenor.WorkloadModeller.Database
         /// </summary>
         public string CreatedTableOrView
         {
-            get { return dr; }
+            get { return createdTableOrView; }
         }
 
         /// <summary>
@@ -325,14 +325,6 @@ namespace Talbenor.WorkloadModeller.Database
         public string TableTypeName(TableType tableType)
         {
             return tableType.ToString() + "_Sets";
-        }
-
-        /// <summary>
-        /// The stem of the generated name of a result table of a type.
-        /// </summary>
-        protected string dy(TableType tableType)
-        {
-            return TablePrefix(tableType);
         }
         #endregion
 

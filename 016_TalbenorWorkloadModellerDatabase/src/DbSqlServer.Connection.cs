@@ -249,11 +249,6 @@ namespace Talbenor.WorkloadModeller.Database
             return DescribeException(sql, ex);
         }
 
-        private static string dx(string sql, Exception ex)
-        {
-            return DescribeException(sql, ex);
-        }
-
         private static string GetExceptionInfo(string sql, Exception ex)
         {
             return DescribeException(sql, ex);

@@ -41,7 +41,7 @@ namespace Talbenor.WorkloadModeller.Database
             //
             if (string.IsNullOrWhiteSpace(incidentStateFilter))
             {
-                incidentStateFilter = StringLookup.bw(579768221) + FileUtilities.of();
+                incidentStateFilter = StringLookup.bw(579768221) + FileUtilities.GenerateUniqueString();
             }
             DropView(incidentStateFilter);
             xts = null;
@@ -75,7 +75,7 @@ namespace Talbenor.WorkloadModeller.Database
                 sb.AppendFormat(StringLookup.bw(579829813), Schema, incidentsFrom);
                 sb.AppendFormat(StringLookup.bw(579824245), Schema);
 
-                if (staffingFlags.kn())
+                if (staffingFlags.OotCheckedVehiclesPresent())
                 {
                     sb.AppendFormat(StringLookup.bw(579824201), Schema);
                 }
@@ -84,7 +84,7 @@ namespace Talbenor.WorkloadModeller.Database
                     sb.AppendFormat(StringLookup.bw(579824330), Schema);
                 }
                 sb.AppendFormat(StringLookup.bw(579829813), Schema, incidentsFrom);
-                if (staffingFlags.km())
+                if (staffingFlags.IncidentsHaveOwningStations())
                 {
                     sb.AppendFormat(StringLookup.bw(579823894), Schema);
                 }
@@ -96,7 +96,7 @@ namespace Talbenor.WorkloadModeller.Database
                 if (xts.ApplyIncidentActual)
                 {
                     cnt += 1;
-                    incFilters.AppendFormat(StringLookup.bw(579823746), Schema, FileUtilities.bj(xts.IncidentActualFilter));
+                    incFilters.AppendFormat(StringLookup.bw(579823746), Schema, FileUtilities.FilterStringify(xts.IncidentActualFilter));
                 }
                 if (xts.ApplyIncidentOriginal)
                 {
@@ -107,7 +107,7 @@ namespace Talbenor.WorkloadModeller.Database
                     {
                         incFilters.Append(StringLookup.bw(579767091));
                     }
-                    incFilters.AppendFormat(StringLookup.bw(579823837), Schema, FileUtilities.bj(xts.IncidentOriginalFilter));
+                    incFilters.AppendFormat(StringLookup.bw(579823837), Schema, FileUtilities.FilterStringify(xts.IncidentOriginalFilter));
                 }
                 if (xts.ApplyStationOwning)
                 {
@@ -116,7 +116,7 @@ namespace Talbenor.WorkloadModeller.Database
                     {
                         incFilters.Append(StringLookup.bw(579767091));
                     }
-                    incFilters.AppendFormat(StringLookup.bw(579823386), Schema, FileUtilities.bj(xts.StationOwningFilter));
+                    incFilters.AppendFormat(StringLookup.bw(579823386), Schema, FileUtilities.FilterStringify(xts.StationOwningFilter));
                 }
                 if (xts.ApplyVehicleType)
                 {
@@ -125,7 +125,7 @@ namespace Talbenor.WorkloadModeller.Database
                     {
                         incFilters.Append(StringLookup.bw(579767091));
                     }
-                    incFilters.AppendFormat(StringLookup.bw(579823458), Schema, FileUtilities.bj(xts.VehicleTypeFilter));
+                    incFilters.AppendFormat(StringLookup.bw(579823458), Schema, FileUtilities.FilterStringify(xts.VehicleTypeFilter));
                 }
                 // When both date bounds are set they are written as a single range clause and
                 // counted once. When only one is set, a single-sided clause is written instead.
@@ -188,7 +188,7 @@ namespace Talbenor.WorkloadModeller.Database
                     // written.
                     if (xts.NotALifeRiskText != xts.LifeRiskFilter)
                     {
-                        incFilters.AppendFormat(StringLookup.bw(579823115), Schema, FileUtilities.bj(xts.LifeRiskFilter, xts.NotALifeRiskText));
+                        incFilters.AppendFormat(StringLookup.bw(579823115), Schema, FileUtilities.FilterStringify(xts.LifeRiskFilter, xts.NotALifeRiskText));
                     }
                     if (xts.IncludeNotALifeRisk)
                     {
@@ -232,7 +232,7 @@ namespace Talbenor.WorkloadModeller.Database
                 sb.Append(incidentsFromFinal);
                 sb.AppendFormat(StringLookup.bw(579822908), Schema);
                 sb.Append(incidentsFrom);
-                if (staffingFlags.km())
+                if (staffingFlags.IncidentsHaveOwningStations())
                 {
                     sb.AppendFormat(StringLookup.bw(579822960), Schema);
                 }
@@ -246,7 +246,7 @@ namespace Talbenor.WorkloadModeller.Database
                 if (xts.ApplyIncidentActual)
                 {
                     cnt += 1;
-                    incFilters.AppendFormat(StringLookup.bw(579767550), FileUtilities.bj(xts.IncidentActualFilter));
+                    incFilters.AppendFormat(StringLookup.bw(579767550), FileUtilities.FilterStringify(xts.IncidentActualFilter));
                 }
                 if (xts.ApplyIncidentOriginal)
                 {
@@ -255,7 +255,7 @@ namespace Talbenor.WorkloadModeller.Database
                     {
                         incFilters.Append(StringLookup.bw(579767091));
                     }
-                    incFilters.AppendFormat(StringLookup.bw(579767103), FileUtilities.bj(xts.IncidentOriginalFilter));
+                    incFilters.AppendFormat(StringLookup.bw(579767103), FileUtilities.FilterStringify(xts.IncidentOriginalFilter));
                 }
                 if (xts.ApplyStationOwning)
                 {
@@ -264,7 +264,7 @@ namespace Talbenor.WorkloadModeller.Database
                     {
                         incFilters.Append(StringLookup.bw(579767091));
                     }
-                    incFilters.AppendFormat(StringLookup.bw(579822671), incidentsFromFinal, FileUtilities.bj(xts.StationOwningFilter));
+                    incFilters.AppendFormat(StringLookup.bw(579822671), incidentsFromFinal, FileUtilities.FilterStringify(xts.StationOwningFilter));
                 }
                 if (xts.ApplyVehicleType)
                 {
@@ -273,7 +273,7 @@ namespace Talbenor.WorkloadModeller.Database
                     {
                         incFilters.Append(StringLookup.bw(579767091));
                     }
-                    incFilters.AppendFormat(StringLookup.bw(579767128), FileUtilities.bj(xts.VehicleTypeFilter));
+                    incFilters.AppendFormat(StringLookup.bw(579767128), FileUtilities.FilterStringify(xts.VehicleTypeFilter));
                 }
                 if (xts.ApplyDateOnAFter && xts.ApplyDateBefore)
                 {
@@ -327,7 +327,7 @@ namespace Talbenor.WorkloadModeller.Database
                     }
                     if (xts.NotALifeRiskText != xts.LifeRiskFilter)
                     {
-                        incFilters.AppendFormat(StringLookup.bw(579766896), FileUtilities.bj(xts.LifeRiskFilter, xts.NotALifeRiskText));
+                        incFilters.AppendFormat(StringLookup.bw(579766896), FileUtilities.FilterStringify(xts.LifeRiskFilter, xts.NotALifeRiskText));
                     }
                     if (xts.IncludeNotALifeRisk)
                     {
@@ -581,7 +581,7 @@ namespace Talbenor.WorkloadModeller.Database
             catch (Exception vcmd)
             {
                 // A failure is recorded in lastError and reported as false rather than thrown.
-                lastError = dx(code, vcmd);
+                lastError = DescribeError(code, vcmd);
             }
 
 
@@ -700,7 +700,7 @@ namespace Talbenor.WorkloadModeller.Database
             dn = null;
             if (!LrValueInOverlay)
             {
-                dn = FileUtilities.bj(this);
+                dn = FileUtilities.LifeRiskLookup(this);
             }
             string LrText = BuildLifeRiskCategoryFilter();
             WmStpLogNo = CreateOverlay(Sis,StringLookup.bw(579765886),LrText,StringLookup.bw(579765841),string.Empty,0D,false);
@@ -920,12 +920,12 @@ namespace Talbenor.WorkloadModeller.Database
             string tableNameIn;
             string sChk;
             bool ToReturn = false;
-            dr = null;
+            createdTableOrView = null;
             sChk = null;
             string mashTableName, mshCompTableName, matchTableName, proposalsTableName, outputTableName, moduleNoString, mdlRecTable;
             int bNo = 0;
             // For most types the target name is the prefixed name. Several cases below replace it
-            // with a generated unique name instead, and the final name is published in dr.
+            // with a generated unique name instead, and the final name is published in createdTableOrView.
             tableNameIn = PrefixedTableName(tableType, TableName);
             switch (tableType)
             {
@@ -965,7 +965,7 @@ namespace Talbenor.WorkloadModeller.Database
                     break;
 
                 case TableType.AttendanceResponse:
-                    tableNameIn = dy(TableType.AttendanceResponse) + FileUtilities.of(); 
+                    tableNameIn = TablePrefix(TableType.AttendanceResponse) + FileUtilities.GenerateUniqueString(); 
                     sChk = string.Format(StringLookup.bw(579828786), Schema, tableNameIn);
                     if (XAction(sChk, true, out bNo))
                     {
@@ -974,7 +974,7 @@ namespace Talbenor.WorkloadModeller.Database
                     }
                     break;
                 case TableType.AttendanceResponseCoalesced:
-                    tableNameIn = dy(TableType.AttendanceResponseCoalesced) + FileUtilities.of(); 
+                    tableNameIn = TablePrefix(TableType.AttendanceResponseCoalesced) + FileUtilities.GenerateUniqueString(); 
                     sChk = string.Format(StringLookup.bw(579828555), Schema, tableNameIn);
                     if (XAction(sChk, true, out bNo))
                     {
@@ -982,7 +982,7 @@ namespace Talbenor.WorkloadModeller.Database
                     }
                     break;
                 case TableType.CoverRequest:
-                    tableNameIn = dy(tableType) + FileUtilities.of();
+                    tableNameIn = TablePrefix(tableType) + FileUtilities.GenerateUniqueString();
                     sChk = string.Format(StringLookup.bw(579828314), Schema, tableNameIn);
                     if (XAction(sChk, true, out bNo))
                     {
@@ -1085,7 +1085,7 @@ namespace Talbenor.WorkloadModeller.Database
                     break;
 
                 case TableType.Predict_Output:
-                    tableNameIn = dy(tableType) + FileUtilities.of();
+                    tableNameIn = TablePrefix(tableType) + FileUtilities.GenerateUniqueString();
                     sChk = string.Format(StringLookup.bw(579827150), Schema, tableNameIn);
                     if (XAction(sChk, true, out bNo))
                     {
@@ -1096,7 +1096,7 @@ namespace Talbenor.WorkloadModeller.Database
                     break;
 
                 case TableType.Predict_Status:
-                    tableNameIn = dy(tableType) + FileUtilities.of();
+                    tableNameIn = TablePrefix(tableType) + FileUtilities.GenerateUniqueString();
                     sChk = string.Format(StringLookup.bw(579826443), Schema, tableNameIn);
                     if (XAction(sChk, true, out bNo))
                     {
@@ -1126,22 +1126,22 @@ namespace Talbenor.WorkloadModeller.Database
                     throw new Exception(string.Format(StringLookup.bw(579765805), tableType.ToString()));
 
             }
-            // dr is set on success and on failure alike. In the MO case an early return leaves it
+            // createdTableOrView is set on success and on failure alike. In the MO case an early return leaves it
             // null.
-            dr = tableNameIn;
+            createdTableOrView = tableNameIn;
 
             return ToReturn;
         }
 
         /// <summary>
-        /// Copies the given view into a newly named export table. Only on success is dr set and
+        /// Copies the given view into a newly named export table. Only on success is createdTableOrView set and
         /// spatial bounds added, and bounds are updated only if that geometry step succeeds.
         /// </summary>
         public override bool CreateExportTable(TableType tableType, string ViewToExport,string ModelName="")
         {
             bool ToReturn = false;
-            dr = null;
-            string ResultTableName = dy(tableType) + FileUtilities.of();
+            createdTableOrView = null;
+            string ResultTableName = TablePrefix(tableType) + FileUtilities.GenerateUniqueString();
             string vog = null;
             int bNo = 0;
             switch (tableType)
@@ -1166,11 +1166,11 @@ namespace Talbenor.WorkloadModeller.Database
 
             if (ToReturn)
             {
-                dr = ResultTableName;
-                vog = string.Format(StringLookup.bw(579817289), Schema, dr, StringLookup.bw(579817462));
+                createdTableOrView = ResultTableName;
+                vog = string.Format(StringLookup.bw(579817289), Schema, createdTableOrView, StringLookup.bw(579817462));
                 if (XAction(vog, true, out bNo))
                 {
-                    UpdateSpatialBounds(dr, StringLookup.bw(579844106));
+                    UpdateSpatialBounds(createdTableOrView, StringLookup.bw(579844106));
                 }
             }
 

@@ -34,11 +34,6 @@ namespace Talbenor.WorkloadModeller.Database
             return Guid.NewGuid().ToString("N");
         }
 
-        public static string of()
-        {
-            return GenerateUniqueString();
-        }
-
         /// <summary>
         /// The names as a list of quoted SQL literals: 'a','b'.
         /// </summary>
@@ -50,15 +45,15 @@ namespace Talbenor.WorkloadModeller.Database
         /// <summary>
         /// A filter's comma separated values as a list of quoted SQL literals.
         /// </summary>
-        public static string bj(string filter)
+        public static string FilterStringify(string filter)
         {
-            return bj(filter, null);
+            return FilterStringify(filter, null);
         }
 
         /// <summary>
-        /// As bj(filter), leaving out one value (the "not a life risk" entry, tested on its own).
+        /// As FilterStringify(filter), leaving out one value (the "not a life risk" entry, tested on its own).
         /// </summary>
-        public static string bj(string filter, string leaveOut)
+        public static string FilterStringify(string filter, string leaveOut)
         {
             return StrArrayStringify(WmFilter.SplitValues(filter).Where(v => leaveOut == null || !v.Equals(leaveOut, StringComparison.OrdinalIgnoreCase)).ToList());
         }
@@ -67,7 +62,7 @@ namespace Talbenor.WorkloadModeller.Database
         /// The life-risk lookup of the database: a value held in an overlay to its life-risk
         /// category.
         /// </summary>
-        public static Dictionary<string, string> bj(DbGeneric db)
+        public static Dictionary<string, string> LifeRiskLookup(DbGeneric db)
         {
             Dictionary<string, string> lookup = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
             DataTable table = db.GetData(Select.LifeRiskSpatialDefinition);

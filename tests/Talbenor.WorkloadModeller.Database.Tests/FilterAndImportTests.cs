@@ -87,8 +87,8 @@ namespace Talbenor.WorkloadModeller.Database.Tests
             Assert.Equal("2,11", filter.MonthInText);
             Assert.True(filter.DaySun && filter.DayWed && !filter.DayMon);
             Assert.Equal("00:00, 13:00", filter.HourInDayText(false));
-            Assert.Equal("'A','O''Neil'", FileUtilities.bj(" A ,O'Neil,"));
-            Assert.Equal("'Fire'", FileUtilities.bj("Fire, Not a life risk", "not a life risk"));
+            Assert.Equal("'A','O''Neil'", FileUtilities.FilterStringify(" A ,O'Neil,"));
+            Assert.Equal("'Fire'", FileUtilities.FilterStringify("Fire, Not a life risk", "not a life risk"));
         }
 
         [Fact]

@@ -43,7 +43,7 @@ sealed class GivenDatabase : DbGeneric
     public override bool CreateTable(Desktop sis, TableType tableType, string tableName, string tableFrom = "")
     {
         Calls.Add("CreateTable " + tableType);
-        dr = tableType + "1";
+        createdTableOrView = tableType + "1";
         return true;
     }
 

@@ -20,13 +20,13 @@ namespace Talbenor.WorkloadModeller.Utilities
         }
 
         /// <summary>Vehicles checked for out-of-turn availability are present.</summary>
-        public bool kn()
+        public bool OotCheckedVehiclesPresent()
         {
             return ootCheckedVehiclesPresent;
         }
 
         /// <summary>The incidents carry their owning station.</summary>
-        public bool km()
+        public bool IncidentsHaveOwningStations()
         {
             return incidentsHaveOwningStations;
         }
