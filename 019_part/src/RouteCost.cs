@@ -26,27 +26,27 @@ public sealed class RouteCost
 		this.distance = distance;
 	}
 
-	public string cn()
+	public string StartReference()
 	{
 		return this.startReference;
 	}
 
-	public string co()
+	public string EndReference()
 	{
 		return this.endReference;
 	}
 
-	public string cp()
+	public string Expression()
 	{
 		return this.expression;
 	}
 
-	public string cq()
+	public string Cost()
 	{
 		return this.cost;
 	}
 
-	public double cr()
+	public double Distance()
 	{
 		return double.Parse(this.distance, CultureInfo.CurrentCulture);
 	}

@@ -19,7 +19,7 @@ public sealed class RouteCostCalculatorForm : Form
 {
 	private SIS gis;
 
-	private string xstr;
+	private string calculationName;
 
 	private short rstat;
 
@@ -46,7 +46,7 @@ public sealed class RouteCostCalculatorForm : Form
 		this.ShowInTaskbar = false;
 		this.Opacity = 0.0;
 		CommandLineArguments arguments = new CommandLineArguments(args);
-		this.xstr = arguments.ParameterValue(ResourceStrings.ce(-281253561));
+		this.calculationName = arguments.ParameterValue(ResourceStrings.ce(-281253561));
 		if (arguments.ParameterSupplied(ResourceStrings.ce(-281253555)))
 		{
 			// Attaches a debugger at start-up when the matching switch is passed on the command
@@ -59,7 +59,7 @@ public sealed class RouteCostCalculatorForm : Form
 	{
 		// Without the argument there is no file to load, so the worker stops before touching the
 		// engine.
-		if (string.IsNullOrWhiteSpace(this.xstr))
+		if (string.IsNullOrWhiteSpace(this.calculationName))
 		{
 			EventNotifier.ShowNotification(ResourceStrings.ce(-281253543), EventLogEntryType.Error);
 			return;
@@ -77,7 +77,7 @@ public sealed class RouteCostCalculatorForm : Form
 	/// </summary>
 	private void CalculateRouteCosts()
 	{
-		string swdPath = DbGeneric.AppDataLocalFolder + ResourceStrings.ce(-281253519) + this.xstr;
+		string swdPath = DbGeneric.AppDataLocalFolder + ResourceStrings.ce(-281253519) + this.calculationName;
 		// Drops the last three characters of the path (the extension) and appends a different
 		// suffix, so the log sits beside the loaded file.
 		this.logFilePath = swdPath.Substring(0, swdPath.Length - 3) + ResourceStrings.ce(-281253511);
@@ -201,12 +201,12 @@ public sealed class RouteCostCalculatorForm : Form
 				this.db.TransactionStart();
 				foreach (RouteCost item in routeCosts)
 				{
-					this.db.InsertUpdateRouteCost(item.cn(), item.co(), item.cp(), item.cq(), item.cr());
-					if (coincidentLocations.Contains(item.co()))
+					this.db.InsertUpdateRouteCost(item.StartReference(), item.EndReference(), item.Expression(), item.Cost(), item.Distance());
+					if (coincidentLocations.Contains(item.EndReference()))
 					{
-						foreach (string coincident in this.db.IncidentsCoincidentWith(item.co(), locationsOverlay))
+						foreach (string coincident in this.db.IncidentsCoincidentWith(item.EndReference(), locationsOverlay))
 						{
-							this.db.InsertUpdateRouteCost(item.cn(), coincident, item.cp(), item.cq(), item.cr());
+							this.db.InsertUpdateRouteCost(item.StartReference(), coincident, item.Expression(), item.Cost(), item.Distance());
 						}
 					}
 				}
