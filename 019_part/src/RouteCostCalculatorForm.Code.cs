@@ -119,7 +119,7 @@ public sealed class RouteCostCalculatorForm : Form
 				string routingExpression = (string)this.db.GetRoutingExpressions(true).Rows[0][1];
 				int startDatasetType;
 				int startDatasetUid;
-				if (!this.CheckForDataset((short)0, startReference, ResourceStrings.ce(-281253486), out startDatasetType, out startDatasetUid))
+				if (!this.CheckForDataset(0, startReference, ResourceStrings.ce(-281253486), out startDatasetType, out startDatasetUid))
 				{
 					EventNotifier.ShowNotification(string.Format(ResourceStrings.ce(-281252992), startReference), EventLogEntryType.Error);
 					return;
@@ -239,7 +239,7 @@ public sealed class RouteCostCalculatorForm : Form
 				string expressionText = expressionId.ToString();
 				int startDatasetType;
 				int startDatasetUid;
-				if (!this.CheckForDataset((short)1, startReference, ResourceStrings.ce(-281252951), out startDatasetType, out startDatasetUid))
+				if (!this.CheckForDataset(1, startReference, ResourceStrings.ce(-281252951), out startDatasetType, out startDatasetUid))
 				{
 					EventNotifier.ShowNotification(ResourceStrings.ce(-281253231), EventLogEntryType.Error);
 					return;
@@ -435,7 +435,7 @@ public sealed class RouteCostCalculatorForm : Form
 				if (databaseType == ResourceStrings.ce(-281252748))
 				{
 					DbSqlServer db = new DbSqlServer(jsConnection.Server, jsConnection.WindowsAuthentication, jsConnection.User, jsConnection.UnencryptedPassword(), jsConnection.Database);
-					if (((DbGeneric)db).CanConnectToDatabase())
+					if (db.CanConnectToDatabase())
 					{
 						db.Schema = jsConnection.Schema;
 						this.db = new RcDb(db);
