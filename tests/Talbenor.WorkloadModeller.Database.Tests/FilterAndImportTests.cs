@@ -10,7 +10,7 @@ using Xunit;
 namespace Talbenor.WorkloadModeller.Database.Tests
 {
     /// <summary>
-    /// DB-2's validation of reference data, DB-3's filter kept in the SIS profile, and the SQL
+    /// The validation of reference data, the filter kept in the SIS profile, and the SQL
     /// Server jobs, which run as far as their connection (no SQL Server can be had).
     /// </summary>
     public class FilterAndImportTests : IDisposable

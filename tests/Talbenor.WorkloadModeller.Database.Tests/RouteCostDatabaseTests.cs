@@ -7,7 +7,7 @@ using Xunit;
 namespace Talbenor.WorkloadModeller.Database.Tests
 {
     /// <summary>
-    /// RC-DB: the route-cost database on a SQLite file, created, reopened from its connection
+    /// The route-cost database on a SQLite file, created, reopened from its connection
     /// JSON as the worker and the pages do, written and read back.
     /// </summary>
     public class RouteCostDatabaseTests : IDisposable
