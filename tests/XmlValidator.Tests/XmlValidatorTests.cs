@@ -21,7 +21,7 @@ public class XmlValidatorTests
         }
     }
 
-    [Fact] // XV-1
+    [Fact]
     public void ValidProjectPrintsItsRows()
     {
         var output = Run("<project><processes><process id='1' name='Intake'><description>first</description></process></processes>" +
