@@ -12,7 +12,7 @@ using Talbenor.WorkloadModeller.Database;
 using Xunit;
 
 /// <summary>
-/// RC-1, the route-cost worker as 020 starts it. Its hidden strings are placeholders that hand
+/// The route-cost worker as 020 starts it. Its hidden strings are placeholders that hand
 /// back the id as text, so the RcDb argument, the parameter, property and list names below are
 /// those ids. One class: the tests share the worker's static folders and its message boxes.
 /// </summary>
@@ -98,7 +98,7 @@ public class RouteCostWorkerTests : IDisposable
 		}
 	}
 
-	[Fact] // RC-1: started without its RcDb it stops at once; with it, the engine refuses the licence and it stops
+	[Fact] // Started without its RcDb it stops at once; with it, the engine refuses the licence and it stops
 	public void StartStopsWithoutArgumentAndOnTheRefusedLicence()
 	{
 		using (var boxes = new MessageBoxes())
@@ -114,7 +114,7 @@ public class RouteCostWorkerTests : IDisposable
 		}
 	}
 
-	[Fact] // RC-1 behind the check: one task routed by the engine's route matrix
+	[Fact] // Behind the check: one task routed by the engine's route matrix
 	public void TaskRoutedByMatrixIsSavedAndMarkedComplete()
 	{
 		Schedule($"('{MaxCost}', '30'), ('{ErodeWidth}', '50')", 1);
@@ -138,7 +138,7 @@ public class RouteCostWorkerTests : IDisposable
 		Assert.Contains("-281253097", File.ReadAllText(folder + "-281253519calc.-281253511")); // the log beside the swd
 	}
 
-	[Fact] // RC-1 behind the check, nearest-location mode: each location the engine cannot route is kept as unrouted
+	[Fact] // Behind the check, nearest-location mode: each location the engine cannot route is kept as unrouted
 	public void UnroutedLocationsAreSavedWithTheTask()
 	{
 		Schedule($"('{MaxCost}', '30'), ('{NearestMode}', '{NearestOn}')", 1, 2);
@@ -152,7 +152,7 @@ public class RouteCostWorkerTests : IDisposable
 		Assert.Equal("2|2|0", string.Join("|", Rows("SELECT Status, Locations, Routed FROM RcCalcProgress")[0].ItemArray));
 	}
 
-	[Fact] // RC-1: without a maximum cost and a routing mode the worker stops and leaves the task queued
+	[Fact] // Without a maximum cost and a routing mode the worker stops and leaves the task queued
 	public void IncompleteRoutingOptionsLeaveTheTaskQueued()
 	{
 		Schedule($"('{MaxCost}', '30')", 1);
