@@ -12,7 +12,7 @@ using Xunit;
 namespace Talbenor.WorkloadModeller.UserInterface.Tests
 {
     /// <summary>
-    /// UI-2 without its windows: the bases added to a calculation become points in SIS and rows of
+    /// The route-cost wizard without its windows: the bases added to a calculation become points in SIS and rows of
     /// the calculation schedule in a SQLite route-cost database; a saved calculation is listed and
     /// reopened as the calculation page does.
     /// </summary>

@@ -6,7 +6,7 @@ using Xunit;
 namespace Talbenor.WorkloadModeller.UserInterface.Tests
 {
     /// <summary>
-    /// RC-1's counting and aborting of the route-cost workers, on processes this test starts under
+    /// The counting and aborting of the route-cost workers, on processes this test starts under
     /// the workers' names.
     /// </summary>
     public class WorkerProcessTests
