@@ -7,7 +7,7 @@ using SisHost;
 using WorkloadModeller;
 using Xunit;
 
-/// <summary>WM-10: batch lists of operations, kept as XML and run in turn.</summary>
+/// <summary>Batch lists of operations, kept as XML and run in turn.</summary>
 public class BatchJobTests
 {
     [Fact]

@@ -11,7 +11,7 @@ using Talbenor.WorkloadModeller.Database;
 using WorkloadModeller;
 using Xunit;
 
-/// <summary>WM-16: comparing workbooks the add-in exported (here opened from the attendance command).</summary>
+/// <summary>Comparing workbooks the add-in exported (here opened from the attendance command).</summary>
 public class CompareJobTests
 {
     /// <summary>

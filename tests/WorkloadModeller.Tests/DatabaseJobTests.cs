@@ -36,7 +36,7 @@ public class DatabaseJobTests
         }
     }
 
-    /// <summary>WM-2: incidents ranked over all stations.</summary>
+    /// <summary>Incidents ranked over all stations.</summary>
     [Fact]
     public void IncidentsOfAllStationsEndAtTheirQuery()
     {
@@ -56,7 +56,7 @@ public class DatabaseJobTests
         Assert.All(run.Errors, e => Assert.Contains(e.StackTrace.Split('\n'), l => l.Contains("Talbenor.WorkloadModeller.Database.DbSqlServer")));
     }
 
-    /// <summary>WM-5: station prediction.</summary>
+    /// <summary>Station prediction.</summary>
     [Fact]
     public void StationPredictionAsksForItsTablesWhenTheirListFailed()
     {
@@ -67,7 +67,7 @@ public class DatabaseJobTests
         Assert.Equal(new[] { "strSelectStationTable" }, run.Messages);
     }
 
-    /// <summary>WM-6: the model run.</summary>
+    /// <summary>The model run.</summary>
     [Fact]
     public void ModelRunAsksForItsIncidentsWhenTheirListFailed()
     {
@@ -78,7 +78,7 @@ public class DatabaseJobTests
         Assert.Equal(new[] { "942404247" }, run.Messages);
     }
 
-    /// <summary>WM-7: the modelling-set chooser hands on to the form chosen.</summary>
+    /// <summary>The modelling-set chooser hands on to the form chosen.</summary>
     [Fact]
     public void ChooserOpensTheBatchOrStopsAtTheWpfWizard()
     {
@@ -102,7 +102,7 @@ public class DatabaseJobTests
         Assert.Contains("PresentationFramework", Assert.IsType<FileNotFoundException>(stop).Message);
     }
 
-    /// <summary>WM-13: incident files read with the layout the settings file gives.</summary>
+    /// <summary>Incident files read with the layout the settings file gives.</summary>
     [Fact]
     public void IncidentFileLoadNeedsItsLayoutFromTheSettingsFile()
     {
@@ -127,7 +127,7 @@ public class DatabaseJobTests
         }
     }
 
-    /// <summary>WM-14: export to CSV or an overlay.</summary>
+    /// <summary>Export to CSV or an overlay.</summary>
     [Fact]
     public void ExportEndsAtItsTableList()
     {

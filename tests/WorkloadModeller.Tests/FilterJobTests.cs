@@ -4,7 +4,7 @@ using Talbenor.WorkloadModeller.Database;
 using WorkloadModeller;
 using Xunit;
 
-/// <summary>WM-1: the incident filters, kept in the SIS profile where the filtered views read them.</summary>
+/// <summary>The incident filters, kept in the SIS profile where the filtered views read them.</summary>
 public class FilterJobTests
 {
     [Fact]

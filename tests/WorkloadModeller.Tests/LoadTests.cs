@@ -7,7 +7,7 @@ using WorkloadModeller;
 using Xunit;
 
 /// <summary>
-/// WM-0: the add-in's load into the SIS stand-in, its ribbon, and each command's form.
+/// The add-in's load into the SIS stand-in, its ribbon, and each command's form.
 /// </summary>
 public class LoadTests
 {

@@ -6,7 +6,7 @@ using SisHost;
 using WorkloadModeller;
 using Xunit;
 
-/// <summary>WM-15: the add-in's options, the folder of its settings file.</summary>
+/// <summary>The add-in's options, the folder of its settings file.</summary>
 public class OptionsJobTests
 {
     [Fact]

@@ -7,7 +7,7 @@ using Talbenor.WorkloadModeller.Database;
 using WorkloadModeller;
 using Xunit;
 
-/// <summary>WM-17: the workload workbook export, here run as a batch operation.</summary>
+/// <summary>The workload workbook export, here run as a batch operation.</summary>
 public class PredictionJobTests
 {
     private static GivenDatabase Fleet()

@@ -8,7 +8,7 @@ using Talbenor.WorkloadModeller.Database;
 using WorkloadModeller;
 using Xunit;
 
-/// <summary>WM-3: attendance results and their Excel export.</summary>
+/// <summary>Attendance results and their Excel export.</summary>
 public class ResultsJobTests
 {
     /// <summary>

@@ -5,7 +5,7 @@ using SisHost;
 using WorkloadModeller;
 using Xunit;
 
-/// <summary>WM-8: managing the shared sets, here the shifts and a new rolling shift.</summary>
+/// <summary>Managing the shared sets, here the shifts and a new rolling shift.</summary>
 public class SetJobTests
 {
     [Fact]

@@ -6,7 +6,7 @@ using Talbenor.WorkloadModeller.Database;
 using WorkloadModeller;
 using Xunit;
 
-/// <summary>WM-4: the unit utilisation report in Excel.</summary>
+/// <summary>The unit utilisation report in Excel.</summary>
 public class UtilisationJobTests
 {
     /// <summary>

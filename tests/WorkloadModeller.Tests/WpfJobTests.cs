@@ -6,7 +6,7 @@ using WorkloadModeller;
 using Xunit;
 
 /// <summary>
-/// WM-9, WM-11 and WM-12 open 020's WPF windows, which fail at their click here (no WPF under
+/// The route-cost and database wizards open 020's WPF windows, which fail at their click here (no WPF under
 /// Mono); what the add-in does with what those windows leave in the profile runs.
 /// </summary>
 public class WpfJobTests
@@ -23,7 +23,7 @@ public class WpfJobTests
             return AddIn.Start(database);
     }
 
-    /// <summary>WM-9: the route-cost database the wizard makes is opened by the model run.</summary>
+    /// <summary>The route-cost database the wizard makes is opened by the model run.</summary>
     [Fact]
     public void RouteCostDatabaseOfTheWizardIsTheOneTheModelRoutesBy()
     {
@@ -58,7 +58,7 @@ public class WpfJobTests
     }
 
     /// <summary>
-    /// WM-11: after the database wizard the add-in connects from the profile; the wizard keeps its
+    /// After the database wizard the add-in connects from the profile; the wizard keeps its
     /// connection under 020's key, which the add-in (reading its own, hidden key) does not see.
     /// </summary>
     [Fact]
@@ -78,7 +78,7 @@ public class WpfJobTests
     }
 
     /// <summary>
-    /// WM-12: a database chosen earlier, kept under the add-in's own key: an Access file cannot be
+    /// A database chosen earlier, kept under the add-in's own key: an Access file cannot be
     /// opened here (no OleDb provider), and the add-in says why and stays unconnected.
     /// </summary>
     [Fact]
