@@ -7,7 +7,7 @@ namespace WorkloadModeller
     public partial class wmWorkbook
     {
         /// <summary>
-        /// The dynamic call sites wmWorkbook.13 binds on first use and then reuses.
+        /// The dynamic call sites wmWorkbook.HeadingsAndBorders binds on first use and then reuses.
         /// </summary>
         private static class CallSiteCache2
         {
