@@ -57,7 +57,7 @@ internal static partial class AppUtilities
             // TIMETOSTR expression string instead.
             DesktopBridge.SafeSetProperty(desktop, 0, 0, "CALL_DATETIME", DateTime.FromOADate(callTime));
             DesktopBridge.SafeSetString(desktop, 0, 0, "CLEAR_DATETIME", string.Format("TIMETOSTR('yyyy-mm-dd hh:mm:ss', '{0}')", DateTime.FromOADate(clearTime).ToString("yyyy-MM-dd HH:mm:ss")));
-            string attendanceName = attendance.hy(attendanceId);
+            string attendanceName = attendance.GetText(attendanceId);
             if (!string.IsNullOrEmpty(attendanceName))
             {
                 DesktopBridge.SafeSetString(desktop, 0, 0, "ATTENDANCE", attendanceName);
@@ -115,7 +115,7 @@ internal static partial class AppUtilities
             DesktopBridge.SafeSetProperty(desktop, 0, 0, "CALL_DATETIME", DateTime.FromOADate(startTime));
             DesktopBridge.SafeSetString(desktop, 0, 0, "CLEAR_DATETIME", string.Format("TIMETOSTR('yyyy-mm-dd hh:mm:ss', '{0}')", DateTime.FromOADate(duration).ToString("yyyy-MM-dd HH:mm:ss")));
             DesktopBridge.SafeSetInt(desktop, 0, 0, "QUEUE_DURN_SECS", delay);
-            string attendanceName = attendance.hy(shiftId);
+            string attendanceName = attendance.GetText(shiftId);
             if (!string.IsNullOrEmpty(attendanceName))
             {
                 DesktopBridge.SafeSetString(desktop, 0, 0, "ATTENDANCE", attendanceName);

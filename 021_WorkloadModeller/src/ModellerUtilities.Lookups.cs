@@ -30,7 +30,7 @@ static partial class ModellerUtilities
 		/// <summary>
 		/// The text held for an id, or an empty string when there is none.
 		/// </summary>
-		public string hy(int id)
+		public string GetText(int id)
 		{
 			foreach (CutItem item in items)
 			{

@@ -14,49 +14,49 @@ namespace WorkloadModeller
         /// happen as one step.
         /// </summary>
         [MethodImpl(MethodImplOptions.Synchronized)]
-        internal void SetRadioButton(RadioButton al) {
+        internal void SetRadioButton(RadioButton value) {
             // Detach from the old button first so it stops calling HandleSourceChanged once
             // replaced; null leaves nothing wired.
-            if ((bmk != null)) {
-                bmk.CheckedChanged -= new System.EventHandler(this.HandleSourceChanged);
+            if ((AllUnitsRadio != null)) {
+                AllUnitsRadio.CheckedChanged -= new System.EventHandler(this.HandleSourceChanged);
             }
-            bmk = al;
-            if ((bmk != null)) {
-                bmk.CheckedChanged += new System.EventHandler(this.HandleSourceChanged);
+            AllUnitsRadio = value;
+            if ((AllUnitsRadio != null)) {
+                AllUnitsRadio.CheckedChanged += new System.EventHandler(this.HandleSourceChanged);
             }
         }
         
         [MethodImpl(MethodImplOptions.Synchronized)]
         internal DateTimePicker GetDatePicker() {
-            return this.bml;
+            return this.DatePicker;
         }
         
         [MethodImpl(MethodImplOptions.Synchronized)]
-        internal void SetDatePicker(DateTimePicker al) {
-            if ((bml != null)) {
+        internal void SetDatePicker(DateTimePicker value) {
+            if ((DatePicker != null)) {
                 // The status updates only when focus leaves the picker, not on each value change.
-                bml.Leave -= new System.EventHandler(this.UpdateSelectedDateStatus);
+                DatePicker.Leave -= new System.EventHandler(this.UpdateSelectedDateStatus);
             }
-            bml = al;
-            if ((bml != null)) {
-                bml.Leave += new System.EventHandler(this.UpdateSelectedDateStatus);
+            DatePicker = value;
+            if ((DatePicker != null)) {
+                DatePicker.Leave += new System.EventHandler(this.UpdateSelectedDateStatus);
             }
         }
         
         [MethodImpl(MethodImplOptions.Synchronized)]
         internal CheckBox GetCheckBox() {
-            return this.bmm;
+            return this.HeaderCheck;
         }
         
         [MethodImpl(MethodImplOptions.Synchronized)]
-        internal void SetCheckBox(CheckBox al) {
+        internal void SetCheckBox(CheckBox value) {
             // Detaching first means setting the same box twice never adds a second handler.
-            if ((bmm != null)) {
-                bmm.CheckedChanged -= new System.EventHandler(this.OnIncludeDatesChanged);
+            if ((HeaderCheck != null)) {
+                HeaderCheck.CheckedChanged -= new System.EventHandler(this.OnIncludeDatesChanged);
             }
-            bmm = al;
-            if ((bmm != null)) {
-                bmm.CheckedChanged += new System.EventHandler(this.OnIncludeDatesChanged);
+            HeaderCheck = value;
+            if ((HeaderCheck != null)) {
+                HeaderCheck.CheckedChanged += new System.EventHandler(this.OnIncludeDatesChanged);
             }
         }
     }

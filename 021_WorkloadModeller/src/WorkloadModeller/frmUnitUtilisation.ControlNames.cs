@@ -11,24 +11,6 @@ namespace WorkloadModeller
     /// </summary>
     public partial class frmUnitUtilisation : Form
     {
-        private RadioButton bmk
-        {
-            get { return AllUnitsRadio; }
-            set { AllUnitsRadio = value; }
-        }
-
-        private DateTimePicker bml
-        {
-            get { return DatePicker; }
-            set { DatePicker = value; }
-        }
-
-        private CheckBox bmm
-        {
-            get { return HeaderCheck; }
-            set { HeaderCheck = value; }
-        }
-
         internal DateTimePicker GetTimePicker()
         {
             return DatePicker;
