@@ -2447,7 +2447,7 @@ static partial class ModellerUtilities
 		return -1;
 	}
 
-	public static string GetDayName(int number)
+	public static string GetMonthName(int number)
 	{
 		// Numbers 1..12 are mapped. Anything else gives an empty string.
 		switch (number) {

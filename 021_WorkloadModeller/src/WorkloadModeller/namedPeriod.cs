@@ -135,7 +135,7 @@ namespace WorkloadModeller
                 }
                 if (npe.fromMonth != -1)
                 {
-                    dgv.Rows[n].Cells[EmbeddedStringLoader.GetString(942342500)].Value = ModellerUtilities.GetDayName(npe.fromMonth);
+                    dgv.Rows[n].Cells[EmbeddedStringLoader.GetString(942342500)].Value = ModellerUtilities.GetMonthName(npe.fromMonth);
                 }
                 if (npe.fromYear != -1)
                 {
@@ -147,7 +147,7 @@ namespace WorkloadModeller
                 }
                 if (npe.toMonth != -1)
                 {
-                    dgv.Rows[n].Cells[EmbeddedStringLoader.GetString(942342906)].Value = ModellerUtilities.GetDayName(npe.toMonth);
+                    dgv.Rows[n].Cells[EmbeddedStringLoader.GetString(942342906)].Value = ModellerUtilities.GetMonthName(npe.toMonth);
                 }
                 if (npe.toYear != -1)
                 {

@@ -10,7 +10,7 @@ namespace WorkloadModeller
 		/// </summary>
 		private void WriteBreakdownHeading(Worksheet sheet, int periodCount, ref int row, bool showExtraColumn)
 		{
-			WriteDataRow(sheet, periodCount, ref row, showExtraColumn, false);
+			WriteHeadingRow(sheet, periodCount, ref row, showExtraColumn, false);
 		}
 	}
 }

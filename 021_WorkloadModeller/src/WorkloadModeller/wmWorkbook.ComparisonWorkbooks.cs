@@ -65,7 +65,7 @@ namespace WorkloadModeller
 			{
 				excelWorksheetReference.Name = EmbeddedStringLoader.GetString(942392560);
 				WriteFileNameRows(excelWorksheetReference, larrScenarios, ref iRow, false, false);
-				WriteDataRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
+				WriteHeadingRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
 				WriteWorkloadRows(loCommand, excelWorksheetReference, ref iRow, EmbeddedStringLoader.GetString(942305998), recordedKeys, arrHeadings, larrScenarios.Count, string.Empty);
 				// iRow now points one past the last written row, so borders cover rows 1 to iRow -
 				// 1.
@@ -86,7 +86,7 @@ namespace WorkloadModeller
 				excelWorksheetReference.Name = EmbeddedStringLoader.GetString(942366267);
 				iRow = 1;
 				WriteFileNameRows(excelWorksheetReference, larrScenarios, ref iRow, false, false);
-				WriteDataRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
+				WriteHeadingRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
 				foreach (string sFilter in arrDisciplines)
 					WriteWorkloadRows(loCommand, excelWorksheetReference, ref iRow, EmbeddedStringLoader.GetString(942387329), recordedKeys, arrHeadings, larrScenarios.Count, sFilter);
 
@@ -103,7 +103,7 @@ namespace WorkloadModeller
 				excelWorksheetReference.Name = EmbeddedStringLoader.GetString(942306608);
 				iRow = 1;
 				WriteFileNameRows(excelWorksheetReference, larrScenarios, ref iRow, false, false);
-				WriteDataRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
+				WriteHeadingRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
 				foreach (string sFilter in arrActivity)
 					WriteWorkloadRows(loCommand, excelWorksheetReference, ref iRow, EmbeddedStringLoader.GetString(942306318), recordedKeys, arrHeadings, larrScenarios.Count, sFilter);
 
@@ -131,9 +131,9 @@ namespace WorkloadModeller
 				excelWorksheetReference.Name = EmbeddedStringLoader.GetString(942366235);
 				iRow = 1;
 				WriteFileNameRows(excelWorksheetReference, larrScenarios, ref iRow, bSplit, false);
-				WriteDataRow(excelWorksheetReference, larrScenarios.Count, ref iRow, bSplit, false);
+				WriteHeadingRow(excelWorksheetReference, larrScenarios.Count, ref iRow, bSplit, false);
 				foreach (string sFilter in arrResources)
-					CountRecords(loCommand, excelWorksheetReference, ref iRow, EmbeddedStringLoader.GetString(942306330), recordedKeys, arrHeadings, larrScenarios.Count, sFilter, bSplit);
+					WriteResourceRows(loCommand, excelWorksheetReference, ref iRow, EmbeddedStringLoader.GetString(942306330), recordedKeys, arrHeadings, larrScenarios.Count, sFilter, bSplit);
 				// The list is cleared and then replaced by the breakdown query result. It is only
 				// refilled, never appended to.
 				arrResources.Clear();
@@ -150,7 +150,7 @@ namespace WorkloadModeller
 					iRow++;
 					WriteBreakdownHeading(excelWorksheetReference, larrScenarios.Count, ref iRow, bSplit);
 					foreach (string sFilter in arrResources)
-						CountRecords(loCommand, excelWorksheetReference, ref iRow, EmbeddedStringLoader.GetString(942306330), recordedKeys, arrHeadings, larrScenarios.Count, sFilter, bSplit);
+						WriteResourceRows(loCommand, excelWorksheetReference, ref iRow, EmbeddedStringLoader.GetString(942306330), recordedKeys, arrHeadings, larrScenarios.Count, sFilter, bSplit);
 				}
 
 				DrawRowBorders(excelWorksheetReference, larrScenarios.Count, 1, iRow - 1, bSplit, false);
@@ -169,7 +169,7 @@ namespace WorkloadModeller
 				excelWorksheetReference.Name = EmbeddedStringLoader.GetString(942278665);
 				iRow = 1;
 				WriteFileNameRows(excelWorksheetReference, larrScenarios, ref iRow, false, false);
-				WriteDataRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
+				WriteHeadingRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
 				foreach (string sFilter in arrProduction)
 					WriteWorkloadRows(loCommand, excelWorksheetReference, ref iRow, EmbeddedStringLoader.GetString(942309116), recordedKeys, arrHeadings, larrScenarios.Count, sFilter);
 
@@ -187,7 +187,7 @@ namespace WorkloadModeller
                 excelWorksheetReference.Name = EmbeddedStringLoader.GetString(942278681);
                 iRow = 1;
                 WriteFileNameRows(excelWorksheetReference, larrScenarios, ref iRow, false, false);
-                WriteDataRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
+                WriteHeadingRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, false);
                 foreach (string sFilter in columnLabels)
                     WriteWorkloadRows(loCommand, excelWorksheetReference, ref iRow, EmbeddedStringLoader.GetString(942305587), recordedKeys, arrHeadings, larrScenarios.Count, sFilter);
 
@@ -338,9 +338,9 @@ namespace WorkloadModeller
 			int iRow = 1;
 			excelWorksheetReference.Name = EmbeddedStringLoader.GetString(942392560);
 			// The final true argument selects the combined layout. The same value must be given to
-			// WriteDataRow and DrawRowBorders so headers and borders line up.
+			// WriteHeadingRow and DrawRowBorders so headers and borders line up.
 			WriteFileNameRows(excelWorksheetReference, larrScenarios, ref iRow, false, true);
-			WriteDataRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, true);
+			WriteHeadingRow(excelWorksheetReference, larrScenarios.Count, ref iRow, false, true);
 			WriteRows(loCommand, excelWorksheetReference, ref iRow, recordedKeys, larrAllWorkUnits, larrScenarios.Count);
 			DrawRowBorders(excelWorksheetReference, larrScenarios.Count, 1, iRow - 1, false, true);
 			excelWorksheetReference.Columns.AutoFit();

@@ -14,7 +14,7 @@ namespace WorkloadModeller
     /// always exists, so periodCount 0 still writes one block, and periods 1..periodCount follow
     /// it.
     /// </summary>
-    private void WriteDataRow(Worksheet sheet, int periodCount, ref int row, bool showExtraColumn, bool compact)
+    private void WriteHeadingRow(Worksheet sheet, int periodCount, ref int row, bool showExtraColumn, bool compact)
     {
       // These layout numbers must match DrawRowBorders, which rebuilds the same block positions to
       // draw the borders. Changing one without the other misaligns the borders with the headers.
@@ -288,7 +288,7 @@ namespace WorkloadModeller
         firstBlockWidth = 3;
         blockWidth = showExtraColumn ? 7 : 6;
       }
-      // Block start columns are computed exactly as in WriteDataRow. This way each border encloses
+      // Block start columns are computed exactly as in WriteHeadingRow. This way each border encloses
       // the header cells written there.
       for (int period = 0; period <= periodCount; ++period)
       {

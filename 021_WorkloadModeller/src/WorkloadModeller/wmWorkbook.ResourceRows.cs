@@ -21,7 +21,7 @@ namespace WorkloadModeller
 			target.GetType().InvokeMember(memberName, BindingFlags.SetProperty, null, target, new object[] { value });
 		}
 
-		private void CountRecords(SQLiteCommand command, Excel.Worksheet sheet, ref int row, string state, List<CellLabel> primaryLabels, List<CellLabel> secondaryLabels, int periodCount, string name, bool showNames)
+		private void WriteResourceRows(SQLiteCommand command, Excel.Worksheet sheet, ref int row, string state, List<CellLabel> primaryLabels, List<CellLabel> secondaryLabels, int periodCount, string name, bool showNames)
 		{
 			int columnsPerPeriod = 9;
 			if (showNames)
