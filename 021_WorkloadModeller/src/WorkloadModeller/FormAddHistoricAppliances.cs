@@ -238,7 +238,7 @@ namespace WorkloadModeller
         /// </summary>
         private void SetSelection(string columnName, string value, bool selected)
         {
-            foreach (DataGridViewRow row in (IEnumerable)GetApplianceGrid().Rows)
+            foreach (DataGridViewRow row in GetApplianceGrid().Rows)
             {
                 // A row matches when the chosen value is the leading catch-all entry, which ticks
                 // or clears every row, or when its cell equals the value. The culture-aware
@@ -272,7 +272,7 @@ namespace WorkloadModeller
         private int CountSelectedRows()
         {
             int count = 0;
-            foreach (object row in (IEnumerable)GetApplianceGrid().Rows)
+            foreach (object row in GetApplianceGrid().Rows)
             {
                 // Convert.ToBoolean turns a null value into false. Rows whose tick box was never
                 // touched therefore count as unticked.

@@ -200,7 +200,7 @@ namespace WorkloadModeller
 					nextCell.DisplayMember = "Description";
 					nextCell.ValueMember = "value";
 					Overlay selectedOverlay = (Overlay)this.dataGridViewExtraColumns.Rows[e.RowIndex].Cells[0].Value;
-					nextCell.DataSource = (object)selectedOverlay.SchemaColumns;
+					nextCell.DataSource = selectedOverlay.SchemaColumns;
 				}
 				catch (Exception)
 				{

@@ -134,7 +134,7 @@ namespace WorkloadModeller
                 // Only new sets are checked for a clash. The stored table name carries the prefix,
                 // so the lookup adds it too, and the match ignores case, so a name differing only
                 // in case counts as a duplicate.
-                if (Enumerable.Contains<string>((IEnumerable<string>)ModellerUtilities.Database.TableList(TableType.BaseSet, false), EmbeddedStringLoader.GetString(942392676) + tableName, (IEqualityComparer<string>)StringComparer.OrdinalIgnoreCase))
+                if (Enumerable.Contains<string>(ModellerUtilities.Database.TableList(TableType.BaseSet, false), EmbeddedStringLoader.GetString(942392676) + tableName, StringComparer.OrdinalIgnoreCase))
                 {
                     Cursor.Current = Cursors.Default;
                     ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942356181), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
@@ -154,7 +154,7 @@ namespace WorkloadModeller
             }
             // On failure the method returns with the wait cursor still set and the dialog left
             // open.
-            if (!ModellerUtilities.Database.CreateTable((Desktop)null, TableType.BaseSet, tableName, string.Empty))
+            if (!ModellerUtilities.Database.CreateTable(null, TableType.BaseSet, tableName, string.Empty))
                 return;
             // The rows come from the list view itself, not from the checked items gathered above;
             // that list only gates the empty case.
@@ -311,16 +311,16 @@ namespace WorkloadModeller
             this.AutoScaleMode = AutoScaleMode.Font;
             this.ClientSize = new Size(428, 469);
             this.ControlBox = false;
-            this.Controls.Add((Control)this.HeadingLabel);
-            this.Controls.Add((Control)this.deselectAllButton);
-            this.Controls.Add((Control)this.selectAllButton);
-            this.Controls.Add((Control)this.BaseListView);
-            this.Controls.Add((Control)this.CommentLabel);
-            this.Controls.Add((Control)this.NameLabel);
-            this.Controls.Add((Control)this.CommentTextBox);
-            this.Controls.Add((Control)this.NameTextBox);
-            this.Controls.Add((Control)this.okButton);
-            this.Controls.Add((Control)this.cancelButton);
+            this.Controls.Add(this.HeadingLabel);
+            this.Controls.Add(this.deselectAllButton);
+            this.Controls.Add(this.selectAllButton);
+            this.Controls.Add(this.BaseListView);
+            this.Controls.Add(this.CommentLabel);
+            this.Controls.Add(this.NameLabel);
+            this.Controls.Add(this.CommentTextBox);
+            this.Controls.Add(this.NameTextBox);
+            this.Controls.Add(this.okButton);
+            this.Controls.Add(this.cancelButton);
             this.Icon = (Icon)componentResourceManager.GetObject(EmbeddedStringLoader.GetString(942368919));
             this.Name = EmbeddedStringLoader.GetString(942392940);
             this.Text = EmbeddedStringLoader.GetString(942392959);

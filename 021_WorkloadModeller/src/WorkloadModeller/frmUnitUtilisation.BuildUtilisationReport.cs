@@ -187,7 +187,7 @@ namespace WorkloadModeller
                     // resource, or labels repeat.
                     if (string.Compare(groupName ?? string.Empty, lastGroup ?? string.Empty, CultureInfo.CurrentCulture, CompareOptions.IgnoreKanaType | CompareOptions.IgnoreCase | CompareOptions.IgnoreWidth) != 0)
                     {
-                        shape = (Microsoft.Office.Interop.Excel.Shape)chart.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, groupLabelLeft, rowTop, unitLabelLeft - groupLabelLeft - charWidth, barHeight);
+                        shape = chart.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, groupLabelLeft, rowTop, unitLabelLeft - groupLabelLeft - charWidth, barHeight);
                         FormatShapeText(ref shape, LabelPlacement.Left, groupName, false);
 
                         SetShapeName(shape, string.Format("{0}", groupName));

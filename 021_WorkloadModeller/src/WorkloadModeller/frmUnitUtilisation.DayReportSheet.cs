@@ -104,7 +104,7 @@ namespace WorkloadModeller
             {
                 // Passing the first worksheet as "before" places the detail sheet at the front of
                 // the workbook.
-                detailSheet = (Worksheet)workbook.Worksheets.Add(workbook.Worksheets[(object)1], Type.Missing, Type.Missing, Type.Missing);
+                detailSheet = (Worksheet)workbook.Worksheets.Add(workbook.Worksheets[1], Type.Missing, Type.Missing, Type.Missing);
                 detailSheet.Name = "UU - detailed results";
                 try
                 {

@@ -34,10 +34,10 @@ namespace WorkloadModeller
       string header = EmbeddedStringLoader.GetString(942366260);
       if (compact)
         header = EmbeddedStringLoader.GetString(942366272);
-      sheet.Cells[(object) row, (object) 1] = (object) EmbeddedStringLoader.GetString(942385682);
-      sheet.Cells[(object) row, (object) 2] = (object) EmbeddedStringLoader.GetString(942278031);
+      sheet.Cells[row, 1] = EmbeddedStringLoader.GetString(942385682);
+      sheet.Cells[row, 2] = EmbeddedStringLoader.GetString(942278031);
       if (!compact)
-        sheet.Cells[(object) row, (object) 3] = (object) EmbeddedStringLoader.GetString(942385702);
+        sheet.Cells[row, 3] = EmbeddedStringLoader.GetString(942385702);
       for (int period = 0; period <= periodCount; ++period)
       {
         // Even periods, including block 0, get the shaded treatment, so the blocks alternate
@@ -53,7 +53,7 @@ namespace WorkloadModeller
         {
           // The extra column is added only for periods after 0, so block 0 keeps its width of
           // firstBlockWidth.
-          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942385682);
+          sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942385682);
           if (shaded)
           {
             // Each formatting call site is created once on first use and then cached in a static
@@ -61,15 +61,15 @@ namespace WorkloadModeller
             // member.
             if (wmWorkbook.CallSiteCache2.bvb == null)
             {
-              wmWorkbook.CallSiteCache2.bvb = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              wmWorkbook.CallSiteCache2.bvb = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
             // Sets a member, named by the string table, on the cell just written, using the same
             // value as every other shaded cell in the block.
-            wmWorkbook.CallSiteCache2.bvb.Target((CallSite) wmWorkbook.CallSiteCache2.bvb, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.CallSiteCache2.bvb.Target((CallSite) wmWorkbook.CallSiteCache2.bvb, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
@@ -77,33 +77,33 @@ namespace WorkloadModeller
         {
           // In full mode, block 0 gets five columns: this one, the header, and the three that
           // follow. Later blocks get nine, or ten with the extra column, matching blockWidth.
-          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942385717);
+          sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942385717);
           if (shaded)
           {
             if (wmWorkbook.CallSiteCache2.bvc == null)
             {
-              wmWorkbook.CallSiteCache2.bvc = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              wmWorkbook.CallSiteCache2.bvc = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvc.Target((CallSite) wmWorkbook.CallSiteCache2.bvc, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.CallSiteCache2.bvc.Target((CallSite) wmWorkbook.CallSiteCache2.bvc, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
-        sheet.Cells[(object) row, (object) column] = (object) header;
+        sheet.Cells[row, column] = header;
         if (shaded)
         {
           if (wmWorkbook.CallSiteCache2.bvd == null)
           {
-            wmWorkbook.CallSiteCache2.bvd = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            wmWorkbook.CallSiteCache2.bvd = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvd.Target((CallSite) wmWorkbook.CallSiteCache2.bvd, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+          wmWorkbook.CallSiteCache2.bvd.Target((CallSite) wmWorkbook.CallSiteCache2.bvd, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
         }
         // Each write is followed by a column increment, so the column advances only for cells
         // actually written. The order of these steps is the order of the columns.
@@ -114,154 +114,154 @@ namespace WorkloadModeller
         {
           // This header is a string-table prefix followed by the same header text as the previous
           // column.
-          sheet.Cells[(object) row, (object) column] = (object) (EmbeddedStringLoader.GetString(942278053) + header);
+          sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942278053) + header;
           if (shaded)
           {
             if (wmWorkbook.CallSiteCache2.bve == null)
             {
-              wmWorkbook.CallSiteCache2.bve = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              wmWorkbook.CallSiteCache2.bve = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bve.Target((CallSite) wmWorkbook.CallSiteCache2.bve, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.CallSiteCache2.bve.Target((CallSite) wmWorkbook.CallSiteCache2.bve, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
-        sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942385722);
+        sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942385722);
         if (shaded)
         {
           if (wmWorkbook.CallSiteCache2.bvf == null)
           {
-            wmWorkbook.CallSiteCache2.bvf = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            wmWorkbook.CallSiteCache2.bvf = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvf.Target((CallSite) wmWorkbook.CallSiteCache2.bvf, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+          wmWorkbook.CallSiteCache2.bvf.Target((CallSite) wmWorkbook.CallSiteCache2.bvf, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
         }
         ++column;
         if (period > 0)
         {
-          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942278056);
+          sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942278056);
           if (shaded)
           {
             if (wmWorkbook.CallSiteCache2.bvg == null)
             {
-              wmWorkbook.CallSiteCache2.bvg = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              wmWorkbook.CallSiteCache2.bvg = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvg.Target((CallSite) wmWorkbook.CallSiteCache2.bvg, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.CallSiteCache2.bvg.Target((CallSite) wmWorkbook.CallSiteCache2.bvg, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
-        sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942359391);
+        sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942359391);
         if (shaded)
         {
           if (wmWorkbook.CallSiteCache2.bvh == null)
           {
-            wmWorkbook.CallSiteCache2.bvh = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            wmWorkbook.CallSiteCache2.bvh = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvh.Target((CallSite) wmWorkbook.CallSiteCache2.bvh, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+          wmWorkbook.CallSiteCache2.bvh.Target((CallSite) wmWorkbook.CallSiteCache2.bvh, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
         }
         // Unlike the shading, this alignment is applied to every block, whether or not it is
         // shaded.
         if (wmWorkbook.CallSiteCache2.bvi == null)
         {
-          wmWorkbook.CallSiteCache2.bvi = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+          wmWorkbook.CallSiteCache2.bvi = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
           {
-            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
           }));
         }
-        wmWorkbook.CallSiteCache2.bvi.Target((CallSite) wmWorkbook.CallSiteCache2.bvi, sheet.Cells[(object) row, (object) column], Constants.xlCenter);
+        wmWorkbook.CallSiteCache2.bvi.Target((CallSite) wmWorkbook.CallSiteCache2.bvi, sheet.Cells[row, column], Constants.xlCenter);
         ++column;
         if (period > 0)
         {
-          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942277965);
+          sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942277965);
           if (shaded)
           {
             if (wmWorkbook.CallSiteCache2.bvj == null)
             {
-              wmWorkbook.CallSiteCache2.bvj = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              wmWorkbook.CallSiteCache2.bvj = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvj.Target((CallSite) wmWorkbook.CallSiteCache2.bvj, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.CallSiteCache2.bvj.Target((CallSite) wmWorkbook.CallSiteCache2.bvj, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           if (wmWorkbook.CallSiteCache2.bvk == null)
           {
-            wmWorkbook.CallSiteCache2.bvk = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            wmWorkbook.CallSiteCache2.bvk = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvk.Target((CallSite) wmWorkbook.CallSiteCache2.bvk, sheet.Cells[(object) row, (object) column], Constants.xlCenter);
+          wmWorkbook.CallSiteCache2.bvk.Target((CallSite) wmWorkbook.CallSiteCache2.bvk, sheet.Cells[row, column], Constants.xlCenter);
           ++column;
         }
         // Compact mode drops this column and the one after it. This leaves compact block 0 with
         // three columns and later compact blocks with six, or seven with the extra column.
         if (!compact)
         {
-          sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942386122);
+          sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942386122);
           if (shaded)
           {
             if (wmWorkbook.CallSiteCache2.bvl == null)
             {
-              wmWorkbook.CallSiteCache2.bvl = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              wmWorkbook.CallSiteCache2.bvl = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvl.Target((CallSite) wmWorkbook.CallSiteCache2.bvl, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.CallSiteCache2.bvl.Target((CallSite) wmWorkbook.CallSiteCache2.bvl, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           if (wmWorkbook.CallSiteCache2.bvm == null)
           {
-            wmWorkbook.CallSiteCache2.bvm = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            wmWorkbook.CallSiteCache2.bvm = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvm.Target((CallSite) wmWorkbook.CallSiteCache2.bvm, sheet.Cells[(object) row, (object) column], Constants.xlCenter);
+          wmWorkbook.CallSiteCache2.bvm.Target((CallSite) wmWorkbook.CallSiteCache2.bvm, sheet.Cells[row, column], Constants.xlCenter);
           ++column;
           if (period > 0)
           {
-            sheet.Cells[(object) row, (object) column] = (object) EmbeddedStringLoader.GetString(942277970);
+            sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942277970);
             if (shaded)
             {
               if (wmWorkbook.CallSiteCache2.bvn == null)
               {
-                wmWorkbook.CallSiteCache2.bvn = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+                wmWorkbook.CallSiteCache2.bvn = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
                 {
-                  CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-                  CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+                  CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+                  CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
                 }));
               }
-              wmWorkbook.CallSiteCache2.bvn.Target((CallSite) wmWorkbook.CallSiteCache2.bvn, sheet.Cells[(object) row, (object) column], EmbeddedStringLoader.GetString(942306636));
+              wmWorkbook.CallSiteCache2.bvn.Target((CallSite) wmWorkbook.CallSiteCache2.bvn, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
             }
             if (wmWorkbook.CallSiteCache2.bvo == null)
             {
-              wmWorkbook.CallSiteCache2.bvo = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+              wmWorkbook.CallSiteCache2.bvo = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, (string) null)
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+                CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvo.Target((CallSite) wmWorkbook.CallSiteCache2.bvo, sheet.Cells[(object) row, (object) column], Constants.xlCenter);
+            wmWorkbook.CallSiteCache2.bvo.Target((CallSite) wmWorkbook.CallSiteCache2.bvo, sheet.Cells[row, column], Constants.xlCenter);
             ++column;
           }
         }
@@ -307,7 +307,7 @@ namespace WorkloadModeller
           stringBuilder.Append(ModellerUtilities.ToColumnLetters(startColumn + firstBlockWidth - 1));
         // Subtracting one here makes lastRow the first row outside the border.
         stringBuilder.Append((lastRow - 1).ToString());
-        ((_Worksheet) sheet).get_Range((object) stringBuilder.ToString(), Type.Missing).BorderAround2((object) XlLineStyle.xlContinuous, XlBorderWeight.xlThin, XlColorIndex.xlColorIndexAutomatic, Type.Missing, Type.Missing);
+        ((_Worksheet) sheet).get_Range(stringBuilder.ToString(), Type.Missing).BorderAround2(XlLineStyle.xlContinuous, XlBorderWeight.xlThin, XlColorIndex.xlColorIndexAutomatic, Type.Missing, Type.Missing);
       }
     }
 
@@ -330,10 +330,10 @@ namespace WorkloadModeller
       CallSite<Func<CallSite, object, int>> toIntSite = wmWorkbook.ColumnCallSiteCache.cbj;
       if (wmWorkbook.ColumnCallSiteCache.cbi == null)
       {
-        wmWorkbook.ColumnCallSiteCache.cbi = CallSite<Func<CallSite, Type, object, object>>.Create(Binder.InvokeMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942388995), (IEnumerable<Type>) null, typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+        wmWorkbook.ColumnCallSiteCache.cbi = CallSite<Func<CallSite, Type, object, object>>.Create(Binder.InvokeMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942388995), null, typeof (wmWorkbook), new CSharpArgumentInfo[2]
         {
-          CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.IsStaticType, (string) null),
-          CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null)
+          CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.IsStaticType, null),
+          CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null)
         }));
       }
       Func<CallSite, Type, object, object> invokeTarget = wmWorkbook.ColumnCallSiteCache.cbi.Target;
@@ -341,28 +341,28 @@ namespace WorkloadModeller
       Type convertType = typeof (Convert);
       if (wmWorkbook.ColumnCallSiteCache.cbh == null)
       {
-        wmWorkbook.ColumnCallSiteCache.cbh = CallSite<Func<CallSite, object, object>>.Create(Binder.GetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[1]
+        wmWorkbook.ColumnCallSiteCache.cbh = CallSite<Func<CallSite, object, object>>.Create(Binder.GetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), new CSharpArgumentInfo[1]
         {
-          CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null)
+          CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null)
         }));
       }
       // The width is read dynamically from column 1. It passes through a Convert method whose name
       // comes from the string table and is then bound to int, so the comparison below is done on
       // an integer.
-      int firstColumnWidth = toIntTarget((CallSite) toIntSite, invokeTarget((CallSite) invokeSite, convertType, wmWorkbook.ColumnCallSiteCache.cbh.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbh, sheet.Columns[(object) 1, Type.Missing])));
+      int firstColumnWidth = toIntTarget((CallSite) toIntSite, invokeTarget((CallSite) invokeSite, convertType, wmWorkbook.ColumnCallSiteCache.cbh.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbh, sheet.Columns[1, Type.Missing])));
       // When column 1 is 20 or narrower, no column is changed at all, including the per-period
       // ones.
       if (firstColumnWidth > 20)
       {
         if (wmWorkbook.ColumnCallSiteCache.cbk == null)
         {
-          wmWorkbook.ColumnCallSiteCache.cbk = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+          wmWorkbook.ColumnCallSiteCache.cbk = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), new CSharpArgumentInfo[2]
           {
-            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, (string) null)
+            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+            CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, null)
           }));
         }
-        wmWorkbook.ColumnCallSiteCache.cbk.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbk, sheet.Columns[(object) 1, Type.Missing], (object) 20);
+        wmWorkbook.ColumnCallSiteCache.cbk.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbk, sheet.Columns[1, Type.Missing], (object) 20);
         int period = 1;
         // With periodCount 0 this loop does not run, and only column 1 is resized.
         for (int lastPeriod = periodCount; period <= lastPeriod; ++period)
@@ -372,13 +372,13 @@ namespace WorkloadModeller
           int column = 8 + (period - 1) * blockWidth;
           if (wmWorkbook.ColumnCallSiteCache.cbl == null)
           {
-            wmWorkbook.ColumnCallSiteCache.cbl = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), (IEnumerable<CSharpArgumentInfo>) new CSharpArgumentInfo[2]
+            wmWorkbook.ColumnCallSiteCache.cbl = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, (string) null),
-              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, (string) null)
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
+              CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, null)
             }));
           }
-          wmWorkbook.ColumnCallSiteCache.cbl.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbl, sheet.Columns[(object) column, Type.Missing], (object) 20);
+          wmWorkbook.ColumnCallSiteCache.cbl.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbl, sheet.Columns[column, Type.Missing], (object) 20);
         }
       }
     }

@@ -23,7 +23,7 @@ namespace WorkloadModeller
 			}
 			bool success = true;
 			string periodLabel = GetPeriodLabel(sheetIndex - 2);
-			Excel.Worksheet worksheet = (Excel.Worksheet)workBook.Worksheets[(object)sheetIndex];
+			Excel.Worksheet worksheet = (Excel.Worksheet)workBook.Worksheets[sheetIndex];
 			Excel.Range usedRange = worksheet.UsedRange;
 			int lastColumn = usedRange.Columns.Count - 1;
 			int firstDataRow = 2;
