@@ -30,7 +30,6 @@ namespace WorkloadModeller
                 this.LastError = "Cannot perform comparison with no scenarios selected.";
                 return false;
             }
-            bool flag2;
             // Every alternative must match this workbook's type, because the tables created and
             // the export chosen below depend on that single type.
             foreach (wmWorkbook current in scenarios)
@@ -38,8 +37,7 @@ namespace WorkloadModeller
                 if (current.workbookType != this.currentWorkbookType)
                 {
                     this.LastError = "Cannot perform comparison with mixed scenario types.";
-                    flag2 = false;
-                    return flag2;
+                    return false;
                 }
             }
             // An existing output file is removed first so the export never appends to or clashes
@@ -53,8 +51,7 @@ namespace WorkloadModeller
                 catch (Exception ex)
                 {
                     this.LastError = ex.Message;
-                    flag2 = false;
-                    return flag2;
+                    return false;
                 }
             }
             if (this.compareForm != null)
@@ -121,8 +118,7 @@ namespace WorkloadModeller
             catch (Exception ex2)
             {
                 ModellerUtilities.ShowMessage("Error opening working database: " + ex2.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand);
-                flag2 = false;
-                return flag2;
+                return false;
             }
             int num = 0;
             // Index 0 always denotes the base scenario (this workbook); the alternatives follow as
