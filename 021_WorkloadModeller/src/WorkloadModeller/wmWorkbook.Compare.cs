@@ -23,7 +23,7 @@ namespace WorkloadModeller
         /// </summary>
         public bool Compare(List<wmWorkbook> scenarios, string outputFile)
         {
-            bool flag = true;
+            bool success = true;
             // An empty list is rejected before anything is created on disk.
             if (scenarios.Count == 0)
             {
@@ -32,9 +32,9 @@ namespace WorkloadModeller
             }
             // Every alternative must match this workbook's type, because the tables created and
             // the export chosen below depend on that single type.
-            foreach (wmWorkbook current in scenarios)
+            foreach (wmWorkbook scenario in scenarios)
             {
-                if (current.workbookType != this.currentWorkbookType)
+                if (scenario.workbookType != this.currentWorkbookType)
                 {
                     this.LastError = "Cannot perform comparison with mixed scenario types.";
                     return false;
@@ -58,35 +58,35 @@ namespace WorkloadModeller
             {
                 this.compareForm.setStatus("Creating database...");
             }
-            List<string> list = new List<string>();
+            List<string> statements = new List<string>();
             switch (this.workbookType)
             {
                 case wmWorkbookType.AnalysisAttendanceByTargets:
-                    list.Add("PRAGMA auto_vacuum = 0;");
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery1));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery2));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery3));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery4));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery5));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery6));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery7));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery8));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery9));
+                    statements.Add("PRAGMA auto_vacuum = 0;");
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery1));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery2));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery3));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery4));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery5));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery6));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery7));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery8));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery9));
                     this.LoadLookupTables();
                     break;
                 case wmWorkbookType.UtilisationByStation:
-                    list.Add("DROP TABLE IF EXISTS ScenarioUtilisations;");
-                    list.Add("PRAGMA auto_vacuum = 0;");
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery1));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery10));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery11));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery12));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery11));
+                    statements.Add("DROP TABLE IF EXISTS ScenarioUtilisations;");
+                    statements.Add("PRAGMA auto_vacuum = 0;");
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery1));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery10));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery11));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery12));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery11));
                     break;
                 case wmWorkbookType.AnalysisAttendanceByCoalescedTargets:
-                    list.Add("PRAGMA auto_vacuum = 0;");
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery1));
-                    list.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery8));
+                    statements.Add("PRAGMA auto_vacuum = 0;");
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery1));
+                    statements.Add(string.Format("{0} {1}", "CREATE TABLE IF NOT EXISTS", Resources.ComparsionsQuery8));
                     break;
                 default:
                     this.LastError = "Cannot perform comparison - unknown source type specified.";
@@ -106,11 +106,11 @@ namespace WorkloadModeller
                 sQLiteCommand = sQLiteConnection.CreateCommand();
                 // Blank statements are skipped, so an empty resource query does not cause an
                 // execution error.
-                foreach (string current2 in list)
+                foreach (string statement in statements)
                 {
-                    if (!string.IsNullOrWhiteSpace(current2))
+                    if (!string.IsNullOrWhiteSpace(statement))
                     {
-                        sQLiteCommand.CommandText = current2;
+                        sQLiteCommand.CommandText = statement;
                         sQLiteCommand.ExecuteNonQuery();
                     }
                 }
@@ -120,26 +120,26 @@ namespace WorkloadModeller
                 ModellerUtilities.ShowMessage("Error opening working database: " + ex2.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 return false;
             }
-            int num = 0;
+            int scenarioIndex = 0;
             // Index 0 always denotes the base scenario (this workbook); the alternatives follow as
             // 1, 2, 3 in list order, and the import methods rely on index 0 to reset their per-run
             // state.
-            if (this.ExportScenario(this, connectionString, num))
+            if (this.ExportScenario(this, connectionString, scenarioIndex))
             {
-                foreach (wmWorkbook current3 in scenarios)
+                foreach (wmWorkbook scenario in scenarios)
                 {
-                    num++;
+                    scenarioIndex++;
                     // A failing scenario does not stop the loop, so every remaining scenario is
                     // still read; LastError keeps only the number of the last one that failed.
-                    if (!this.ExportScenario(current3, connectionString, num))
+                    if (!this.ExportScenario(scenario, connectionString, scenarioIndex))
                     {
-                        this.LastError = string.Format("Error calculating output for scenario number {0}", num);
-                        flag = false;
+                        this.LastError = string.Format("Error calculating output for scenario number {0}", scenarioIndex);
+                        success = false;
                     }
                 }
                 // The comparison workbook is written only when the base and every alternative
                 // imported without error.
-                if (flag)
+                if (success)
                 {
                     if (this.compareForm != null)
                     {
@@ -158,7 +158,7 @@ namespace WorkloadModeller
                             break;
                         default:
                             this.LastError = "Cannot perform comparison - unknown source type specified.";
-                            flag = false;
+                            success = false;
                             break;
                     }
                 }
@@ -166,7 +166,7 @@ namespace WorkloadModeller
             else
             {
                 this.LastError = "Error setting up comparison output";
-                flag = false;
+                success = false;
             }
             // This cleanup runs on every path that got past opening the database, whether the
             // export succeeded or not.
@@ -202,7 +202,7 @@ namespace WorkloadModeller
             {
                 this.compareForm.setStatus(null);
             }
-            return flag;
+            return success;
         }
 
         #endregion
