@@ -89,7 +89,7 @@ namespace Gazetteer
             dataTable1.Columns.Add("Table Name", typeof(string));
             foreach (DataRow row in dataTable2.Rows)
             {
-                dataTable1.Rows.Add((object)null, row.ItemArray[2].ToString());
+                dataTable1.Rows.Add(null, row.ItemArray[2].ToString());
             }
             return dataTable1;
         }
@@ -116,7 +116,7 @@ namespace Gazetteer
 
         private string dataTypeFromID(int id)
         {
-            string str = (string)null;
+            string str = null;
             switch (id)
             {
                 case 2:
@@ -166,14 +166,14 @@ namespace Gazetteer
           string searchOption,
           bool forceUpperCaseInDatabase)
         {
-            string str1 = (string)null;
-            string defaultPostcodeField1 = (string)null;
+            string str1 = null;
+            string defaultPostcodeField1 = null;
             if (gaz.PostcodeField != null && gaz.PostcodeField.IsString())
             {
                 defaultPostcodeField1 = gaz.PostcodeField.Name;
             }
             StringBuilder stringBuilder = new StringBuilder("(");
-            string replacement = (string)null;
+            string replacement = null;
             if (!string.IsNullOrWhiteSpace(searchAll))
             {
                 replacement = searchAll.Replace("\"", "").Replace("'", "''");
@@ -218,13 +218,13 @@ namespace Gazetteer
                         ++num;
                         if (searchCriterion.Field.IsDecimal() || searchCriterion.Field.IsInteger())
                         {
-                            stringBuilder.AppendFormat("{0} = {1}", (object)searchCriterion.Field.Name, (object)str2);
+                            stringBuilder.AppendFormat("{0} = {1}", searchCriterion.Field.Name, str2);
                         }
                         else if (searchCriterion.Field.IsString())
                         {
                             if (searchCriterion.Field.Name == defaultPostcodeField1)
                             {
-                                stringBuilder.AppendFormat("{0}", (object)this.BuildPostCodeCondition(defaultPostcodeField1, str2, false));
+                                stringBuilder.AppendFormat("{0}", this.BuildPostCodeCondition(defaultPostcodeField1, str2, false));
                                 flag1 = true;
                             }
                             string str3 = searchOption.ToUpper().Substring(0, 4);
@@ -236,23 +236,23 @@ namespace Gazetteer
                                     {
                                         if (!(str3 == "PART"))
                                         {
-                                            throw new Exception(string.Format("Unknown or Unsupported search option \"{0}\"", (object)searchOption));
+                                            throw new Exception(string.Format("Unknown or Unsupported search option \"{0}\"", searchOption));
                                         }
-                                        stringBuilder.AppendFormat("{0} LIKE '%{1}%'", (object)searchCriterion.Field.Name, (object)str2);
+                                        stringBuilder.AppendFormat("{0} LIKE '%{1}%'", searchCriterion.Field.Name, str2);
                                     }
                                     else
                                     {
-                                        stringBuilder.AppendFormat("{0} = '{1}'", (object)searchCriterion.Field.Name, (object)str2);
+                                        stringBuilder.AppendFormat("{0} = '{1}'", searchCriterion.Field.Name, str2);
                                     }
                                 }
                                 else
                                 {
-                                    stringBuilder.AppendFormat("{0} LIKE '{1}%'", (object)searchCriterion.Field.Name, (object)str2);
+                                    stringBuilder.AppendFormat("{0} LIKE '{1}%'", searchCriterion.Field.Name, str2);
                                 }
                             }
                             else
                             {
-                                stringBuilder.AppendFormat("{0} LIKE '%{1}'", (object)searchCriterion.Field.Name, (object)str2);
+                                stringBuilder.AppendFormat("{0} LIKE '%{1}'", searchCriterion.Field.Name, str2);
                             }
                             if (searchCriterion.Field.Name == defaultPostcodeField1)
                             {
@@ -261,7 +261,7 @@ namespace Gazetteer
                         }
                         else
                         {
-                            throw new Exception(string.Format("Unknown or Unsupported DataType \"{0}\"", (object)searchCriterion.Field.DataType));
+                            throw new Exception(string.Format("Unknown or Unsupported DataType \"{0}\"", searchCriterion.Field.DataType));
                         }
                     }
                 }
@@ -290,7 +290,7 @@ namespace Gazetteer
           string searchFor,
           bool UpCaseSearchTerm = false)
         {
-            string pattern = (string)null;
+            string pattern = null;
             string input = searchFor.Replace(" ", string.Empty);
             if (input.Length <= 8 && !Regex.IsMatch(input, "[0-9]+"))
             {
@@ -298,28 +298,28 @@ namespace Gazetteer
                 {
                     Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
                     StringBuilder stringBuilder = new StringBuilder();
-                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 2), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2)));
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2)));
                     pattern = stringBuilder.ToString();
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
                 {
                     Match match = Regex.Match(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
                     StringBuilder stringBuilder = new StringBuilder();
-                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 1), (object)input.Substring(match.Index + 1, input.Length - match.Index - 1)));
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1)));
                     pattern = stringBuilder.ToString();
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$"))
                 {
                     Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$");
                     StringBuilder stringBuilder = new StringBuilder();
-                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 2), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2)));
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2)));
                     pattern = stringBuilder.ToString();
                 }
             }
             if (pattern == null)
             {
                 StringBuilder stringBuilder = new StringBuilder();
-                stringBuilder.Append(string.Format("{0} LIKE '{1}'", (object)defaultPostcodeField, (object)searchFor));
+                stringBuilder.Append(string.Format("{0} LIKE '{1}'", defaultPostcodeField, searchFor));
                 pattern = stringBuilder.ToString();
             }
             return pattern;
@@ -333,19 +333,19 @@ namespace Gazetteer
           bool forceUpperCaseInDatabase)
         {
             StringBuilder stringBuilder = new StringBuilder("SELECT ");
-            stringBuilder.AppendFormat("({0}/1000) AS x, ({1}/1000) AS y", (object)gaz.EastingField.Name, (object)gaz.NorthingField.Name);
+            stringBuilder.AppendFormat("({0}/1000) AS x, ({1}/1000) AS y", gaz.EastingField.Name, gaz.NorthingField.Name);
             for (int index = 0; index < gaz.ResultFields.Count; ++index)
             {
                 if (gaz.ResultFields[index].DisplayName.Contains(" "))
                 {
-                    stringBuilder.AppendFormat(", {0} AS [{1}]", (object)gaz.ResultFields[index].Name, (object)gaz.ResultFields[index].DisplayName);
+                    stringBuilder.AppendFormat(", {0} AS [{1}]", gaz.ResultFields[index].Name, gaz.ResultFields[index].DisplayName);
                 }
                 else
                 {
-                    stringBuilder.AppendFormat(", {0} AS {1}", (object)gaz.ResultFields[index].Name, (object)gaz.ResultFields[index].DisplayName);
+                    stringBuilder.AppendFormat(", {0} AS {1}", gaz.ResultFields[index].Name, gaz.ResultFields[index].DisplayName);
                 }
             }
-            stringBuilder.AppendFormat(" FROM {0}", (object)this.QualifiedTableName());
+            stringBuilder.AppendFormat(" FROM {0}", this.QualifiedTableName());
             stringBuilder.Append(this.GetWhereClause(gaz, searchCriteria, searchAll, searchOption, forceUpperCaseInDatabase));
             return this.ExecuteQuery(stringBuilder.ToString());
         }

@@ -50,7 +50,7 @@ namespace Gazetteer
 
         private string ConnectionString()
         {
-            return string.Format("DATA SOURCE={0};USER ID={1};PASSWORD={2}", (object)Source, (object)User, (object)_pw);
+            return string.Format("DATA SOURCE={0};USER ID={1};PASSWORD={2}", Source, User, _pw);
         }
 
         internal override bool CaseSensitiveByDefault()
@@ -69,7 +69,7 @@ namespace Gazetteer
 
         internal override string BuildColumnQuery(string defaultPostcodeField, string searchFor)
         {
-            return string.Format("REPLACE({0} , ' ', '') = '{1}'", (object)defaultPostcodeField, (object)searchFor);
+            return string.Format("REPLACE({0} , ' ', '') = '{1}'", defaultPostcodeField, searchFor);
         }
 
         private void InitialiseOnlineProcessing()
@@ -81,7 +81,7 @@ namespace Gazetteer
             this.columnsAvailable = new List<string>();
             try
             {
-                string sql = string.Format("SELECT COLUMN_NAME FROM ALL_TAB_COLUMNS WHERE OWNER = '{0}' AND TABLE_NAME = '{1}'", (object)(this.Owner ?? string.Empty).Replace("'", "''"), (object)(this.Table ?? string.Empty).Replace("'", "''"));
+                string sql = string.Format("SELECT COLUMN_NAME FROM ALL_TAB_COLUMNS WHERE OWNER = '{0}' AND TABLE_NAME = '{1}'", (this.Owner ?? string.Empty).Replace("'", "''"), (this.Table ?? string.Empty).Replace("'", "''"));
                 DataTable dataTable = this.ExecuteQuery(sql);
                 if (dataTable != null)
                 {
@@ -111,14 +111,14 @@ namespace Gazetteer
             {
                 this.InitialiseOnlineProcessing();
             }
-            string str1 = (string)null;
-            string defaultPostcodeField1 = (string)null;
+            string str1 = null;
+            string defaultPostcodeField1 = null;
             if (gaz.PostcodeField != null && gaz.PostcodeField.IsString())
             {
                 defaultPostcodeField1 = gaz.PostcodeField.Name;
             }
             StringBuilder stringBuilder = new StringBuilder("(");
-            string replacement = (string)null;
+            string replacement = null;
             if (!string.IsNullOrWhiteSpace(searchAll))
             {
                 replacement = searchAll.Replace("\"", "").Replace("'", "''");
@@ -163,14 +163,14 @@ namespace Gazetteer
                         ++num;
                         if (searchCriterion.Field.IsDecimal() || searchCriterion.Field.IsInteger())
                         {
-                            stringBuilder.AppendFormat("{0} = {1}", (object)searchCriterion.Field.Name, (object)str2);
+                            stringBuilder.AppendFormat("{0} = {1}", searchCriterion.Field.Name, str2);
                         }
                         else if (searchCriterion.Field.IsString())
                         {
                             bool flag3 = Regex.IsMatch(str2, "[-%_\\?\\[\\]\\#\\']");
                             if (searchCriterion.Field.Name == defaultPostcodeField1)
                             {
-                                stringBuilder.AppendFormat("{0}", (object)this.BuildPostCodeCondition(defaultPostcodeField1, str2, forceUpperCaseInDatabase));
+                                stringBuilder.AppendFormat("{0}", this.BuildPostCodeCondition(defaultPostcodeField1, str2, forceUpperCaseInDatabase));
                                 flag1 = true;
                             }
                             string str3 = searchOption.ToUpper().Substring(0, 4);
@@ -182,40 +182,40 @@ namespace Gazetteer
                                     {
                                         if (!(str3 == "PART"))
                                         {
-                                            throw new Exception(string.Format("Unknown or Unsupported search option \"{0}\"", (object)searchOption));
+                                            throw new Exception(string.Format("Unknown or Unsupported search option \"{0}\"", searchOption));
                                         }
                                         if (forceUpperCaseInDatabase)
                                         {
-                                            stringBuilder.AppendFormat("{0} LIKE '%{1}%' ESCAPE '{2}'", (object)searchCriterion.Field.Name, (object)str2.ToUpper(), (object)this.databaseFunctionUpper);
+                                            stringBuilder.AppendFormat("{0} LIKE '%{1}%' ESCAPE '{2}'", searchCriterion.Field.Name, str2.ToUpper(), this.databaseFunctionUpper);
                                         }
                                         else
                                         {
                                             if (flag3)
                                             {
-                                                stringBuilder.AppendFormat("{0} = '{1}' OR ", (object)searchCriterion.Field.Name, (object)str2.ToUpper());
+                                                stringBuilder.AppendFormat("{0} = '{1}' OR ", searchCriterion.Field.Name, str2.ToUpper());
                                             }
-                                            stringBuilder.AppendFormat("{0} LIKE '%{1}%'", (object)searchCriterion.Field.Name, (object)str2);
+                                            stringBuilder.AppendFormat("{0} LIKE '%{1}%'", searchCriterion.Field.Name, str2);
                                             if (flag3)
                                             {
                                                 stringBuilder.Append(")");
                                             }
                                         }
                                     }
-                                    else if (this.columnsAvailable.Contains<string>(searchCriterion.Field.Name, (IEqualityComparer<string>)StringComparer.OrdinalIgnoreCase))
+                                    else if (this.columnsAvailable.Contains<string>(searchCriterion.Field.Name, StringComparer.OrdinalIgnoreCase))
                                     {
-                                        stringBuilder.AppendFormat("CONTAINS({0}, '{1}', 1) > 0", (object)searchCriterion.Field.Name, (object)str2);
+                                        stringBuilder.AppendFormat("CONTAINS({0}, '{1}', 1) > 0", searchCriterion.Field.Name, str2);
                                     }
                                     else if (forceUpperCaseInDatabase)
                                     {
-                                        stringBuilder.AppendFormat("{0} = '{1}' ESCAPE '{2}'", (object)searchCriterion.Field.Name, (object)str2.ToUpper(), (object)this.databaseFunctionUpper);
+                                        stringBuilder.AppendFormat("{0} = '{1}' ESCAPE '{2}'", searchCriterion.Field.Name, str2.ToUpper(), this.databaseFunctionUpper);
                                     }
                                     else
                                     {
                                         if (flag3)
                                         {
-                                            stringBuilder.AppendFormat("{0} = '{1}' OR ", (object)searchCriterion.Field.Name, (object)str2.ToUpper());
+                                            stringBuilder.AppendFormat("{0} = '{1}' OR ", searchCriterion.Field.Name, str2.ToUpper());
                                         }
-                                        stringBuilder.AppendFormat("{0} = '{1}'", (object)searchCriterion.Field.Name, (object)str2);
+                                        stringBuilder.AppendFormat("{0} = '{1}'", searchCriterion.Field.Name, str2);
                                         if (flag3)
                                         {
                                             stringBuilder.Append(")");
@@ -226,15 +226,15 @@ namespace Gazetteer
                                 {
                                     if (forceUpperCaseInDatabase)
                                     {
-                                        stringBuilder.AppendFormat("{0} LIKE '{1}%' ESCAPE '{2}'", (object)searchCriterion.Field.Name, (object)str2.ToUpper(), (object)this.databaseFunctionUpper);
+                                        stringBuilder.AppendFormat("{0} LIKE '{1}%' ESCAPE '{2}'", searchCriterion.Field.Name, str2.ToUpper(), this.databaseFunctionUpper);
                                     }
                                     else
                                     {
                                         if (flag3)
                                         {
-                                            stringBuilder.AppendFormat("{0} LIKE '{1}%' OR ", (object)searchCriterion.Field.Name, (object)str2.ToUpper());
+                                            stringBuilder.AppendFormat("{0} LIKE '{1}%' OR ", searchCriterion.Field.Name, str2.ToUpper());
                                         }
-                                        stringBuilder.AppendFormat("{0} LIKE '{1}%'", (object)searchCriterion.Field.Name, (object)str2);
+                                        stringBuilder.AppendFormat("{0} LIKE '{1}%'", searchCriterion.Field.Name, str2);
                                         if (flag3)
                                         {
                                             stringBuilder.Append(")");
@@ -244,15 +244,15 @@ namespace Gazetteer
                             }
                             else if (forceUpperCaseInDatabase)
                             {
-                                stringBuilder.AppendFormat("{0} LIKE '%{1}' ESCAPE '{2}'", (object)searchCriterion.Field.Name, (object)str2.ToUpper(), (object)this.databaseFunctionUpper);
+                                stringBuilder.AppendFormat("{0} LIKE '%{1}' ESCAPE '{2}'", searchCriterion.Field.Name, str2.ToUpper(), this.databaseFunctionUpper);
                             }
                             else
                             {
                                 if (flag3)
                                 {
-                                    stringBuilder.AppendFormat("{0} LIKE '%{1}' OR ", (object)searchCriterion.Field.Name, (object)str2.ToUpper());
+                                    stringBuilder.AppendFormat("{0} LIKE '%{1}' OR ", searchCriterion.Field.Name, str2.ToUpper());
                                 }
-                                stringBuilder.AppendFormat("{0} LIKE '%{1}'", (object)searchCriterion.Field.Name, (object)str2);
+                                stringBuilder.AppendFormat("{0} LIKE '%{1}'", searchCriterion.Field.Name, str2);
                                 if (flag3)
                                 {
                                     stringBuilder.Append(")");
@@ -265,7 +265,7 @@ namespace Gazetteer
                         }
                         else
                         {
-                            throw new Exception(string.Format("Unknown or Unsupported DataType \"{0}\"", (object)searchCriterion.Field.DataType));
+                            throw new Exception(string.Format("Unknown or Unsupported DataType \"{0}\"", searchCriterion.Field.DataType));
                         }
                     }
                 }
@@ -306,7 +306,7 @@ namespace Gazetteer
             {
                 replacement = this.databaseFunctionUpper;
             }
-            string pattern = (string)null;
+            string pattern = null;
             if (input.Length <= 8 && !Regex.IsMatch(input, "[0-9]+"))
             {
                 if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
@@ -314,16 +314,16 @@ namespace Gazetteer
                     Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
                     if (UpCaseSearchTerm)
                     {
-                        pattern = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 2), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2), (object)this.databaseFunctionUpper);
+                        pattern = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), this.databaseFunctionUpper);
                     }
                     else
                     {
                         StringBuilder stringBuilder = new StringBuilder();
                         if (flag)
                         {
-                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", (object)defaultPostcodeField, (object)input.ToUpper(), (object)input.Substring(0, match.Index + 2).ToUpper(), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2).ToUpper()));
+                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index + 2).ToUpper(), input.Substring(match.Index + 2, input.Length - match.Index - 2).ToUpper()));
                         }
-                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 2), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2), (object)replacement));
+                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), replacement));
                         pattern = stringBuilder.ToString();
                     }
                 }
@@ -332,16 +332,16 @@ namespace Gazetteer
                     Match match = Regex.Match(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
                     if (UpCaseSearchTerm)
                     {
-                        pattern = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 1), (object)input.Substring(match.Index + 1, input.Length - match.Index - 1), (object)this.databaseFunctionUpper);
+                        pattern = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1), this.databaseFunctionUpper);
                     }
                     else
                     {
                         StringBuilder stringBuilder = new StringBuilder();
                         if (flag)
                         {
-                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", (object)defaultPostcodeField, (object)input.ToUpper(), (object)input.Substring(0, match.Index + 1).ToUpper(), (object)input.Substring(match.Index + 1, input.Length - match.Index - 1).ToUpper()));
+                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index + 1).ToUpper(), input.Substring(match.Index + 1, input.Length - match.Index - 1).ToUpper()));
                         }
-                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 1), (object)input.Substring(match.Index + 1, input.Length - match.Index - 1)));
+                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1)));
                         pattern = stringBuilder.ToString();
                     }
                 }
@@ -350,16 +350,16 @@ namespace Gazetteer
                     Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$");
                     if (UpCaseSearchTerm)
                     {
-                        pattern = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 2), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2), (object)replacement);
+                        pattern = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), replacement);
                     }
                     else
                     {
                         StringBuilder stringBuilder = new StringBuilder();
                         if (flag)
                         {
-                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", (object)defaultPostcodeField, (object)input.ToUpper(), (object)input.Substring(0, match.Index + 2).ToUpper(), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2).ToUpper()));
+                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index + 2).ToUpper(), input.Substring(match.Index + 2, input.Length - match.Index - 2).ToUpper()));
                         }
-                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", (object)defaultPostcodeField, (object)input, (object)input.Substring(0, match.Index + 2), (object)input.Substring(match.Index + 2, input.Length - match.Index - 2)));
+                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2)));
                         pattern = stringBuilder.ToString();
                     }
                 }
@@ -368,16 +368,16 @@ namespace Gazetteer
             {
                 if (UpCaseSearchTerm)
                 {
-                    pattern = string.Format("REPLACE(UPPER({0}), ' ', '{2}') = '{1}'", (object)defaultPostcodeField, (object)searchFor, (object)this.databaseFunctionUpper);
+                    pattern = string.Format("REPLACE(UPPER({0}), ' ', '{2}') = '{1}'", defaultPostcodeField, searchFor, this.databaseFunctionUpper);
                 }
                 else
                 {
                     StringBuilder stringBuilder = new StringBuilder();
                     if (flag)
                     {
-                        stringBuilder.Append(string.Format("UPPER({0}) LIKE '{1}' OR ", (object)defaultPostcodeField, (object)searchFor.ToUpper()));
+                        stringBuilder.Append(string.Format("UPPER({0}) LIKE '{1}' OR ", defaultPostcodeField, searchFor.ToUpper()));
                     }
-                    stringBuilder.Append(string.Format("{0} LIKE '{1}'", (object)defaultPostcodeField, (object)searchFor));
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}'", defaultPostcodeField, searchFor));
                     pattern = stringBuilder.ToString();
                 }
             }
