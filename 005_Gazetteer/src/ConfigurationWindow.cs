@@ -177,7 +177,7 @@ namespace Gazetteer
             CalculateButtonStates();
         }
 
-        private void miClose_Click(object sender, RoutedEventArgs e)
+        private void miOpen_Click(object sender, RoutedEventArgs e)
         {
             // Open a definition file and work on its definitions
             this.FileDropDown.IsOpen = false;

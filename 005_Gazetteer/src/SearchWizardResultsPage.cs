@@ -94,7 +94,7 @@ namespace Gazetteer
                     this.scaleComboBox.Text = Loader.SIS.GetProfileStr(StringDecoder.DecodeString(-1315517850), StringDecoder.DecodeString(-1315517944));
                     this.labelThemeCheckBox.IsChecked = 
                         Loader.SIS.GetProfileStr(StringDecoder.DecodeString(-1315517897), StringDecoder.DecodeString(-1315517483)) == StringDecoder.DecodeString(-1315517502);
-                    this.zoomToResultsCheckBox.IsChecked = 
+                    this.replacePreviousResultsCheckBox.IsChecked = 
                         Loader.SIS.GetProfileStr(StringDecoder.DecodeString(-1315517496), StringDecoder.DecodeString(-1315517502)) == StringDecoder.DecodeString(-1315517502);
                     
                     // Each handler on this page disposes the shared desktop and clears Loader.SIS
@@ -147,7 +147,7 @@ namespace Gazetteer
         private void gazSearchResultsSaveButton_Click(object sender, RoutedEventArgs e)
         {
             // Save and double-click run the same path; a checkbox that is unset counts as false.
-            this.gazSearchResultsToSis(this.labelThemeCheckBox.IsChecked == true, this.zoomToResultsCheckBox.IsChecked == true);
+            this.gazSearchResultsToSis(this.labelThemeCheckBox.IsChecked == true, this.replacePreviousResultsCheckBox.IsChecked == true);
         }
 
         /// <summary>
@@ -157,7 +157,7 @@ namespace Gazetteer
         /// <param name="e"></param>
         private void gazSearchResultsDataGrid_MouseDoubleClick(object sender, MouseButtonEventArgs e)
         {
-            this.gazSearchResultsToSis(this.labelThemeCheckBox.IsChecked == true, this.zoomToResultsCheckBox.IsChecked == true);
+            this.gazSearchResultsToSis(this.labelThemeCheckBox.IsChecked == true, this.replacePreviousResultsCheckBox.IsChecked == true);
         }
 
         /// <summary>
@@ -413,7 +413,7 @@ namespace Gazetteer
         [DllImport("user32.dll")]
         static extern IntPtr GetActiveWindow();
 
-        private void prefNumResultsIntegerUpDown_ValueChanged(object sender, RoutedPropertyChangedEventArgs<object> e)
+        private void prefLabelSizeIntegerUpDown_ValueChanged(object sender, RoutedPropertyChangedEventArgs<object> e)
         {
             if (Loader.SIS == null)
             {
@@ -439,7 +439,7 @@ namespace Gazetteer
                 MessageBox.Show(StringDecoder.DecodeString(-1315517144), Loader.AppName, MessageBoxButton.OK, MessageBoxImage.Exclamation);
                 return;
             }
-            if (this.zoomToResultsCheckBox.IsChecked.Value) 
+            if (this.replacePreviousResultsCheckBox.IsChecked.Value) 
             { 
                 Loader.SIS.SetProfileStr(StringDecoder.DecodeString(-1315517496), StringDecoder.DecodeString(-1315517502));
             }
