@@ -166,47 +166,47 @@ namespace Gazetteer
           string searchOption,
           bool forceUpperCaseInDatabase)
         {
-            string str1 = null;
-            string defaultPostcodeField1 = null;
+            string whereClause = null;
+            string postcodeField = null;
             if (gaz.PostcodeField != null && gaz.PostcodeField.IsString())
             {
-                defaultPostcodeField1 = gaz.PostcodeField.Name;
+                postcodeField = gaz.PostcodeField.Name;
             }
             StringBuilder stringBuilder = new StringBuilder("(");
-            string replacement = null;
+            string searchAllText = null;
             if (!string.IsNullOrWhiteSpace(searchAll))
             {
-                replacement = searchAll.Replace("\"", "").Replace("'", "''");
+                searchAllText = searchAll.Replace("\"", "").Replace("'", "''");
             }
-            bool flag1 = false;
-            int num = 0;
+            bool postcodeConditionAdded = false;
+            int conditionCount = 0;
             foreach (GazetteerSearchField searchCriterion in searchCriteria)
             {
-                string str2 = replacement;
-                if (replacement == null && !string.IsNullOrWhiteSpace(searchCriterion.SearchFor))
+                string searchText = searchAllText;
+                if (searchAllText == null && !string.IsNullOrWhiteSpace(searchCriterion.SearchFor))
                 {
-                    str2 = searchCriterion.SearchFor.Replace("\"", "").Replace("'", "''");
+                    searchText = searchCriterion.SearchFor.Replace("\"", "").Replace("'", "''");
                 }
-                if (str2 != null)
+                if (searchText != null)
                 {
-                    bool flag2 = true;
-                    if (searchCriterion.Field.IsInteger() && !Regex.IsMatch(str2, "^[0-9]+$"))
+                    bool valueFitsField = true;
+                    if (searchCriterion.Field.IsInteger() && !Regex.IsMatch(searchText, "^[0-9]+$"))
                     {
-                        flag2 = false;
+                        valueFitsField = false;
                     }
-                    if (flag2 && searchCriterion.Field.IsDecimal())
+                    if (valueFitsField && searchCriterion.Field.IsDecimal())
                     {
                         double result = -1.0;
-                        if (!double.TryParse(str2, out result))
+                        if (!double.TryParse(searchText, out result))
                         {
-                            flag2 = false;
+                            valueFitsField = false;
                         }
                     }
-                    if (flag2)
+                    if (valueFitsField)
                     {
-                        if (num > 0)
+                        if (conditionCount > 0)
                         {
-                            if (replacement == null)
+                            if (searchAllText == null)
                             {
                                 stringBuilder.Append(" AND ");
                             }
@@ -215,46 +215,46 @@ namespace Gazetteer
                                 stringBuilder.Append(" OR ");
                             }
                         }
-                        ++num;
+                        ++conditionCount;
                         if (searchCriterion.Field.IsDecimal() || searchCriterion.Field.IsInteger())
                         {
-                            stringBuilder.AppendFormat("{0} = {1}", searchCriterion.Field.Name, str2);
+                            stringBuilder.AppendFormat("{0} = {1}", searchCriterion.Field.Name, searchText);
                         }
                         else if (searchCriterion.Field.IsString())
                         {
-                            if (searchCriterion.Field.Name == defaultPostcodeField1)
+                            if (searchCriterion.Field.Name == postcodeField)
                             {
-                                stringBuilder.AppendFormat("{0}", this.BuildPostCodeCondition(defaultPostcodeField1, str2, false));
-                                flag1 = true;
+                                stringBuilder.AppendFormat("{0}", this.BuildPostCodeCondition(postcodeField, searchText, false));
+                                postcodeConditionAdded = true;
                             }
-                            string str3 = searchOption.ToUpper().Substring(0, 4);
-                            if (!(str3 == "TERM"))
+                            string option = searchOption.ToUpper().Substring(0, 4);
+                            if (!(option == "TERM"))
                             {
-                                if (!(str3 == "STAR"))
+                                if (!(option == "STAR"))
                                 {
-                                    if (!(str3 == "EXAC"))
+                                    if (!(option == "EXAC"))
                                     {
-                                        if (!(str3 == "PART"))
+                                        if (!(option == "PART"))
                                         {
                                             throw new Exception(string.Format("Unknown or Unsupported search option \"{0}\"", searchOption));
                                         }
-                                        stringBuilder.AppendFormat("{0} LIKE '%{1}%'", searchCriterion.Field.Name, str2);
+                                        stringBuilder.AppendFormat("{0} LIKE '%{1}%'", searchCriterion.Field.Name, searchText);
                                     }
                                     else
                                     {
-                                        stringBuilder.AppendFormat("{0} = '{1}'", searchCriterion.Field.Name, str2);
+                                        stringBuilder.AppendFormat("{0} = '{1}'", searchCriterion.Field.Name, searchText);
                                     }
                                 }
                                 else
                                 {
-                                    stringBuilder.AppendFormat("{0} LIKE '{1}%'", searchCriterion.Field.Name, str2);
+                                    stringBuilder.AppendFormat("{0} LIKE '{1}%'", searchCriterion.Field.Name, searchText);
                                 }
                             }
                             else
                             {
-                                stringBuilder.AppendFormat("{0} LIKE '%{1}'", searchCriterion.Field.Name, str2);
+                                stringBuilder.AppendFormat("{0} LIKE '%{1}'", searchCriterion.Field.Name, searchText);
                             }
-                            if (searchCriterion.Field.Name == defaultPostcodeField1)
+                            if (searchCriterion.Field.Name == postcodeField)
                             {
                                 stringBuilder.Append(")");
                             }
@@ -266,9 +266,9 @@ namespace Gazetteer
                     }
                 }
             }
-            if (replacement != null && defaultPostcodeField1 != null && !flag1)
+            if (searchAllText != null && postcodeField != null && !postcodeConditionAdded)
             {
-                if (num > 0)
+                if (conditionCount > 0)
                 {
                     stringBuilder.Append(" AND ");
                 }
@@ -276,13 +276,13 @@ namespace Gazetteer
                 {
                     stringBuilder.Append(" OR ");
                 }
-                stringBuilder.Append(this.BuildPostCodeCondition(defaultPostcodeField1, replacement, false));
+                stringBuilder.Append(this.BuildPostCodeCondition(postcodeField, searchAllText, false));
             }
             if (stringBuilder.ToString() != "(")
             {
-                str1 = stringBuilder.ToString() + ")";
+                whereClause = stringBuilder.ToString() + ")";
             }
-            return str1;
+            return whereClause;
         }
 
         internal override string BuildPostCodeCondition(
@@ -290,7 +290,7 @@ namespace Gazetteer
           string searchFor,
           bool UpCaseSearchTerm = false)
         {
-            string pattern = null;
+            string condition = null;
             string input = searchFor.Replace(" ", string.Empty);
             if (input.Length <= 8 && !Regex.IsMatch(input, "[0-9]+"))
             {
@@ -299,30 +299,30 @@ namespace Gazetteer
                     Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
                     StringBuilder stringBuilder = new StringBuilder();
                     stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2)));
-                    pattern = stringBuilder.ToString();
+                    condition = stringBuilder.ToString();
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
                 {
                     Match match = Regex.Match(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
                     StringBuilder stringBuilder = new StringBuilder();
                     stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1)));
-                    pattern = stringBuilder.ToString();
+                    condition = stringBuilder.ToString();
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$"))
                 {
                     Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$");
                     StringBuilder stringBuilder = new StringBuilder();
                     stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2)));
-                    pattern = stringBuilder.ToString();
+                    condition = stringBuilder.ToString();
                 }
             }
-            if (pattern == null)
+            if (condition == null)
             {
                 StringBuilder stringBuilder = new StringBuilder();
                 stringBuilder.Append(string.Format("{0} LIKE '{1}'", defaultPostcodeField, searchFor));
-                pattern = stringBuilder.ToString();
+                condition = stringBuilder.ToString();
             }
-            return pattern;
+            return condition;
         }
 
         public override DataTable FindAddresses(

@@ -111,47 +111,47 @@ namespace Gazetteer
             {
                 this.InitialiseOnlineProcessing();
             }
-            string str1 = null;
-            string defaultPostcodeField1 = null;
+            string whereClause = null;
+            string postcodeField = null;
             if (gaz.PostcodeField != null && gaz.PostcodeField.IsString())
             {
-                defaultPostcodeField1 = gaz.PostcodeField.Name;
+                postcodeField = gaz.PostcodeField.Name;
             }
             StringBuilder stringBuilder = new StringBuilder("(");
-            string replacement = null;
+            string searchAllText = null;
             if (!string.IsNullOrWhiteSpace(searchAll))
             {
-                replacement = searchAll.Replace("\"", "").Replace("'", "''");
+                searchAllText = searchAll.Replace("\"", "").Replace("'", "''");
             }
-            bool flag1 = false;
-            int num = 0;
+            bool postcodeConditionAdded = false;
+            int conditionCount = 0;
             foreach (GazetteerSearchField searchCriterion in searchCriteria)
             {
-                string str2 = replacement;
-                if (replacement == null && !string.IsNullOrWhiteSpace(searchCriterion.SearchFor))
+                string searchText = searchAllText;
+                if (searchAllText == null && !string.IsNullOrWhiteSpace(searchCriterion.SearchFor))
                 {
-                    str2 = searchCriterion.SearchFor.Replace("\"", "").Replace("'", "''");
+                    searchText = searchCriterion.SearchFor.Replace("\"", "").Replace("'", "''");
                 }
-                if (str2 != null)
+                if (searchText != null)
                 {
-                    bool flag2 = true;
-                    if (searchCriterion.Field.IsInteger() && !Regex.IsMatch(str2, "^[0-9]+$"))
+                    bool valueFitsField = true;
+                    if (searchCriterion.Field.IsInteger() && !Regex.IsMatch(searchText, "^[0-9]+$"))
                     {
-                        flag2 = false;
+                        valueFitsField = false;
                     }
-                    if (flag2 && searchCriterion.Field.IsDecimal())
+                    if (valueFitsField && searchCriterion.Field.IsDecimal())
                     {
                         double result = -1.0;
-                        if (!double.TryParse(str2, out result))
+                        if (!double.TryParse(searchText, out result))
                         {
-                            flag2 = false;
+                            valueFitsField = false;
                         }
                     }
-                    if (flag2)
+                    if (valueFitsField)
                     {
-                        if (num > 0)
+                        if (conditionCount > 0)
                         {
-                            if (replacement == null)
+                            if (searchAllText == null)
                             {
                                 stringBuilder.Append(" AND ");
                             }
@@ -160,42 +160,42 @@ namespace Gazetteer
                                 stringBuilder.Append(" OR ");
                             }
                         }
-                        ++num;
+                        ++conditionCount;
                         if (searchCriterion.Field.IsDecimal() || searchCriterion.Field.IsInteger())
                         {
-                            stringBuilder.AppendFormat("{0} = {1}", searchCriterion.Field.Name, str2);
+                            stringBuilder.AppendFormat("{0} = {1}", searchCriterion.Field.Name, searchText);
                         }
                         else if (searchCriterion.Field.IsString())
                         {
-                            bool flag3 = Regex.IsMatch(str2, "[-%_\\?\\[\\]\\#\\']");
-                            if (searchCriterion.Field.Name == defaultPostcodeField1)
+                            bool hasSpecialCharacters = Regex.IsMatch(searchText, "[-%_\\?\\[\\]\\#\\']");
+                            if (searchCriterion.Field.Name == postcodeField)
                             {
-                                stringBuilder.AppendFormat("{0}", this.BuildPostCodeCondition(defaultPostcodeField1, str2, forceUpperCaseInDatabase));
-                                flag1 = true;
+                                stringBuilder.AppendFormat("{0}", this.BuildPostCodeCondition(postcodeField, searchText, forceUpperCaseInDatabase));
+                                postcodeConditionAdded = true;
                             }
-                            string str3 = searchOption.ToUpper().Substring(0, 4);
-                            if (!(str3 == "TERM"))
+                            string option = searchOption.ToUpper().Substring(0, 4);
+                            if (!(option == "TERM"))
                             {
-                                if (!(str3 == "STAR"))
+                                if (!(option == "STAR"))
                                 {
-                                    if (!(str3 == "EXAC"))
+                                    if (!(option == "EXAC"))
                                     {
-                                        if (!(str3 == "PART"))
+                                        if (!(option == "PART"))
                                         {
                                             throw new Exception(string.Format("Unknown or Unsupported search option \"{0}\"", searchOption));
                                         }
                                         if (forceUpperCaseInDatabase)
                                         {
-                                            stringBuilder.AppendFormat("{0} LIKE '%{1}%' ESCAPE '{2}'", searchCriterion.Field.Name, str2.ToUpper(), this.databaseFunctionUpper);
+                                            stringBuilder.AppendFormat("{0} LIKE '%{1}%' ESCAPE '{2}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
                                         }
                                         else
                                         {
-                                            if (flag3)
+                                            if (hasSpecialCharacters)
                                             {
-                                                stringBuilder.AppendFormat("{0} = '{1}' OR ", searchCriterion.Field.Name, str2.ToUpper());
+                                                stringBuilder.AppendFormat("{0} = '{1}' OR ", searchCriterion.Field.Name, searchText.ToUpper());
                                             }
-                                            stringBuilder.AppendFormat("{0} LIKE '%{1}%'", searchCriterion.Field.Name, str2);
-                                            if (flag3)
+                                            stringBuilder.AppendFormat("{0} LIKE '%{1}%'", searchCriterion.Field.Name, searchText);
+                                            if (hasSpecialCharacters)
                                             {
                                                 stringBuilder.Append(")");
                                             }
@@ -203,20 +203,20 @@ namespace Gazetteer
                                     }
                                     else if (this.columnsAvailable.Contains<string>(searchCriterion.Field.Name, StringComparer.OrdinalIgnoreCase))
                                     {
-                                        stringBuilder.AppendFormat("CONTAINS({0}, '{1}', 1) > 0", searchCriterion.Field.Name, str2);
+                                        stringBuilder.AppendFormat("CONTAINS({0}, '{1}', 1) > 0", searchCriterion.Field.Name, searchText);
                                     }
                                     else if (forceUpperCaseInDatabase)
                                     {
-                                        stringBuilder.AppendFormat("{0} = '{1}' ESCAPE '{2}'", searchCriterion.Field.Name, str2.ToUpper(), this.databaseFunctionUpper);
+                                        stringBuilder.AppendFormat("{0} = '{1}' ESCAPE '{2}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
                                     }
                                     else
                                     {
-                                        if (flag3)
+                                        if (hasSpecialCharacters)
                                         {
-                                            stringBuilder.AppendFormat("{0} = '{1}' OR ", searchCriterion.Field.Name, str2.ToUpper());
+                                            stringBuilder.AppendFormat("{0} = '{1}' OR ", searchCriterion.Field.Name, searchText.ToUpper());
                                         }
-                                        stringBuilder.AppendFormat("{0} = '{1}'", searchCriterion.Field.Name, str2);
-                                        if (flag3)
+                                        stringBuilder.AppendFormat("{0} = '{1}'", searchCriterion.Field.Name, searchText);
+                                        if (hasSpecialCharacters)
                                         {
                                             stringBuilder.Append(")");
                                         }
@@ -226,16 +226,16 @@ namespace Gazetteer
                                 {
                                     if (forceUpperCaseInDatabase)
                                     {
-                                        stringBuilder.AppendFormat("{0} LIKE '{1}%' ESCAPE '{2}'", searchCriterion.Field.Name, str2.ToUpper(), this.databaseFunctionUpper);
+                                        stringBuilder.AppendFormat("{0} LIKE '{1}%' ESCAPE '{2}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
                                     }
                                     else
                                     {
-                                        if (flag3)
+                                        if (hasSpecialCharacters)
                                         {
-                                            stringBuilder.AppendFormat("{0} LIKE '{1}%' OR ", searchCriterion.Field.Name, str2.ToUpper());
+                                            stringBuilder.AppendFormat("{0} LIKE '{1}%' OR ", searchCriterion.Field.Name, searchText.ToUpper());
                                         }
-                                        stringBuilder.AppendFormat("{0} LIKE '{1}%'", searchCriterion.Field.Name, str2);
-                                        if (flag3)
+                                        stringBuilder.AppendFormat("{0} LIKE '{1}%'", searchCriterion.Field.Name, searchText);
+                                        if (hasSpecialCharacters)
                                         {
                                             stringBuilder.Append(")");
                                         }
@@ -244,21 +244,21 @@ namespace Gazetteer
                             }
                             else if (forceUpperCaseInDatabase)
                             {
-                                stringBuilder.AppendFormat("{0} LIKE '%{1}' ESCAPE '{2}'", searchCriterion.Field.Name, str2.ToUpper(), this.databaseFunctionUpper);
+                                stringBuilder.AppendFormat("{0} LIKE '%{1}' ESCAPE '{2}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
                             }
                             else
                             {
-                                if (flag3)
+                                if (hasSpecialCharacters)
                                 {
-                                    stringBuilder.AppendFormat("{0} LIKE '%{1}' OR ", searchCriterion.Field.Name, str2.ToUpper());
+                                    stringBuilder.AppendFormat("{0} LIKE '%{1}' OR ", searchCriterion.Field.Name, searchText.ToUpper());
                                 }
-                                stringBuilder.AppendFormat("{0} LIKE '%{1}'", searchCriterion.Field.Name, str2);
-                                if (flag3)
+                                stringBuilder.AppendFormat("{0} LIKE '%{1}'", searchCriterion.Field.Name, searchText);
+                                if (hasSpecialCharacters)
                                 {
                                     stringBuilder.Append(")");
                                 }
                             }
-                            if (searchCriterion.Field.Name == defaultPostcodeField1)
+                            if (searchCriterion.Field.Name == postcodeField)
                             {
                                 stringBuilder.Append(")");
                             }
@@ -270,9 +270,9 @@ namespace Gazetteer
                     }
                 }
             }
-            if (replacement != null && defaultPostcodeField1 != null && !flag1)
+            if (searchAllText != null && postcodeField != null && !postcodeConditionAdded)
             {
-                if (num > 0)
+                if (conditionCount > 0)
                 {
                     stringBuilder.Append(" AND ");
                 }
@@ -280,13 +280,13 @@ namespace Gazetteer
                 {
                     stringBuilder.Append(" OR ");
                 }
-                stringBuilder.Append(this.BuildPostCodeCondition(defaultPostcodeField1, replacement, forceUpperCaseInDatabase));
+                stringBuilder.Append(this.BuildPostCodeCondition(postcodeField, searchAllText, forceUpperCaseInDatabase));
             }
             if (stringBuilder.ToString() != "(")
             {
-                str1 = stringBuilder.ToString();
+                whereClause = stringBuilder.ToString();
             }
-            return str1;
+            return whereClause;
         }
 
         internal override string BuildPostCodeCondition(
@@ -294,19 +294,19 @@ namespace Gazetteer
           string searchFor,
           bool UpCaseSearchTerm = false)
         {
-            bool flag = Regex.IsMatch(searchFor, "[-%_\\?\\[\\]\\#\\']");
-            string str = searchFor;
+            bool hasSpecialCharacters = Regex.IsMatch(searchFor, "[-%_\\?\\[\\]\\#\\']");
+            string searchText = searchFor;
             if (UpCaseSearchTerm)
             {
-                str = str.ToUpper();
+                searchText = searchText.ToUpper();
             }
-            string input = str.Replace(" ", string.Empty);
-            string replacement = string.Empty;
+            string input = searchText.Replace(" ", string.Empty);
+            string upperFunction = string.Empty;
             if (UpCaseSearchTerm)
             {
-                replacement = this.databaseFunctionUpper;
+                upperFunction = this.databaseFunctionUpper;
             }
-            string pattern = null;
+            string condition = null;
             if (input.Length <= 8 && !Regex.IsMatch(input, "[0-9]+"))
             {
                 if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
@@ -314,17 +314,17 @@ namespace Gazetteer
                     Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
                     if (UpCaseSearchTerm)
                     {
-                        pattern = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), this.databaseFunctionUpper);
+                        condition = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), this.databaseFunctionUpper);
                     }
                     else
                     {
                         StringBuilder stringBuilder = new StringBuilder();
-                        if (flag)
+                        if (hasSpecialCharacters)
                         {
                             stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index + 2).ToUpper(), input.Substring(match.Index + 2, input.Length - match.Index - 2).ToUpper()));
                         }
-                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), replacement));
-                        pattern = stringBuilder.ToString();
+                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), upperFunction));
+                        condition = stringBuilder.ToString();
                     }
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
@@ -332,17 +332,17 @@ namespace Gazetteer
                     Match match = Regex.Match(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
                     if (UpCaseSearchTerm)
                     {
-                        pattern = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1), this.databaseFunctionUpper);
+                        condition = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1), this.databaseFunctionUpper);
                     }
                     else
                     {
                         StringBuilder stringBuilder = new StringBuilder();
-                        if (flag)
+                        if (hasSpecialCharacters)
                         {
                             stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index + 1).ToUpper(), input.Substring(match.Index + 1, input.Length - match.Index - 1).ToUpper()));
                         }
                         stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1)));
-                        pattern = stringBuilder.ToString();
+                        condition = stringBuilder.ToString();
                     }
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$"))
@@ -350,38 +350,38 @@ namespace Gazetteer
                     Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$");
                     if (UpCaseSearchTerm)
                     {
-                        pattern = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), replacement);
+                        condition = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), upperFunction);
                     }
                     else
                     {
                         StringBuilder stringBuilder = new StringBuilder();
-                        if (flag)
+                        if (hasSpecialCharacters)
                         {
                             stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index + 2).ToUpper(), input.Substring(match.Index + 2, input.Length - match.Index - 2).ToUpper()));
                         }
                         stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2)));
-                        pattern = stringBuilder.ToString();
+                        condition = stringBuilder.ToString();
                     }
                 }
             }
-            if (pattern == null)
+            if (condition == null)
             {
                 if (UpCaseSearchTerm)
                 {
-                    pattern = string.Format("REPLACE(UPPER({0}), ' ', '{2}') = '{1}'", defaultPostcodeField, searchFor, this.databaseFunctionUpper);
+                    condition = string.Format("REPLACE(UPPER({0}), ' ', '{2}') = '{1}'", defaultPostcodeField, searchFor, this.databaseFunctionUpper);
                 }
                 else
                 {
                     StringBuilder stringBuilder = new StringBuilder();
-                    if (flag)
+                    if (hasSpecialCharacters)
                     {
                         stringBuilder.Append(string.Format("UPPER({0}) LIKE '{1}' OR ", defaultPostcodeField, searchFor.ToUpper()));
                     }
                     stringBuilder.Append(string.Format("{0} LIKE '{1}'", defaultPostcodeField, searchFor));
-                    pattern = stringBuilder.ToString();
+                    condition = stringBuilder.ToString();
                 }
             }
-            return pattern;
+            return condition;
         }
     }
 }
