@@ -6,8 +6,8 @@ using SisHost;
 using Xunit;
 
 /// <summary>
-/// GZ-5 and GZ-8: definitions read from an XML or JSON file, saved to the SIS profile and loaded
-/// back as the add-in loads them when its button is clicked (GZ-2).
+/// Definitions read from an XML or JSON file, saved to the SIS profile and loaded
+/// back as the add-in loads them when its button is clicked.
 /// </summary>
 [Collection("Loader")]
 public class DefinitionsTests : IDisposable

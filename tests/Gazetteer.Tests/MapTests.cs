@@ -7,7 +7,7 @@ using Talbenor.SIS.GisLink.Library;
 using Xunit;
 
 /// <summary>
-/// GZ-4: the results page's Save, through the SIS stand-in. The page itself is WPF, which does
+/// The results page's Save, through the SIS stand-in. The page itself is WPF, which does
 /// not load here; it hands its selected rows and label settings to SearchResultsOverlay. The
 /// property and list names the add-in hides are the placeholder's ids as text.
 /// </summary>

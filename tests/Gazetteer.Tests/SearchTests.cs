@@ -7,7 +7,7 @@ using Npgsql;
 using Xunit;
 
 /// <summary>
-/// GZ-3: address search over PostGIS, on a small gazetteer table each test class run creates in
+/// Address search over PostGIS, on a small gazetteer table each test class run creates in
 /// the throwaway database of tests/run, set up as the configuration wizard sets it up.
 /// </summary>
 public class SearchTests : IDisposable
