@@ -10,7 +10,7 @@ namespace App.Pages
     public LoginPage()
     {
       this.InitializeComponent();
-      this.settings = (SettingsStore) Application.Current.Properties[(object) "Cache"];
+      this.settings = (SettingsStore) Application.Current.Properties["Cache"];
       // Each box is filled from a stored setting; the port box defaults to 5432 when nothing is
       // saved.
       this.UserNameBox.Text = this.settings.GetValue("host", string.Empty);
@@ -46,15 +46,15 @@ namespace App.Pages
       // Only the database name is saved; it is written before the objects below are created, so it
       // persists even if that step fails.
       this.settings.Write("database", this.PathBox.Text);
-      AppContext logger = (AppContext) Application.Current.Properties[(object) "SchemaFile"];
+      AppContext logger = (AppContext) Application.Current.Properties["SchemaFile"];
       // One AppContext is shared across pages under the "SchemaFile" key; it is created here only
       // if no page has made one yet.
       if (logger == null)
       {
         logger = new AppContext();
-        Application.Current.Properties[(object) "SchemaFile"] = (object) logger;
+        Application.Current.Properties["SchemaFile"] = logger;
       }
-      DatabaseInstaller backupDefinition = (DatabaseInstaller) Application.Current.Properties[(object) "options"];
+      DatabaseInstaller backupDefinition = (DatabaseInstaller) Application.Current.Properties["options"];
       backupDefinition.SetLogger(logger);
       installer.SetLogger(logger);
       // Both installers must share the logger first, so the log whose path is shown below covers
@@ -65,7 +65,7 @@ namespace App.Pages
       }
       else
       {
-        MessageBox.Show(string.Format("Error in Connection String: {0}", (object) logger.GetFilePath()), (string) Application.Current.Properties[(object) "ProductName"], MessageBoxButton.OK, MessageBoxImage.Hand);
+        MessageBox.Show(string.Format("Error in Connection String: {0}", logger.GetFilePath()), (string) Application.Current.Properties["ProductName"], MessageBoxButton.OK, MessageBoxImage.Hand);
       }
     }
   }

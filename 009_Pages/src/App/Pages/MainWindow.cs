@@ -12,7 +12,7 @@ namespace App.Pages
     {
       // The shared logger may never have been created if the user closed before connecting, hence
       // the null check.
-      AppContext logger = (AppContext) Application.Current.Properties[(object) "SchemaFile"];
+      AppContext logger = (AppContext) Application.Current.Properties["SchemaFile"];
       if (logger == null)
         return;
       logger.Close();

@@ -11,7 +11,7 @@ namespace App.Pages
     public SelectionPage()
     {
       this.InitializeComponent();
-      this.installer = (DatabaseInstaller) Application.Current.Properties[(object) "options"];
+      this.installer = (DatabaseInstaller) Application.Current.Properties["options"];
       try
       {
         DataTable table = this.installer.GetTableCatalog();
@@ -20,7 +20,7 @@ namespace App.Pages
         table.Columns.Add("Backup", typeof (bool));
         foreach (DataRow row in table.Rows)
           row["Backup"] = row[2];
-        this.ItemsGrid.DataContext = (object) table.DefaultView;
+        this.ItemsGrid.DataContext = table.DefaultView;
         if (table.Rows.Count <= 0)
           return;
         this.NextButton.IsEnabled = true;
@@ -57,14 +57,14 @@ namespace App.Pages
         if (this.installer.GetLogger() == null)
         {
           this.installer.SetLogger(new AppContext());
-          Application.Current.Properties[(object) "SchemaFile"] = (object) this.installer.GetLogger();
+          Application.Current.Properties["SchemaFile"] = this.installer.GetLogger();
         }
 
         this.NavigationService.Navigate(new System.Uri("snapshot.xaml", System.UriKind.Relative));
       }
       else
       {
-        MessageBox.Show("No Tables Selected", (string) Application.Current.Properties[(object) "ProductName"], MessageBoxButton.OK, MessageBoxImage.Exclamation);
+        MessageBox.Show("No Tables Selected", (string) Application.Current.Properties["ProductName"], MessageBoxButton.OK, MessageBoxImage.Exclamation);
       }
     }
 

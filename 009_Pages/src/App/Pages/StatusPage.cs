@@ -26,7 +26,7 @@ namespace App.Pages
       this.ExitButton.IsEnabled = false;
       // Clears entries from an earlier run so the log shows only this pass.
       this.LogList.Items.Clear();
-      DatabaseInstaller installer = (DatabaseInstaller) Application.Current.Properties[(object) "options"];
+      DatabaseInstaller installer = (DatabaseInstaller) Application.Current.Properties["options"];
       System.ComponentModel.BackgroundWorker worker = new System.ComponentModel.BackgroundWorker()
       {
         WorkerReportsProgress = true
@@ -36,7 +36,7 @@ namespace App.Pages
       worker.RunWorkerCompleted += new RunWorkerCompletedEventHandler(this.Worker_RunWorkerCompleted);
       // The installer comes from the shared application property set by the selection page; a
       // missing entry makes the cast yield null and DoWork fails on first use.
-      worker.RunWorkerAsync((object) installer);
+      worker.RunWorkerAsync(installer);
     }
 
     private void Worker_DoWork(object sender, System.ComponentModel.DoWorkEventArgs e)
@@ -50,12 +50,12 @@ namespace App.Pages
         // Runs on the worker thread; log text reaches the UI only through ReportProgress, never by
         // touching LogList directly.
         if (table.IsTable)
-          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, (object) string.Format("Archiving... [{0}].[{1}]", (object) table.Schema, (object) table.Name));
+          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, string.Format("Archiving... [{0}].[{1}]", table.Schema, table.Name));
         else
-          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, (object) string.Format("Restoring... [{0}].[{1}]", (object) table.Schema, (object) table.Name));
+          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, string.Format("Restoring... [{0}].[{1}]", table.Schema, table.Name));
         string result = installer.GenerateTableScript(index);
         if (result != null)
-          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, (object) result);
+          ((System.ComponentModel.BackgroundWorker) sender).ReportProgress(0, result);
       }
     }
 
@@ -64,7 +64,7 @@ namespace App.Pages
       // A null report carries nothing to show, so no empty row is added.
       if (e.UserState == null)
         return;
-      this.LogList.Items.Add((object) new ListViewItem()
+      this.LogList.Items.Add(new ListViewItem()
       {
         Content = e.UserState
       });
@@ -73,9 +73,9 @@ namespace App.Pages
     private void Worker_RunWorkerCompleted(object sender, System.ComponentModel.RunWorkerCompletedEventArgs e)
     {
       // Shows the error when DoWork threw, otherwise marks the run as completed.
-      this.LogList.Items.Add((object) new ListViewItem()
+      this.LogList.Items.Add(new ListViewItem()
       {
-        Content = e.Error != null ? (object) ("Process Failed: " + e.Error.Message) : (object) "Process Completed"
+        Content = e.Error != null ? ("Process Failed: " + e.Error.Message) : "Process Completed"
       });
       this.ExitButton.IsEnabled = true;
     }
