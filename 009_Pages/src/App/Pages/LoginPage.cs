@@ -13,10 +13,10 @@ namespace App.Pages
       this.settings = (SettingsStore) Application.Current.Properties["Cache"];
       // Each box is filled from a stored setting; the port box defaults to 5432 when nothing is
       // saved.
-      this.UserNameBox.Text = this.settings.GetValue("host", string.Empty);
-      this.HostBox.Text = this.settings.GetValue("port", "5432");
-      this.DatabaseBox.Text = this.settings.GetValue("username", string.Empty);
-      this.PathBox.Text = this.settings.GetValue("database", string.Empty);
+      this.HostBox.Text = this.settings.GetValue("host", string.Empty);
+      this.PortBox.Text = this.settings.GetValue("port", "5432");
+      this.UserNameBox.Text = this.settings.GetValue("username", string.Empty);
+      this.DatabaseBox.Text = this.settings.GetValue("database", string.Empty);
     }
 
     private void BackButton_Click(object sender, RoutedEventArgs e) => this.NavigationService.GoBack();
@@ -31,7 +31,7 @@ namespace App.Pages
     {
       // Next is enabled only when all five fields, password included, are non-empty; any edit
       // re-evaluates it.
-      if (this.UserNameBox.Text.Length > 0 && this.DatabaseBox.Text.Length > 0 && this.PathBox.Text.Length > 0 && this.HostBox.Text.Length > 0 && this.PasswordBox.Password.Length > 0)
+      if (this.HostBox.Text.Length > 0 && this.UserNameBox.Text.Length > 0 && this.DatabaseBox.Text.Length > 0 && this.PortBox.Text.Length > 0 && this.PasswordBox.Password.Length > 0)
         this.NextButton.IsEnabled = true;
       else
         this.NextButton.IsEnabled = false;
@@ -39,13 +39,13 @@ namespace App.Pages
 
     private void NextButton_Click(object sender, RoutedEventArgs e)
     {
-      DatabaseInstaller installer = new DatabaseInstaller(this.UserNameBox.Text, this.HostBox.Text, this.PathBox.Text, this.DatabaseBox.Text, this.PasswordBox.Password);
+      DatabaseInstaller installer = new DatabaseInstaller(this.HostBox.Text, this.PortBox.Text, this.DatabaseBox.Text, this.UserNameBox.Text, this.PasswordBox.Password);
       // A failed connection test leaves the user on this page with no message.
       if (!installer.TestConnection())
         return;
       // Only the database name is saved; it is written before the objects below are created, so it
       // persists even if that step fails.
-      this.settings.Write("database", this.PathBox.Text);
+      this.settings.Write("database", this.DatabaseBox.Text);
       AppContext logger = (AppContext) Application.Current.Properties["SchemaFile"];
       // One AppContext is shared across pages under the "SchemaFile" key; it is created here only
       // if no page has made one yet.

@@ -14,10 +14,10 @@ namespace App.Pages
 			this.InitializeComponent( );
 
 			this.cache = (SettingsStore)Application.Current.Properties[@"Cache"];
-			this.UserNameBox.Text = this.cache.GetValue( @"host", string.Empty );
-			this.HostBox.Text = this.cache.GetValue( @"port", @"5432" );
-			this.DomainBox.Text = this.cache.GetValue( @"username", string.Empty );
-			this.ReferenceBox.Text = this.cache.GetValue( @"database", string.Empty );
+			this.HostBox.Text = this.cache.GetValue( @"host", string.Empty );
+			this.PortBox.Text = this.cache.GetValue( @"port", @"5432" );
+			this.UserNameBox.Text = this.cache.GetValue( @"username", string.Empty );
+			this.DatabaseBox.Text = this.cache.GetValue( @"database", string.Empty );
 		}
 
 		private void OnBackClick( object sender, RoutedEventArgs e )
@@ -35,10 +35,10 @@ namespace App.Pages
 
 		private void OnFieldChanged( object sender, RoutedEventArgs e )
 		{
-			if ( this.UserNameBox.Text.Length > 0 &&
-				 this.DomainBox.Text.Length > 0 &&
-				 this.ReferenceBox.Text.Length > 0 &&
-				 this.HostBox.Text.Length > 0 &&
+			if ( this.HostBox.Text.Length > 0 &&
+				 this.UserNameBox.Text.Length > 0 &&
+				 this.DatabaseBox.Text.Length > 0 &&
+				 this.PortBox.Text.Length > 0 &&
 				 this.PasswordInput.Password.Length > 0 )
 			{
 				this.SaveButton.IsEnabled = true;
@@ -51,15 +51,15 @@ namespace App.Pages
 
 		private void OnSaveClick( object sender, RoutedEventArgs e )
 		{
-			DatabaseInstaller installer = new DatabaseInstaller( this.UserNameBox.Text, this.HostBox.Text, this.ReferenceBox.Text, this.DomainBox.Text, this.PasswordInput.Password );
+			DatabaseInstaller installer = new DatabaseInstaller( this.HostBox.Text, this.PortBox.Text, this.DatabaseBox.Text, this.UserNameBox.Text, this.PasswordInput.Password );
 			if ( installer.TestConnection( ) )
 			{
 				// cache the values
 				Application.Current.Properties[@"options"] = installer;
-				this.cache.Write( @"host", this.UserNameBox.Text );
-				this.cache.Write( @"port", this.HostBox.Text );
-				this.cache.Write( @"username", this.DomainBox.Text );
-				this.cache.Write( @"database", this.ReferenceBox.Text );
+				this.cache.Write( @"host", this.HostBox.Text );
+				this.cache.Write( @"port", this.PortBox.Text );
+				this.cache.Write( @"username", this.UserNameBox.Text );
+				this.cache.Write( @"database", this.DatabaseBox.Text );
 
 				if ( installer.VerifySchema( ) )
 					this.NavigationService.Navigate( new Uri( @"/App/Pages/relationshipOptions.xaml", UriKind.Relative ) );
