@@ -307,18 +307,18 @@ public sealed partial class DatabaseInstaller
 		return result;
 	}
 	
-	public bool CreateDatabaseObjects(string afltype)
+	public bool CreateDatabaseObjects(string settingsUserName)
 	{
 		bool result = false;
 
 		if (logger is not null)
 		{
 			logger.Write(string.Empty);
-			logger.Write(string.Format(StringResolver.LookupString(778004142), userName, afltype));
+			logger.Write(string.Format(StringResolver.LookupString(778004142), userName, settingsUserName));
 		}
 		
 		bool gemain_Table_Created = true;
-		string ownBarch = GetSchemaList() + StringResolver.LookupString(778004088) + controlSchema;
+		string schemaList = GetSchemaList() + StringResolver.LookupString(778004088) + controlSchema;
 
 		// Open the connection
 		if (connection.State != ConnectionState.Open) { connection.Open(); }
@@ -426,7 +426,7 @@ public sealed partial class DatabaseInstaller
 		
 		if (gemain_Table_Created)
 		{
-			dbSentence = string.Format(StringResolver.LookupString(778004332), ownBarch, controlSchema);
+			dbSentence = string.Format(StringResolver.LookupString(778004332), schemaList, controlSchema);
 			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
@@ -441,7 +441,7 @@ public sealed partial class DatabaseInstaller
 				}
 			}
 						
-			dbSentence = string.Format(StringResolver.LookupString(778004332), controlSchema, afltype);
+			dbSentence = string.Format(StringResolver.LookupString(778004332), controlSchema, settingsUserName);
 			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
@@ -622,7 +622,7 @@ public sealed partial class DatabaseInstaller
 				}
 			}
 		
-			dbSentence = string.Format(StringResolver.LookupString(778003034), archiveSchema, adminUser, afltype);
+			dbSentence = string.Format(StringResolver.LookupString(778003034), archiveSchema, adminUser, settingsUserName);
 			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
@@ -637,7 +637,7 @@ public sealed partial class DatabaseInstaller
 				}
 			}
 				
-			dbSentence = string.Format(StringResolver.LookupString(778004332), ownBarch, adminUser);
+			dbSentence = string.Format(StringResolver.LookupString(778004332), schemaList, adminUser);
 			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
@@ -682,7 +682,7 @@ public sealed partial class DatabaseInstaller
 				}
 			}
 				
-			dbSentence = string.Format(StringResolver.LookupString(778002986), archiveSchema, archiveTable, afltype);
+			dbSentence = string.Format(StringResolver.LookupString(778002986), archiveSchema, archiveTable, settingsUserName);
 			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
@@ -697,7 +697,7 @@ public sealed partial class DatabaseInstaller
 				}
 			}
 
-			dbSentence = string.Format(StringResolver.LookupString(778003397), afltype);
+			dbSentence = string.Format(StringResolver.LookupString(778003397), settingsUserName);
 			if (logger is not null) { logger.Write(dbSentence); }
 			try
 			{
@@ -746,7 +746,7 @@ public sealed partial class DatabaseInstaller
 
 	}
 
-	public void PopulateListView(ListView WL_DBs)
+	public void PopulateListView(ListView listView)
 	{
 		adminInstaller = new DatabaseInstaller(host, port, database, adminUser, adminPassword);
 		adminInstaller.GetConnection().Open();
@@ -772,7 +772,7 @@ public sealed partial class DatabaseInstaller
 
 	public string GenerateTableScript(int index)
 	{
-		string Database_Affiliate_Delete_res = null;
+		string result = null;
 		if (tables == null)
 		{
 			throw new Exception(StringResolver.LookupString(778005526));
@@ -791,7 +791,7 @@ public sealed partial class DatabaseInstaller
 				logger.Write(string.Empty);
 				logger.Write(string.Format(StringResolver.LookupString(778005540), tables[index].Schema, tables[index].Name));
 			}
-			Database_Affiliate_Delete_res = ProcessArchiveTable(tables[index]);
+			result = ProcessArchiveTable(tables[index]);
 		}
 		else
 		{
@@ -800,31 +800,31 @@ public sealed partial class DatabaseInstaller
 				logger.Write(string.Empty);
 				logger.Write(string.Format(StringResolver.LookupString(778005952), tables[index].Schema, tables[index].Name));
 			}
-			Database_Affiliate_Delete_res = RegisterTable(tables[index].Schema, tables[index].Name);
+			result = RegisterTable(tables[index].Schema, tables[index].Name);
 		}
 		if (adminInstaller.GetConnection().State == ConnectionState.Open)
 		{
 			adminInstaller.GetConnection().Close();
 		}
 		adminInstaller = null;
-		return Database_Affiliate_Delete_res;
+		return result;
 	}
 
-	private string ProcessArchiveTable(TableDefinition ba)
+	private string ProcessArchiveTable(TableDefinition table)
 	{
 		string result = null;
 		string text = null;
-		text = ExecuteTableStatements(ba.Schema, ba.Name);
+		text = ExecuteTableStatements(table.Schema, table.Name);
 		if (text != null && result == null)
 		{
 			result = text;
 		}
-		text = ExecuteControlStatements(ba.Schema, ba.Name);
+		text = ExecuteControlStatements(table.Schema, table.Name);
 		if (text != null && result == null)
 		{
 			result = text;
 		}
-		text = BuildArchiveObjects(ba.Schema, ba.Name, $"{StringResolver.LookupString(778005915)}{ba.Name}");
+		text = BuildArchiveObjects(table.Schema, table.Name, $"{StringResolver.LookupString(778005915)}{table.Name}");
 		if (text != null && result == null)
 		{
 			result = text;
@@ -861,27 +861,27 @@ public sealed partial class DatabaseInstaller
 	private string ExecuteControlStatements(string schema, string table)
 	{
 		string result = null;
-		string empty = null;
+		string tableKey = null;
 		
-		int num1 = adminInstaller.GetTableId(schema, table);
+		int tableId = adminInstaller.GetTableId(schema, table);
 		if (adminInstaller.LastError != null && result == null)
 		{
 			result = adminInstaller.LastError;
 		}
 		
-		empty = adminInstaller.GetTableKey(schema, table);
+		tableKey = adminInstaller.GetTableKey(schema, table);
 		if (adminInstaller.LastError != null && result == null)
 		{
 			result = adminInstaller.LastError;
 		}
 		
-		int num3 = adminInstaller.ExecuteNonQuery(string.Format(StringResolver.LookupString(778006240), table, schema, controlSchema), true);
+		int rowsAffected = adminInstaller.ExecuteNonQuery(string.Format(StringResolver.LookupString(778006240), table, schema, controlSchema), true);
 		if (adminInstaller.LastError != null && result == null)
 		{
 			result = adminInstaller.LastError;
 		}
 		
-		adminInstaller.ExecuteNonQuery(string.Format(StringResolver.LookupString(778006109), controlSchema, table, num1.ToString()), true);
+		adminInstaller.ExecuteNonQuery(string.Format(StringResolver.LookupString(778006109), controlSchema, table, tableId.ToString()), true);
 		if (adminInstaller.LastError != null && result == null)
 		{
 			result = adminInstaller.LastError;
@@ -911,7 +911,7 @@ public sealed partial class DatabaseInstaller
 			result = adminInstaller.LastError;
 		}
 		
-		if (num3 == 0)
+		if (rowsAffected == 0)
 		{
 			adminInstaller.ExecuteNonQuery(string.Format(StringResolver.LookupString(778006318), controlSchema, table), true);
 			if (adminInstaller.LastError != null && result == null)
@@ -938,7 +938,7 @@ public sealed partial class DatabaseInstaller
 			result = adminInstaller.LastError;
 		}
 		
-		adminInstaller.ExecuteNonQuery(string.Format(StringResolver.LookupString(778004505), controlSchema, table, empty), true);
+		adminInstaller.ExecuteNonQuery(string.Format(StringResolver.LookupString(778004505), controlSchema, table, tableKey), true);
 		if (adminInstaller.LastError != null && result == null)
 		{
 			result = adminInstaller.LastError;

@@ -54,12 +54,12 @@ namespace App.Pages
         logger = new AppContext();
         Application.Current.Properties["SchemaFile"] = logger;
       }
-      DatabaseInstaller backupDefinition = (DatabaseInstaller) Application.Current.Properties["options"];
-      backupDefinition.SetLogger(logger);
+      DatabaseInstaller settingsInstaller = (DatabaseInstaller) Application.Current.Properties["options"];
+      settingsInstaller.SetLogger(logger);
       installer.SetLogger(logger);
       // Both installers must share the logger first, so the log whose path is shown below covers
       // this call.
-      if (installer.CreateDatabaseObjects(backupDefinition.GetUserName()))
+      if (installer.CreateDatabaseObjects(settingsInstaller.GetUserName()))
       {
         this.NavigationService.Navigate(new System.Uri("relationshipOptions.xaml", System.UriKind.Relative));
       }
