@@ -6,7 +6,7 @@ using Xunit;
 
 public class SettingsStoreTests
 {
-    // PA-1's local settings cache. SettingsStore's constructor takes its folder from MainPage, a WPF
+    // The local settings cache. SettingsStore's constructor takes its folder from MainPage, a WPF
     // page that Mono can't load, so the store is made without it and pointed at a file, as the
     // constructor does for a new cache; CreateDatabase, Write and GetValue run as the program runs them.
     private static SettingsStore NewStore(string dbPath)
@@ -18,7 +18,7 @@ public class SettingsStoreTests
         return store;
     }
 
-    [Fact] // PA-2's connection settings kept in the cache and read back
+    [Fact] // The connection settings kept in the cache and read back
     public void SettingsAreKeptAndReadBack()
     {
         string dbPath = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".db");
