@@ -381,7 +381,7 @@ namespace MeldaRen
         {
             if (!string.IsNullOrWhiteSpace(message))
             {
-                System.Windows.Controls.ListViewItem lvItem = new System.Windows.Controls.ListViewItem { Content = (string)message };
+                System.Windows.Controls.ListViewItem lvItem = new System.Windows.Controls.ListViewItem { Content = message };
                 this.ListBoxProgress.Items.Add(lvItem);
                 this.ListBoxProgress.ScrollIntoView(lvItem);
                 this.ListBoxProgress.Refresh();

@@ -688,7 +688,7 @@ namespace MeldaRen
 
 			try
 			{
-				affectedrows = (int)cmd.ExecuteNonQuery();
+				affectedrows = cmd.ExecuteNonQuery();
 				success = true;
 			}
 			catch ( Exception err )

@@ -189,7 +189,7 @@ namespace MeldaRen
             LoadWindow.RoadType = _roadType;
             LoadWindow.RoadIdAttribute = _roadIdAttribute;
             double.TryParse(this.TextBoxSnapRadius.Text, out LoadWindow.SnapRadius);
-            LoadWindow.UseBearings = (bool)(this.CheckBoxUseBearing.IsChecked == true);
+            LoadWindow.UseBearings = this.CheckBoxUseBearing.IsChecked == true;
             // When bearings are off, the tolerance box may be empty, and TryParse then leaves
             // BearingTolerance at 0.
             double.TryParse(this.TextBoxBearingTolerance.Text, out LoadWindow.BearingTolerance);
@@ -200,7 +200,7 @@ namespace MeldaRen
             if (LoadWindow.UseLowerLimit) double.TryParse(this.TextBoxSpeedLowerLimit.Text, out LoadWindow.LowerLimit);
             LoadWindow.UseUpperLimit = (!string.IsNullOrWhiteSpace(this.TextBoxSpeedUpperLimit.Text));
             if (LoadWindow.UseUpperLimit) double.TryParse(this.TextBoxSpeedUpperLimit.Text, out LoadWindow.UpperLimit);
-            LoadWindow.CreateOverlay = (bool)(this.CheckBoxCreateOverlay.IsChecked == true);
+            LoadWindow.CreateOverlay = this.CheckBoxCreateOverlay.IsChecked == true;
             // Applies the speed limits to the loaded file at once, whether or not each limit is in
             // use; the flag decides the effect.
             if (LoadWindow.SingleAvlsDataFile != null)
