@@ -4,7 +4,7 @@ using Talbenor.SIS.GisLink.Library;
 using Xunit;
 
 /// <summary>
-/// MR-2 and MR-3: the road overlay the select-overlay pages keep in the profile
+/// The road overlay the select-overlay pages keep in the profile
 /// ("AVLS::RoadOverlay$") is found again by its name in the document and classified, through the
 /// SIS stand-in. The pages themselves are WPF, which does not load here.
 /// </summary>

@@ -4,7 +4,7 @@ using MeldaRen;
 using Xunit;
 
 /// <summary>
-/// MR-2 and MR-3: the Access speed database, as the first wizard pages open or create it. Access
+/// The Access speed database, as the first wizard pages open or create it. Access
 /// has no OLE DB provider here and no COM (stubs/ADOX), so each path ends in its own error path.
 /// </summary>
 public class SpeedDatabaseTests : IDisposable
@@ -49,7 +49,7 @@ public class SpeedDatabaseTests : IDisposable
         Assert.Null(blank.ExceptionMessage);
     }
 
-    [Fact] // MR-5: the create-table page's name, refused before SQL Server is asked
+    [Fact] // The create-table page's name, refused before SQL Server is asked
     public void ANewSpeedTableNeedsAPlainNameThatIsNoAvlsTable()
     {
         var db = new DbSqlServer("127.0.0.1", true, null, null, "avls") { Schema = "dbo" };
