@@ -18,7 +18,7 @@ public class LicenceTests
         }
     }
 
-    [Fact] // UT-1
+    [Fact]
     public void CheckForIsRefusedByTheEngine()
     {
         var engine = new RefusingEngine();
