@@ -44,7 +44,7 @@ public class CommonTests
         }
     }
 
-    [Fact] // GLC-1
+    [Fact]
     public void TheLicenceIsCheckedBeforeTheAddInInitialises()
     {
         var (loader, boxes) = Load(typeof(CheckedLoader));
@@ -66,7 +66,7 @@ public class CommonTests
         Assert.Equal("Gis Link Test|Licence failure: GisLink licence check exception. Product Code: SIS|GisLinkTest. Version: .", boxes.Single());
     }
 
-    [Fact] // GLC-2
+    [Fact]
     public void LoginDetailsAreKeptInTheSisProfile()
     {
         var host = new Host();
@@ -87,7 +87,7 @@ public class CommonTests
         Assert.Equal(new[] { "", "" }, new[] { host.Document.Profile["OracleSpatialWarehouse::Username$"], host.Document.Profile["OracleSpatialWarehouse::Server$"] });
     }
 
-    [Fact] // GLC-3
+    [Fact]
     public void ValidationSelectsTheOverlaysItemsAndReversesThem()
     {
         var host = MapHost();
