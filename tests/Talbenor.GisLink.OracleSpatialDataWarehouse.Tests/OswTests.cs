@@ -89,7 +89,7 @@ public class OswTests
     static T Find<T>(Control root, Func<T, bool> fits) where T : Control =>
         root.Controls.OfType<T>().FirstOrDefault(fits) ?? root.Controls.Cast<Control>().Select(c => Find(c, fits)).FirstOrDefault(c => c != null);
 
-    [Fact] // OSW-1
+    [Fact]
     public void LoadingAsksForTheLicenceAndKeepsTheRibbonClosedWhenRefused()
     {
         var (host, loader, boxes) = Load(null);
@@ -100,7 +100,7 @@ public class OswTests
         Assert.All(host.Controls, c => Assert.False(c.Enabled));
     }
 
-    [Fact] // OSW-2
+    [Fact]
     public void ConfigureStartsFromTheSavedLoginAndEndsAtTheOracleConnection()
     {
         var (host, loader, _) = Load(null);
@@ -119,7 +119,7 @@ public class OswTests
         Assert.Equal("|Connection failed: \r\n ORA-12541: cannot connect to data source 'orahost/XE': no Oracle server is available here.", boxes.Single());
     }
 
-    [Fact] // OSW-3
+    [Fact]
     public void SetSpatialExtentLogsInThroughThePageAndEndsAtTheOracleConnection()
     {
         var (host, _, _) = Load(null);
@@ -140,7 +140,7 @@ public class OswTests
         Assert.False(host.Document.Profile.ContainsKey("OracleSpatialWarehouse::Server$"));
     }
 
-    [Fact] // OSW-4
+    [Fact]
     public void ValidateGeometryFixesTheChosenOverlaysItems()
     {
         var (host, _, _) = Load(Map);
