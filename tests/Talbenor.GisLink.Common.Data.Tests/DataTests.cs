@@ -26,7 +26,7 @@ public class DataTests
         public void Report(string value) => Lines.Add(value);
     }
 
-    [Fact] // CD-1
+    [Fact]
     public void OracleMetadataOperationsRunToTheirConnection()
     {
         var db = new OracleSpatialDatabase("orahost/XE", "gis", "pw");
@@ -60,29 +60,29 @@ public class DataTests
         }
     }
 
-    [Fact] // CD-2
+    [Fact]
     public void ExecutorsRunCommandsOnTheConnectionInformation()
     {
         var db = new ConnectionInfoDbDatabase(new DbConnectionInformation(Pg, "Npgsql"));
         Assert.True(db.TestConnection(out var error));
         Assert.Null(error);
         var interpreter = db.GetDbExceptionInterpreter();
-        new NonQueryExecutor(db.GetDbCommand("DROP TABLE IF EXISTS cd2_roads; CREATE TABLE cd2_roads (id int, name text)"), interpreter).Execute();
+        new NonQueryExecutor(db.GetDbCommand("DROP TABLE IF EXISTS executor_roads; CREATE TABLE executor_roads (id int, name text)"), interpreter).Execute();
         try
         {
             string id = db.GetDbParameterString("id"), name = db.GetDbParameterString("name");
-            var insert = db.GetDbCommand($"INSERT INTO cd2_roads VALUES ({id}, {name})", new[] { db.GetDbParameter("id", 7), db.GetDbParameter("name", "A1") });
+            var insert = db.GetDbCommand($"INSERT INTO executor_roads VALUES ({id}, {name})", new[] { db.GetDbParameter("id", 7), db.GetDbParameter("name", "A1") });
             Assert.Equal(1, new NonQueryExecutor(insert, interpreter).Execute());
-            Assert.Equal(1L, new ScalarExecutor<long>(db.GetDbCommand("SELECT COUNT(*) FROM cd2_roads"), interpreter).Execute());
-            var rows = new DataTableFillExecutor(db.GetDbCommand("SELECT id, name FROM cd2_roads"), interpreter, db.GetDbDataAdapter(), new DataTable()).Execute();
+            Assert.Equal(1L, new ScalarExecutor<long>(db.GetDbCommand("SELECT COUNT(*) FROM executor_roads"), interpreter).Execute());
+            var rows = new DataTableFillExecutor(db.GetDbCommand("SELECT id, name FROM executor_roads"), interpreter, db.GetDbDataAdapter(), new DataTable()).Execute();
             Assert.Equal("A1", rows.Rows[0].GetByColumnName<string>("name"));
-            var failing = new ScalarExecutor<long>(db.GetDbCommand("SELECT COUNT(*) FROM cd2_missing"), interpreter);
+            var failing = new ScalarExecutor<long>(db.GetDbCommand("SELECT COUNT(*) FROM executor_missing"), interpreter);
             Assert.IsType<TalbenorDbException>(Record.Exception(() => failing.Execute()));
             Assert.Equal(ConnectionState.Closed, failing.Connection.State);
         }
         finally
         {
-            new NonQueryExecutor(db.GetDbCommand("DROP TABLE cd2_roads"), interpreter).Execute();
+            new NonQueryExecutor(db.GetDbCommand("DROP TABLE executor_roads"), interpreter).Execute();
         }
 
         var wrong = new DbConnectionInformation(Pg, "Npgsql");
@@ -92,7 +92,7 @@ public class DataTests
         Assert.False(string.IsNullOrEmpty(error));
     }
 
-    [Fact] // CD-3
+    [Fact]
     public void MetadataCalculatorChecksNamesBeforeAnyQuery()
     {
         var db = new ConnectionInfoDbDatabase(new DbConnectionInformation(Pg, "Npgsql"));
@@ -103,7 +103,7 @@ public class DataTests
         Assert.IsType<TalbenorDbException>(Record.Exception(() => good.GetSridFromGeom(db, 1)));
     }
 
-    [Fact] // CD-4
+    [Fact]
     public void ArchivingRunsToTheSqlServerConnection()
     {
         var info = new DbConnectionInformation(NoSqlServer, "System.Data.SqlClient");
@@ -134,7 +134,7 @@ public class DataTests
         Assert.Throws<NotSupportedException>(() => new ArchivingDbDatabase(Pg, "Npgsql").GetTableArchiver());
     }
 
-    [Fact] // CD-5
+    [Fact]
     public void ConversionCommandsAreBuiltForTheTable()
     {
         var db = new OracleSpatialDatabase("orahost/XE", "gis", "pw");
@@ -178,14 +178,14 @@ public class DataTests
         Assert.Single(styles);
     }
 
-    [Fact] // CD-6
+    [Fact]
     public void DatabaseListRunsToTheSqlServerConnection()
     {
         var metadata = new SqlServerMetadata(new DbConnectionInformation(NoSqlServer, "System.Data.SqlClient"));
         Assert.IsType<TalbenorDbException>(Record.Exception(() => metadata.GetUserCatalogs(2)));
     }
 
-    [Fact] // CD-7
+    [Fact]
     public void RunnerReportsEachCommandAndGoesOnAfterAFailure()
     {
         var db = new ConnectionInfoDbDatabase(new DbConnectionInformation(Pg, "Npgsql"));
@@ -198,9 +198,9 @@ public class DataTests
         }
         var queue = new Queue<AnnotatedDbCommand>(new[]
         {
-            new AnnotatedDbCommand(Command("CREATE TEMP TABLE cd7 (id int)", shared), "Create."),
-            new AnnotatedDbCommand(Command("INSERT INTO cd7 (missing) VALUES (1)", shared), "Bad insert."),
-            new AnnotatedDbCommand(Command("INSERT INTO cd7 VALUES (1)", shared), "Insert."),
+            new AnnotatedDbCommand(Command("CREATE TEMP TABLE runner_ids (id int)", shared), "Create."),
+            new AnnotatedDbCommand(Command("INSERT INTO runner_ids (missing) VALUES (1)", shared), "Bad insert."),
+            new AnnotatedDbCommand(Command("INSERT INTO runner_ids VALUES (1)", shared), "Insert."),
             new AnnotatedDbCommand(Command("SELECT 1", db.GetDbConnection()), "Other connection."),
         });
         var events = new List<string>();
