@@ -35,7 +35,7 @@ public class WizardPageTests
         ConnectionSucceededLabel = "Connection successful", OptionalInfoLabel = "Optional"
     };
 
-    [Fact] // UI-1
+    [Fact]
     public void OracleLoginRestoresSavedDetailsAndRunsToTheConnection()
     {
         var persistence = new ProfileLoginPersistence { PersistingConnectionDetails = true };
@@ -78,7 +78,7 @@ public class WizardPageTests
         }
     }
 
-    [Fact] // UI-2
+    [Fact]
     public void SqlServerLoginStartsFromItsDefaultsAndRunsToTheConnection()
     {
         var first = new DbConnectionInformation("System.Data.SqlClient");
@@ -136,7 +136,7 @@ public class WizardPageTests
         return (page, new DbSetExtentsController(page, model, tables, new Container { Db = db }), model, tables);
     }
 
-    [Fact] // UI-3
+    [Fact]
     public void SetExtentsRunsToTheOracleConnection()
     {
         var (page, _, _, tables) = SetExtents(new OracleSpatialDatabase("orahost/XE", "gis", "pw"));
@@ -203,7 +203,7 @@ public class WizardPageTests
         return (page, config, tables);
     }
 
-    [Fact] // UI-4
+    [Fact]
     public void TableListOffersOnlyShortNamesAndCommitsTheChoice()
     {
         var (page, config, tables) = Options("ROADS", "TOPOGRAPHICLINE");
@@ -222,7 +222,7 @@ public class WizardPageTests
         }
     }
 
-    [Fact] // UI-6
+    [Fact]
     public void WarehouseOptionsBecomeTheFlagsTheProgressReads()
     {
         var (page, config, tables) = Options("ROADS");
@@ -256,7 +256,7 @@ public class WizardPageTests
         }
     }
 
-    [Fact] // UI-5
+    [Fact]
     public void GenericProgressShowsEachReportAndFinishes()
     {
         var before = SynchronizationContext.Current;
@@ -293,7 +293,7 @@ public class WizardPageTests
         }
     }
 
-    [Fact] // UI-7
+    [Fact]
     public void ArchiveTableChoiceRunsToTheSqlServerConnection()
     {
         var source = new Source { ConnectionInformation = new DbConnectionInformation(NoSqlServer, "System.Data.SqlClient") };
@@ -333,7 +333,7 @@ public class WizardPageTests
         }
     }
 
-    [Fact] // UI-8
+    [Fact]
     public void ValidateGeometryListsOverlaysAndReportsTheFixedItems()
     {
         var logic = new MapLogic();
@@ -352,7 +352,7 @@ public class WizardPageTests
         }
     }
 
-    [Fact] // UI-9
+    [Fact]
     public void DirtyTrackedFieldsDecideWhetherCommitSaves()
     {
         var text = new DirtyTrackedTextBox();
