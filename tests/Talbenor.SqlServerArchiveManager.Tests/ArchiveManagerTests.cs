@@ -22,7 +22,7 @@ public class ArchiveManagerTests
     const string Provider = "System.Data.SqlClient";
     const string NoSqlServer = "Data Source=127.0.0.1,1;Initial Catalog=gis;User Id=sa;Password=pw;Connect Timeout=2";
 
-    [Fact] // SAM-1: an unusable licence check and a refusal both end the start after their message
+    [Fact] // an unusable licence check and a refusal both end the start after their message
     public void LicenceRefusalEndsTheStart()
     {
         MethodInfo main = typeof(MainForm).Assembly.GetType("Talbenor.SqlServerArchiveManager.SqlServerArchiveManagerProgram")
@@ -46,7 +46,7 @@ public class ArchiveManagerTests
         }
     }
 
-    [Fact] // SAM-2: the data owner's login, typed in after the introduction, ends in the connection error; nothing is kept and the page stays
+    [Fact] // the data owner's login, typed in after the introduction, ends in the connection error; nothing is kept and the page stays
     public void DataOwnerLoginEndsInTheConnectionError()
     {
         var saved = (DataOwnerUser.Default.SaveSettings, DataOwnerUser.Default.ConnectionString);
@@ -78,7 +78,7 @@ public class ArchiveManagerTests
         }
     }
 
-    [Fact] // SAM-3: the management login, saved encrypted as a passed test saves it, fills its page again; its test on Next ends in the connection error
+    [Fact] // the management login, saved encrypted as a passed test saves it, fills its page again; its test on Next ends in the connection error
     public void ManagementLoginIsSavedEncryptedAndReadBack()
     {
         var before = (ManagementUser.Default.SaveSettings, ManagementUser.Default.ConnectionString);
@@ -120,7 +120,7 @@ public class ArchiveManagerTests
         }
     }
 
-    [Fact] // SAM-4: the table list is read through the data owner's login, which ends in the connection error
+    [Fact] // the table list is read through the data owner's login, which ends in the connection error
     public void TableChoiceEndsInTheConnectionError()
     {
         using (var boxes = new MessageBoxes())
@@ -165,7 +165,7 @@ public class ArchiveManagerTests
         }
     }
 
-    [Fact] // SAM-5: archiving a chosen table starts its transaction at the management connection, fails there and finishes
+    [Fact] // archiving a chosen table starts its transaction at the management connection, fails there and finishes
     public void ArchivingEndsInTheConnectionError()
     {
         var roads = new ArchiveTable("dbo.Roads", ArchiveState.NotArchived, ArchiveState.Archived);
@@ -178,7 +178,7 @@ public class ArchiveManagerTests
         Assert.Equal(ArchiveState.NotArchived, roads.CurrentState);
     }
 
-    [Fact] // SAM-5: with no table chosen the page says so and finishes at once
+    [Fact] // with no table chosen the page says so and finishes at once
     public void NoChosenTableFinishesAtOnce()
     {
         var (log, status) = RunProgress(new Dictionary<string, ArchiveTable>());
