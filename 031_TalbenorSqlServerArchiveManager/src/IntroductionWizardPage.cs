@@ -29,7 +29,7 @@ namespace Talbenor.SqlServerArchiveManager
         {
             // Width is taken from the fifth ancestor, which only exists once the page is hosted,
             // hence done at Initialize rather than in the constructor.
-            int availableWidth = (((Control)this).Parent.Parent.Parent.Parent.Parent.Width);
+            int availableWidth = Parent.Parent.Parent.Parent.Parent.Width;
             // Integer division first: a width of 505 gives 50 * 8 = 400.
             int takenWidth = availableWidth / 10 * 8;
 

@@ -50,7 +50,7 @@ namespace Talbenor.SqlServerArchiveManager
         {
             Form = new ArchiveManagerWizardForm();
 
-            ((Form)Form).Text = formTitleText;
+            Form.Text = formTitleText;
 
             // Add the wizard pages
             Form.AddWizardPage(m_IntroductionPage);
