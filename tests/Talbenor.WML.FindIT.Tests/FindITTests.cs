@@ -25,7 +25,7 @@ public class SiteCollection : ICollectionFixture<FindITSite>
 }
 
 /// <summary>
-/// The web methods over HTTP to the example site; the licensed jobs (FI-1, FI-2, FI-4) refuse
+/// The web methods over HTTP to the example site; the licensed jobs (search, sessions, saving results) refuse
 /// there, so their tries begin behind the licence check, built as ConstraintService builds them.
 /// </summary>
 [Collection("site")]
@@ -66,7 +66,7 @@ public class ConstraintServiceTests
         return results;
     }
 
-    [Fact] // FI-1, FI-2 and FI-4 (saved with the PDF) over HTTP
+    [Fact] // the search, the sessions and the PDF (with which the results are saved) over HTTP
     public void TheLicensedWebMethodsRefuse()
     {
         var calls = new Dictionary<string, object>
@@ -84,7 +84,7 @@ public class ConstraintServiceTests
         }
     }
 
-    [Fact] // FI-5
+    [Fact]
     public void ReadsTheMapAndServiceConfiguration()
     {
         var (status, body) = m_site.Post("GetSearchConfigForAdmin", new { mapName = "Constraints" });
@@ -101,7 +101,7 @@ public class ConstraintServiceTests
         Assert.Equal("FindITResults", service.DatabaseConnection.Name);
     }
 
-    [Fact] // FI-2
+    [Fact]
     public void CreatesAndPingsSessions()
     {
         var factory = Sessions();
@@ -114,7 +114,7 @@ public class ConstraintServiceTests
         Assert.Equal(HttpStatusCode.NotFound, ((HttpWebResponse)gone.Response).StatusCode);
     }
 
-    [Fact] // FI-1
+    [Fact]
     public void SearchesTheEnabledOverlaysByGeometry()
     {
         string sessionId = Sessions().CreateSession().SessionId;
@@ -133,7 +133,7 @@ public class ConstraintServiceTests
         Assert.Empty(client.GetConstraintsResultsFromOverlays(overlays, Away, "EPSG:27700", "520000,170000,520100,170100").Layers);
     }
 
-    [Fact] // FI-4, the PostGIS path
+    [Fact] // the PostGIS path
     public void SavesASearchAndItsLayersToPostGis()
     {
         CreateResultsTables();
@@ -160,7 +160,7 @@ public class ConstraintServiceTests
         }
     }
 
-    [Fact] // FI-4: the search row and the layer rows are saved together or not at all
+    [Fact] // the search row and the layer rows are saved together or not at all
     public void AFailedLayerRowLeavesNoSearch()
     {
         CreateResultsTables();
@@ -173,7 +173,7 @@ public class ConstraintServiceTests
         }
     }
 
-    [Fact] // FI-4: SQL Server and Oracle, as far as their connection
+    [Fact] // SQL Server and Oracle, as far as their connection
     public void SqlServerAndOracleSavesRunToTheirConnection()
     {
         var factory = new SaveResultsFactory();
@@ -188,7 +188,7 @@ public class ConstraintServiceTests
         Assert.Null(factory.CreateCommand("x", "MySql.Data.MySqlClient", "Searches", "Constraints"));
     }
 
-    [Fact] // FI-3
+    [Fact]
     public void TheReportHoldsTheSearchsLayers()
     {
         var results = Search();
@@ -213,7 +213,7 @@ public class ConstraintServiceTests
             Assert.Contains(found, text);
     }
 
-    [Fact] // FI-3: a layer too long for a page goes on over the next ones, and none of it is lost
+    [Fact] // a layer too long for a page goes on over the next ones, and none of it is lost
     public void LongLayersSplitOverPages()
     {
         var results = new ConstraintSearchResults { SearchDateTime = new DateTime(2024, 3, 5, 14, 7, 9), PolygonId = "7" };
@@ -248,7 +248,7 @@ public class ConstraintServiceTests
             Assert.Contains($"Zone: Z{i}\n", text);
     }
 
-    [Fact] // FI-1 and FI-3 behind the licence: JSON and link values of the results become plain values
+    [Fact] // the search and the report behind the licence: JSON and link values of the results become plain values
     public void JsonAndLinkValuesBecomePlain()
     {
         var feature = new FeatureAttributes();
@@ -311,7 +311,7 @@ public class ConstraintServiceTests
         }
     }
 
-    [Fact] // FI-7 and FI-8: the map page's two menu items and their dialogs
+    [Fact] // the map page's two menu items and their dialogs
     public void TheMapPageShowsBothMenuItemsAndTheirDialogs()
     {
         var (status, page) = m_site.Get("");
@@ -321,13 +321,13 @@ public class ConstraintServiceTests
         Assert.Contains("<div id=\"FindITDialog\">", page);
         Assert.Contains("<div id=\"FindItAdminDialogId\" class=\"hidden\">", page);
 
-        // FI-8: its form, its scripts and its map's settings.
+        // The admin dialog: its form, its scripts and its map's settings.
         Assert.Contains("id=\"ManageFindITControl_GeognoSISURL\"", page);
         Assert.Contains("Admin.ManageFindITControl = class", page);
         Assert.Contains("Admin.ManageFindITDialog = class", page);
         Assert.Contains($"'GeognosisUrl':'{m_site.GeognosisUrl}'", page);
 
-        // FI-7: its client class and settings, but no scripts: the licence refuses them.
+        // The constraints dialog: its client class and settings, but no scripts: the licence refuses them.
         Assert.Contains("create('Talbenor.UI.Extension.FindIT.MainDialog', {id: 'FindITDialog'", page);
         Assert.Contains("searchEndpoint: 'ConstraintService.asmx/SearchByGeometryGeoJson'", page);
         Assert.Contains("pingIntervalMs: 60000", page);
@@ -338,7 +338,7 @@ public class ConstraintServiceTests
             Assert.Equal(HttpStatusCode.OK, m_site.Get(file).Status);
     }
 
-    [Fact] // FI-7 behind the licence: the scripts the dialog emits are in the plug-in, one by one and in one
+    [Fact] // behind the licence: the scripts the dialog emits are in the plug-in, one by one and in one
     public void TheConstraintsDialogsScriptsAreInThePlugIn()
     {
         var plugIn = typeof(Talbenor.WML.FindIT.Controls.PrePlanningConstraintsDialog).Assembly;
@@ -367,7 +367,7 @@ public class ConstraintServiceTests
     }
 }
 
-/// <summary>FI-6 over HTTP, on a site of its own, since it changes the configuration.</summary>
+/// <summary>The admin web methods over HTTP, on a site of its own, since they change the configuration.</summary>
 public class AdminTests : IClassFixture<FindITSite>
 {
     readonly FindITSite m_site;
@@ -377,7 +377,7 @@ public class AdminTests : IClassFixture<FindITSite>
         m_site = site;
     }
 
-    [Fact] // FI-6
+    [Fact]
     public void UpdatesAndAddsMapsAndTheServiceSettings()
     {
         JToken map = m_site.Post("GetSearchConfigForAdmin", new { mapName = "Constraints" }).Body["d"];
