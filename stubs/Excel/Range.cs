@@ -45,7 +45,7 @@ namespace Microsoft.Office.Interop.Excel
         public dynamic this[object RowIndex, object ColumnIndex = null]
         {
             get => At(RowIndex, ColumnIndex);
-            set => At(RowIndex, ColumnIndex).Value = (object)value;
+            set => At(RowIndex, ColumnIndex).Value = value;
         }
 
         internal Range At(object index, object columnIndex)
@@ -104,7 +104,7 @@ namespace Microsoft.Office.Interop.Excel
             get => ToObject(First.Value);
             set
             {
-                object entry = value is Range other ? (object)other.Value : (object)value;
+                object entry = value is Range other ? other.Value : value;
                 for (int row = row1; row <= row2; row++)
                     for (int column = column1; column <= column2; column++)
                         Enter(sheet.XL.Cell(row, column), entry);
@@ -125,7 +125,7 @@ namespace Microsoft.Office.Interop.Excel
         public dynamic Formula
         {
             get => First.HasFormula ? "=" + First.FormulaA1 : Convert.ToString((object)Value, Culture) ?? string.Empty;
-            set => Value = (object)value;
+            set => Value = value;
         }
 
         /// <summary>The top-left cell's value as shown with its number format.</summary>
