@@ -925,6 +925,22 @@ namespace WorkloadModeller
 		}
 
 		/// <summary>
+		/// Ends a load's transaction, at its end or when a failure ends it early: committing with
+		/// nothing written would gain nothing, so an empty or fully rejected file is rolled back.
+		/// </summary>
+		void EndLoadTransaction(long updCount, bool restoreSpatialIndex)
+		{
+			if (updCount > 0) {
+				ModellerUtilities.Database.TransactionCommit();
+			} else {
+				ModellerUtilities.Database.TransactionRollBack();
+			}
+			if (restoreSpatialIndex) {
+				ModellerUtilities.Database.IncidentTableSpatialIndex(true);
+			}
+		}
+
+		/// <summary>
 		/// Code 10 marks an all-blank row and is never written. Code 11 appends the unusable
 		/// reference when one is supplied.
 		/// </summary>
@@ -1890,14 +1906,7 @@ namespace WorkloadModeller
                                 ModellerUtilities.WriteLogLine(EmbeddedStringLoader.GetString(942403491) + ModellerUtilities.Database.ExceptionMessage, true);
                                 ModellerUtilities.WriteLogLine(EmbeddedStringLoader.GetString(942403519) + updCount.ToString(), true);
 								objReader.Close();
-								if (updCount > 0) {
-									ModellerUtilities.Database.TransactionCommit();
-								} else {
-									ModellerUtilities.Database.TransactionRollBack();
-								}
-								if (attendanceOnly) {
-									ModellerUtilities.Database.IncidentTableSpatialIndex(true);
-								}
+								EndLoadTransaction(updCount, attendanceOnly);
 								CalloutCountLabel.Text = ModellerUtilities.Database.Count(DbCount.Table, EmbeddedStringLoader.GetString(942362110), string.Empty).ToString();
 								return;
 							}
@@ -1915,18 +1924,8 @@ namespace WorkloadModeller
 			} while (!(fileStr == null));
 
 			// Commit Transaction - only do if updateCount is incremented!!!
-			if (updCount > 0) {
-				// Committing with nothing written would gain nothing, so an empty or fully
-				// rejected file is rolled back.
-				ModellerUtilities.Database.TransactionCommit();
-			} else {
-				ModellerUtilities.Database.TransactionRollBack();
-			}
-
-			// Restore the spatial index
-			if (attendanceOnly) {
-				ModellerUtilities.Database.IncidentTableSpatialIndex(true);
-			}
+			// and restore the spatial index
+			EndLoadTransaction(updCount, attendanceOnly);
 			stopWatchImport.Stop();
 
 			if (ModellerUtilities.UseDateLabels) {
@@ -2470,12 +2469,7 @@ namespace WorkloadModeller
                                         ModellerUtilities.WriteLogLine(EmbeddedStringLoader.GetString(942400829), true);
                                         ModellerUtilities.WriteLogLine(EmbeddedStringLoader.GetString(942399633) + updCount.ToString(), true);
 										objReader.Close();
-										if (updCount > 0) {
-											ModellerUtilities.Database.TransactionCommit();
-										} else {
-											ModellerUtilities.Database.TransactionRollBack();
-										}
-										ModellerUtilities.Database.IncidentTableSpatialIndex(true);
+										EndLoadTransaction(updCount, true);
 										IncidentCountLabel.Text = ModellerUtilities.Database.Count(DbCount.Table, EmbeddedStringLoader.GetString(942395828), string.Empty).ToString();
 										return;
 									}
@@ -2493,15 +2487,8 @@ namespace WorkloadModeller
 				}
 			} while (!(fileStr == null));
 
-			// Commit Transaction
-			if (updCount > 0) {
-				ModellerUtilities.Database.TransactionCommit();
-			} else {
-				ModellerUtilities.Database.TransactionRollBack();
-			}
-
-			// Restore the spatial index
-			ModellerUtilities.Database.IncidentTableSpatialIndex(true);
+			// Commit Transaction and restore the spatial index
+			EndLoadTransaction(updCount, true);
 			stopWatchImport.Stop();
 
 			if (ModellerUtilities.UseDateLabels) {
