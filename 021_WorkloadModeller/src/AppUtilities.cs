@@ -128,10 +128,8 @@ internal static partial class AppUtilities
 		{
 			RestoreSlotValues();
 		}
-		if (routeOverlay != -1)
-		{
-			DesktopBridge.RemoveOverlayIfValid(desktop, (short)routeOverlay);
-		}
+		// RemoveOverlayIfValid skips -1, the run without a route overlay.
+		DesktopBridge.RemoveOverlayIfValid(desktop, routeOverlay);
 	}
 
 	/// <summary>
@@ -688,14 +686,7 @@ internal static partial class AppUtilities
 		// Releases the run-scoped lookups. Each RunModel call reloads them.
 		attendance.Clear();
 		Prioritisations.Clear();
-		if (IsTextEqual(RouteMode, EmbeddedStringLoader.GetString(942362294)))
-		{
-			RestoreSlotValues();
-		}
-		if (routeOverlay != -1)
-		{
-			DesktopBridge.RemoveOverlayIfValid(desktop, (short)routeOverlay);
-		}
+		ReleaseRouteOverlay(routeOverlay);
 		if (IsTextEqual(RouteMode, EmbeddedStringLoader.GetString(942362173)))
 		{
 			// Closes the databases opened at 282. The secondary one is optional.
