@@ -26,11 +26,12 @@ Public Class ColUpdate
             Return _action
         End Get
         Set(value As String)
-            _action = value.ToUpper
+            Dim newAction As String = value.ToUpper
             ' Only NEW, DELETE and RENAME are accepted, in any case.
-            If _action <> "NEW" And _action <> "DELETE" And _action <> "RENAME" Then
+            If newAction <> "NEW" And newAction <> "DELETE" And newAction <> "RENAME" Then
                 Throw New Exception(String.Format("Unrecognised update action: {0}", value))
             End If
+            _action = newAction
         End Set
     End Property
     Public ReadOnly Property columnRename As String
