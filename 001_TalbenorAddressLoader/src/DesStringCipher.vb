@@ -52,7 +52,8 @@ Public Class DesStringCipher
 
     ''' <summary>
     ''' Function to perform decryption of an encrypted string to a normal plain text string
-    ''' Uses the same key handling as Encrypt
+    ''' Uses the same key handling as Encrypt. Returns an empty string if the text cannot be
+    ''' decrypted, so a stored value that no longer decrypts is treated as no value.
     ''' </summary>
     ''' <param name="strToDecrypt"></param>
     ''' <param name="strKey3des"></param>
@@ -80,7 +81,7 @@ Public Class DesStringCipher
             Decrypt = Encoding.UTF8.GetString(objMemStream.ToArray)
 
         Catch ex As Exception
-            Decrypt = ex.Message
+            Decrypt = String.Empty
         End Try
     End Function
 End Class
