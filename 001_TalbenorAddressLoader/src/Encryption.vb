@@ -24,7 +24,8 @@ Public Class Encryption
             Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
             Return encoding.GetString(ms.ToArray())
         Catch ex As Exception
-            Return ex.Message
+            ' A saved value that cannot be decrypted counts as no saved value.
+            Return ""
         End Try
     End Function
 
@@ -44,7 +45,8 @@ Public Class Encryption
             cs.FlushFinalBlock()
             Return Convert.ToBase64String(ms.ToArray())
         Catch ex As Exception
-            Return ex.Message
+            ' Nothing is saved rather than a value that could not be decrypted again.
+            Return ""
         End Try
     End Function
 End Class
