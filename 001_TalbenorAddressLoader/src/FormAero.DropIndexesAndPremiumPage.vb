@@ -154,17 +154,19 @@ Partial Public Class FormAero
                             Try
                                 ' Access opens a fresh OleDb connection from _connectionString for
                                 ' each statement instead of a shared connection field.
-                                Dim conn As New OleDb.OleDbConnection
-                                conn.ConnectionString = _connectionString
-                                conn.Open()
-                                Dim cmd As New OleDb.OleDbCommand With {
-                                    .Connection = conn,
-                                    .CommandText = sb.ToString
-                                }
-                                cmd.ExecuteNonQuery()
-                                _log.WriteWithTime(indexName & " index dropped")
-                                cmd.Dispose()
-                                conn.Close()
+                                Using conn As New OleDb.OleDbConnection
+                                    conn.ConnectionString = _connectionString
+                                    conn.Open()
+                                    Using cmd As New OleDb.OleDbCommand With {
+                                        .Connection = conn,
+                                        .CommandText = sb.ToString
+                                    }
+                                        cmd.ExecuteNonQuery()
+                                        _log.WriteWithTime(indexName & " index dropped")
+                                        cmd.Dispose()
+                                    End Using
+                                    conn.Close()
+                                End Using
                             Catch ex As Exception
                                 'do nothing as the query may error as the index may not exist
                             End Try
@@ -656,17 +658,19 @@ Partial Public Class FormAero
                     ' Server and Oracle the formatted name.
                     Dim command As String = "DROP TABLE " & table.name.ToUpper
                     Try
-                        Dim conn As New OleDb.OleDbConnection
-                        conn.ConnectionString = _connectionString
-                        conn.Open()
-                        Dim cmd As New OleDb.OleDbCommand With {
-                            .Connection = conn,
-                            .CommandText = command
-                        }
-                        cmd.ExecuteNonQuery()
-                        _log.WriteWithTime(table.name.ToLower & " dropped")
-                        cmd.Dispose()
-                        conn.Close()
+                        Using conn As New OleDb.OleDbConnection
+                            conn.ConnectionString = _connectionString
+                            conn.Open()
+                            Using cmd As New OleDb.OleDbCommand With {
+                                .Connection = conn,
+                                .CommandText = command
+                            }
+                                cmd.ExecuteNonQuery()
+                                _log.WriteWithTime(table.name.ToLower & " dropped")
+                                cmd.Dispose()
+                            End Using
+                            conn.Close()
+                        End Using
                     Catch ex As Exception
                         'do nothing
                     End Try
