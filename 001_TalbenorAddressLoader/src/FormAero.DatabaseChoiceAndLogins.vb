@@ -520,13 +520,17 @@ Partial Public Class FormAero
             Dim catalog As SqlDataReader
             Dim catalogName As String
             catalog = qryCommand.ExecuteReader()
-            While catalog.Read()
-                catalogName = catalog.GetString(0)
-                ' The system databases are excluded by name.
-                If catalogName.ToLower <> "master" And catalogName.ToLower <> "model" And catalogName.ToLower <> "msdb" And catalogName.ToLower <> "tempdb" Then
-                    cb.Items.Add(catalogName)
-                End If
-            End While
+            Try
+                While catalog.Read()
+                    catalogName = catalog.GetString(0)
+                    ' The system databases are excluded by name.
+                    If catalogName.ToLower <> "master" And catalogName.ToLower <> "model" And catalogName.ToLower <> "msdb" And catalogName.ToLower <> "tempdb" Then
+                        cb.Items.Add(catalogName)
+                    End If
+                End While
+            Finally
+                catalog.Close()
+            End Try
         Catch ex As Exception
 
             Try
@@ -644,7 +648,8 @@ Partial Public Class FormAero
 
 
     ''' <summary>
-    ''' Values are inserted exactly as typed. Example: server "HOST\SQLEXPRESS" with integrated
+    ''' The server name is inserted exactly as typed, and so are the user name and password unless
+    ''' quoteConnValue must quote them. Example: server "HOST\SQLEXPRESS" with integrated
     ''' security gives "Data Source=HOST\SQLEXPRESS;Integrated Security=SSPI;".
     ''' </summary>
     Private Function makeSqlServerConnectionString(ByVal serverName As String, ByVal useIntegratedSecurity As Boolean, ByVal userName As String, ByVal password As String) As String
@@ -653,11 +658,21 @@ Partial Public Class FormAero
         Else
             Dim retString As New StringBuilder
             retString.Append("Data Source=" & serverName)
-            retString.Append(";User id=" & userName)
-            retString.Append(";Password=" & password)
+            retString.Append(";User id=" & quoteConnValue(userName))
+            retString.Append(";Password=" & quoteConnValue(password))
             retString.Append(";")
             Return retString.ToString
         End If
+    End Function
+
+    ''' <summary>
+    ''' A value that holds a semicolon or a quote, or starts or ends with a space, is put in double
+    ''' quotes, so that it stays one value of the connection string; any other value is returned as
+    ''' it is.
+    ''' </summary>
+    Private Function quoteConnValue(ByVal value As String) As String
+        If value.IndexOfAny({";"c, """"c, "'"c}) < 0 AndAlso value = value.Trim() Then Return value
+        Return """" & value.Replace("""", """""") & """"
     End Function
 
     Private Sub ButtonRefresh_Click(sender As Object, e As EventArgs) Handles ButtonRefresh.Click

@@ -624,7 +624,7 @@ Partial Public Class FormAero
     End Select
 
     'Remove any password from connection string before logging it
-    _log.Write("Connection details: " & vbTab & Regex.Replace(_connectionString, "(?i)\b(PASSWORD|PWD)\s*=[^;]*", "Password=encrypted"))
+    _log.Write("Connection details: " & vbTab & Regex.Replace(_connectionString, "(?i)\b(PASSWORD|PWD)\s*=(""([^""]|"""")*""|[^;]*)", "Password=encrypted"))
 
   End Sub
 
