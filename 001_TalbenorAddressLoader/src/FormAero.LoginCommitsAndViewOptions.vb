@@ -188,26 +188,28 @@ Partial Public Class FormAero
             "WHERE TABLE_TYPE='BASE TABLE' " &
             "ORDER BY TABLE_NAME"
         End If
-        Dim sqlCommandListTables As New System.Data.SqlClient.SqlCommand(listColsSql, _sqlConnection)
+        Using sqlCommandListTables As New System.Data.SqlClient.SqlCommand(listColsSql, _sqlConnection)
 
         Try
-            Dim reader As System.Data.SqlClient.SqlDataReader = sqlCommandListTables.ExecuteReader()
+            Using reader As System.Data.SqlClient.SqlDataReader = sqlCommandListTables.ExecuteReader()
             While reader.Read()
                 SqlServerListTables = reader.GetString(0)
                 tableList.Add(SqlServerListTables)
             End While
+            End Using
         Catch exception As Exception
 
             MyMsgBox(exception.Message, vbInformation, _appName)
         End Try
+        End Using
 
         _sqlConnection.Close()
 
     End Sub
 
     ''' <summary>
-    ''' Runs on every change to the user name or password. It only ever enables Next; clearing a
-    ''' field does not disable it here.
+    ''' Runs on every change to the user name or password. With SQL login chosen, Next is enabled
+    ''' only while every required field is filled.
     ''' </summary>
     Private Sub TextBoxSqlLogin_TextChanged(sender As Object, e As EventArgs) Handles TextBoxSqlUsername.TextChanged, TextBoxSqlUserPassword.TextChanged
 
@@ -217,6 +219,8 @@ Partial Public Class FormAero
                 And Not ComboBoxSqlServer.Text = "" _
                 And Not ComboBoxSqlCatalog.Text = "" Then
                 WizardPageSqlServerLogin.AllowNext = True
+            Else
+                WizardPageSqlServerLogin.AllowNext = False
             End If
         End If
     End Sub
@@ -428,7 +432,7 @@ Partial Public Class FormAero
     End Sub
 
     ''' <summary>
-    ''' Every field, the password included, is required. Unlike the SQL Server page, this handler
+    ''' Every field, the password included, is required. Like the SQL Server page, this handler
     ''' also disables Next when a field is cleared.
     ''' </summary>
     Private Sub TextBoxOracle_TextChanged(sender As Object, e As EventArgs) Handles TextBoxOracleUser.TextChanged, TextBoxOraclePassword.TextChanged, TextBoxOracleServer.TextChanged
