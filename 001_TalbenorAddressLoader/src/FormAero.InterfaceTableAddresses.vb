@@ -272,7 +272,9 @@ Partial Public Class FormAero
                     Dim strAddress As String = stb.ToString.Trim
 
                     ' replace any double gaps with a single.
-                    strAddress = strAddress.Replace("  ", " ")
+                    While strAddress.Contains("  ")
+                        strAddress = strAddress.Replace("  ", " ")
+                    End While
 
                     ' Keeps the line at 255 characters with the postcode intact at the end. The
                     ' postcode is appended last with no separator, so the final postcodeLength
@@ -340,7 +342,20 @@ Partial Public Class FormAero
                     _log.Write(exp.Message)
                     If intValue > 0 Then
                         transaction.Rollback()
+                        transaction.Dispose()
                     End If
+                    sourceReader.Close()
+                    sourceConnection.Close()
+                    Select Case _DatabaseType
+                        Case Enums.databaseType.Access
+                            _oledbConnection.Close()
+                        Case Enums.databaseType.Postgis
+                            _postgisConnection.Close()
+                        Case Enums.databaseType.SqlServer, Enums.databaseType.SqlServer2005
+                            _sqlConnection.Close()
+                        Case Enums.databaseType.Oracle
+                            _oracleConnection.Close()
+                    End Select
                     Return False
                 End Try
                 If intState = endPercent Then
@@ -381,6 +396,7 @@ Partial Public Class FormAero
                     transaction.Commit()
                     transaction.Dispose()
                 End If
+                sourceConnection.Close()
                 _sqlConnection.Close()
             Case Enums.databaseType.Oracle
                 If intValue > 0 Then
