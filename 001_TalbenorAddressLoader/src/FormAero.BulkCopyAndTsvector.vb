@@ -521,6 +521,7 @@ Partial Public Class FormAero
                     PanelFinishPageInfo.Visible = True
                     bulkCopy = False
                 End Try
+                bcp.Close()
                 ' The rows are cleared even when WriteToServer failed, so a failed batch is
                 ' discarded rather than retried and the next batch starts empty.
                 tbInfo.td.Rows.Clear()
