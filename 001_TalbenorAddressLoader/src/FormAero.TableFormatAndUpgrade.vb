@@ -210,7 +210,7 @@ Partial Public Class FormAero
             Case "DELETE"
               addToBothLogs(String.Format("Dropping column {0}.{1}", tablename, dbFormatFieldName(update.columnName)), False)
               ' Any index SQL is queued ahead of the DROP COLUMN so it runs first.
-              Dim drindSql As String = makeDropIndexSql(tablename, update.columnRename)
+              Dim drindSql As String = makeDropIndexSql(tablename, update.columnName)
               If drindSql <> "" Then sql.Add(drindSql)
               sql.Add(String.Format("ALTER TABLE {0} DROP COLUMN {1}", tablename, dbFormatFieldName(update.columnName)))
             ' columnRename holds the current column name and columnName the name after the
@@ -340,7 +340,7 @@ Partial Public Class FormAero
                   End If
                 Next
                 If Not columnFound Then
-                  addToBothLogs(String.Format("'{0}' not found in {1} definition", update.columnName, definitiveFormatName(_addressdata)), False)
+                  addToBothLogs(String.Format("'{0}' not found in {1} definition", update.columnRename, definitiveFormatName(_addressdata)), False)
                   result = False
                 End If
             End Select
