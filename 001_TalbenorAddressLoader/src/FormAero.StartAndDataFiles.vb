@@ -307,7 +307,7 @@ Partial Public Class FormAero
                                     zip.Entries(0).Extract(codePageStream)
                                     ' A VB array bound is the upper index, so this buffer holds
                                     ' 4097 bytes. The first line must end with a carriage return
-                                    ' within those bytes.
+                                    ' or line feed within those bytes.
                                     Dim bytesOfTheDocument(4096) As Byte
                                     codePageStream.Seek(0, SeekOrigin.Begin)
                                     codePageStream.Read(bytesOfTheDocument, 0, bytesOfTheDocument.Length)
@@ -315,12 +315,13 @@ Partial Public Class FormAero
                                     codePageStream.Dispose()
                                     Dim encoding As New Text.UTF8Encoding
                                     Dim endOfFirstLine As Integer = 0
-                                    For i = 0 To bytesOfTheDocument.Length
-                                        If Chr(bytesOfTheDocument(i)) = vbCr Then
+                                    For i = 0 To bytesOfTheDocument.Length - 1
+                                        If Chr(bytesOfTheDocument(i)) = vbCr Or Chr(bytesOfTheDocument(i)) = vbLf Then
                                             endOfFirstLine = i
                                             Exit For
                                         End If
                                     Next
+                                    If endOfFirstLine = 0 Then Throw New IOException("First line end not found in buffer")
                                     firstRecord = encoding.GetString(bytesOfTheDocument, 0, endOfFirstLine)
                                 Catch ex As Exception
                                     ' An entry whose name resolves outside the work folder is
@@ -436,8 +437,12 @@ Partial Public Class FormAero
                     ' When the data cannot be read, the wizard returns to the folder page.
                     Wizard1.PreviousPage()
                 End If
+                If _workspaceFolder = "" Or Not System.IO.Directory.Exists(_workspaceFolder) Then
+                    WizardPage2.AllowNext = False
+                End If
             Catch ex As Exception
-
+                WizardPage2.AllowNext = False
+                MyMsgBox(ex.Message, vbCritical, _appName)
             Finally
                 Cursor.Current = Cursors.Default
             End Try
