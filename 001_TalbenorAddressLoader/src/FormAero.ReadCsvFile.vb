@@ -75,6 +75,7 @@ Partial Public Class FormAero
         Select Case _databaseType
             Case Enums.databaseType.Access
                 If Not openAccessConnection() Then
+                    objCsvStream.Close()
                     Return False
                 End If
                 oledbCommand = New OleDbCommand
@@ -109,6 +110,7 @@ Partial Public Class FormAero
                 oracleCommand.Connection = Me._oracleConnection
             Case Else
                 Call MyMsgBox("Database support not implemented in readCsvFile()", MsgBoxStyle.Critical, _appName)
+                objCsvStream.Close()
                 Return False
         End Select
 
