@@ -550,12 +550,12 @@ Partial Public Class FormAero
                 If CheckBoxRecreateIndexes.Checked Then
                     _indexesToBeRebuilt = True
                     DropIndexes()
-                End If
 
-                ' we need to re-add the SRID check constraint, otherwise Postgres cannot use the index
-                If _databaseType = databaseType.Postgis Then
-                    Dim sql As String = String.Format("ALTER TABLE {0} ADD CONSTRAINT enforce_srid_geometry CHECK (st_srid(geometry) = 27700)", _addressBaseTables(0).name)
-                    ExecuteSql(sql, False, 0)
+                    ' we need to re-add the SRID check constraint, otherwise Postgres cannot use the index
+                    If _databaseType = databaseType.Postgis Then
+                        Dim sql As String = String.Format("ALTER TABLE {0} ADD CONSTRAINT enforce_srid_geometry CHECK (st_srid(geometry) = 27700)", _addressBaseTables(0).name)
+                        ExecuteSql(sql, False, 0)
+                    End If
                 End If
 
                 Return True
