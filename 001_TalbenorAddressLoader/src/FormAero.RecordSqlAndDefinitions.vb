@@ -138,6 +138,11 @@ Partial Public Class FormAero
           sb.Append(", address='")
           sb.Append(longAddress.Replace("'", "''"))
           sb.Append("' ")
+          If _databaseType = Enums.databaseType.Postgis Then
+            sb.Append(", address_vector=to_tsvector('")
+            sb.Append(longAddress.Replace("'", "''"))
+            sb.Append("') ")
+          End If
         End If
         If Not String.IsNullOrWhiteSpace(fields(_colIndexXcoord)) Then
           Select Case _databaseType
@@ -335,6 +340,7 @@ Partial Public Class FormAero
           sbFieldValues.Append(code)
         End If
       Catch ex As Exception
+        _log.Write("Feature code not set: " & ex.Message)
       End Try
     End If
 
@@ -532,9 +538,9 @@ Partial Public Class FormAero
               Dim rangeStartColumn As String = Nothing
               Dim rangeEndColumn As String = Nothing
               Dim permittedChangeTypes As String = Nothing
-              If asFieldsLength >= 2 Then rangeStartColumn = fields(1)     'Probably the UPRN column
-              If asFieldsLength >= 3 Then rangeEndColumn = fields(2)       'Probably the UPRN range end column
-              If asFieldsLength >= 4 Then permittedChangeTypes = fields(3) 'Permitted change types for this update
+              If asFieldsLength >= 1 Then rangeStartColumn = fields(1)     'Probably the UPRN column
+              If asFieldsLength >= 2 Then rangeEndColumn = fields(2)       'Probably the UPRN range end column
+              If asFieldsLength >= 3 Then permittedChangeTypes = fields(3) 'Permitted change types for this update
 
               'If the rangeStartColumn and rangeEndColumn are set, add the update to the current table
               If Not String.IsNullOrWhiteSpace(rangeStartColumn) And Not String.IsNullOrWhiteSpace(rangeEndColumn) Then
