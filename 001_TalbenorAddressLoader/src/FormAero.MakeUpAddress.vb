@@ -35,21 +35,21 @@ Partial Public Class FormAero
                     address.Append(", ")
                 End If
 
-                If fields(_addressBaseColumnNo.building_number) <> "" Then
-                    address.Append(fields(_addressBaseColumnNo.building_number))
-                    ' A building number that is all digits with an optional capital letter, such
-                    ' as "12" or "12A", is followed by a space so that it joins the street ("12A
-                    ' HIGH STREET"). Any other value is closed with a comma.
-                    If Regex.IsMatch(fields(_addressBaseColumnNo.building_number), "^\d+[A-Z]?$") Then
+                If fields(_addressBaseColumnNo.building_name) <> "" Then
+                    address.Append(fields(_addressBaseColumnNo.building_name))
+                    If Regex.IsMatch(fields(_addressBaseColumnNo.building_name), "^\d+[A-Z]?$") Then
                         address.Append(" ")
                     Else
                         address.Append(", ")
                     End If
                 End If
 
-                If fields(_addressBaseColumnNo.building_name) <> "" Then
-                    address.Append(fields(_addressBaseColumnNo.building_name))
-                    If Regex.IsMatch(fields(_addressBaseColumnNo.building_name), "^\d+[A-Z]?$") Then
+                If fields(_addressBaseColumnNo.building_number) <> "" Then
+                    address.Append(fields(_addressBaseColumnNo.building_number))
+                    ' A building number that is all digits with an optional capital letter, such
+                    ' as "12" or "12A", is followed by a space so that it joins the street ("12A
+                    ' HIGH STREET"). Any other value is closed with a comma.
+                    If Regex.IsMatch(fields(_addressBaseColumnNo.building_number), "^\d+[A-Z]?$") Then
                         address.Append(" ")
                     Else
                         address.Append(", ")
