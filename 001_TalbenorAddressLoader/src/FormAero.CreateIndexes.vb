@@ -219,6 +219,7 @@ Partial Public Class FormAero
 
                                 _oledbConnection.Close()
                             Catch ex As Exception
+                                _oledbConnection.Close()
                                 _log.WriteWithTime(ex.Message)
                                 MyMsgBox(ex.Message, MsgBoxStyle.Exclamation, _appName)
                             End Try
@@ -490,9 +491,9 @@ Partial Public Class FormAero
                 ' becomes an empty literal and matches only rows whose tile column is empty.
                 Dim sql = String.Format("DELETE FROM {0} WHERE {1} = '{2}'", abTable.name, dbFormatFieldName(_tileColumnName), If(_tileName, "").Replace("'", "''"))
                 Dim rowsaffected As Integer = 0
-                ' A failed delete returns False and only leaves its text in _exceptionMessage.
-                ' Nothing is shown or logged, and the loop goes on to the next table.
-                If ExecuteSql(sql, False, rowsaffected) Then
+                ' A failed delete returns False, shows its message and is logged, and the loop
+                ' goes on to the next table.
+                If ExecuteSql(sql, True, rowsaffected) Then
                     ' Only a nonzero count is reported, with "record" in the singular when exactly
                     ' one row went.
                     If rowsaffected > 0 Then
@@ -502,6 +503,8 @@ Partial Public Class FormAero
                         End If
                         addToBothLogs(strText, False)
                     End If
+                Else
+                    _log.WriteWithTime(_exceptionMessage)
                 End If
             Next
         End If
