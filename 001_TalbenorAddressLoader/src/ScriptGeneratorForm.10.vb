@@ -82,7 +82,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     Dim iDocVal As Integer
                     Dim iZeros As Integer = 2
                     m = Regex.Match(sTemp, ResourceStrings.GetString(1018780181))
-                    If (m.Groups.Count > 0) Then
+                    If (m.Groups(ResourceStrings.GetString(1018780215)).Success) Then
                         iDocVal = CInt(m.Groups(ResourceStrings.GetString(1018780215)).ToString)
                         ' Only values from 9 to 3999 are widened, each by iZeros (2). Values of 8
                         ' or less and 4000 or more stay as they are.
@@ -597,9 +597,8 @@ Partial Public NotInheritable Class ScriptGeneratorForm
 
             ' This expects _sqlConnection to be open already. OnDatabaseDropDown makes sure of
             ' that through ValidateServerConnection.
-            Dim comm As New SqlCommand(ResourceStrings.GetString(1018774566), _sqlConnection)
-            Dim datReader As SqlDataReader
-            datReader = comm.ExecuteReader
+            Using comm As New SqlCommand(ResourceStrings.GetString(1018774566), _sqlConnection)
+            Using datReader As SqlDataReader = comm.ExecuteReader
             Dim rowString As String
 
             While datReader.Read
@@ -615,6 +614,8 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                 End If
 
             End While
+            End Using
+            End Using
 
         Catch
 
