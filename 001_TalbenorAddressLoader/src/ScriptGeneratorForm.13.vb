@@ -17,7 +17,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
         Dim reader As Object
         Dim pendingRows As Integer
         Dim fullText As String
-        progressStep = CInt(CountRows(tableName) / 200)
+        progressStep = Math.Max(1, CInt(CountRows(tableName) / 200))
         Dim postgresCommand As Npgsql.NpgsqlCommand
         Dim serverCommand As SqlClient.SqlCommand
         Dim oraCommand As Oracle.ManagedDataAccess.Client.OracleCommand
@@ -106,6 +106,10 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     reader = serverCommand.ExecuteReader
                 Catch ex As System.Exception
                     Dialogs.ShowMessage(ex.Message, MsgBoxStyle.Information, _appTitle)
+                    If transaction IsNot Nothing Then
+                        transaction.Rollback()
+                    End If
+                    connection.Close()
                     Return False
                 End Try
             Case TableTypes.DatabaseKind.oracle
@@ -281,6 +285,20 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     If batchSize > 0 Then
                         transaction.Rollback()
                     End If
+                    reader.Close()
+                    connection.Close()
+                    Select Case _databaseKind
+                        Case TableTypes.DatabaseKind.access
+                            Me._oleDbConnection.Close()
+                        Case TableTypes.DatabaseKind.postgre
+                            Me._postgresConnection.Close()
+                        Case TableTypes.DatabaseKind.mssql, TableTypes.DatabaseKind.pdsmssql
+                            Me._sqlConnection.Close()
+                        Case TableTypes.DatabaseKind.oracle
+                            Me._oracleConnection.Close()
+                    End Select
+                    GetProgressBar().Visible = False
+                    GetProgressLabel().Visible = False
                     Return False
                 End Try
                 If progressCount = progressStep Then
@@ -314,6 +332,8 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     transaction.Commit()
                     transaction.Dispose()
                 End If
+                connection.Close()
+
                 Me._sqlConnection.Close()
             Case TableTypes.DatabaseKind.oracle
                 If batchSize > 0 Then
