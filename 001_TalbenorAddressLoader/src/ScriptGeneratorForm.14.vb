@@ -86,7 +86,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
 
         If _licenseTier = TableTypes.TableType.premium Or _licenseTier = TableTypes.TableType.premium_v2 Then
             If _isEnabled And values(0) = ResourceStrings.GetString(1018781086) Then
-                Return CBool(String.Empty)
+                Return False
             End If
             table = FindTableByName(values(0))
             If IsNothing(table) Then
@@ -275,6 +275,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     GetPanelTwo.Visible = True
                     success = False
                 End Try
+                bulkCopy.Close()
 
                 'clear datatable
                 tableHld.Data.Rows.Clear()
@@ -553,8 +554,9 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     _sqlConnection.Open()
                 End If
                 Dim sqlComH As New SqlClient.SqlCommand(String.Format(ResourceStrings.GetString(1018786293), str), _sqlConnection)
+                Dim sqlRead As SqlClient.SqlDataReader = Nothing
                 Try
-                    Dim sqlRead As SqlClient.SqlDataReader = sqlComH.ExecuteReader
+                    sqlRead = sqlComH.ExecuteReader
                     ' With no row, reading column 0 throws, and the catch returns False. True only
                     ' when the first value is not DBNull.
                     sqlRead.Read()
@@ -563,6 +565,8 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     End If
                     sqlRead.Close()
                 Catch ex As Exception
+                Finally
+                    If sqlRead IsNot Nothing Then sqlRead.Close()
                 End Try
         End Select
         Return ret
