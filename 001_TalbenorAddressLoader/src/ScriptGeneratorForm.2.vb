@@ -216,6 +216,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     GetRadioThree().Checked = True
                 End If
 
+                Dim folderValid As Boolean = True
                 If GetRadioTwo().Checked = True Then
                     'the extract folder must be created
                     ExtractFolder = GetExtractFolderPath()
@@ -225,6 +226,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     Catch ex As Exception
                         Dialogs.ShowMessage(ex.Message, MsgBoxStyle.Critical, _appTitle)
                         GetPageTwo().AllowNext = False
+                        folderValid = False
                     End Try
                 Else
                     ExtractFolder = ConfigStore.GetValue(ResourceStrings.GetString(1018760228), String.Empty)
@@ -233,6 +235,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                     If ExtractFolder = String.Empty Or Not Directory.Exists(ExtractFolder) Then 'must be a valid path
                         Dialogs.ShowMessage(ResourceStrings.GetString(1018760817), MsgBoxStyle.Exclamation, _appTitle)
                         GetPageTwo().AllowNext = False
+                        folderValid = False
                     End If
                 End If
 
@@ -242,7 +245,10 @@ Partial Public NotInheritable Class ScriptGeneratorForm
 
                 'if reading the folder fails, the user goes back to the previous page
                 If Not ReadPackageInfo(GetTextBoxTwo().Text) Then GetWizard().PreviousPage()
-            Catch
+                If Not folderValid Then GetPageTwo().AllowNext = False
+            Catch ex As Exception
+                Dialogs.ShowMessage(ex.Message, MsgBoxStyle.Critical, _appTitle)
+                GetPageTwo().AllowNext = False
             Finally
                 Cursor.Current = Cursors.Default
             End Try
@@ -370,6 +376,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                                     ' afresh.
                                     Me._settings.Mode = ResourceStrings.GetString(1018760903)
                                     GetWizard().PreviousPage()
+                                    Exit Sub
                                 End If
                             End If
 
