@@ -55,7 +55,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
 
          Dialogs.ShowMessage(ex.Message, MsgBoxStyle.Exclamation, _appTitle)
 
-         Return Not terminateImport
+         Return False
 
       End Try
 
@@ -115,6 +115,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
 
             If OpenOleDbConnection() = False Then
 
+               sbr.Close()
                Return False
 
             End If
