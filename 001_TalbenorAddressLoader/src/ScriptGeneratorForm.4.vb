@@ -535,15 +535,20 @@ Partial Public NotInheritable Class ScriptGeneratorForm
         End If
 
         Dim sQuery As String = String.Format(ResourceStrings.GetString(1018773337), GetOwnerBox().Text.ToUpper(), ApplyNameCase(sTableName))
-        Dim oReader As OracleDataReader = New OracleCommand(sQuery, _oracleConnection).ExecuteReader()
-        While oReader.Read()
-            Dim sName As String = oReader.GetString(0)
-            oReader.GetString(1)
-            oTables.Add(sName)
-        End While
-
-        oReader.Close()
-        _oracleConnection.Close()
+        Dim oReader As OracleDataReader = Nothing
+        Try
+            oReader = New OracleCommand(sQuery, _oracleConnection).ExecuteReader()
+            While oReader.Read()
+                Dim sName As String = oReader.GetString(0)
+                oReader.GetString(1)
+                oTables.Add(sName)
+            End While
+        Finally
+            If oReader IsNot Nothing Then
+                oReader.Close()
+            End If
+            _oracleConnection.Close()
+        End Try
         Return oTables
     End Function
 
