@@ -58,6 +58,12 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                 GetLabelThirteen().Text = ResourceStrings.GetString(1018771644)
                 GetPanelTwo().Visible = True
                 GetPageSix().AllowNext = False
+                ' An unattended run cannot continue against tables of an incompatible edition.
+                If Dialogs.IsUnattended Then
+                    Dialogs.ShowMessage(ResourceStrings.GetString(1018771644), MsgBoxStyle.Exclamation, String.Empty)
+                    ExitCode = 1
+                    Environment.Exit(ExitCode)
+                End If
             ElseIf _detectedEdition <> 0 Then
                 Dim message As New StringBuilder()
                 message.AppendFormat(ResourceStrings.GetString(1018771790), EditionName(_licenseTier), EditionName(RequestedEdition), ResourceStrings.GetString(1018760037))
