@@ -698,15 +698,15 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                             targetColumn = Nothing
                             targetExtra = Nothing
 
-                            If lastTargetField >= 2 Then
+                            If lastTargetField >= 1 Then
                                 targetName = fields(1)
                             End If
 
-                            If lastTargetField >= 3 Then
+                            If lastTargetField >= 2 Then
                                 targetColumn = fields(2)
                             End If
 
-                            If lastTargetField >= 4 Then
+                            If lastTargetField >= 3 Then
                                 targetExtra = fields(3)
                             End If
 
