@@ -271,11 +271,11 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                             sb.Append(accessIndexName)
                             sb.Append(ResourceStrings.GetString(1018768306))
                             sb.Append(table.GetName())
+                            Dim connection As New OleDbConnection
                             Try
                                 ' Access indexes use a new connection built from _connectionString
                                 ' rather than _oleDbConnection, and they keep the provider's
                                 ' default command timeout.
-                                Dim connection As New OleDbConnection
                                 connection.ConnectionString = _connectionString
                                 connection.Open()
                                 Dim accessCommand As New OleDbCommand With {.Connection = connection, .CommandText = sb.ToString}
@@ -284,6 +284,8 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                                 accessCommand.Dispose()
                                 connection.Close()
                             Catch ex As Exception
+                            Finally
+                                connection.Dispose()
                             End Try
                         Case TableTypes.DatabaseKind.PostgresSQL
                             sb.Append(ResourceStrings.GetString(1018777919))
