@@ -15,14 +15,16 @@ Partial Public NotInheritable Class ScriptGeneratorForm
 
                     Dim sAccessSQL As String = ResourceStrings.GetString(1018780755) & tbl.GetName().ToUpper
                     Try
-                        Dim accessConnection As New OleDbConnection
-                        accessConnection.ConnectionString = _connectionString
-                        accessConnection.Open()
-                        Dim accessCmd As New OleDbCommand With {.Connection = accessConnection, .CommandText = sAccessSQL}
-                        accessCmd.ExecuteNonQuery()
-                        Dialogs.Log.WriteToLog(tbl.GetName().ToLower & ResourceStrings.GetString(1018780737))
-                        accessCmd.Dispose()
-                        accessConnection.Close()
+                        Using accessConnection As New OleDbConnection
+                            accessConnection.ConnectionString = _connectionString
+                            accessConnection.Open()
+                            Using accessCmd As New OleDbCommand With {.Connection = accessConnection, .CommandText = sAccessSQL}
+                                accessCmd.ExecuteNonQuery()
+                                Dialogs.Log.WriteToLog(tbl.GetName().ToLower & ResourceStrings.GetString(1018780737))
+                                accessCmd.Dispose()
+                            End Using
+                            accessConnection.Close()
+                        End Using
                     Catch ex As Exception
                     End Try
 
@@ -94,6 +96,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                             pgCmd.ExecuteNonQuery()
                             Dialogs.Log.WriteToLog(tbl.GetName().ToLower & ResourceStrings.GetString(1018780737))
                         Catch e As Exception
+                            Dialogs.Log.WriteToLog(tbl.GetName().ToLower & ": " & e.Message)
                         End Try
                     End If
                     For Each col As ImportOptions In tbl.Columns
@@ -104,6 +107,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                                 pgCmd.ExecuteNonQuery()
                                 Dialogs.Log.WriteToLog(tbl.GetName().ToLower & ResourceStrings.GetString(1018780737))
                             Catch e As Exception
+                                Dialogs.Log.WriteToLog(tbl.GetName().ToLower & ": " & e.Message)
                             End Try
                         End If
                     Next
@@ -135,6 +139,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                                 command2.ExecuteNonQuery()
                                 Dialogs.Log.WriteToLog(tbl.GetName().ToLower & ResourceStrings.GetString(1018780737))
                             Catch ex As Exception
+                                Dialogs.Log.WriteToLog(tbl.GetName().ToLower & ": " & ex.Message)
                             End Try
                         End If
                     Next
@@ -151,7 +156,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
         Dim rowCount As Integer
         If GetCheckBoxFive().Checked Then
             Dim viewName As String = FormatQualifiedName(GetTextBoxTen().Text)
-            If viewName <> String.Empty Then
+            If Not String.IsNullOrWhiteSpace(GetTextBoxTen().Text) AndAlso viewName <> String.Empty Then
                 Dim dropSQL As String = ResourceStrings.GetString(1018780859) & viewName
                 rowCount = 0
                 TryExecuteSql(dropSQL, False, rowCount)
