@@ -76,6 +76,7 @@ Public Class FormFindNearest
             ' While the tree lacks focus, the selected node is kept blue to show it is still
             ' selected.
             e.Node.ForeColor = Color.Blue
+            e.DrawDefault = True
         Else
             e.DrawDefault = True
         End If
@@ -145,7 +146,7 @@ Public Class FormFindNearest
         ' validated only for the default network expression.
         If RoutingExpressions.GetSelectedRoutingExpression(TabsMain, cost, direction, key, overlayName) Then
             'Route a single chosen expression.
-            If cost = PROFILE_DEFAULT_NETWORK_EXPRESSION And Not RoutingHelpers.ValidateSpatialFilter(_sis, ComboBoxExpressionType, filter) Then
+            If cost = PROFILE_DEFAULT_NETWORK_EXPRESSION AndAlso Not RoutingHelpers.ValidateSpatialFilter(_sis, ComboBoxExpressionType, filter) Then
                 Return
             End If
         Else
@@ -248,6 +249,8 @@ Public Class FormFindNearest
             _sis.SetInt(4, 0, KeyDatID, createOverlayView)
 
             Dim json As String = String.Empty
+            Dim routeDB As RouteCostDatabase = Nothing
+            Dim outputOverlayRemoved As Boolean = False
 
             Try
                 'Perform the Matrix function.
@@ -267,7 +270,7 @@ Public Class FormFindNearest
                 If (Not String.IsNullOrWhiteSpace(json)) And (Not json = FEATURE_NOT_LICENSED) Then
 
                     ' A stored exception is reported, but the run continues.
-                    Dim routeDB As New RouteCostDatabase(GetRouteDBPath)
+                    routeDB = New RouteCostDatabase(GetRouteDBPath)
 
                     'Report any thrown exceptions.
                     If Not IsNothing(routeDB.LastException) Then Call _sis.ShowUI(P_ERROR_SID, P_ROUTE_DB_ERROR)
@@ -367,6 +370,7 @@ Public Class FormFindNearest
 
                     'Remove the output overlay.
                     _sis.RemoveOverlay(createOverlayView)
+                    outputOverlayRemoved = True
 
                 End If
 
@@ -374,6 +378,8 @@ Public Class FormFindNearest
 
                 'Unable to find route
                 _sis.ShowUI(P_ERROR_SID, String.Format(P_EXTRA_INF_ERROR, ex.Message.Replace(P_COMMA, P_EMPTY)))
+
+                If Not IsNothing(routeDB) Then routeDB.Delete()
 
             End Try
 
@@ -398,7 +404,7 @@ Public Class FormFindNearest
             Else
 
                 ' Remove output overlay.
-                _sis.RemoveOverlay(createOverlayView - 1)
+                If Not outputOverlayRemoved Then _sis.RemoveOverlay(createOverlayView - 1)
                 Loader.ShowDirections = False
 
             End If
