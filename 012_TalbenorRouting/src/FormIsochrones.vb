@@ -37,7 +37,7 @@ Public Class FormIsochrones
 
         'restore the state of the various controls linked to the dissolve options checkbox
         ReverseCheckBox.Enabled = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDissolveBoundaries, gsNo) = gsYes, True, False)
-        SpeedLimitCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDissolveBoundaries, gsNo) = gsYes, True, False)
+        SpeedLimitCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingArcClosePath, gsNo) = gsYes, True, False)
 
         MergeCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingCheckboxGenerateObstacles, gsNo) = gsYes, True, False)
 
@@ -295,6 +295,8 @@ Public Class FormIsochrones
 
                         End If
 
+                        RoutingHelpers.DeleteSafely(sisDesktop, gsBuffer)
+                        sisDesktop.SetInt(4, 0, gslDrawListGroup, nAttempts)
                         progress.Close()
                         sisDesktop.ShowUI(gsErrorTitle, String.Format(gsErrorMessage, gsIsochrone, ex.Message.Replace(csCrLf, csSpace)))
                         Return
@@ -444,6 +446,7 @@ Public Class FormIsochrones
 
                     ' Pair each merge item with the one before it (0–1, 1–2, …) and store a
                     ' boolean of each pair. A single item gives no pairs.
+                    Dim failedPairs As List(Of Integer) = New List(Of Integer)()
                     For j As Integer = 1 To sisDesktop.GetListSize(gslMergeList) - 1
 
                         If progress.CancelClicked Then
@@ -469,18 +472,21 @@ Public Class FormIsochrones
                             End If
 
                         Catch
-                            'do nothing right now
+                            'keep the source item of this pair
+                            failedPairs.Add(j)
                         End Try
                         sisDesktop.EmptyList(gslISmerged2)
 
                     Next
 
-                    ' Every item except the first is then gathered and deleted. This leaves the
-                    ' first area and the pair results.
+                    ' Every item except the first and any whose pair failed is then gathered and
+                    ' deleted. This leaves the first area, those items and the pair results.
                     For k As Integer = 1 To sisDesktop.GetListSize(gslMergeList) - 1
 
-                        sisDesktop.OpenList(gslMergeList, k)
-                        sisDesktop.AddToList(gslISmerged1)
+                        If Not failedPairs.Contains(k) Then
+                            sisDesktop.OpenList(gslMergeList, k)
+                            sisDesktop.AddToList(gslISmerged1)
+                        End If
 
                     Next
 
@@ -670,7 +676,9 @@ Public Class FormIsochrones
         Next
 
         ' A saved unit missing from the list gives index -1, which leaves nothing selected.
-        the_combo.SelectedIndex = the_combo.FindStringExact(sisDesktop.GetProfileStr(gdProfileEntry.RoutingMeasurementUnit, gslNoIndex))
+        Dim savedUnit As String = sisDesktop.GetProfileStr(gdProfileEntry.RoutingMeasurementUnit, gslNoIndex)
+        If String.IsNullOrEmpty(savedUnit) Then savedUnit = gslNoIndex
+        the_combo.SelectedIndex = the_combo.FindStringExact(savedUnit)
 
     End Sub
 
@@ -879,7 +887,11 @@ Public Class FormIsochrones
 
                     val1 = CDbl(is_match.Groups(gslHours).Value) + CDbl(is_match.Groups(gslMinutes).Value) / 60
 
-                    intervals.Add(i)
+                    If val1 > 0 Then
+                        intervals.Add(i)
+                    Else
+                        v = True
+                    End If
 
                 Else
 
@@ -1018,7 +1030,12 @@ Public Class FormIsochrones
             sisDesktop.RemoveOverlay(holdIndex)
 
         Catch
-            'do nothing if cant draw arcs
+            'restore the draw-list group and drop the temporary overlay if cant draw arcs
+            sisDesktop.SetInt(4, 0, gslDrawListGroup, index)
+            Try
+                sisDesktop.RemoveOverlay(holdIndex)
+            Catch
+            End Try
         End Try
 
     End Sub
