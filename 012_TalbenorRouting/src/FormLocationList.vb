@@ -38,6 +38,7 @@ Public Class FormLocationList
 
                 Dim strTest As String = locPropName & m_disp.m(636)
                 m_disp.OpenListCursor(m_disp.m(228), m_disp.m(228), strTest)
+                Try
 
                 For index As Integer = 0 To listPop - 1
                     Dim locationStr As String = m_disp.GetCursorFieldValues(m_disp.m(228), m_disp.m(224), m_disp.m(280))
@@ -57,11 +58,13 @@ Public Class FormLocationList
                     ' Move the cursor to the next line
                     m_disp.MoveCursor(m_disp.m(228), 1)
                 Next
+                Finally
                 ' Close the cursor
                 m_disp.CloseCursor(m_disp.m(228))
 
                 'Clear the list.
                 RoutingHelpers.ClearListSafely(m_disp, m_disp.m(228))
+                End Try
 
                 'add something to signify that there are no locations
                 If m_listBoxLoc.Items.Count = 0 Then
