@@ -15,6 +15,7 @@ Public Class FormMatchPoints
     Dim ToProperitesSchema As ArrayList = New ArrayList
     Dim AttributeTypeIndexTo As Integer = -1
     Dim AttributeTypeIndexFrom As Integer = -1
+    Dim MatchProgress As FormProgress
 
 
     ''' <summary>
@@ -145,6 +146,10 @@ Public Class FormMatchPoints
         Dim db As RouteCostDatabase = New RouteCostDatabase(dbName)
         If IsNothing(db.LastException) = False Then
             Sis.ShowUI("Error", "Match points could not be created.")
+            Sis.CloseCursor(CursorMatchFrom)
+            Sis.CloseCursor(CursorMatchTo)
+            Button_OK.Enabled = True
+            RunButton.Enabled = True
             Exit Sub
         End If
 
@@ -152,6 +157,11 @@ Public Class FormMatchPoints
         ' InsertMatchPointRecords use, so all three keep one column order.
         If db.CreateMatchPointsFromTable(ReturnAttributes(AttributeTypeIndexFrom, FromSchemaField, FromOverlaySchema)) = False Or db.CreateMatchPointsToTable(ReturnAttributes(AttributeTypeIndexTo, ToSchemaField, ToOverlaySchema)) = False Then
             Sis.ShowUI("Error", String.Format("Error creating match point tables: {0}", db.LastException))
+            db.CloseDb()
+            Sis.CloseCursor(CursorMatchFrom)
+            Sis.CloseCursor(CursorMatchTo)
+            Button_OK.Enabled = True
+            RunButton.Enabled = True
             Exit Sub
         End If
 
@@ -162,6 +172,7 @@ Public Class FormMatchPoints
 
         frmProgress.Show()
 
+        MatchProgress = frmProgress
         Dim CancelState As Boolean = False
 
         frmProgress.ProgressBar.Minimum = 1
@@ -606,6 +617,7 @@ Public Class FormMatchPoints
                         'lines created by hand when no route can be created
                         CreateLineString(FromX, FromY, ToX, ToY, FromMatchPointID)
                         AddAttributesToCurrentItem(dr, i)
+                        Sis.UpdateItem()
                     End Try
 
                 End If
@@ -716,7 +728,7 @@ Public Class FormMatchPoints
         Dim fieldValues As String()
 
         Dim frmProgress As FormProgress
-        frmProgress = New FormProgress
+        frmProgress = MatchProgress
         ' Names are compared in upper case against MatchFrom and MatchTo; any other cursor name
         ' shows an error and inserts nothing.
         Select Case UCase(Cursor)
