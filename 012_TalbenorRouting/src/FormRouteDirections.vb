@@ -123,7 +123,7 @@ Public Class FormRouteDirections
       End If
     Catch ex As Exception
       Cursor = Cursors.Default
-      zw.ShowUI(DesktopWindow.Error, String.Format("Error calling geometry processor 6-1-0 using parameters, '{0}'", Chr(9), ex.Message.Replace(Chr(13) & Chr(10), "  ")))
+      zw.ShowUI(DesktopWindow.Error, String.Format("Error calling geometry processor 6-1-0 using parameters, '{1}'", Chr(9), ex.Message.Replace(Chr(13) & Chr(10), "  ")))
       zw.RemoveOverlay(routeRowid)
     End Try
     ' The mode and expression are saved after both success and failure. An early exit on
