@@ -104,10 +104,10 @@ Partial Public Class FormSettings
         _gisDesktop.SetInt(4, 0, ResourceStrings.fb(480912979), overlay)
         Try
             _gisDesktop.CreateBoolean(ResourceStrings.fb(480922792), 2)
+            Dim previousNol As String = _gisDesktop.GetStr(2, 0, ResourceStrings.fb(480922769))
             Try
                 ' The setting is switched to the local file only for the create and save, then
                 ' set back.
-                Dim previousNol As String = _gisDesktop.GetStr(2, 0, ResourceStrings.fb(480922769))
                 Dim nolIndex As Integer = RoutingHelpers.FindOrCreateLocalNol(_gisDesktop)
                 _gisDesktop.SetStr(2, 0, ResourceStrings.fb(480922769), Loader.LocalRoutingNol)
                 _gisDesktop.CreateLocusFromItem(TextSlot2.Text, 4, 2)
@@ -117,6 +117,7 @@ Partial Public Class FormSettings
                 RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, comboBoxDefaultNetwork, False, String.Empty)
                 _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922852))
             Catch ex As Exception
+                _gisDesktop.SetStr(2, 0, ResourceStrings.fb(480922769), previousNol)
                 _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922674))
             End Try
         Catch ex As Exception
@@ -328,7 +329,7 @@ Partial Public Class FormSettings
             ' where either cell is empty are skipped, so a half-filled row adds nothing.
             For rowIndex = 0 To GridSlot2.Rows.Count - 2
                 If Not IsNothing(GridSlot2.Rows(rowIndex).Cells(0).Value) And Not IsNothing(GridSlot2.Rows(rowIndex).Cells(1).Value) Then
-                    builder.AppendFormat(ResourceStrings.fb(480923430), ResourceStrings.fb(480916221), ResourceStrings.fb(480908307), GridSlot.Columns(0).HeaderText, GridSlot2.Rows(rowIndex).Cells(0).Value, GridSlot2.Rows(rowIndex).Cells(1).Value)
+                    builder.AppendFormat(ResourceStrings.fb(480923430), ResourceStrings.fb(480916221), ResourceStrings.fb(480908307), GridSlot2.Columns(0).HeaderText, GridSlot2.Rows(rowIndex).Cells(0).Value, GridSlot2.Rows(rowIndex).Cells(1).Value)
                 End If
             Next
             If limit > -1 Then
