@@ -393,6 +393,8 @@ Public Class Loader
                 routesNew.txtName.Select()
                 routesNew.txtName.Select(0, 0)
                 routesNew.ShowDialog()
+            End If
+            If Not IsNothing(SisApp) Then
                 SisApp.Dispose()
             End If
         End If
