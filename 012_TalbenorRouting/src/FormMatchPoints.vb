@@ -143,8 +143,13 @@ Public Class FormMatchPoints
         Dim CountMatchPointTo As Integer = Sis.ScanOverlay(ListMatchScan, CShort(AttributeTypeIndexTo), String.Empty, String.Empty)
         RoutingHelpers.ClearListSafely(Sis, ListMatchScan)
 
-        Dim db As RouteCostDatabase = New RouteCostDatabase(dbName)
-        If IsNothing(db.LastException) = False Then
+        Dim db As RouteCostDatabase = Nothing
+        Try
+            db = New RouteCostDatabase(dbName)
+        Catch
+            ' The database could not be made, for example because its old file is still open.
+        End Try
+        If IsNothing(db) OrElse IsNothing(db.LastException) = False Then
             Sis.ShowUI("Error", "Match points could not be created.")
             Sis.CloseCursor(CursorMatchFrom)
             Sis.CloseCursor(CursorMatchTo)

@@ -1,4 +1,5 @@
 Imports System.Data.SQLite
+Imports System.Globalization
 Imports System.IO
 Imports System.Text
 Imports Talbenor.RoutingTools.Common
@@ -71,7 +72,8 @@ Public Class RouteCostDatabase
         Try
             If File.Exists(FileName) Then File.Delete(FileName)
         Catch
-            ' OK to swallow - this probably means that the file is open elsewhere.
+            ' This probably means that the file is open elsewhere, so it cannot be recreated.
+            Throw
         End Try
 
         Dim oCn As New SQLiteConnection
@@ -175,7 +177,7 @@ IsClose:
         Dim RetVal As Boolean = True
         Try
             _LastException = Nothing
-            Dim tsql As String = String.Format("INSERT INTO coordsincline (pointid,x,y) VALUES ('{0}',{1},{2});", PointId.Replace("'", "''"), Easting, Northing)
+            Dim tsql As String = String.Format(CultureInfo.InvariantCulture, "INSERT INTO coordsincline (pointid,x,y) VALUES ('{0}',{1},{2});", PointId.Replace("'", "''"), Easting, Northing)
             _TransactionCmd.CommandText = String.Format(tsql)
             _TransactionCmd.ExecuteNonQuery()
         Catch ex As Exception
@@ -205,13 +207,13 @@ IsClose:
         Dim Tsql As New StringBuilder
         Tsql.AppendFormat("UPDATE coordsincline SET comment='{0}'", Comment.Replace("'", "''"))
         If Distance >= 0 Then
-            Tsql.AppendFormat(",unroutedroutecost={0}", Distance)
+            Tsql.AppendFormat(CultureInfo.InvariantCulture, ",unroutedroutecost={0}", Distance)
         End If
         Tsql.AppendFormat(" WHERE pointid='{0}' AND  ", FromId.Replace("'", "''"))
         If ErrorMargin <= 0 Then
-            Tsql.AppendFormat("x={0:f2} AND y={1:f2}", ToX, ToY)
+            Tsql.AppendFormat(CultureInfo.InvariantCulture, "x={0:f2} AND y={1:f2}", ToX, ToY)
         Else
-            Tsql.AppendFormat("x BETWEEN {0} AND {1} AND y BETWEEN {2} AND {3}", ToX - ErrorMargin, ToX + ErrorMargin, ToY - ErrorMargin, ToY + ErrorMargin)
+            Tsql.AppendFormat(CultureInfo.InvariantCulture, "x BETWEEN {0} AND {1} AND y BETWEEN {2} AND {3}", ToX - ErrorMargin, ToX + ErrorMargin, ToY - ErrorMargin, ToY + ErrorMargin)
         End If
         DoSQLComand(Tsql.ToString, True, Retval)
         Return Retval
@@ -276,13 +278,14 @@ IsClose:
     Private Function DoSQLComand(ByVal SqlCommand As String, ByVal DisplayMessage As Boolean) As Object
 
         Dim RetVal As Object = Nothing
+        Dim Cm As SQLiteCommand = Nothing
         _LastException = Nothing
         Try
             ' Open the connection given the supplied connection string.
             If _Cn.State = ConnectionState.Closed Then _Cn.Open()
 
             ' Create a SQLComand object and assign to the connection.
-            Dim Cm As SQLiteCommand = _Cn.CreateCommand
+            Cm = _Cn.CreateCommand
 
             ' Add the SQL statement to the command object.
             Cm.CommandText = SqlCommand
@@ -302,6 +305,7 @@ IsClose:
                 MessageBox.Show(ex.Message, "Spatial Information System", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
         Finally
+            If Not IsNothing(Cm) Then Cm.Dispose()
             ' Close the connection to the database.
             If Not _InTransaction Then
                 _Cn.Close()
@@ -432,7 +436,7 @@ IsClose:
 
         Try
             _LastException = Nothing
-            TSql = String.Format(
+            TSql = String.Format(CultureInfo.InvariantCulture,
                 "INSERT INTO coordsunsnapped (fromid, toid, fromx,fromy,tox,toy) " &
                 "VALUES ('{0}', '{1}', {2}, {3}, {4}, {5});",
                 FromId.Replace("'", "''"), ToId.Replace("'", "''"), FromX, FromY, ToX, ToY)
@@ -462,7 +466,7 @@ IsClose:
 
         Try
             _LastException = Nothing
-            TSql = String.Format("INSERT INTO routecost (fromid, toid, cost, distance) " &
+            TSql = String.Format(CultureInfo.InvariantCulture, "INSERT INTO routecost (fromid, toid, cost, distance) " &
                                  "VALUES ('{0}', '{1}', {2}, {3});",
                                  FromId.Replace("'", "''"), ToId.Replace("'", "''"), Cost, Distance)
 
@@ -543,6 +547,12 @@ IsClose:
             _LastException = ex.Message
             ' Display an error messsage.
             MessageBox.Show(ex.Message, "Spatial Information System", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If IsNothing(_Rdr) Then
+                If Not IsNothing(_rdrCmd) Then _rdrCmd.Dispose()
+                _rdrCmd = Nothing
+                _RdrCn.Dispose()
+                _RdrCn = Nothing
+            End If
         End Try
 
         Return RetVal
@@ -583,12 +593,12 @@ IsClose:
 
         Dim Cols() As String = Split(FieldList, ",")
         For Col = 2 To Cols.GetUpperBound(0)
-            TSql.Append(", ")
-            Fields.Append(", ")
             If Col = 2 Then
                 TSql.Append("")
                 Fields.Append("")
             Else
+                TSql.Append(", ")
+                Fields.Append(", ")
                 TSql.Append(Left(Cols(Col), Len(Cols(Col)) - 1))
                 Fields.Append(Left(Cols(Col), Len(Cols(Col)) - 1))
             End If
