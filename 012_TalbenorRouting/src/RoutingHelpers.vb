@@ -372,12 +372,12 @@ Module RoutingHelpers
             CurrentDisplayExtent = AppDesktop.GetDisplayExtent()
             TrySplitExtent(AppDesktop, MinX, MinY, MinZ, MaxX, MaxY, MaxZ, CurrentDisplayExtent)
             MidLatRadians = (MinY + MaxY) / 2 * Math.PI / 180
-            ' The distance is divided by 111320 and multiplied by the cosine of the display's
-            ' middle latitude. For example, 1000 at latitude 60 gives 1000 / 111320 × 0.5 ≈
-            ' 0.00449.
+            ' The distance is divided by 111320 and by the cosine of the display's
+            ' middle latitude. For example, 1000 at latitude 60 gives 1000 / 111320 / 0.5 ≈
+            ' 0.01797.
             Dim DistDeg As Double = 1 / 111320 * Distance
             CosLat = Math.Cos(MidLatRadians)
-            Result = Math.Abs(DistDeg * CosLat)
+            Result = Math.Abs(DistDeg / CosLat)
         Else
             Result = Distance
         End If
@@ -1572,13 +1572,14 @@ Module RoutingHelpers
     Private Sub WriteStepPosition(writer As XmlTextWriter, ByVal PosX As Double, ByVal PosY As Double)
 
         writer.WriteStartElement(ResourceStrings.fb(480926207))
-        ' Positions are rounded to whole units before writing, so ParseRouteDirections reads them
-        ' back as integers.
-        writer.WriteString(CStr(Math.Round(PosX, 0)))
+        ' On planar axes positions are rounded to whole units before writing. Great-circle
+        ' positions are written as they are, as whole degrees would move a point by up to half a
+        ' degree.
+        writer.WriteString(CStr(If(UseGreatCircle, PosX, Math.Round(PosX, 0))))
         writer.WriteEndElement()
 
         writer.WriteStartElement(ResourceStrings.fb(480926165))
-        writer.WriteString(CStr(Math.Round(PosY, 0)))
+        writer.WriteString(CStr(If(UseGreatCircle, PosY, Math.Round(PosY, 0))))
         writer.WriteEndElement()
 
     End Sub
