@@ -1069,7 +1069,9 @@ Friend Module DesktopCalls
             Dim x1, y1, x2, y2 As Double
             Dim llx, lly As Double
             Dim z1, z2 As Double
-            TrySplitExtent(desktop, x1, y1, z1, x2, y2, z2, ext)
+            If Not TrySplitExtent(desktop, x1, y1, z1, x2, y2, z2, ext) Then
+                Return String.Empty
+            End If
             ' The midpoint of the extent is passed on. For example, x1 = 100 and x2 = 300 give
             ' 200, and y works the same way.
             Dim pos As String = GetPhotoWorldPosition(desktop, (x1 + x2) / 2, (y1 + y2) / 2)
@@ -1257,7 +1259,7 @@ Friend Module DesktopCalls
         Dim list As New System.Collections.Generic.List(Of String)
         ' Empty entries and repeats are dropped. Contains is a linear search, so the work grows
         ' with the square of the number of entries.
-        For Each s As String In Split(NolCatalog(desktop, ResourceStrings.GetString(-268113386), False), ResourceStrings.GetString(-268112916))
+        For Each s As String In Split(NolCatalog(desktop, catalogType, False), ResourceStrings.GetString(-268112916))
             If s <> String.Empty AndAlso Not list.Contains(s) Then
                 list.Add(s)
             End If
