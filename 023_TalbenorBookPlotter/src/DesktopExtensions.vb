@@ -114,11 +114,13 @@ Module DesktopExtensions
     Dim currentZ As Double
 
     'Get the current center of the view in world coordinates 
-    Call TrySplitPosition(gis, currentX, currentY, currentZ, GetPhotoWorldCentre(gis))
+    If Not TrySplitPosition(gis, currentX, currentY, currentZ, GetPhotoWorldCentre(gis)) Then
+      Return
+    End If
     ' The view is moved by the offset between the current centre and the requested point, keeping
     ' the current Z.
-    Dim deltaToCenterX As Double = currentX - dCenterX
-    Dim deltaToCenterY As Double = currentY - dCenterY
+    Dim deltaToCenterX As Double = dCenterX - currentX
+    Dim deltaToCenterY As Double = dCenterY - currentY
 
     Dim newCenterX As Double = currentX + deltaToCenterX
     Dim newCenterY As Double = currentY + deltaToCenterY
@@ -220,7 +222,9 @@ Module DesktopExtensions
     Dim dbY2 As Double
     Dim dbZ2 As Double
 
-    TrySplitExtent(gis, dbX1, dbY1, dbZ1, dbX2, dbY2, dbZ2, strExtent)
+    If Not TrySplitExtent(gis, dbX1, dbY1, dbZ1, dbX2, dbY2, dbZ2, strExtent) Then
+      Return String.Empty
+    End If
 
     Dim dbIX1 As Double
     Dim dbIY1 As Double
@@ -238,7 +242,7 @@ Module DesktopExtensions
     stringBuilder.Append(CStr(dbIX1).Replace(",", "."))
     stringBuilder.Append(",")
     stringBuilder.Append(CStr(dbIY1).Replace(",", "."))
-    stringBuilder.Append(" EXTENSION")
+    stringBuilder.Append(",0")
 
 
     'Return result
