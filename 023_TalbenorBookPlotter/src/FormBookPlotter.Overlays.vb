@@ -363,8 +363,8 @@ Partial Public Class FormBookPlotter
         End If
       Next
     Next
-    ' When no column qualifies, the combo stays empty, and both the saved column and
-    ' PpiSchemaColumn keep their previous values.
+    ' When no column qualifies, the combo stays empty, the saved column keeps its previous
+    ' value and PpiSchemaColumn is cleared.
     If columnCounts.Count > 0 Then
       savedColumn = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127585), String.Empty)
       found = False
@@ -396,6 +396,8 @@ Partial Public Class FormBookPlotter
       Else
         gvars.PpiSchemaColumn = PrinterCombo.Text
       End If
+    Else
+      gvars.PpiSchemaColumn = String.Empty
     End If
   End Sub
 
