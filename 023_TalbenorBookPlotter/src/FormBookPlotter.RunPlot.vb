@@ -144,6 +144,7 @@ Partial Public Class FormBookPlotter
 
       Dim pageNumber As Integer = 0
       Dim rowIndex As Integer = 0
+      Dim stopAfterPage As Boolean = False
 
       For Each centre As CentrePoint In BookPlotter.gvars.centres
 
@@ -230,10 +231,11 @@ Partial Public Class FormBookPlotter
 
 
             ' Cancel is only seen between pages, after DoEvents has let the button click run.
-            ' Returning here leaves the closing steps after the loop unrun.
+            ' Cancelling here runs the page cleanup and then the closing steps after the loop.
             If _cancelRequested = True Then
 
-               Return
+               stopAfterPage = True
+               GoTo PAGE_DONE
 
             Else
 
@@ -415,7 +417,8 @@ TIDY_UP:
                   MsgBox(Ex.Message, MsgBoxStyle.Exclamation, ResourceStrings.GetString(-268137640))
                   ' A failed export stops the remaining pages. The merge and closing steps after
                   ' the loop still run.
-                  Exit For
+                  stopAfterPage = True
+                  GoTo PAGE_DONE
 
                End Try
 
@@ -452,6 +455,7 @@ TIDY_UP:
 
          End If
 
+PAGE_DONE:
          rowIndex = rowIndex + 1
 
          ' Per-page cleanup applies only to option 3 with an orientation chosen and a PPI list
@@ -477,7 +481,7 @@ TIDY_UP:
                   ' overlayCount, because each removal shifts later overlays down.
                   If currentOverlayCount > overlayCount Then
 
-                     For removeIndex As Integer = 0 To currentOverlayCount - overlayCount
+                     For removeIndex As Integer = 0 To currentOverlayCount - overlayCount - 1
 
                         _gisDesktop.RemoveOverlay(overlayCount)
 
@@ -502,6 +506,8 @@ TIDY_UP:
             End If
 
          End If
+
+         If stopAfterPage = True Then Exit For
 
       Next
 
