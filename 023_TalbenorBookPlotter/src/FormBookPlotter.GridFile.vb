@@ -280,8 +280,9 @@ Partial Public Class FormBookPlotter
                 Try
                     txRead = File.OpenText(gvars.gridFile)
 
-                Catch
-                    ' An unopenable file returns silently, leaving centres empty.
+                Catch ex As Exception
+                    ' An unopenable file is reported and returns, leaving centres empty.
+                    _gisDesktop.ShowUI(ResourceStrings.GetString(-268136913), String.Format(ResourceStrings.GetString(-268138992), ex.Message))
                     Return
                 End Try
 
@@ -427,10 +428,11 @@ Partial Public Class FormBookPlotter
 
                 Dim prev_book As String = String.Empty
                 Dim bMultipleTemplates As Boolean = False
+                Dim str As StreamReader = Nothing
 
                 Try
 
-                    Dim str As New StreamReader(gvars.gridFile)
+                    str = New StreamReader(gvars.gridFile)
 
                     Dim readerSettings As New XmlReaderSettings()
                     ' A document containing a DTD throws and is reported by the catch below. No
@@ -551,6 +553,10 @@ Partial Public Class FormBookPlotter
 
                 Catch ex As Exception
                     _gisDesktop.ShowUI(ResourceStrings.GetString(-268136913), String.Format(ResourceStrings.GetString(-268138992), ex.Message))
+                Finally
+                    If str IsNot Nothing Then
+                        str.Close()
+                    End If
                 End Try
 
             Else
