@@ -50,6 +50,7 @@ Public Class FormOverlapStyles
 
         ' Disposed before closing because this form owns the Desktop it was given.
         sisDesktop.Dispose()
+        sisDesktop = Nothing
         Me.Close()
 
     End Sub
@@ -95,7 +96,18 @@ Public Class FormOverlapStyles
 
         'Release memory and close dialog.
         sisDesktop.Dispose()
+        sisDesktop = Nothing
         Me.Close()
+
+    End Sub
+    '=======================================================================
+    Private Sub FormOverlapStyles_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+
+        ' Covers closing by any other means than OK or Cancel.
+        If sisDesktop IsNot Nothing Then
+            sisDesktop.Dispose()
+            sisDesktop = Nothing
+        End If
 
     End Sub
     '=======================================================================
