@@ -10,13 +10,22 @@ Public Class FormPhotoItem
         InitializeComponent()
 
         app = sisApp
-        ' This handle is held until OK or Cancel disposes it.
+        ' This handle is held until the dialog closes and disposes it.
         sis = app.TakeoverDesktop()
 
     End Sub
     Private Sub FormPhotoItem_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ComboBoxMapFrameSize.SelectedIndex = 1
+
+    End Sub
+
+    Private Sub FormPhotoItem_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+
+        If sis IsNot Nothing Then
+            sis.Dispose()
+            sis = Nothing
+        End If
 
     End Sub
 
@@ -65,6 +74,7 @@ Public Class FormPhotoItem
     Private Sub ButtonClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClose.Click
 
         sis.Dispose()
+        sis = Nothing
         Me.Close()
 
     End Sub
@@ -183,6 +193,7 @@ Public Class FormPhotoItem
         sisLib.sisUpdateItem(sis)
 
         sis.Dispose()
+        sis = Nothing
 
         Me.Close()
 
