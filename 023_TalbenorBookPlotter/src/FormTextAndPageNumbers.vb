@@ -100,8 +100,8 @@ Public Class FormTextAndPageNumbers
             Case BookPlotterTool.WestContinuationMarker
                 strval = WestBox.Text.Trim
             Case BookPlotterTool.AllContinuationMarkers
-                ' Not trimmed here; callers that need trimmed text trim it themselves.
-                strval = AllMarkersBox.Text
+                ' Trimmed here, like the single marker boxes.
+                strval = AllMarkersBox.Text.Trim
             Case BookPlotterTool.PageNumber
                 strval = PageNumberBox.Text.Trim
             Case BookPlotterTool.PageNofN
