@@ -218,9 +218,9 @@ Public Class FormTools
                  BookPlotterTool.EastContinuationMarker,
                  BookPlotterTool.WestContinuationMarker
 
-                ' The direction texts already start with a space, and the trimmed prefix and one
-                ' more space go in front.
-                addition = Trim(Me.TextBoxPrefix.Text) & " " & addition
+                ' The direction texts already start with a space, and only the trimmed prefix
+                ' goes in front.
+                addition = Trim(Me.TextBoxPrefix.Text) & addition
                 sisOpenSel(sis, 0)
                 sisSetStr(sis, 0, 0, "Prompt$", addition)
                 sisUpdateItem(sis)
