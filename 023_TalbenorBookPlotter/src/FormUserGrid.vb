@@ -416,7 +416,7 @@ Public Class FormUserGrid
                         For lengthMapNo = 0 To (Math.Ceiling(MapsNumY) - 1)
                             For widthMapNo = 0 To (Math.Ceiling(MapsNumX) - 1)
                                 Me.m_desktop.CreatePoint(0, 0, 0,
-                                           ResourceStrings.GetString(-268112308), 0, Convert.ToInt32(ScaleComboBox.Text) + 1)
+                                           ResourceStrings.GetString(-268112308), 0, CInt(ScaleComboBox.Text) + 1)
                                 ' Each page steps by the page width less the overlap band and the
                                 ' spread offset. Rows run downward from the top, so the Y terms
                                 ' have the opposite signs. With a page of 300, userOverlap 0 and
@@ -434,7 +434,7 @@ Public Class FormUserGrid
                                 Me.m_desktop.OpenSel(0)
 
                                 'Set report information.
-                                Me.m_desktop.SetInt(0, 0, "Scale Factor", Convert.ToInt32(ScaleComboBox.Text))
+                                Me.m_desktop.SetInt(0, 0, "Scale Factor", CInt(ScaleComboBox.Text))
                                 Me.m_desktop.SetStr(0, 0, ResourceStrings.GetString(-268130309), overlayName)
                                 Me.m_desktop.SetStr(0, 0, ResourceStrings.GetString(-268130421), TemplateComboBox.Text)
                                 Me.m_desktop.SetInt(0, 0, ResourceStrings.GetString(-268130691), ModeComboBox.SelectedIndex)
@@ -559,7 +559,7 @@ Public Class FormUserGrid
                             End If
 
                             Me.m_desktop.CreatePoint(0, 0, 0,
-                                               ResourceStrings.GetString(-268112308), 0, scaleM * Convert.ToInt32(ScaleComboBox.Text) *
+                                               ResourceStrings.GetString(-268112308), 0, scaleM * CInt(ScaleComboBox.Text) *
                                          Me.m_desktop.GetListItemFlt(ResourceStrings.GetString(-268135914), mapNo, ResourceStrings.GetString(-268112350)))
 
                             Me.m_desktop.SetFlt(0, 0, ResourceStrings.GetString(-268112293), DisWid)
@@ -581,7 +581,7 @@ Public Class FormUserGrid
                             ' at scale 1000 gives 1500.
                             Me.m_desktop.SetInt(0, 0, "Scale Factor",
                                                CInt(Me.m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268137863)) /
-                                                 areaMapX * Convert.ToInt32(ScaleComboBox.Text)))
+                                                 areaMapX * CInt(ScaleComboBox.Text)))
 
                             Dim textScale As Double = Me.m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268137863))
 
@@ -864,10 +864,11 @@ Public Class FormUserGrid
                     pagePoint = m_desktop.GetDisplayExtent()
                     Dim extent As String = pagePoint
                     ' Mode 1 covers the selection's extent; the other modes cover the display
-                    ' extent. pagePoint always holds the display extent.
+                    ' extent. pagePoint holds the same extent as extent.
                     If ModeComboBox.SelectedIndex = 1 And itemSelected Then
                         m_desktop.SelectList(ResourceStrings.GetString(-268135914))
                         extent = m_desktop.GetListExtent(ResourceStrings.GetString(-268135914))
+                        pagePoint = extent
                     End If
 
                     m_desktop.CreateInternalOverlay(ResourceStrings.GetString(-268112272), 0)
