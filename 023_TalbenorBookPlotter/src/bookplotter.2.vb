@@ -59,7 +59,7 @@ Public Class bookplotter
 
         Dim bg As New SisRibbonButton("Grid", AddressOf buttonFormBookGridClick)
         bg.LargeImage = True
-        bp.AlwaysLargeImage = True
+        bg.AlwaysLargeImage = True
         bg.Description = helpText.GetHelpDescription(1)
         bg.Help = helpText.GetHelpText(1)
         bg.Icon = My.Resources.Grid
@@ -161,9 +161,12 @@ Public Class bookplotter
         formBookPlot = New FormBookPlotter(e.Desktop, Me)
         formBookPlot.StartPosition = FormStartPosition.CenterScreen
         Try
-            ' Any exception raised while the dialog is open is discarded.
+            ' Any exception raised while the dialog is open is reported.
             formBookPlot.ShowDialog()
         Catch ex As Exception
+            Utils.topMostMsgBox("Book plot failed:" & vbNewLine & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, gvars.appTitle)
+        Finally
+            formBookPlot.Dispose()
 
         End Try
 
@@ -182,6 +185,7 @@ Public Class bookplotter
         formUserGrid = New FormUserGrid(_sisApplication, mm)
         formUserGrid.StartPosition = FormStartPosition.CenterScreen
         formUserGrid.ShowDialog()
+        formUserGrid.Dispose()
 
     End Sub
 
@@ -249,6 +253,7 @@ Public Class bookplotter
         Dim formOverlapStyles As New FormOverlapStyles(e.Desktop)
         formOverlapStyles.StartPosition = FormStartPosition.CenterScreen
         formOverlapStyles.ShowDialog()
+        formOverlapStyles.Dispose()
 
     End Sub
 
@@ -326,6 +331,7 @@ Public Class bookplotter
                     ' nothing is written.
                     If cellCount > 1 Then
                         MsgBox("Two or more grid cells hold duplicate information." & vbNewLine & "Please rebuild the grid", MsgBoxStyle.Exclamation, gvars.appTitle)
+                        sisLib.sisEmptyList(mm, "ThisCell")
                         If numCells > 0 Then sisLib.sisEmptyList(mm, "Cells")
                         Exit Sub
                     End If
@@ -341,6 +347,7 @@ Public Class bookplotter
                         ' add pageReference to list for print reference
                         Dim pRef As New pageReference(pageNo, pageref)
                         pageRefs.Add(pRef)
+                        sisLib.sisEmptyList(mm, "ThisCell")
                     Else
                         rowString.Append("0")
                     End If
@@ -382,6 +389,7 @@ Public Class bookplotter
                     If Not IsNothing(gridFile) Then gridFile.Close()
                 End Try
             End If
+            sisLib.sisEmptyList(mm, "Cells")
         Else
             ' new style
             Dim numCells As Integer = sisLib.sisScanDataset(mm, "Cells", selDataset, "BookPlotter.BookGrid", "")
@@ -420,7 +428,7 @@ Public Class bookplotter
                         gridFile.WriteLine(String.Format("<MinY>{0}</MinY>", miny))
                         gridFile.WriteLine(String.Format("<MaxY>{0}</MaxY>", maxy))
                         gridFile.WriteLine("</Extent>")
-                        gridFile.WriteLine(String.Format("<Title>{0}</Title>", sisLib.sisGetStr(mm, 0, 0, "BP_title$")))
+                        gridFile.WriteLine(String.Format("<Title>{0}</Title>", System.Security.SecurityElement.Escape(sisLib.sisGetStr(mm, 0, 0, "BP_title$"))))
                         ' Every cell is written with the first cell's template. A differing
                         ' template only raises a warning after the file is complete.
                         If idx = 0 Then
@@ -430,7 +438,7 @@ Public Class bookplotter
                                 templateChanged = True
                             End If
                         End If
-                        gridFile.WriteLine(String.Format("<Template>{0}</Template>", template))
+                        gridFile.WriteLine(String.Format("<Template>{0}</Template>", System.Security.SecurityElement.Escape(template)))
                         gridFile.WriteLine(String.Format("<Scale>{0}</Scale>", sisLib.sisGetInt(mm, 0, 0, "BP_scale&")))
                         gridFile.WriteLine(String.Format("<Mode>{0}</Mode>", sisLib.sisGetInt(mm, 0, 0, "BP_mode&")))
                         gridFile.WriteLine("</Cell>")
@@ -535,7 +543,7 @@ Public Class bookplotter
                             e.Desktop.SetStr(0, 0, "BookPlotConfig$", String.Format("{0},{1},{2},{3}", numCols, numRows, cellSizeX, cellSizeY))
                             ' Rebuild pagereference ("BookCellRef$") into cell property
                             Dim pageRefField As String = gridFile.ReadLine
-                            Dim pageRefString As String() = pageRefField.Split({"="c})
+                            Dim pageRefString As String() = If(pageRefField, "").Split({"="c})
                             If pageRefString.GetUpperBound(0) > 0 Then
                                 If Not String.IsNullOrWhiteSpace(pageRefString(1)) Then
                                     e.Desktop.SetStr(0, 0, "BookCellRef$", pageRefString(1))
@@ -638,12 +646,13 @@ Public Class bookplotter
             gvars.scaleValues.Clear()
             gvars.overlapValues.Clear()
             Dim theXmlDocument As New XmlDocument
-            ' Load and parse errors are discarded. The scale and overlap lists cleared above then
+            ' Load and parse errors are reported. The scale and overlap lists cleared above then
             ' hold only what was read before the failure.
             Try
                 theXmlDocument.Load(ConfigFile)
                 IterateXmlNode(theXmlDocument, "key")
             Catch ex As Exception
+                Utils.topMostMsgBox("Error reading settings file:" & vbNewLine & vbNewLine & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, gvars.appTitle)
 
             End Try
         End If
