@@ -2135,8 +2135,8 @@ Module sisLib
         Dim X1, Y1, Z1 As Double
         sisSplitPos(sis, X1, Y1, Z1, GetPhotoWorldCentre(sis))
 
-        Dim offsetX As Double = X1 - X
-        Dim offsetY As Double = Y1 - Y
+        Dim offsetX As Double = X - X1
+        Dim offsetY As Double = Y - Y1
 
         sisSetPhotoWorldCentre(sis, X1 + offsetX, Y1 + offsetY, Z1)
 
