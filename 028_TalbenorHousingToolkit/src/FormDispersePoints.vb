@@ -875,8 +875,8 @@ Public Class FormDispersePoints
                 If (j Mod 2) <> 0 Then j += 1
                 If (gp Mod 2) <> 0 Then gp += 1
 
-                Dim deltaX As Double = originX - Int(originX / gridSpacing * gridSpacing)
-                Dim deltaY As Double = originY - Int(originY / gridSpacing * gridSpacing)
+                Dim deltaX As Double = (xMin - originX) - Int((xMin - originX) / gridSpacing) * gridSpacing
+                Dim deltaY As Double = (yMin - originY) - Int((yMin - originY) / gridSpacing) * gridSpacing
 
                 Dim px As Double = xMin - deltaX
                 Dim py As Double = yMin - deltaY
