@@ -311,7 +311,7 @@ Public Class Loader
             ' and (0,0) to (1,-1) gives -45 + 360 = 315.
             Dim Angle = ComputeAngleFromPoints(x1, y1, x2, y2)
 
-            NormalizeAngle(Angle)
+            Angle = NormalizeAngle(Angle)
             Dim Distance = PointsDistance(x1, y1, x2, y2)
             ' The axes are moved to the first pick and turned toward the second, so the new area
             ' is built in that rotated frame.
@@ -330,6 +330,8 @@ Public Class Loader
             SIS.DoCommand("SIS|GL|NEW_AREA")
             SIS.Dispose()
             SIS = Nothing
+        Else
+            e.Desktop.Dispose()
         End If
     End Sub
 
