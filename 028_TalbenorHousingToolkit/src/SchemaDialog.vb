@@ -29,8 +29,8 @@ Partial Public Class SchemaDialog
 
             ' Empty values will be skipped. This also applies to cells which are ReadOnly
             If row.Cells(1).ReadOnly = False AndAlso Not String.IsNullOrWhiteSpace(attrValue) Then
-                ' A write the item rejects is dropped silently; later rows are still written and
-                ' UpdateItem still runs.
+                ' A write the item rejects is reported and the dialog stays open so the value can be
+                ' corrected; the item is not updated.
                 Try
                     Select Case attrFormulaSuffix
                         Case "S"
@@ -44,7 +44,9 @@ Partial Public Class SchemaDialog
                         Case "P"
                             Call Loader.SIS.SetProperty(0, 0, attrFormula, attrValue)
                     End Select
-                Catch
+                Catch ex As Exception
+                    System.Windows.Forms.MessageBox.Show(Me, CStr(row.Cells(0).Value) & ": " & ex.Message, Me.Text)
+                    Exit Sub
                 End Try
             End If
         Next
