@@ -193,7 +193,7 @@ Public Class ArchiveTable
             _oracle.Connection.Close()
 
         Catch ex As Exception
-            'jump out of try catch
+            Throw
         End Try
     End Sub
 
