@@ -31,8 +31,8 @@ Public Class ArchiveWizardAero
     ''' </summary>
     Private WithEvents _oracle As Oracle
     ''' <summary>
-    ''' Set when the owner page is committed. It decides whether the DBA page is shown and whether
-    ''' the management user is created.
+    ''' Set when the owner page is committed, and once the management user has been created and
+    ''' granted. It decides whether the DBA page is shown and whether the management user is created.
     ''' </summary>
     Private ManagementUserExists As Boolean = False
 
@@ -413,6 +413,7 @@ Public Class ArchiveWizardAero
                 Dim result As DialogResult = MessageBox.Show(String.Format("Are you sure you want to remove archiving for table {0}", dataGridRow.Cells("Table_Name").Value), "Remove Archiving", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2)
                 If result = Windows.Forms.DialogResult.No Then
                     dataGridRow.Cells("User_Selection").Value = dataGridRow.Cells("Archived").Value
+                    NoOfChanges -= 1
                 ElseIf result = Windows.Forms.DialogResult.Cancel Then
                     e.Cancel = True
                     Exit For
@@ -468,6 +469,7 @@ Public Class ArchiveWizardAero
             ' Test the validity of the management login passwords
             ' Connection.State will return as closed unless you first open the connection:
             Dim Message As String = ""
+            result = False
             _archiveManager = New Oracle(Me.TextBoxOracleServer.Text, MANAGEMENT_USERNAME, MANAGEMENT_USER_PASSWORD)
             Try
                 _archiveManager.Connection = _archiveManager.Connection             ' Forces the establishment of a connection
@@ -482,6 +484,7 @@ Public Class ArchiveWizardAero
 
             If Not result Then
                 Log(Message)
+                _archiveManager = Nothing
             End If
         End If
 
@@ -498,7 +501,12 @@ Public Class ArchiveWizardAero
         ' Each step runs only if every earlier step succeeded. result_tasks becomes True on the
         ' first failure.
         If Not result_tasks Then
-            result = CreateArchiveUser()
+            Try
+                result = CreateArchiveUser()
+            Catch ex As Exception
+                Log(ex.Message)
+                result = False
+            End Try
             If result Then
                 PictureBoxCreateArchiveUserFail.Visible = False
                 PictureBoxCreateArchiveUserPass.Visible = True
@@ -740,6 +748,7 @@ Public Class ArchiveWizardAero
             ' The DBA login is only needed for creating and granting the management user. Later
             ' steps use _archiveManager.
             _dbaUser = Nothing ' Releasing the login
+            ManagementUserExists = True
         End If
         Me.Refresh()
         Return True ' success
