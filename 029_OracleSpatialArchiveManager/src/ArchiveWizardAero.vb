@@ -122,7 +122,11 @@ Public Class ArchiveWizardAero
         Me.TextBoxOracleServer.Text = My.Settings.OracleService
         Me.TextBoxOracleSpatialOwnerUserName.Text = My.Settings.OracleSpatialOwnerUserName
         If Not String.IsNullOrEmpty(My.Settings.OracleSpatialOwnerPassword) Then
-            Me.TextBoxOracleSpatialOwnerPassword.Text = enc.DecryptFromBase64String(My.Settings.OracleSpatialOwnerPassword, KEY)
+            Try
+                Me.TextBoxOracleSpatialOwnerPassword.Text = enc.DecryptFromBase64String(My.Settings.OracleSpatialOwnerPassword, KEY)
+            Catch ex As Exception
+                ' A saved password that does not decrypt is left out, to be typed again.
+            End Try
         End If
         enc = Nothing
 
@@ -264,7 +268,11 @@ Public Class ArchiveWizardAero
         ArchiveUserName = My.Settings.ArchiveOwnerUserName
         Dim enc As New Encryption()
         If Not String.IsNullOrEmpty(My.Settings.ArchiveOwnerPassword) Then
-            ArchiveUserPassword = enc.DecryptFromBase64String(My.Settings.ArchiveOwnerPassword, KEY)
+            Try
+                ArchiveUserPassword = enc.DecryptFromBase64String(My.Settings.ArchiveOwnerPassword, KEY)
+            Catch ex As Exception
+                ' A saved password that does not decrypt is left out, to be typed again.
+            End Try
         End If
         enc = Nothing
 

@@ -21,7 +21,7 @@ Public Class Encryption
             Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
             Return encoding.GetString(ms.ToArray)
         Catch e As System.Exception
-            Return e.Message
+            Throw
         End Try
     End Function
     ' Encrypt a string and return it as base64
@@ -36,7 +36,7 @@ Public Class Encryption
             cs.FlushFinalBlock()
             Return Convert.ToBase64String(ms.ToArray)
         Catch e As System.Exception
-            Return e.Message
+            Throw
         End Try
     End Function
 
