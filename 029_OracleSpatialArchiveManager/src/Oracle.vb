@@ -44,7 +44,9 @@ Public Class Oracle
             End If
             If _connection.State = ConnectionState.Open Then
                 _connection.Close()
-                _connection.ConnectionString = String.Format(CONNECTION_STRING, Server, User, Password)
+                If Not String.IsNullOrEmpty(Server) Then
+                    _connection.ConnectionString = String.Format(CONNECTION_STRING, Server, User, Password)
+                End If
             End If
             Return _connection
         End Get
@@ -149,7 +151,7 @@ Public Class Oracle
             With Privilege
                 .UserName = r(0)
                 .Privilege = r(1)
-                .AdminOption = Boolean.Parse(r(2))
+                .AdminOption = (r(2).ToString = "YES")
             End With
             UserPrivileges.Add(Privilege)
         Next
@@ -160,16 +162,16 @@ Public Class Oracle
     Public Function GetUserRoles(UserName As String, Connection As OracleConnection) As List(Of UserRole)
         Dim UserRoles As New List(Of UserRole)
 
-        Dim dtRoles As DataTable = ExecuteQueryCommand("SELECT * FROM USER_ROLE_PRIVS")
+        Dim dtRoles As DataTable = ExecuteQueryCommand("SELECT USERNAME, GRANTED_ROLE, ADMIN_OPTION, DEFAULT_ROLE, OS_GRANTED FROM USER_ROLE_PRIVS")
 
         For Each r As DataRow In dtRoles.Rows
             Dim userrole As New UserRole
             With userrole
                 .UserName = r(0)
                 .GrantedRole = r(1)
-                .AdminOption = Boolean.Parse(r(2))
-                .DefaultRole = Boolean.Parse(r(3))
-                .OSGranted = Boolean.Parse(r(4))
+                .AdminOption = (r(2).ToString = "YES")
+                .DefaultRole = (r(3).ToString = "YES")
+                .OSGranted = (r(4).ToString = "YES")
             End With
             UserRoles.Add(userrole)
         Next
@@ -188,7 +190,7 @@ Public Class Oracle
         Try
             ExecuteNonQueryCommand(DropSql.ToString)
         Catch ex As OracleException
-            If ex.ErrorCode = 904 Then
+            If ex.Number = 904 Then
                 ' Don't care, column doesn't exist
             Else
                 ' Report the error and continue
@@ -363,7 +365,7 @@ Public Class Oracle
         Next
 
         ' Remove last comma
-        Return Mid(sb.ToString, 1, sb.ToString.Length - 2)
+        Return Mid(sb.ToString, 1, Math.Max(0, sb.ToString.Length - 2))
 
     End Function
 
@@ -372,10 +374,10 @@ Public Class Oracle
 
         Try
             'Open the connection
-            _connection.Open()
+            Connection.Open()
 
             'Close the connection
-            _connection.Close()
+            Connection.Close()
             message = "Connection successful"
 
         Catch ex As Exception
@@ -395,10 +397,10 @@ Public Class Oracle
 
         Try
             ' Create the connection
-            Dim OraConn As New OracleConnection(String.Format(CONNECTION_STRING, Server, UserName, Password))
-            OraConn.Open()
-            OraConn.Close()
-            OraConn.Dispose()
+            Using OraConn As New OracleConnection(String.Format(CONNECTION_STRING, Server, UserName, Password))
+                OraConn.Open()
+                OraConn.Close()
+            End Using
             result = True
         Catch ex As Exception
             result = False
@@ -415,10 +417,10 @@ Public Class Oracle
         Dim UserCount As Integer = CInt(ExecuteScalarCommand(String.Format("SELECT COUNT(*) FROM ALL_USERS WHERE USERNAME='{0}'", EscapeLiteral(UserName.ToUpper))))
         If UserCount = 1 Then
             Try
-                Dim OraConn As New OracleConnection(String.Format(CONNECTION_STRING, Server, UserName, Password))
-                OraConn.Open()
-                OraConn.Close()
-                OraConn.Dispose()
+                Using OraConn As New OracleConnection(String.Format(CONNECTION_STRING, Server, UserName, Password))
+                    OraConn.Open()
+                    OraConn.Close()
+                End Using
                 result = -1
             Catch ex As Exception
                 result = 0
