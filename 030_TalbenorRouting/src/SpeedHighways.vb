@@ -811,10 +811,10 @@ Public Class SpeedHighways
         ' units of the speeds or of the length change, this factor must change with them.
         builder.Append(" END ) * ( 60 / 1609.344)")
 
-        ' flagsCount is the size of the selected list, not the number of WHEN lines written. A
-        ' list whose only entries match no WHEN line still passes this check and returns an
-        ' expression with an empty CASE.
-        If flagsCount > 0 Then
+        ' flagsCount is the size of the selected list, not the number of WHEN lines written, so
+        ' the text is also checked for a WHEN line. A list whose only entries match no WHEN line
+        ' is treated as nothing selected.
+        If flagsCount > 0 AndAlso builder.ToString().Contains(" WHEN ") Then
             expression = builder.ToString()
         Else
             ' When nothing is selected, the user is warned and the empty initial value is
