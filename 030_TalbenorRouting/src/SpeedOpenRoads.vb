@@ -637,9 +637,9 @@ Public Class SpeedOpenRoads
         ' to the hour. With _length# in metres, a 3218.688 m link at 60 mph gives 3218.688 / 60 =
         ' 53.6448, times 60 / 1609.344 = 2 minutes.
         sExpression.Append(" END ) * ( 60 / 1609.344)")
-        ' FlagCount is the length of the flag list, not the number of WHEN clauses written. A list
-        ' holding only unrecognised names passes this check with no WHEN at all.
-        If (FlagCount > 0) Then
+        ' FlagCount is the length of the flag list, not the number of WHEN clauses written, so the
+        ' expression must also hold at least one WHEN clause.
+        If (FlagCount > 0) AndAlso sExpression.ToString().Contains(" WHEN ") Then
             RetVal = sExpression.ToString()
         Else
             ' With no flags the user is warned here and an empty string is returned, so callers
