@@ -470,7 +470,13 @@ Public Class ArchiveWizardAero
         Cursor.Current = Cursors.WaitCursor
         Me.Refresh()
 
-        Dim result As Boolean = CreateManagementUser()
+        Dim result As Boolean
+        Try
+            result = CreateManagementUser()
+        Catch ex As Exception
+            Log(ex.Message)
+            result = False
+        End Try
         ' When the management user existed on entry, page 5 already connected _archiveManager.
         ' Otherwise the connection is made here, after CreateManagementUser has run.
         If result AndAlso _archiveManager Is Nothing Then
@@ -527,7 +533,12 @@ Public Class ArchiveWizardAero
         Me.Refresh()
 
         If Not result_tasks Then
-            result = CreateMetaDataTable()
+            Try
+                result = CreateMetaDataTable()
+            Catch ex As Exception
+                Log(ex.Message)
+                result = False
+            End Try
             If result Then
                 PictureBoxCreateMetadataFail.Visible = False
                 PictureBoxCreateMetadataPass.Visible = True
