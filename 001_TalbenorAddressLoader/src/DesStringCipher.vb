@@ -14,8 +14,8 @@ Public Class DesStringCipher
 
     ''' <summary>
     ''' Function to perform encryption of a string (strToEncrypt) and encode it as a base64 string.
-    ''' Only the first 8 characters of strKey are used as the key. Returns the error message
-    ''' if encryption cannot complete for any reason.
+    ''' Only the first 8 characters of strKey are used as the key. Returns an empty string if
+    ''' encryption cannot complete, so nothing is stored that could not be decrypted again.
     ''' </summary>
     ''' <param name="strToEncrypt"></param>
     ''' <param name="strKey"></param>
@@ -45,8 +45,7 @@ Public Class DesStringCipher
             Encrypt = Convert.ToBase64String(objMemStream.ToArray)
 
         Catch ex As Exception
-            'error message if encryption not successful'
-            Encrypt = ex.Message
+            Encrypt = String.Empty
         End Try
     End Function
 
