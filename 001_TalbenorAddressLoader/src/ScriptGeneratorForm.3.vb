@@ -195,6 +195,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
 
             Dialogs.ShowMessage(ResourceStrings.GetString(1018759594), MsgBoxStyle.Critical, _appTitle)
 
+            sbr.Close()
             Return False
 
       End Select
