@@ -413,7 +413,7 @@ Partial Public Class FormAero
         End If
 
         'connect to the  database
-        _connectionString = "Data Source=" & TextBoxOracleServer.Text & ";User Id=" & TextBoxOracleUser.Text & ";Password=" & TextBoxOraclePassword.Text & ";"
+        _connectionString = "Data Source=" & TextBoxOracleServer.Text & ";User Id=" & quoteConnValue(TextBoxOracleUser.Text) & ";Password=" & quoteConnValue(TextBoxOraclePassword.Text) & ";"
         Try
             _oracleConnection = New Oracle.ManagedDataAccess.Client.OracleConnection(_connectionString)
             _oracleConnection.Open()
