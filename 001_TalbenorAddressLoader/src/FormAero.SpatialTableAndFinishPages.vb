@@ -86,8 +86,8 @@ Partial Public Class FormAero
 ConnectionStringDefinition:
         _connectionString = "Server=" & TextBoxPostgisHost.Text & ";" &
                                     "Port=" & TextBoxPostgisPort.Text & ";" &
-                                    "User Id=" & TextBoxPostgisUsername.Text & ";" &
-                                    "Password=" & TextBoxPostgisPassword.Text & ";" &
+                                    "User Id=" & quoteConnValue(TextBoxPostgisUsername.Text) & ";" &
+                                    "Password=" & quoteConnValue(TextBoxPostgisPassword.Text) & ";" &
                                     "Database=" & TextBoxPostgisDatabase.Text & ";"
         Try
             'Try to make the connection
