@@ -295,11 +295,17 @@ Public Class ArchiveWizardAero
 
         ' Test the validity of the password
         ' Connection.State will return as closed unless you first open the connection:
-        If _oracle.CheckUserOk(TextBoxOracleServer.Text, TextBoxArchiveUserName.Text, TextBoxArchiveUserPassword.Text) = 0 Then
-            MessageBox.Show("Username/password is invalid", _appName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        Try
+            If _oracle.CheckUserOk(TextBoxOracleServer.Text, TextBoxArchiveUserName.Text, TextBoxArchiveUserPassword.Text) = 0 Then
+                MessageBox.Show("Username/password is invalid", _appName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                e.Cancel = True
+                Exit Sub
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
             e.Cancel = True
             Exit Sub
-        End If
+        End Try
 
         ' Update settings with the user name and password of the archive user and encrypt the password
         Dim enc As New Encryption()
