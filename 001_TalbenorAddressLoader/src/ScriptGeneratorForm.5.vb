@@ -572,12 +572,12 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                 If GetRemovalCheckBox().Checked Then
                     HasPendingRemoval = True
                     ExportTables()
-                End If
-                ' On PostgreSQL this statement runs whether or not removal was chosen, and its
-                ' result is not checked.
-                If _databaseKind = TableTypes.DatabaseKind.PostgreSQL Then
-                    Dim sql As String = String.Format(ResourceStrings.GetString(1018766458), FormatQualifiedName(_tables(0).GetName()))
-                    TryExecuteSql(sql, False, 0)
+                    ' On PostgreSQL this statement follows the removal, as on the premium path,
+                    ' and its result is not checked.
+                    If _databaseKind = TableTypes.DatabaseKind.PostgreSQL Then
+                        Dim sql As String = String.Format(ResourceStrings.GetString(1018766458), FormatQualifiedName(_tables(0).GetName()))
+                        TryExecuteSql(sql, False, 0)
+                    End If
                 End If
                 Return True
             End If
