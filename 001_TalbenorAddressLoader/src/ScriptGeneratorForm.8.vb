@@ -93,9 +93,11 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                 If Not table.GetName().ToLower().EndsWith(ResourceStrings.GetString(1018772309)) Then
                     query = String.Format(ResourceStrings.GetString(1018777632), table.GetName(), FormatIdentifier(ResourceStrings.GetString(1018772440)), _schemaName)
                     rowCount = 0
-                    ' Only a positive count is reported, and a count of exactly 1 uses the
-                    ' singular message.
-                    If TryExecuteSql(query, False, rowCount) AndAlso rowCount > 0 Then
+                    ' A failure is shown and logged. Only a positive count is reported, and a
+                    ' count of exactly 1 uses the singular message.
+                    If Not TryExecuteSql(query, True, rowCount) Then
+                        Dialogs.Log.Error(_lastError)
+                    ElseIf rowCount > 0 Then
                         message = String.Format(ResourceStrings.GetString(1018777800), rowCount, table.GetName(), _schemaName)
                         If rowCount = 1 Then
                             message = String.Format(ResourceStrings.GetString(1018777751), table.GetName(), _schemaName)
