@@ -15,8 +15,9 @@ Partial Public Class FormAero
     Private Function populateInterfaceTableAddressFields(ByVal tableName As String) As Boolean
         ' Rows per progress step. The bar has 200 steps, so 1,000,000 rows gives 5000 rows per
         ' step. CInt rounds to the nearest whole number with ties to even, so 250 rows gives 1 row
-        ' per step. Keep the divisor equal to ProgressBar1.Maximum.
-        Dim endPercent As Integer = CInt(countRecords(tableName) / 200)
+        ' per step; 100 rows or fewer would give 0, so a step is at least 1 row. Keep the divisor equal
+        ' to ProgressBar1.Maximum.
+        Dim endPercent As Integer = Math.Max(1, CInt(countRecords(tableName) / 200))
 
 
         Dim intState As Integer = 0
