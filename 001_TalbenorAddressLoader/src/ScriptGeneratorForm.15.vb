@@ -89,7 +89,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                             LogMessage(String.Format(ResourceStrings.GetString(1018786471), tableName, FormatIdentifier(target.GetName())), False)
                             ' FormatSourceName may return an empty string. Only the second
                             ' statement is then added.
-                            dropStatement = FormatSourceName(tableName, target.GetSuffix())
+                            dropStatement = FormatSourceName(tableName, target.GetName())
                             If dropStatement <> String.Empty Then
                                 statements.Add(dropStatement)
                             End If
@@ -234,7 +234,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                                     End If
                                 Next
                                 If Not renamed Then
-                                    LogMessage(String.Format(ResourceStrings.GetString(1018788918), target.GetName(), EditionName(_licenseTier)), False)
+                                    LogMessage(String.Format(ResourceStrings.GetString(1018788918), target.GetSuffix(), EditionName(_licenseTier)), False)
                                     success = False
                                 End If
                             Case Else
