@@ -131,6 +131,8 @@ Partial Public Class FormAero
                     sourceReader = cmd.ExecuteReader
                 Catch exSQL As Exception
                     myMsgBox(exSQL.Message, MsgBoxStyle.Information, _appName)
+                    ' Closing the update connection also rolls back its transaction.
+                    sourceConnection.Close()
                     Return False
                 End Try
             Case Enums.databaseType.Oracle
