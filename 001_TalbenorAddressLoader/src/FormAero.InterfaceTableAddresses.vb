@@ -359,6 +359,8 @@ Partial Public Class FormAero
                         Case Enums.databaseType.Oracle
                             _oracleConnection.Close()
                     End Select
+                    ProgressBar1.Visible = False
+                    LabelProgress.Visible = False
                     Return False
                 End Try
                 If intState = endPercent Then
