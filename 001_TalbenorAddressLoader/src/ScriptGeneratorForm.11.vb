@@ -208,15 +208,17 @@ Partial Public NotInheritable Class ScriptGeneratorForm
             sql = ResourceStrings.GetString(1018775242)
         End If
 
-        Dim command As New SqlCommand(sql, _sqlConnection)
+        Using command As New SqlCommand(sql, _sqlConnection)
         Try
-            Dim reader As SqlDataReader = command.ExecuteReader()
+            Using reader As SqlDataReader = command.ExecuteReader()
             While reader.Read()
                 entries.Add(New ExistingTable(reader.GetString(0), reader.GetString(1)))
             End While
+            End Using
         Catch ex As Exception
             Dialogs.ShowMessageBox(ex.Message, MsgBoxStyle.Information, _appTitle)
         End Try
+        End Using
         _sqlConnection.Close()
 
         Return entries
