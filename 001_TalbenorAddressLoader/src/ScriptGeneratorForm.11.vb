@@ -278,12 +278,13 @@ Partial Public NotInheritable Class ScriptGeneratorForm
 #Region "SQL events..."
 
     ''' <summary>
-    ''' This only ever enables Next. Clearing a field does not disable it; the reset to False
-    ''' happens in OnSqlAuthenticationChanged.
+    ''' With SQL Server authentication chosen, Next is enabled only while every field is filled.
     ''' </summary>
     Private Sub OnSqlFieldsChanged(ByVal sender As Object, ByVal e As EventArgs)
         If Me.radSqlServerAuthentication.Checked AndAlso (Me.txtUserName.Text <> String.Empty And Me.txtPassword.Text <> String.Empty And Me.cmbSqlServer.Text <> String.Empty And Me.txtDatabase.Text <> String.Empty) Then
             Me.PageEight.AllowNext = True
+        ElseIf Me.radSqlServerAuthentication.Checked Then
+            Me.PageEight.AllowNext = False
         End If
     End Sub
 
