@@ -14,9 +14,9 @@ Partial Public Class FormAero
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Loads one CSV file into the selected database, line by line. Returns False when the
-    ''' connection cannot be used, the database type is unsupported, or a transaction or bulk copy
-    ''' failed. Per-record errors go to the log and set _exitCode to 1.
+    ''' Loads one CSV file into the selected database, line by line. Returns False when the file
+    ''' cannot be opened, the connection cannot be used, the database type is unsupported, or a
+    ''' transaction or bulk copy failed. Per-record errors go to the log and set _exitCode to 1.
     ''' </summary>
     Private Function readCsvFile(csvFileName As String) As Boolean
         Dim errorCount As Integer = 0
@@ -35,7 +35,7 @@ Partial Public Class FormAero
             objCsvStream = File.OpenText(csvFileName)
         Catch ex As Exception
             Call MyMsgBox(ex.Message, MsgBoxStyle.Exclamation, _appName)
-            Return Not transactionError
+            Return False
         End Try
         _exceptionMessage = ""
         With ProgressBar1
