@@ -775,14 +775,23 @@ Partial Public NotInheritable Class ScriptGeneratorForm
         Else
             Dim strBuildString As New StringBuilder
             strBuildString.Append(ResourceStrings.GetString(1018774791) & sServer)
-            strBuildString.Append(ResourceStrings.GetString(1018775003) & sUser)
-            strBuildString.Append(ResourceStrings.GetString(1018769814) & sPassword)
+            strBuildString.Append(ResourceStrings.GetString(1018775003) & QuoteConnectionValue(sUser))
+            strBuildString.Append(ResourceStrings.GetString(1018769814) & QuoteConnectionValue(sPassword))
             ' With SQL authentication the string always ends with a semicolon after the password.
             strBuildString.Append(";"c)
 
             BuildConnectionString = strBuildString.ToString
         End If
 
+    End Function
+
+    ''' <summary>
+    ''' A value that holds a separator or a quote, or starts or ends with a space, is put in double
+    ''' quotes, with inner double quotes doubled. Any other value is returned as it is.
+    ''' </summary>
+    Private Function QuoteConnectionValue(ByVal sValue As String) As String
+        If sValue.IndexOfAny(New Char() {";"c, """"c, "'"c}) < 0 AndAlso sValue = sValue.Trim() Then Return sValue
+        Return """" & sValue.Replace("""", """""") & """"
     End Function
 
     Private Sub OnServerDropDown(sender As Object, e As EventArgs)
