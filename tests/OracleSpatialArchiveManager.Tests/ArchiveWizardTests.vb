@@ -118,13 +118,13 @@ Public Class ArchiveWizardTests
             Assert.Same(w.WizardPage4_Archive, w.WizardControl1.SelectedPage)
 
             w.TextBoxArchiveUserName.Text = "GIS_ARCHIVE"
-            Dim ex As Exception = Assert.Throws(Of OracleException)(Sub() Wizard.PressNext(w))
-            Assert.StartsWith(NoServer, ex.Message)
+            Wizard.PressNext(w)
+            Assert.StartsWith(NoServer, boxes.Texts.Last())
             Assert.Same(w.WizardPage4_Archive, w.WizardControl1.SelectedPage)
 
             ' The tablespace and the user are created on the tasks page as the management user.
             Wizard.SetField(w, "_archiveManager", New Oracle(Service, "archive_manager", "pw"))
-            ex = Assert.Throws(Of OracleException)(Function() Wizard.Invoke(w, "CreateArchiveUser"))
+            Dim ex As Exception = Assert.Throws(Of OracleException)(Function() Wizard.Invoke(w, "CreateArchiveUser"))
             Assert.StartsWith(NoServer, ex.Message)
         End Using
     End Sub
