@@ -76,6 +76,15 @@ Public Class ArchiveWizardTests
                 Assert.True(w.ButtonTestOracleSpatialUserLogin.Enabled)
                 Assert.False(w.WizardPage2_Owner.AllowNext) ' a new test is needed before Next
             End Using
+
+            ' A password saved under another key is left out; the page opens for it to be typed.
+            settings.OracleSpatialOwnerPassword = New Encryption().EncryptToBase64String("owner-pw", "other-key")
+            Using w As ArchiveWizardAero = Wizard.Open()
+                Wizard.PressNext(w)
+                Assert.Same(w.WizardPage2_Owner, w.WizardControl1.SelectedPage)
+                Assert.Equal("", w.TextBoxOracleSpatialOwnerPassword.Text)
+                Assert.False(w.ButtonTestOracleSpatialUserLogin.Enabled)
+            End Using
         Finally
             settings.OracleService = before(0)
             settings.OracleSpatialOwnerUserName = before(1)
@@ -142,6 +151,29 @@ Public Class ArchiveWizardTests
             w.WizardControl1.NextPage(w.WizardPage5_Tables, True)
             Assert.StartsWith(NoServer, boxes.Texts.Single())
             Assert.Same(w.WizardPage4_Archive, w.WizardControl1.SelectedPage)
+        End Using
+    End Sub
+
+    <Fact> ' A failed step on the tasks page shows its fail icon, and Commit runs it again
+    Public Sub TasksCommitShowsTheFailedStepAndRetries()
+        Using w As ArchiveWizardAero = Wizard.Open()
+            w.TextBoxOracleServer.Text = Service
+            w.TextBoxArchiveUserName.Text = "GIS_ARCHIVE"
+            Wizard.SetField(w, "_dbaUser", New Oracle(Service, "SYSTEM", "dba-pw"))
+            w.WizardControl1.NextPage(w.WizardPage6_Tasks, True)
+            Wizard.PressNext(w) ' creating the management user through the DBA login fails
+            Assert.True(w.PictureBoxCreateManagementUserFail.Visible)
+            Assert.StartsWith(NoServer, CStr(w.ListBoxLog.Items(0)))
+            Assert.Equal("Archive management operations are unable to complete", w.ListBoxLog.Items.Cast(Of String).Last())
+
+            ' With the management user in place, its login fails, on each Commit.
+            Wizard.SetField(w, "ManagementUserExists", True)
+            For Each attempt In {1, 2}
+                Wizard.PressNext(w)
+                Assert.True(w.PictureBoxCreateManagementUserFail.Visible)
+                Assert.False(w.PictureBoxCreateManagementUserPass.Visible)
+                Assert.StartsWith(NoServer, CStr(w.ListBoxLog.Items(0)))
+            Next
         End Using
     End Sub
 
