@@ -444,7 +444,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
         End If
 
         ' Built from the current text boxes in both modes, including the plain password.
-        _connectionString = ResourceStrings.GetString(1018774791) & Me.txtOracleServer.Text & ResourceStrings.GetString(1018769894) & Me.txtOracleUser.Text & ResourceStrings.GetString(1018769814) & Me.txtOraclePassword.Text & ResourceStrings.GetString(1018769844)
+        _connectionString = ResourceStrings.GetString(1018774791) & Me.txtOracleServer.Text & ResourceStrings.GetString(1018769894) & QuoteConnectionValue(Me.txtOracleUser.Text) & ResourceStrings.GetString(1018769814) & QuoteConnectionValue(Me.txtOraclePassword.Text) & ResourceStrings.GetString(1018769844)
         Try
             _oracleConnection = New OracleConnection(_connectionString)
             ' The connection is opened and closed only as a test. _databaseKind becomes Oracle
