@@ -59,7 +59,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
             End If
         End If
 
-        _connectionString = ResourceStrings.GetString(1018769867) & GetTextBoxFour().Text & ResourceStrings.GetString(1018769909) & GetTextBoxFive().Text & ResourceStrings.GetString(1018769894) & GetTextBoxEight().Text & ResourceStrings.GetString(1018769814) & GetTextBoxSeven().Text & ResourceStrings.GetString(1018769799) & GetTextBoxSix().Text & ResourceStrings.GetString(1018769844)
+        _connectionString = ResourceStrings.GetString(1018769867) & GetTextBoxFour().Text & ResourceStrings.GetString(1018769909) & GetTextBoxFive().Text & ResourceStrings.GetString(1018769894) & QuoteConnectionValue(GetTextBoxEight().Text) & ResourceStrings.GetString(1018769814) & QuoteConnectionValue(GetTextBoxSeven().Text) & ResourceStrings.GetString(1018769799) & GetTextBoxSix().Text & ResourceStrings.GetString(1018769844)
 
         Try
             'Opening the npgSQL connection
