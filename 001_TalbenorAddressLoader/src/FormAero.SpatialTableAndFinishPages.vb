@@ -833,6 +833,11 @@ ConnectionStringDefinition:
                 LabelFinishPageInfoText.Text = "Target table not suitable for this data"
                 PanelFinishPageInfo.Visible = True
                 FinishPage1.AllowNext = False
+                ' An unattended run cannot pick another table, so it ends here with _exitCode.
+                If _gvRunFromCommandLine Then
+                    MyMsgBox(LabelFinishPageInfoText.Text, MsgBoxStyle.Exclamation, _appName)
+                    Environment.Exit(_exitCode)
+                End If
 
             Else
                 'Data and table are compatible although the formats are different, so some changes must take place
