@@ -160,6 +160,7 @@ Public Class FormRouteDirections
     ' states use default drawing.
     If (e.State And TreeNodeStates.Selected) <> 0 And Not DirectionsTree.Focused Then
       e.Node.ForeColor = Color.Blue
+      e.DrawDefault = True
     Else
       e.DrawDefault = True
     End If
