@@ -300,6 +300,7 @@ Partial Public Class FormItinerary
         If (e.State And TreeNodeStates.Selected) <> 0 And Not treeStartAddresses.Focused Then
 
             e.Node.ForeColor = Color.Blue
+            e.DrawDefault = True
 
         Else
 
