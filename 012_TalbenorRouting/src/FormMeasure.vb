@@ -244,6 +244,7 @@ Public Class FormMeasure
         'draw selected node in blue when focus lost
         If (e.State And TreeNodeStates.Selected) <> 0 And Not ExpressionTree.Focused Then
             e.Node.ForeColor = System.Drawing.Color.Blue
+            e.DrawDefault = True
         Else
             e.DrawDefault = True
         End If
