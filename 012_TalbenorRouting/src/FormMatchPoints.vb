@@ -271,6 +271,7 @@ Public Class FormMatchPoints
         If ((e.State And TreeNodeStates.Selected) <> 0) And TreeView1.Focused = False Then
             ' Mono repaints a node on every ForeColor set, so it is set only when it changes.
             If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
+            e.DrawDefault = True
         Else
             e.DrawDefault = True
         End If
