@@ -160,6 +160,7 @@ Public Class FormLinkPoints
         If (e.State And System.Windows.Forms.TreeNodeStates.Selected) <> 0 And Not tvItems.Focused = True Then
             ' Mono repaints a node on every ForeColor set, so it is set only when it changes.
             If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
+            e.DrawDefault = True
         Else
             e.DrawDefault = True
         End If
