@@ -74,6 +74,7 @@ Public Class FormIsochrones
 
             ' Mono repaints a node on every ForeColor set, so it is set only when it changes.
             If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
+            e.DrawDefault = True
 
         Else
 
