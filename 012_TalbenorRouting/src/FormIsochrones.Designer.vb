@@ -402,7 +402,8 @@ Partial Class FormIsochrones
         '
         'FilterListBox
         '
-        Me.FilterListBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.FilterListBox.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.FilterListBox.FormattingEnabled = True
         Me.FilterListBox.Location = New System.Drawing.Point(6, 6)
