@@ -200,7 +200,8 @@ Partial Class FormMatchPoints
         '
         'RouteList
         '
-        Me.RouteList.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.RouteList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.RouteList.FormattingEnabled = True
         Me.RouteList.ItemHeight = 15
