@@ -293,7 +293,8 @@ Partial Class FormItinerary
 		'
 		'listBoxStartBusinessName
 		'
-		Me.listBoxStartBusinessName.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+		Me.listBoxStartBusinessName.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+			Or System.Windows.Forms.AnchorStyles.Left) _
 			Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
 		Me.listBoxStartBusinessName.FormattingEnabled = True
 		Me.listBoxStartBusinessName.ItemHeight = 15
