@@ -270,7 +270,8 @@ Partial Class FormFindNearest
         '
         'ListBoxFields
         '
-        Me.ListBoxFields.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.ListBoxFields.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ListBoxFields.FormattingEnabled = True
         Me.ListBoxFields.Location = New System.Drawing.Point(6, 6)
