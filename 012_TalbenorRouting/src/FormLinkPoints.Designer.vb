@@ -193,7 +193,8 @@ Partial Class FormLinkPoints
         '
         'OverlayList
         '
-        Me.OverlayList.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.OverlayList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+            Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.OverlayList.FormattingEnabled = True
         Me.OverlayList.ItemHeight = 15
