@@ -49,7 +49,7 @@ Public Class SpeedITN
         Next
         sExpression.Append(vbNewLine)
         sExpression.Append(" END ) * ( 60 / 1609.344)")
-        If _flags.Count > 0 Then
+        If _flags.Count > 0 AndAlso sExpression.ToString().Contains(" WHEN ") Then
             Return sExpression.ToString()
         End If
         Dim msgbx As New TopMostMessageBox("No routing categories selected", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, "Routing Expression")
