@@ -137,7 +137,7 @@ Public Class FormIsochrones
 
         If RoutingExpressions.GetSelectedRoutingExpression(OptionsTabs, layerName, field, expression, description) Then
 
-            If layerName = RoutingExpressionSource.Points And Not RoutingHelpers.ValidateSpatialFilter(sisDesktop, OverlayTypeComboBox, costPointData) Then
+            If layerName = RoutingExpressionSource.Points AndAlso Not RoutingHelpers.ValidateSpatialFilter(sisDesktop, OverlayTypeComboBox, costPointData) Then
                 Return
             End If
 
