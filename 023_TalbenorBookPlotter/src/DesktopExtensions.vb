@@ -174,7 +174,9 @@ Module DesktopExtensions
     Dim dbY2 As Double
     Dim dbZ2 As Double
 
-    TrySplitExtent(gis, dbX1, dbY1, dbZ1, dbX2, dbY2, dbZ2, strExtent)
+    If Not TrySplitExtent(gis, dbX1, dbY1, dbZ1, dbX2, dbY2, dbZ2, strExtent) Then
+      Return String.Empty
+    End If
 
     Dim dbIX1 As Double
     Dim dbIY1 As Double
