@@ -2074,7 +2074,7 @@ Module sisLib
         If photoExtent = "" Then Return ""
 
         Dim X1, Y1, Z1, X2, Y2, Z2 As Double
-        sisSplitExtent(sis, X1, Y1, Z1, X2, Y2, Z2, photoExtent)
+        If Not sisSplitExtent(sis, X1, Y1, Z1, X2, Y2, Z2, photoExtent) Then Return ""
 
         Dim pos1wld As String = sisGetPhotoWorldPos(sis, X1, Y1)
         Dim pos2wld As String = sisGetPhotoWorldPos(sis, X2, Y2)
@@ -2104,7 +2104,8 @@ Module sisLib
     ''' <summary>
     ''' The photo centre is the midpoint of its paper extent, changed into world coordinates. For
     ''' example, a paper extent of 0,0 to 0.2,0.1 gives a paper centre of 0.1,0.05. The result is
-    ''' "x,y,0", and it is empty when the open item is not a Photo.
+    ''' "x,y,0", and it is empty when the open item is not a Photo or when its extent cannot be
+    ''' split.
     ''' </summary>
     Public Function GetPhotoWorldCentre(ByVal sis As Desktop) As String
 
@@ -2113,7 +2114,7 @@ Module sisLib
         Dim photoExtent As String = sisGetExtent(sis)
 
         Dim X1, Y1, Z1, X2, Y2, Z2 As Double
-        sisSplitExtent(sis, X1, Y1, Z1, X2, Y2, Z2, photoExtent)
+        If Not sisSplitExtent(sis, X1, Y1, Z1, X2, Y2, Z2, photoExtent) Then Return ""
 
         Dim posWld As String = sisGetPhotoWorldPos(sis, (X1 + X2) / 2, (Y1 + Y2) / 2)
 
@@ -2133,7 +2134,7 @@ Module sisLib
     Public Sub SetRealPhotoCentre(ByVal sis As Desktop, ByVal X As Double, ByVal Y As Double)
 
         Dim X1, Y1, Z1 As Double
-        sisSplitPos(sis, X1, Y1, Z1, GetPhotoWorldCentre(sis))
+        If Not sisSplitPos(sis, X1, Y1, Z1, GetPhotoWorldCentre(sis)) Then Exit Sub
 
         Dim offsetX As Double = X - X1
         Dim offsetY As Double = Y - Y1
