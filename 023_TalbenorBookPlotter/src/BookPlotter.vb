@@ -62,7 +62,7 @@ Public Class BookPlotter
 
         Dim gridButton As New SisRibbonButton(ResourceStrings.GetString(-268128713), AddressOf OnGridClick)
         gridButton.LargeImage = False
-        bookPlotButton.AlwaysLargeImage = False
+        gridButton.AlwaysLargeImage = False
         gridButton.Description = ResourceStrings.GetString(-268128574)
         gridButton.Help = ResourceStrings.GetString(-268128713)
         gridButton.Icon = Resources2.GetIcon2()
