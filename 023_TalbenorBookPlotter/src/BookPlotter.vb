@@ -162,6 +162,7 @@ Public Class BookPlotter
         Dim fNew As New FormBookPlotter(e.Desktop, Me)
         fNew.StartPosition = FormStartPosition.CenterScreen
         fNew.ShowDialog()
+        fNew.Dispose()
         e.Desktop.Dispose() 'we opened this desktop, so Dispose() it...
     End Sub
 
@@ -178,6 +179,7 @@ Public Class BookPlotter
         Dim bp_SISAppnp As New FormUserGrid(SISAppnp, sis)
         bp_SISAppnp.StartPosition = FormStartPosition.CenterScreen
         bp_SISAppnp.ShowDialog()
+        bp_SISAppnp.Dispose()
     End Sub
     Private Sub OnKeyMapClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         If IsNothing(e.Desktop) Then
@@ -228,6 +230,7 @@ Public Class BookPlotter
         Dim bp_SIS As New FormOverlapStyles(e.Desktop)
         bp_SIS.StartPosition = FormStartPosition.CenterScreen
         bp_SIS.ShowDialog()
+        bp_SIS.Dispose()
     End Sub
 
     Private Sub OnSaveGridClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
