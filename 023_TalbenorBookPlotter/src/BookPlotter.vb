@@ -299,9 +299,10 @@ Public Class BookPlotter
                         ResourceStrings.GetString(-268129660), selListName, String.Empty)
 
                     ' Each grid cell must hold at most one sheet. A duplicate stops the export
-                    ' with no file written, and the scan list is cleared first.
+                    ' with no file written, and the scan lists are cleared first.
                     If nSels > 1 Then
                         MsgBox(ResourceStrings.GetString(-268130005), MsgBoxStyle.Exclamation, gvars.appTitle)
+                        DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268130020))
                         If sels > 0 Then DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
                         Exit Sub
                     ElseIf nSels = 1 Then
@@ -316,6 +317,7 @@ Public Class BookPlotter
 
                         Dim pR As pageReference = New pageReference(pgNoColIdx, pgNo)
                         pageManager.Add(pR)
+                        DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268130020))
                     Else
                         sw.Append("0")
                     End If
@@ -361,6 +363,7 @@ Public Class BookPlotter
                 End Try
 
             End If
+            DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
         Else
 
             Dim num_selDs As Integer = DesktopCalls.ScanDataset(e.Desktop, ResourceStrings.GetString(-268129660), datasetId, ResourceStrings.GetString(-268128817), String.Empty)
