@@ -404,7 +404,7 @@ Public Class BookPlotter
 
                         'the remaining attributes....
                         TxtWriter.WriteLine(ResourceStrings.GetString(-268130366))
-                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130350), DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130309))))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130350), System.Security.SecurityElement.Escape(DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130309)))))
                         ' mapscales keeps the first item's value and every block writes that
                         ' value. A different scale on a later item only sets the warning flag.
                         If i = 0 Then
@@ -412,7 +412,7 @@ Public Class BookPlotter
                         Else
                             If (DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130421)) <> mapscales) Then multiple_map_scales = True
                         End If
-                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130402), mapscales))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130402), System.Security.SecurityElement.Escape(mapscales)))
                         TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130371), DesktopCalls.ReadInt(e.Desktop, 0, 0, ResourceStrings.GetString(-268130746))))
                         TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130730), DesktopCalls.ReadInt(e.Desktop, 0, 0, ResourceStrings.GetString(-268130691))))
 
