@@ -519,9 +519,9 @@ Public Class BookPlotter
 
                             ' Each rectangle takes the next line and uses only the text between
                             ' the first and second "=". Once the file runs out, ReadLine returns
-                            ' Nothing and Split throws, so import stops in the Catch below and the
-                            ' rectangles already made stay.
-                            arr = TxtReader.ReadLine().Split("=")
+                            ' Nothing, which is read as an empty line, so the remaining
+                            ' rectangles get no page reference.
+                            arr = If(TxtReader.ReadLine(), String.Empty).Split("=")
                             If ((arr.GetUpperBound(0) > 0) AndAlso (Not (String.IsNullOrWhiteSpace(arr(1))))) Then
                                 e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129795), arr(1))
                             End If
