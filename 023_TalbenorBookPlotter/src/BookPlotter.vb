@@ -625,9 +625,10 @@ Public Class BookPlotter
             Try
                 doc.Load(customParams)
                 traverseXmlTree(doc, ResourceStrings.GetString(-268131100))
-            Catch
-                ' A load or parse failure is silent. Lists cleared above stay empty, or stay
+            Catch ex As Exception
+                ' A load or parse failure is reported. Lists cleared above stay empty, or stay
                 ' partly filled if a CInt failed partway through.
+                DesktopExtensions.ShowTopMostMessage(ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Error, gvars.appTitle)
                 Exit Sub
             End Try
         End If
