@@ -1,3 +1,5 @@
+Imports Talbenor.AddressLoader
+
 ''' <summary>Loads into the test PostGIS database, run unattended behind the licence check.</summary>
 Public Class LoadTests
     Private Const Std As String = "AddressBaseColumns.csv"
@@ -21,6 +23,8 @@ Public Class LoadTests
         Assert.Equal({400000000001L, "12 HIGH STREET, EXETER, EX1 1AZ", 7006, "SX9292", "POINT(292000 92000)", 27700, "2010-03-12"}, found(0))
         Assert.Equal({400000000002L, "ACME LTD, ROSE HOUSE, LOW ROAD, EXETER, EX2 2BB", 7011, "SX9292", "POINT(292100.5 92100.25)", 27700, DBNull.Value}, found(1))
         Assert.Equal(2L, Scalar("SELECT count(*) FROM tile_gaz WHERE address_vector @@ to_tsquery('exeter')"))
+        ' The update's new postcode is searchable too.
+        Assert.Equal(1L, Scalar("SELECT count(*) FROM tile_std WHERE address_vector @@ to_tsquery('1az')"))
         Assert.Equal(5L, Scalar("SELECT count(*) FROM pg_indexes WHERE tablename = 'tile_std' AND indexname IN ('tile_std_geometry_sidx', 'tile_std_tilename_idx', 'tile_std_postcode_idx', 'tile_std_class_idx', 'tile_std_address_vector_gin')"))
 
         ' The same tile again: its earlier rows go before it is loaded.
@@ -28,6 +32,35 @@ Public Class LoadTests
         Assert.Equal(0, run.Item1)
         Assert.Contains("2 records deleted from tile_std for SX9292", LastLog(work))
         Assert.Equal(2L, Scalar("SELECT count(*) FROM tile_std"))
+    End Sub
+
+    <Fact>
+    Public Sub StandardAddressPutsTheBuildingNameBeforeTheNumberAndStreet()
+        Dim data As String = NewFolder()
+        Dim line As String = Record(Std, Nothing, "uprn=400000000004", "building_name=ROSE COTTAGE", "building_number=12", "thoroughfare_name=HIGH STREET",
+                                    "post_town=EXETER", "postcode=EX1 1AA")
+        WriteCsv(data, "SX9292.csv", {line})
+        Using form As FormAero = NewLoaderForm()
+            SetField(form, "_workspaceFolder", NewFolder())
+            Invoke(form, "populateCheckListBox", data)
+            Assert.Equal("ROSE COTTAGE, 12 HIGH STREET, EXETER, EX1 1AA", Invoke(form, "makeUpAddress", Invoke(form, "ParseFields", line, ",")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnattendedLoadIntoATableOfAnotherLayoutEndsBeforeLoading()
+        Using conn As New Npgsql.NpgsqlConnection(TestDatabase.ConnectionString)
+            conn.Open()
+            Using cmd As New Npgsql.NpgsqlCommand("CREATE TABLE other_layout (id integer, name text); INSERT INTO other_layout VALUES (1, 'kept')", conn)
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        Dim data As String = NewFolder(), work As String = NewFolder()
+        WriteCsv(data, "AB_COU_1.csv", {Record(Std, Nothing, "uprn=800000000001", "change_type=I", "x_coordinate=292000", "y_coordinate=92000", "postcode=EX1 1AA")})
+        Dim run = LoadIntoPostgis(data, work, "-table:other_layout", "-truncate")
+        Assert.Equal(2, run.Item1)
+        Assert.Contains("Target table not suitable for this data", run.Item2)
+        Assert.Equal({1, "kept"}, Rows("SELECT id, name FROM other_layout").Single())
     End Sub
 
     Private Shared Function PremiumRecords(ByVal definition As String, ByVal locality As String) As String()

@@ -42,6 +42,8 @@ Public Class TargetTests
 
             Assert.Equal("Data Source=HOST\SQLEXPRESS;Integrated Security=SSPI;", Invoke(form, "makeSqlServerConnectionString", "HOST\SQLEXPRESS", True, "sa", "pw"))
             Assert.Equal("Data Source=HOST;User id=sa;Password=pw;", Invoke(form, "makeSqlServerConnectionString", "HOST", False, "sa", "pw"))
+            ' A semicolon in a password stays in the password.
+            Assert.Equal("p;w", New System.Data.SqlClient.SqlConnectionStringBuilder(CStr(Invoke(form, "makeSqlServerConnectionString", "HOST", False, "sa", "p;w"))).Password)
             form.ComboBoxSqlServer.Text = "127.0.0.1,1"
             form.ComboBoxSqlCatalog.Text = "addresses"
             form.RadioButtonSqlLogin.Checked = True
@@ -53,6 +55,21 @@ Public Class TargetTests
             Assert.Null(GetField(form, "_sqlConnection"))
             Assert.Equal(Enums.databaseType.None, CType(GetField(form, "_databaseType"), Enums.databaseType))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASavedPasswordThatCannotBeDecryptedLeavesThePostgisLoginPageWithoutOne()
+        Dim saved As String = Talbenor.AddressLoader.My.MySettings.Default.PostgisPassword
+        Try
+            Talbenor.AddressLoader.My.MySettings.Default.PostgisPassword = "AAAA"
+            Using form As FormAero = NewLoaderForm()
+                Invoke(form, "WizardPagePostgisLogin_BeforeDisplay", form.WizardPagePostgisLogin, EventArgs.Empty)
+                Assert.Equal("", form.TextBoxPostgisPassword.Text)
+                Assert.False(form.WizardPagePostgisLogin.AllowNext)
+            End Using
+        Finally
+            Talbenor.AddressLoader.My.MySettings.Default.PostgisPassword = saved
+        End Try
     End Sub
 
     <Fact>
