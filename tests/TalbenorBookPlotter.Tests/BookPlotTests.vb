@@ -3,6 +3,7 @@ Imports PdfSharp.Pdf
 Imports PdfSharp.Pdf.IO
 Imports SisHost
 Imports Talbenor.BookPlotter
+Imports Talbenor.SIS.GisLink.Library
 
 ''' <summary>
 ''' The book plot wizard, behind its product-licence check (which the stand-in refuses, see
@@ -77,4 +78,80 @@ Public Class BookPlotTests
         End Using
         Assert.False(pageFiles.Any(Function(f) File.Exists(f)))
     End Sub
+
+    <Fact>
+    Public Sub EachPageIsCentredOnItsItem()
+        Dim host As Host = Start(Map("{'overlays':[{'name':'Parcels','items':[" &
+            "{'type':'point','points':[[100,200]]},{'type':'point','points':[[500,200]]}]}]}"))
+        ' The template's map frame, which SIS opens as a photo: here the open item, showing the
+        ' world at its paper position plus (1000, 2000).
+        host.Answers("GisGetStr$") = Function(a) If(CStr(a(2)) = Desktop.constOVINFO_MODE, Desktop.constOVMODE_STDPHOTO, host.Document.Answer("GisGetStr", a))
+        host.Answers("GisGetPhotoWorldPos$") = Function(a) $"{CDbl(a(0)) + 1000},{CDbl(a(1)) + 2000},0"
+
+        Assert.Empty(PlotPagePerItem(host))
+
+        Assert.Equal({"Execute GisSetPhotoWorldCentre(100, 200, 0)", "Execute GisSetPhotoWorldCentre(500, 200, 0)"},
+                     host.Calls.Where(Function(c) c.StartsWith("Execute GisSetPhotoWorldCentre(")))
+    End Sub
+
+    <Fact>
+    Public Sub PortraitPagesRemoveOnlyTheOverlaysTheyAdded()
+        Dim host As Host = Start(Map("{'overlays':[{'name':'Parcels','items':[" &
+            "{'type':'point','points':[[100,200]]},{'type':'point','points':[[500,200]]}]}]}"))
+
+        Assert.Empty(PlotPagePerItem(host,
+            Sub(form)
+                Field(Of RadioButton)(form, "PortraitOption").Checked = True
+                ' What SIS keeps and the stand-in does not: the overlay count under its hidden
+                ' name, and the name the wizard gave its map window, which each page's cleanup
+                ' looks for.
+                Dim window As String = Field(Of String)(form, "_defaultWindowName")
+                host.Answers("GisGetInt&") = Function(a) If(CInt(a(0)) = 4 AndAlso CStr(a(2)) = Id(-268129033), host.Document.Overlays.Count, host.Document.Answer("GisGetInt", a))
+                host.Answers("GisGetStr$") = Function(a) If(CInt(a(0)) = 4 AndAlso CStr(a(2)) = Id(-268131717), window, host.Document.Answer("GisGetStr", a))
+            End Sub))
+
+        ' Each page put one background overlay above Parcels and took it away again.
+        Assert.Equal(2, host.Calls.Where(Function(c) c.StartsWith("Execute GisRemoveOverlay(")).Count())
+        Assert.Equal({"Parcels"}, host.Document.Overlays.Select(Function(o) o.Name))
+    End Sub
+
+    ''' <summary>
+    ''' Book Plot as in the first case, one page per selected point of Parcels exported as a PDF
+    ''' page, without the merge; beforeFinish sets what a case adds before Finish. Returns the
+    ''' texts of the message boxes shown.
+    ''' </summary>
+    Private Shared Function PlotPagePerItem(host As Host, Optional beforeFinish As Action(Of FormBookPlotter) = Nothing) As List(Of String)
+        host.Document.Selection.AddRange(host.Document.Overlays(0).Items)
+        host.Answers("GisNolCatalog$") = Function(a) "A4 Landscape"
+        host.Answers("GisGetDatasetExtent$") = Function(a) "0,0,0,0.28,0.19,0"
+        host.Answers("GisGetImplicitNolObject$") = Function(a) ""
+        host.Answers("GisGetExtent$") = Function(a)
+                                            Dim x As Double = host.Document.OpenItem.Points(0)(0)
+                                            Return $"{x - 50},150,0,{x + 50},250,0"
+                                        End Function
+        BookPlotter.gvars.overlapValues.Add(10)
+
+        Using boxes As New MessageBoxes(),
+              form As New FormBookPlotter(host.NewDesktop(), CType(host.Programs(0), BookPlotter))
+            form.Show()
+            Application.DoEvents()
+            Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
+            Field(Of RadioButton)(form, "A4Option").Checked = True
+            PressNext(wizard)
+            Field(Of ListView)(form, "ListViewLayouts").Items(0).Checked = True
+            Field(Of RadioButton)(form, "ScaleRadio").Checked = True
+            PressNext(wizard)
+            Field(Of ComboBox)(form, "QualityCombo").SelectedIndex = 0
+            Field(Of ComboBox)(form, "PaperSizeCombo").Text = "1250"
+            Field(Of ComboBox)(form, "OrientationCombo").SelectedIndex = 0
+            PressNext(wizard)
+            Field(Of TextBox)(form, "GetKeyMapTextBox").Text = Path.GetTempPath()
+            Field(Of CheckBox)(form, "GetOverlayAllCheck").Checked = True
+            PressNext(wizard)
+            If beforeFinish IsNot Nothing Then beforeFinish(form)
+            PressNext(wizard)
+            Assert.False(form.Visible)
+            Return boxes.Texts
+        End Using
+    End Function
 End Class
