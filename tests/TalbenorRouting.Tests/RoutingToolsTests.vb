@@ -170,6 +170,30 @@ Public Class RoutingToolsTests
     End Sub
 
     <Fact>
+    Public Sub MakeIsochronesRunsAgainAfterARunWithoutAnAttribute()
+        Dim host As Host = Start()
+        Dim school As Item = host.Document.Overlays(0).Items(0)
+        host.Document.Selection.Add(school)
+        host.Document.Profile(gdProfileEntry.RoutingIsochronePoints) = "500"
+        host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistance) = "0"
+        host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistanceStep) = "0"
+        ' A run with the none entry chosen stores the attribute as an empty string.
+        host.Document.Profile(gdProfileEntry.RoutingMeasurementUnit) = ""
+        Using w As New Windows(Sub(f)
+                                   If TypeOf f IsNot FormIsochrones Then Return
+                                   SelectExpression(f, "Walking")
+                                   CType(f, FormIsochrones).OkButton.PerformClick()
+                               End Sub)
+            host.Click("Make isochrones")
+        End Using
+
+        ' The none entry is chosen again, so the routed item is named by the default label.
+        Assert.False(Called(host, "Request GisShowUI$(""Error"""))
+        Assert.Equal("500", school.Props("IsochroneValue$"))
+        Assert.True(school.Props.ContainsKey("IsochroneLabel$"))
+    End Sub
+
+    <Fact>
     Public Sub RecreateRoutePicksStartAndEndAndDropsTheRouteOverlayWhenNoRouteIsMade()
         Dim host As Host = Start()
         host.Pick(100, 50)
