@@ -194,6 +194,34 @@ Public Class RoutingToolsTests
     End Sub
 
     <Fact>
+    Public Sub MakeIsochronesBuffersByMetresOfLongitudeOnGreatCircleAxes()
+        Dim host As Host = Start()
+        host.Document.Selection.Add(host.Document.Overlays(0).Items(0))
+        host.Document.Profile(gdProfileEntry.RoutingIsochronePoints) = "500"
+        host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistance) = "0"
+        host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistanceStep) = "0"
+        host.Document.Profile(gdProfileEntry.RoutingRetries) = "1000"
+        host.Answers("GisGetAxesType%") = Function(a) 1
+        host.Answers("GisGetDisplayExtent$") = Function(a) "-1,59,0,1,61,0"
+        Try
+            Using w As New Windows(Sub(f)
+                                       If TypeOf f IsNot FormIsochrones Then Return
+                                       SelectExpression(f, "Walking")
+                                       CType(f, FormIsochrones).OkButton.PerformClick()
+                                   End Sub)
+                host.Click("Make isochrones")
+            End Using
+        Finally
+            RoutingHelpers.UseGreatCircle = False
+        End Try
+
+        ' At latitude 60 a degree of longitude is half as long as at the equator, so the 1000 m
+        ' buffer is twice 1000 / 111320 degrees.
+        Dim impedance As String = host.Calls.First(Function(c) c.StartsWith("Execute GisCreateIsoRoute(")).Split(","c)(3)
+        Assert.Equal(1000 / 111320 / Math.Cos(Math.PI / 3), Double.Parse(impedance, Globalization.CultureInfo.InvariantCulture), 9)
+    End Sub
+
+    <Fact>
     Public Sub RecreateRoutePicksStartAndEndAndDropsTheRouteOverlayWhenNoRouteIsMade()
         Dim host As Host = Start()
         host.Pick(100, 50)
