@@ -385,4 +385,20 @@ Public Class RoutingToolsTests
         Assert.DoesNotContain("Slip Road", speeds.GenerateRoutingExpression())
     End Sub
 
+    <Fact>
+    Public Sub SpeedSchemesWithEveryCategoryTurnedOffOfferNoExpression()
+        Dim host As New Host()
+        ' A scheme saved with every category turned off stores an empty list.
+        host.Document.Profile("RoutingTools::Highways::RouteHierarchy::UsageFlags$") = ""
+        host.Document.Profile("RoutingTools::OpenRoads::RoadFunction::UsageFlags$") = ""
+        host.Document.Profile("RoutingTools::ITN::DescriptiveTerm::UsageFlags$") = ""
+        Dim table As DataTable
+        Using w As New Windows()
+            table = New Expressions(host.NewDesktop()).GetExpressions()
+            Assert.Equal(3, w.Messages.Where(Function(m) m = "No routing categories selected").Count())
+        End Using
+
+        Assert.Equal({"SHORTEST_SIS"}, table.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Mode"))))
+    End Sub
+
 End Class
