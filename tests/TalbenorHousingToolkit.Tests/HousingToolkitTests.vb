@@ -259,6 +259,45 @@ Public Class HousingToolkitTests
     End Sub
 
     <Fact>
+    Public Sub DisperseOnAGridPutsTheFirstPointOnTheLocusCentroid()
+        Dim host As Host = Start()
+        host.Answers("GisShowUI$") = Function(a) "{""PickedOverlay"":""0""}"
+        ' The grid points' positions, which the stand-in does not keep under these names.
+        host.Answers("GisGetFlt#") = Function(a)
+                                         Dim name As String = CStr(a(2))
+                                         If name = "X" Then Return host.Document.OpenItem.Points(0)(0)
+                                         If name = "Y" Then Return host.Document.OpenItem.Points(0)(1)
+                                         Return host.Document.GetProperty(CInt(a(0)), CInt(a(1)), name)
+                                     End Function
+        host.Document.Selection.Add(host.Document.Overlays(1).Items(0))
+
+        Using w As New Windows(Sub(f)
+                                   Dim form = TryCast(f, FormDispersePoints)
+                                   If form Is Nothing Then Return
+                                   form.OverlayBrowseButton.PerformClick()
+                                   form.Wizard.NextPage()
+                                   form.ApplySpacingRadio.Checked = True
+                                   form.SpacingMinimumBox.Value = 4
+                                   form.SpacingStepBox.Value = 0
+                                   form.Wizard.NextPage()
+                                   form.CreateNewRadio.Checked = True
+                                   form.Wizard.NextPage()
+                                   form.Close()
+                               End Sub)
+            host.Click("SIS|GL|HT_LegalAreas")
+            Assert.Empty(w.Messages)
+        End Using
+
+        ' The 4 m grid runs through the plot's centroid (200, 80): the first point goes there, the
+        ' other two to grid points next to it.
+        Dim dispersed As Overlay = host.Document.Overlays.Single(Function(o) o.Name = SisHousingToolkitEnable)
+        Assert.Equal(3, dispersed.Items.Count)
+        Assert.Equal(0.0, Distance(dispersed.Items(0), 200, 80), 6)
+        Assert.Equal(4.0, Distance(dispersed.Items(1), 200, 80), 6)
+        Assert.Equal(4.0, Distance(dispersed.Items(2), 200, 80), 6)
+    End Sub
+
+    <Fact>
     Public Sub DisperseRefusesASelectionOfPointsAndLoci()
         Dim host As Host = Start()
         host.Document.Selection.Add(host.Document.Overlays(0).Items(0))
