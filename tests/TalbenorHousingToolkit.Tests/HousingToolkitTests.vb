@@ -401,7 +401,7 @@ Public Class HousingToolkitTests
         host.Click("SIS|GL|HT_AutoAnalyse3DVF")
         Assert.True(Called(host, "Execute GisMoveAxes(10, 10, 0)"))
         Dim angle As String = host.Calls.Single(Function(c) c.StartsWith("Execute GisSetAxesAngle(")).Split("("c, ")"c)(1)
-        Assert.Equal(315.0, Double.Parse(angle, Globalization.CultureInfo.InvariantCulture), 6)
+        Assert.Equal(315.0 * Math.PI / 180, Double.Parse(angle, Globalization.CultureInfo.InvariantCulture), 6)
         Assert.True(Called(host, "Execute GisDoCommand(""SIS|GL|NEW_AREA"")"))
         Assert.Equal(3, host.Triggers.Count)
 
