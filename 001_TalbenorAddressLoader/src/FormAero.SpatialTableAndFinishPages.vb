@@ -594,16 +594,20 @@ ConnectionStringDefinition:
         OraCommand.BindByName = True
         OraCommand.Parameters.Add(New OracleParameter("owner", TextBoxOracleUser.Text.ToUpper))
         OraCommand.Parameters.Add(New OracleParameter("tableName", dbFormatObjectName(tableName)))
-        Dim rdr As OracleDataReader = OraCommand.ExecuteReader
+        Dim rdr As OracleDataReader = Nothing
+        Try
+            rdr = OraCommand.ExecuteReader
 
-        Do While rdr.Read
-            Dim columnName As String = rdr.GetString(0)
-            Dim dataType As String = rdr.GetString(1)
-            columnList.Add(columnName)
-        Loop
-        rdr.Close()
+            Do While rdr.Read
+                Dim columnName As String = rdr.GetString(0)
+                Dim dataType As String = rdr.GetString(1)
+                columnList.Add(columnName)
+            Loop
+        Finally
+            If rdr IsNot Nothing Then rdr.Close()
 
-        _oracleConnection.Close()
+            _oracleConnection.Close()
+        End Try
 
         Return columnList
 
