@@ -386,6 +386,7 @@ Public Class Loader
         APP.AddTrigger("NEW_SEL", AddressOf AutoAnnotate)
         APP.AddTrigger("REMOVE_SEL", AddressOf AutoAnnotate)
         e.Desktop.DoCommand("SIS|GL|SEL_CAD")
+        e.Desktop.Dispose()
     End Sub
 
     Private Sub AutoAnnotate(ByVal sender As Object, ByVal e As SisTriggerArgs)
