@@ -188,6 +188,29 @@ Public Class HousingToolkitTests
     End Sub
 
     <Fact>
+    Public Sub ShowAttributesReportsAValueThatCannotBeWrittenAndKeepsTheDialogOpen()
+        Dim host As Host = Start()
+        host.Document.Selection.Add(host.Document.Overlays(1).Items(0))
+        Schema(host, "Name", "{Name}S", "UPRN", "{UPRN}I")
+        Dim stayedOpen As Boolean = False
+
+        Using w As New Windows(Sub(f)
+                                   Dim dialog = TryCast(f, SchemaDialog)
+                                   dialog.dataGridView1.Rows(0).Cells(1).Value = "Rose Cottage"
+                                   dialog.dataGridView1.Rows(1).Cells(1).Value = "100023336956"
+                                   dialog.btnOK.PerformClick()
+                                   stayedOpen = dialog.Visible
+                                   dialog.btnCancel.PerformClick()
+                               End Sub)
+            host.Click("SIS|GL|PlotSubAreas")
+            Assert.StartsWith("UPRN: ", w.Messages.Single())
+        End Using
+
+        Assert.True(stayedOpen)
+        Assert.False(Called(host, "Execute GisUpdateItem()"))
+    End Sub
+
+    <Fact>
     Public Sub DispersePointsSpreadsTheSelectedPointsOnARing()
         Dim host As Host = Start()
         Dim addresses As Overlay = host.Document.Overlays(0)
