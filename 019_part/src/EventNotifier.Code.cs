@@ -21,13 +21,13 @@ internal sealed class EventNotifier
 	{
 		try
 		{
-			string text = ResourceStrings.ce(-281252814);
-			string text2 = ResourceStrings.ce(-281251940);
-			if (!EventLog.SourceExists(text))
+			string sourceName = ResourceStrings.ce(-281252814);
+			string logName = ResourceStrings.ce(-281251940);
+			if (!EventLog.SourceExists(sourceName))
 			{
-				EventLog.CreateEventSource(text, text2);
+				EventLog.CreateEventSource(sourceName, logName);
 			}
-			EventLog.WriteEntry(text, description, eventLogEntryType);
+			EventLog.WriteEntry(sourceName, description, eventLogEntryType);
 		}
 		catch (Exception)
 		{

@@ -326,29 +326,29 @@ public sealed class RouteCostCalculatorForm : Form
 		routingMaxCost = -1.0;
 		areaErodeCellWidth = -1.0;
 		locateCloseToNearest = false;
-		bool flag = false;
-		bool flag2 = false;
-		double result;
-		if (double.TryParse(this.db.GetParameter(ResourceStrings.ce(-281252395), string.Empty), out result) && result > 0.0)
+		bool hasMaxCost = false;
+		bool hasLocateOrErode = false;
+		double maxCost;
+		if (double.TryParse(this.db.GetParameter(ResourceStrings.ce(-281252395), string.Empty), out maxCost) && maxCost > 0.0)
 		{
-			routingMaxCost = result;
-			flag = true;
+			routingMaxCost = maxCost;
+			hasMaxCost = true;
 		}
 		if (this.db.GetParameter(ResourceStrings.ce(-281252379), string.Empty) == ResourceStrings.ce(-281252357))
 		{
 			locateCloseToNearest = true;
-			flag2 = true;
+			hasLocateOrErode = true;
 		}
 		else
 		{
-			double result2;
-			if (double.TryParse(this.db.GetParameter(ResourceStrings.ce(-281252480), string.Empty), out result2) && result2 > 0.0)
+			double erodeWidth;
+			if (double.TryParse(this.db.GetParameter(ResourceStrings.ce(-281252480), string.Empty), out erodeWidth) && erodeWidth > 0.0)
 			{
-				areaErodeCellWidth = result2;
-				flag2 = true;
+				areaErodeCellWidth = erodeWidth;
+				hasLocateOrErode = true;
 			}
 		}
-		return flag & flag2;
+		return hasMaxCost & hasLocateOrErode;
 	}
 
 	/// <summary>
@@ -403,15 +403,15 @@ public sealed class RouteCostCalculatorForm : Form
 		datasetType = 0;
 		datasetUid = 0;
 		this.gis.CreatePropertyFilter(ResourceStrings.ce(-281252781), string.Format(ResourceStrings.ce(-281252768), reference));
-		int num = this.gis.ScanOverlay(listName, overlay, ResourceStrings.ce(-281252781), string.Empty);
-		if (num == 1)
+		int matchCount = this.gis.ScanOverlay(listName, overlay, ResourceStrings.ce(-281252781), string.Empty);
+		if (matchCount == 1)
 		{
 			this.gis.OpenList(listName, 0);
 			datasetType = this.gis.GetInt(0, 0, ResourceStrings.ce(-281252457));
 			datasetUid = this.gis.GetDataset();
 			result = true;
 		}
-		else if (num > 1)
+		else if (matchCount > 1)
 		{
 			// Clears the ambiguous matches so callers are not left with a partly filled list.
 			this.gis.EmptyList(listName);
@@ -434,20 +434,20 @@ public sealed class RouteCostCalculatorForm : Form
 				string databaseType = jsConnection.DatabaseType;
 				if (databaseType == ResourceStrings.ce(-281252748))
 				{
-					DbSqlServer db = new DbSqlServer(jsConnection.Server, jsConnection.WindowsAuthentication, jsConnection.User, jsConnection.UnencryptedPassword(), jsConnection.Database);
-					if (db.CanConnectToDatabase())
+					DbSqlServer sqlServer = new DbSqlServer(jsConnection.Server, jsConnection.WindowsAuthentication, jsConnection.User, jsConnection.UnencryptedPassword(), jsConnection.Database);
+					if (sqlServer.CanConnectToDatabase())
 					{
-						db.Schema = jsConnection.Schema;
-						this.db = new RcDb(db);
+						sqlServer.Schema = jsConnection.Schema;
+						this.db = new RcDb(sqlServer);
 						result = true;
 					}
 				}
 				else if (databaseType == ResourceStrings.ce(-281252860))
 				{
-					DbSQLite db2 = new DbSQLite();
-					if (db2.CanConnectToDatabase(jsConnection.Database))
+					DbSQLite sqlite = new DbSQLite();
+					if (sqlite.CanConnectToDatabase(jsConnection.Database))
 					{
-						this.db = new RcDb(db2);
+						this.db = new RcDb(sqlite);
 						result = true;
 					}
 				}
@@ -484,12 +484,12 @@ public sealed class RouteCostCalculatorForm : Form
 		if (flag)
 		{
 			this.gis.SetInt(7, 0, ResourceStrings.ce(-281252623), Convert.ToInt32(true));
-			int @int = this.gis.GetInt(2, 0, ResourceStrings.ce(-281252728));
-			int int2 = this.gis.GetInt(2, 0, ResourceStrings.ce(-281252701));
+			int releaseMajor = this.gis.GetInt(2, 0, ResourceStrings.ce(-281252728));
+			int releaseMinor = this.gis.GetInt(2, 0, ResourceStrings.ce(-281252701));
 			// The two integers read from the engine select the per-version roaming and local
 			// folders that later file paths are built from.
-			DbGeneric.AppDataRoamingFolder = string.Format(ResourceStrings.ce(-281252682), Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), @int, int2);
-			DbGeneric.AppDataLocalFolder = string.Format(ResourceStrings.ce(-281252682), Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), @int, int2);
+			DbGeneric.AppDataRoamingFolder = string.Format(ResourceStrings.ce(-281252682), Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), releaseMajor, releaseMinor);
+			DbGeneric.AppDataLocalFolder = string.Format(ResourceStrings.ce(-281252682), Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), releaseMajor, releaseMinor);
 		}
 		return flag;
 	}
