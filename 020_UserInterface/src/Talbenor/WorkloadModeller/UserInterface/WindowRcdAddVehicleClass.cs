@@ -9,7 +9,7 @@ public partial class WindowRcdAddVehicleClass : Window
 {
 		private RcDb rcDB;
 		private DbGeneric dbGeneric;
-		private DataTable dataTable;
+		private DataTable vehicleTypes;
 		public WindowRcdAddVehicleClass()
 		{
 			InitializeComponent();
@@ -17,35 +17,35 @@ public partial class WindowRcdAddVehicleClass : Window
 			rcDB = (RcDb)Application.Current.Properties[ResourceStrings2.bu(1811817805)];
 			dbGeneric = (DbGeneric)Application.Current.Properties[ResourceStrings2.bu(1811818441)];
 			// The vehicle table is kept so the OK handler can map the chosen name back to its id.
-			dataTable = dbGeneric.GetData(Select.ULVehicleTypes);
+			vehicleTypes = dbGeneric.GetData(Select.ULVehicleTypes);
 			routingComboBox.ItemsSource = rcDB.GetRoutingExpressions(true).DefaultView;
 			vehicleClassComboBox.Items.Add(ResourceStrings2.bu(1811811686));
-			for (int i = 0; i < dataTable.Rows.Count; i++)
+			for (int i = 0; i < vehicleTypes.Rows.Count; i++)
 			{
-				vehicleClassComboBox.Items.Add(dataTable.Rows[i][ResourceStrings2.bu(1811811694)].ToString());
+				vehicleClassComboBox.Items.Add(vehicleTypes.Rows[i][ResourceStrings2.bu(1811811694)].ToString());
 			}
 		}
 		private void btnOK_Click(object sender, RoutedEventArgs e)
 		{
 			// The first combo entry is the sentinel added first in the constructor; choosing it
 			// leaves the class id at -1 instead of a row id.
-			string text = vehicleClassComboBox.SelectedValue.ToString();
-			int num = -1;
-			if (text != ResourceStrings2.bu(1811811686))
+			string vehicleClassName = vehicleClassComboBox.SelectedValue.ToString();
+			int vehicleClassId = -1;
+			if (vehicleClassName != ResourceStrings2.bu(1811811686))
 			{
 				// Matching is by displayed name, so with duplicate names the first row wins.
-				for (int i = 0; i < dataTable.Rows.Count; i++)
+				for (int i = 0; i < vehicleTypes.Rows.Count; i++)
 				{
-					if (text == dataTable.Rows[i][ResourceStrings2.bu(1811811694)].ToString())
+					if (vehicleClassName == vehicleTypes.Rows[i][ResourceStrings2.bu(1811811694)].ToString())
 					{
-						num = Convert.ToInt32(dataTable.Rows[i][ResourceStrings2.bu(1811811485)]);
+						vehicleClassId = Convert.ToInt32(vehicleTypes.Rows[i][ResourceStrings2.bu(1811811485)]);
 						break;
 					}
 				}
 			}
 			// Throws if no routing expression is selected, since SelectedValue is then null.
 			int expressionID = Convert.ToInt32(routingComboBox.SelectedValue);
-			if (!rcDB.InsertRoutingVehicleMapping(num, expressionID))
+			if (!rcDB.InsertRoutingVehicleMapping(vehicleClassId, expressionID))
 			{
 				AppHelpers.ShowMessage(ResourceStrings2.bu(1811811510), MessageBoxButton.OK, MessageBoxImage.Exclamation);
 				return;
