@@ -9,7 +9,7 @@ namespace WorkloadModeller
         /// <summary>
         /// The dynamic call sites wmWorkbook.HeadingsAndBorders binds on first use and then reuses.
         /// </summary>
-        private static class CallSiteCache2
+        private static class HeadingCallSiteCache
         {
             public static CallSite<Func<CallSite, object, string, object>> bvb, bvc, bvd, bve, bvf, bvg, bvh, bvj, bvl, bvn;
             public static CallSite<Func<CallSite, object, Constants, object>> bvi, bvk, bvm, bvo;
@@ -17,10 +17,10 @@ namespace WorkloadModeller
 
         private static class ColumnCallSiteCache
         {
-            public static CallSite<Func<CallSite, object, object>> cbh;
-            public static CallSite<Func<CallSite, Type, object, object>> cbi;
-            public static CallSite<Func<CallSite, object, int>> cbj;
-            public static CallSite<Func<CallSite, object, object, object>> cbk, cbl;
+            public static CallSite<Func<CallSite, object, object>> GetColumnMember;
+            public static CallSite<Func<CallSite, Type, object, object>> InvokeConvert;
+            public static CallSite<Func<CallSite, object, int>> ConvertToInt;
+            public static CallSite<Func<CallSite, object, object, object>> SetFirstColumnMember, SetPeriodColumnMember;
         }
     }
 }

@@ -59,9 +59,9 @@ namespace WorkloadModeller
             // Each formatting call site is created once on first use and then cached in a static
             // field. Later rows and periods reuse the binding instead of rebinding the dynamic
             // member.
-            if (wmWorkbook.CallSiteCache2.bvb == null)
+            if (wmWorkbook.HeadingCallSiteCache.bvb == null)
             {
-              wmWorkbook.CallSiteCache2.bvb = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+              wmWorkbook.HeadingCallSiteCache.bvb = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
@@ -69,7 +69,7 @@ namespace WorkloadModeller
             }
             // Sets a member, named by the string table, on the cell just written, using the same
             // value as every other shaded cell in the block.
-            wmWorkbook.CallSiteCache2.bvb.Target((CallSite) wmWorkbook.CallSiteCache2.bvb, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvb.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvb, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
@@ -80,30 +80,30 @@ namespace WorkloadModeller
           sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942385717);
           if (shaded)
           {
-            if (wmWorkbook.CallSiteCache2.bvc == null)
+            if (wmWorkbook.HeadingCallSiteCache.bvc == null)
             {
-              wmWorkbook.CallSiteCache2.bvc = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+              wmWorkbook.HeadingCallSiteCache.bvc = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvc.Target((CallSite) wmWorkbook.CallSiteCache2.bvc, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvc.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvc, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
         sheet.Cells[row, column] = header;
         if (shaded)
         {
-          if (wmWorkbook.CallSiteCache2.bvd == null)
+          if (wmWorkbook.HeadingCallSiteCache.bvd == null)
           {
-            wmWorkbook.CallSiteCache2.bvd = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+            wmWorkbook.HeadingCallSiteCache.bvd = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvd.Target((CallSite) wmWorkbook.CallSiteCache2.bvd, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+          wmWorkbook.HeadingCallSiteCache.bvd.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvd, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
         }
         // Each write is followed by a column increment, so the column advances only for cells
         // actually written. The order of these steps is the order of the columns.
@@ -117,30 +117,30 @@ namespace WorkloadModeller
           sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942278053) + header;
           if (shaded)
           {
-            if (wmWorkbook.CallSiteCache2.bve == null)
+            if (wmWorkbook.HeadingCallSiteCache.bve == null)
             {
-              wmWorkbook.CallSiteCache2.bve = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+              wmWorkbook.HeadingCallSiteCache.bve = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bve.Target((CallSite) wmWorkbook.CallSiteCache2.bve, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bve.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bve, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
         sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942385722);
         if (shaded)
         {
-          if (wmWorkbook.CallSiteCache2.bvf == null)
+          if (wmWorkbook.HeadingCallSiteCache.bvf == null)
           {
-            wmWorkbook.CallSiteCache2.bvf = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+            wmWorkbook.HeadingCallSiteCache.bvf = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvf.Target((CallSite) wmWorkbook.CallSiteCache2.bvf, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+          wmWorkbook.HeadingCallSiteCache.bvf.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvf, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
         }
         ++column;
         if (period > 0)
@@ -148,67 +148,67 @@ namespace WorkloadModeller
           sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942278056);
           if (shaded)
           {
-            if (wmWorkbook.CallSiteCache2.bvg == null)
+            if (wmWorkbook.HeadingCallSiteCache.bvg == null)
             {
-              wmWorkbook.CallSiteCache2.bvg = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+              wmWorkbook.HeadingCallSiteCache.bvg = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvg.Target((CallSite) wmWorkbook.CallSiteCache2.bvg, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvg.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvg, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
         sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942359391);
         if (shaded)
         {
-          if (wmWorkbook.CallSiteCache2.bvh == null)
+          if (wmWorkbook.HeadingCallSiteCache.bvh == null)
           {
-            wmWorkbook.CallSiteCache2.bvh = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+            wmWorkbook.HeadingCallSiteCache.bvh = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvh.Target((CallSite) wmWorkbook.CallSiteCache2.bvh, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+          wmWorkbook.HeadingCallSiteCache.bvh.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvh, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
         }
         // Unlike the shading, this alignment is applied to every block, whether or not it is
         // shaded.
-        if (wmWorkbook.CallSiteCache2.bvi == null)
+        if (wmWorkbook.HeadingCallSiteCache.bvi == null)
         {
-          wmWorkbook.CallSiteCache2.bvi = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+          wmWorkbook.HeadingCallSiteCache.bvi = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
           {
             CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
             CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
           }));
         }
-        wmWorkbook.CallSiteCache2.bvi.Target((CallSite) wmWorkbook.CallSiteCache2.bvi, sheet.Cells[row, column], Constants.xlCenter);
+        wmWorkbook.HeadingCallSiteCache.bvi.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvi, sheet.Cells[row, column], Constants.xlCenter);
         ++column;
         if (period > 0)
         {
           sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942277965);
           if (shaded)
           {
-            if (wmWorkbook.CallSiteCache2.bvj == null)
+            if (wmWorkbook.HeadingCallSiteCache.bvj == null)
             {
-              wmWorkbook.CallSiteCache2.bvj = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+              wmWorkbook.HeadingCallSiteCache.bvj = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvj.Target((CallSite) wmWorkbook.CallSiteCache2.bvj, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvj.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvj, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
-          if (wmWorkbook.CallSiteCache2.bvk == null)
+          if (wmWorkbook.HeadingCallSiteCache.bvk == null)
           {
-            wmWorkbook.CallSiteCache2.bvk = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+            wmWorkbook.HeadingCallSiteCache.bvk = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvk.Target((CallSite) wmWorkbook.CallSiteCache2.bvk, sheet.Cells[row, column], Constants.xlCenter);
+          wmWorkbook.HeadingCallSiteCache.bvk.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvk, sheet.Cells[row, column], Constants.xlCenter);
           ++column;
         }
         // Compact mode drops this column and the one after it. This leaves compact block 0 with
@@ -218,50 +218,50 @@ namespace WorkloadModeller
           sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942386122);
           if (shaded)
           {
-            if (wmWorkbook.CallSiteCache2.bvl == null)
+            if (wmWorkbook.HeadingCallSiteCache.bvl == null)
             {
-              wmWorkbook.CallSiteCache2.bvl = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+              wmWorkbook.HeadingCallSiteCache.bvl = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvl.Target((CallSite) wmWorkbook.CallSiteCache2.bvl, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvl.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvl, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
-          if (wmWorkbook.CallSiteCache2.bvm == null)
+          if (wmWorkbook.HeadingCallSiteCache.bvm == null)
           {
-            wmWorkbook.CallSiteCache2.bvm = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+            wmWorkbook.HeadingCallSiteCache.bvm = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.CallSiteCache2.bvm.Target((CallSite) wmWorkbook.CallSiteCache2.bvm, sheet.Cells[row, column], Constants.xlCenter);
+          wmWorkbook.HeadingCallSiteCache.bvm.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvm, sheet.Cells[row, column], Constants.xlCenter);
           ++column;
           if (period > 0)
           {
             sheet.Cells[row, column] = EmbeddedStringLoader.GetString(942277970);
             if (shaded)
             {
-              if (wmWorkbook.CallSiteCache2.bvn == null)
+              if (wmWorkbook.HeadingCallSiteCache.bvn == null)
               {
-                wmWorkbook.CallSiteCache2.bvn = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+                wmWorkbook.HeadingCallSiteCache.bvn = CallSite<Func<CallSite, object, string, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942278949), typeof (wmWorkbook), new CSharpArgumentInfo[2]
                 {
                   CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
                   CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
                 }));
               }
-              wmWorkbook.CallSiteCache2.bvn.Target((CallSite) wmWorkbook.CallSiteCache2.bvn, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+              wmWorkbook.HeadingCallSiteCache.bvn.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvn, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
             }
-            if (wmWorkbook.CallSiteCache2.bvo == null)
+            if (wmWorkbook.HeadingCallSiteCache.bvo == null)
             {
-              wmWorkbook.CallSiteCache2.bvo = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+              wmWorkbook.HeadingCallSiteCache.bvo = CallSite<Func<CallSite, object, Constants, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942379441), typeof (wmWorkbook), new CSharpArgumentInfo[2]
               {
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.CallSiteCache2.bvo.Target((CallSite) wmWorkbook.CallSiteCache2.bvo, sheet.Cells[row, column], Constants.xlCenter);
+            wmWorkbook.HeadingCallSiteCache.bvo.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvo, sheet.Cells[row, column], Constants.xlCenter);
             ++column;
           }
         }
@@ -322,26 +322,26 @@ namespace WorkloadModeller
       int blockWidth = 9;
       if (showExtraColumn)
         ++blockWidth;
-      if (wmWorkbook.ColumnCallSiteCache.cbj == null)
+      if (wmWorkbook.ColumnCallSiteCache.ConvertToInt == null)
       {
-        wmWorkbook.ColumnCallSiteCache.cbj = CallSite<Func<CallSite, object, int>>.Create(Binder.Convert(CSharpBinderFlags.None, typeof (int), typeof (wmWorkbook)));
+        wmWorkbook.ColumnCallSiteCache.ConvertToInt = CallSite<Func<CallSite, object, int>>.Create(Binder.Convert(CSharpBinderFlags.None, typeof (int), typeof (wmWorkbook)));
       }
-      Func<CallSite, object, int> toIntTarget = wmWorkbook.ColumnCallSiteCache.cbj.Target;
-      CallSite<Func<CallSite, object, int>> toIntSite = wmWorkbook.ColumnCallSiteCache.cbj;
-      if (wmWorkbook.ColumnCallSiteCache.cbi == null)
+      Func<CallSite, object, int> toIntTarget = wmWorkbook.ColumnCallSiteCache.ConvertToInt.Target;
+      CallSite<Func<CallSite, object, int>> toIntSite = wmWorkbook.ColumnCallSiteCache.ConvertToInt;
+      if (wmWorkbook.ColumnCallSiteCache.InvokeConvert == null)
       {
-        wmWorkbook.ColumnCallSiteCache.cbi = CallSite<Func<CallSite, Type, object, object>>.Create(Binder.InvokeMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942388995), null, typeof (wmWorkbook), new CSharpArgumentInfo[2]
+        wmWorkbook.ColumnCallSiteCache.InvokeConvert = CallSite<Func<CallSite, Type, object, object>>.Create(Binder.InvokeMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942388995), null, typeof (wmWorkbook), new CSharpArgumentInfo[2]
         {
           CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.IsStaticType, null),
           CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null)
         }));
       }
-      Func<CallSite, Type, object, object> invokeTarget = wmWorkbook.ColumnCallSiteCache.cbi.Target;
-      CallSite<Func<CallSite, Type, object, object>> invokeSite = wmWorkbook.ColumnCallSiteCache.cbi;
+      Func<CallSite, Type, object, object> invokeTarget = wmWorkbook.ColumnCallSiteCache.InvokeConvert.Target;
+      CallSite<Func<CallSite, Type, object, object>> invokeSite = wmWorkbook.ColumnCallSiteCache.InvokeConvert;
       Type convertType = typeof (Convert);
-      if (wmWorkbook.ColumnCallSiteCache.cbh == null)
+      if (wmWorkbook.ColumnCallSiteCache.GetColumnMember == null)
       {
-        wmWorkbook.ColumnCallSiteCache.cbh = CallSite<Func<CallSite, object, object>>.Create(Binder.GetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), new CSharpArgumentInfo[1]
+        wmWorkbook.ColumnCallSiteCache.GetColumnMember = CallSite<Func<CallSite, object, object>>.Create(Binder.GetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), new CSharpArgumentInfo[1]
         {
           CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null)
         }));
@@ -349,20 +349,20 @@ namespace WorkloadModeller
       // The width is read dynamically from column 1. It passes through a Convert method whose name
       // comes from the string table and is then bound to int, so the comparison below is done on
       // an integer.
-      int firstColumnWidth = toIntTarget((CallSite) toIntSite, invokeTarget((CallSite) invokeSite, convertType, wmWorkbook.ColumnCallSiteCache.cbh.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbh, sheet.Columns[1, Type.Missing])));
+      int firstColumnWidth = toIntTarget((CallSite) toIntSite, invokeTarget((CallSite) invokeSite, convertType, wmWorkbook.ColumnCallSiteCache.GetColumnMember.Target((CallSite) wmWorkbook.ColumnCallSiteCache.GetColumnMember, sheet.Columns[1, Type.Missing])));
       // When column 1 is 20 or narrower, no column is changed at all, including the per-period
       // ones.
       if (firstColumnWidth > 20)
       {
-        if (wmWorkbook.ColumnCallSiteCache.cbk == null)
+        if (wmWorkbook.ColumnCallSiteCache.SetFirstColumnMember == null)
         {
-          wmWorkbook.ColumnCallSiteCache.cbk = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+          wmWorkbook.ColumnCallSiteCache.SetFirstColumnMember = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), new CSharpArgumentInfo[2]
           {
             CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
             CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, null)
           }));
         }
-        wmWorkbook.ColumnCallSiteCache.cbk.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbk, sheet.Columns[1, Type.Missing], (object) 20);
+        wmWorkbook.ColumnCallSiteCache.SetFirstColumnMember.Target((CallSite) wmWorkbook.ColumnCallSiteCache.SetFirstColumnMember, sheet.Columns[1, Type.Missing], (object) 20);
         int period = 1;
         // With periodCount 0 this loop does not run, and only column 1 is resized.
         for (int lastPeriod = periodCount; period <= lastPeriod; ++period)
@@ -370,15 +370,15 @@ namespace WorkloadModeller
           // With blockWidth 9, period 1 sets column 8, period 2 sets column 17 and period 3 sets
           // column 26. With the extra column (blockWidth 10), period 2 sets column 18 instead.
           int column = 8 + (period - 1) * blockWidth;
-          if (wmWorkbook.ColumnCallSiteCache.cbl == null)
+          if (wmWorkbook.ColumnCallSiteCache.SetPeriodColumnMember == null)
           {
-            wmWorkbook.ColumnCallSiteCache.cbl = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), new CSharpArgumentInfo[2]
+            wmWorkbook.ColumnCallSiteCache.SetPeriodColumnMember = CallSite<Func<CallSite, object, object, object>>.Create(Binder.SetMember(CSharpBinderFlags.None, EmbeddedStringLoader.GetString(942277997), typeof (wmWorkbook), new CSharpArgumentInfo[2]
             {
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.None, null),
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, null)
             }));
           }
-          wmWorkbook.ColumnCallSiteCache.cbl.Target((CallSite) wmWorkbook.ColumnCallSiteCache.cbl, sheet.Columns[column, Type.Missing], (object) 20);
+          wmWorkbook.ColumnCallSiteCache.SetPeriodColumnMember.Target((CallSite) wmWorkbook.ColumnCallSiteCache.SetPeriodColumnMember, sheet.Columns[column, Type.Missing], (object) 20);
         }
       }
     }
