@@ -69,7 +69,7 @@ namespace WorkloadModeller
             }
             // Sets a member, named by the string table, on the cell just written, using the same
             // value as every other shaded cell in the block.
-            wmWorkbook.HeadingCallSiteCache.bvb.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvb, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvb.Target(wmWorkbook.HeadingCallSiteCache.bvb, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
@@ -88,7 +88,7 @@ namespace WorkloadModeller
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.HeadingCallSiteCache.bvc.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvc, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvc.Target(wmWorkbook.HeadingCallSiteCache.bvc, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
@@ -103,7 +103,7 @@ namespace WorkloadModeller
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.HeadingCallSiteCache.bvd.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvd, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+          wmWorkbook.HeadingCallSiteCache.bvd.Target(wmWorkbook.HeadingCallSiteCache.bvd, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
         }
         // Each write is followed by a column increment, so the column advances only for cells
         // actually written. The order of these steps is the order of the columns.
@@ -125,7 +125,7 @@ namespace WorkloadModeller
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.HeadingCallSiteCache.bve.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bve, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bve.Target(wmWorkbook.HeadingCallSiteCache.bve, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
@@ -140,7 +140,7 @@ namespace WorkloadModeller
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.HeadingCallSiteCache.bvf.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvf, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+          wmWorkbook.HeadingCallSiteCache.bvf.Target(wmWorkbook.HeadingCallSiteCache.bvf, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
         }
         ++column;
         if (period > 0)
@@ -156,7 +156,7 @@ namespace WorkloadModeller
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.HeadingCallSiteCache.bvg.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvg, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvg.Target(wmWorkbook.HeadingCallSiteCache.bvg, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           ++column;
         }
@@ -171,7 +171,7 @@ namespace WorkloadModeller
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.HeadingCallSiteCache.bvh.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvh, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+          wmWorkbook.HeadingCallSiteCache.bvh.Target(wmWorkbook.HeadingCallSiteCache.bvh, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
         }
         // Unlike the shading, this alignment is applied to every block, whether or not it is
         // shaded.
@@ -183,7 +183,7 @@ namespace WorkloadModeller
             CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
           }));
         }
-        wmWorkbook.HeadingCallSiteCache.bvi.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvi, sheet.Cells[row, column], Constants.xlCenter);
+        wmWorkbook.HeadingCallSiteCache.bvi.Target(wmWorkbook.HeadingCallSiteCache.bvi, sheet.Cells[row, column], Constants.xlCenter);
         ++column;
         if (period > 0)
         {
@@ -198,7 +198,7 @@ namespace WorkloadModeller
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.HeadingCallSiteCache.bvj.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvj, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvj.Target(wmWorkbook.HeadingCallSiteCache.bvj, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           if (wmWorkbook.HeadingCallSiteCache.bvk == null)
           {
@@ -208,7 +208,7 @@ namespace WorkloadModeller
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.HeadingCallSiteCache.bvk.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvk, sheet.Cells[row, column], Constants.xlCenter);
+          wmWorkbook.HeadingCallSiteCache.bvk.Target(wmWorkbook.HeadingCallSiteCache.bvk, sheet.Cells[row, column], Constants.xlCenter);
           ++column;
         }
         // Compact mode drops this column and the one after it. This leaves compact block 0 with
@@ -226,7 +226,7 @@ namespace WorkloadModeller
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.HeadingCallSiteCache.bvl.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvl, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+            wmWorkbook.HeadingCallSiteCache.bvl.Target(wmWorkbook.HeadingCallSiteCache.bvl, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
           }
           if (wmWorkbook.HeadingCallSiteCache.bvm == null)
           {
@@ -236,7 +236,7 @@ namespace WorkloadModeller
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
             }));
           }
-          wmWorkbook.HeadingCallSiteCache.bvm.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvm, sheet.Cells[row, column], Constants.xlCenter);
+          wmWorkbook.HeadingCallSiteCache.bvm.Target(wmWorkbook.HeadingCallSiteCache.bvm, sheet.Cells[row, column], Constants.xlCenter);
           ++column;
           if (period > 0)
           {
@@ -251,7 +251,7 @@ namespace WorkloadModeller
                   CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
                 }));
               }
-              wmWorkbook.HeadingCallSiteCache.bvn.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvn, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
+              wmWorkbook.HeadingCallSiteCache.bvn.Target(wmWorkbook.HeadingCallSiteCache.bvn, sheet.Cells[row, column], EmbeddedStringLoader.GetString(942306636));
             }
             if (wmWorkbook.HeadingCallSiteCache.bvo == null)
             {
@@ -261,7 +261,7 @@ namespace WorkloadModeller
                 CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType | CSharpArgumentInfoFlags.Constant, null)
               }));
             }
-            wmWorkbook.HeadingCallSiteCache.bvo.Target((CallSite) wmWorkbook.HeadingCallSiteCache.bvo, sheet.Cells[row, column], Constants.xlCenter);
+            wmWorkbook.HeadingCallSiteCache.bvo.Target(wmWorkbook.HeadingCallSiteCache.bvo, sheet.Cells[row, column], Constants.xlCenter);
             ++column;
           }
         }
@@ -349,7 +349,7 @@ namespace WorkloadModeller
       // The width is read dynamically from column 1. It passes through a Convert method whose name
       // comes from the string table and is then bound to int, so the comparison below is done on
       // an integer.
-      int firstColumnWidth = toIntTarget((CallSite) toIntSite, invokeTarget((CallSite) invokeSite, convertType, wmWorkbook.ColumnCallSiteCache.GetColumnMember.Target((CallSite) wmWorkbook.ColumnCallSiteCache.GetColumnMember, sheet.Columns[1, Type.Missing])));
+      int firstColumnWidth = toIntTarget(toIntSite, invokeTarget(invokeSite, convertType, wmWorkbook.ColumnCallSiteCache.GetColumnMember.Target(wmWorkbook.ColumnCallSiteCache.GetColumnMember, sheet.Columns[1, Type.Missing])));
       // When column 1 is 20 or narrower, no column is changed at all, including the per-period
       // ones.
       if (firstColumnWidth > 20)
@@ -362,7 +362,7 @@ namespace WorkloadModeller
             CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, null)
           }));
         }
-        wmWorkbook.ColumnCallSiteCache.SetFirstColumnMember.Target((CallSite) wmWorkbook.ColumnCallSiteCache.SetFirstColumnMember, sheet.Columns[1, Type.Missing], (object) 20);
+        wmWorkbook.ColumnCallSiteCache.SetFirstColumnMember.Target(wmWorkbook.ColumnCallSiteCache.SetFirstColumnMember, sheet.Columns[1, Type.Missing], 20);
         int period = 1;
         // With periodCount 0 this loop does not run, and only column 1 is resized.
         for (int lastPeriod = periodCount; period <= lastPeriod; ++period)
@@ -378,7 +378,7 @@ namespace WorkloadModeller
               CSharpArgumentInfo.Create(CSharpArgumentInfoFlags.UseCompileTimeType, null)
             }));
           }
-          wmWorkbook.ColumnCallSiteCache.SetPeriodColumnMember.Target((CallSite) wmWorkbook.ColumnCallSiteCache.SetPeriodColumnMember, sheet.Columns[column, Type.Missing], (object) 20);
+          wmWorkbook.ColumnCallSiteCache.SetPeriodColumnMember.Target(wmWorkbook.ColumnCallSiteCache.SetPeriodColumnMember, sheet.Columns[column, Type.Missing], 20);
         }
       }
     }
