@@ -45,8 +45,7 @@ namespace WorkloadModeller
 		{
 			try
 			{
-				bool flag = disposing && this.components != null;
-				if (flag)
+				if (disposing && this.components != null)
 				{
 					this.components.Dispose();
 				}
@@ -194,16 +193,14 @@ namespace WorkloadModeller
 			this._sis = sis;
 			base.StartPosition = FormStartPosition.CenterScreen;
 			string paramValue = DesktopBridge.GetProfileString(this._sis, "FormVehicleIncidenceMapping", string.Empty);
-			bool flag = !string.IsNullOrEmpty(paramValue);
-			if (flag)
+			if (!string.IsNullOrEmpty(paramValue))
 			{
 				string[] array = paramValue.Split(new char[]
 				{
 					','
 				});
 				// Needs at least two entries; Convert.ToInt32 throws on a non-numeric entry.
-				bool flag2 = array.GetUpperBound(0) >= 1;
-				if (flag2)
+				if (array.GetUpperBound(0) >= 1)
 				{
 					Point location = default(Point);
 					location.X = Convert.ToInt32(array[0]);
@@ -211,8 +208,7 @@ namespace WorkloadModeller
 					Rectangle bounds = Screen.PrimaryScreen.Bounds;
 					// A saved position off the right or bottom of the primary screen falls back to
 					// 100,100, so the form cannot open out of sight.
-					bool flag3 = location.X >= bounds.Right | location.Y >= bounds.Bottom;
-					if (flag3)
+					if (location.X >= bounds.Right | location.Y >= bounds.Bottom)
 					{
 						location.X = 100;
 						location.Y = 100;
@@ -220,24 +216,20 @@ namespace WorkloadModeller
 					this.Location = location;
 					base.StartPosition = FormStartPosition.Manual;
 				}
-				bool flag4 = array.GetUpperBound(0) >= 3;
-				if (flag4)
+				if (array.GetUpperBound(0) >= 3)
 				{
 					this.Width = Convert.ToInt32(array[2]);
 					this.Height = Convert.ToInt32(array[3]);
 				}
 				// Entries from index 4 on are column widths in grid order; more entries than
 				// columns would throw on the index.
-				bool flag5 = array.GetUpperBound(0) > 3;
-				if (flag5)
+				if (array.GetUpperBound(0) > 3)
 				{
 					int num = 0;
 					int num2 = array.GetUpperBound(0) - 4;
 					for (;;)
 					{
-						int num3 = num;
-						int num4 = num2;
-						if (num3 > num4)
+						if (num > num2)
 						{
 							break;
 						}
@@ -259,8 +251,7 @@ namespace WorkloadModeller
 		/// </summary>
 		private void frm_closing(object sender, FormClosingEventArgs e)
 		{
-			bool flag = this.isDirty;
-			if (flag)
+			if (this.isDirty)
 			{
 				StringBuilder stringBuilder = new StringBuilder(string.Format(EmbeddedStringLoader.GetString(942374577), new object[]
 				{
@@ -281,8 +272,7 @@ namespace WorkloadModeller
 		private void frm_load(object sender, EventArgs e)
 		{
 			// Without a connection the form closes before any list or row is loaded.
-			bool flag = !ModellerUtilities.EnsureConnected(this._sis, true);
-			if (flag)
+			if (!ModellerUtilities.EnsureConnected(this._sis, true))
 			{
 				base.Close();
 			}
@@ -341,8 +331,7 @@ namespace WorkloadModeller
 			int i = 0;
 			while (i < data.Rows.Count)
 			{
-				bool flag = data.Rows[i][0] != DBNull.Value && data.Rows[i][1] != DBNull.Value;
-				if (flag)
+				if (data.Rows[i][0] != DBNull.Value && data.Rows[i][1] != DBNull.Value)
 				{
 					DataGridViewRow dataGridViewRow = new DataGridViewRow();
 					this.dgvMapping.Rows.Add(dataGridViewRow);
@@ -350,8 +339,7 @@ namespace WorkloadModeller
 					// row added, Count is 2 and the new row is index 0.
 					int index = this.dgvMapping.Rows.Count - 2;
 					this.dgvMapping.Rows[index].Cells[0].Value = data.Rows[i][0];
-					bool flag2 = this.vehicleTypeColumn.Items.Contains(data.Rows[i][1]);
-					if (flag2)
+					if (this.vehicleTypeColumn.Items.Contains(data.Rows[i][1]))
 					{
 						this.dgvMapping.Rows[index].Cells[1].Value = data.Rows[i][1];
 					}
@@ -361,13 +349,11 @@ namespace WorkloadModeller
 						// 1.
 						this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347221), index + 1, data.Rows[i][1].ToString()));
 					}
-					bool flag3 = data.Rows[i][2] != DBNull.Value;
-					if (flag3)
+					if (data.Rows[i][2] != DBNull.Value)
 					{
 						// Assumes the stored value is a boxed int; -1 is shown as the marker
 						// instead of a lookup.
-						bool flag4 = (int)data.Rows[i][2] == -1;
-						if (flag4)
+						if ((int)data.Rows[i][2] == -1)
 						{
 							this.dgvMapping.Rows[index].Cells[2].Value = this.WC;
 						}
@@ -380,11 +366,9 @@ namespace WorkloadModeller
 							this.dgvMapping.Rows[index].Cells[2].Value = format;
 						}
 					}
-					bool flag5 = data.Rows[i][3] != DBNull.Value;
-					if (flag5)
+					if (data.Rows[i][3] != DBNull.Value)
 					{
-						bool flag6 = this.statusColumn.Items.Contains(data.Rows[i][3]);
-						if (flag6)
+						if (this.statusColumn.Items.Contains(data.Rows[i][3]))
 						{
 							this.dgvMapping.Rows[index].Cells[3].Value = data.Rows[i][3];
 						}
@@ -393,16 +377,13 @@ namespace WorkloadModeller
 							this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347249), index + 1, data.Rows[i][3].ToString()));
 						}
 					}
-					bool flag7 = data.Rows[i][4] != DBNull.Value;
-					if (flag7)
+					if (data.Rows[i][4] != DBNull.Value)
 					{
 						this.dgvMapping.Rows[index].Cells[4].Value = data.Rows[i][4];
 					}
-					bool flag8 = data.Rows[i][5] != DBNull.Value;
-					if (flag8)
+					if (data.Rows[i][5] != DBNull.Value)
 					{
-						bool flag9 = this.groupColumn.Items.Contains(data.Rows[i][5]);
-						if (flag9)
+						if (this.groupColumn.Items.Contains(data.Rows[i][5]))
 						{
 							this.dgvMapping.Rows[index].Cells[5].Value = data.Rows[i][5];
 						}
@@ -416,8 +397,7 @@ namespace WorkloadModeller
 			}
 			// All mismatches are reported together in one message after loading, not one box per
 			// row.
-			bool flag10 = this.errorString.Count > 0;
-			if (flag10)
+			if (this.errorString.Count > 0)
 			{
 				StringBuilder stringBuilder = new StringBuilder(EmbeddedStringLoader.GetString(942347196));
 				foreach (string value in this.errorString)
@@ -450,37 +430,30 @@ namespace WorkloadModeller
 			foreach (DataGridViewRow dataGridViewRow in this.dgvMapping.Rows)
 			{
 				num++;
-				bool flag = dataGridViewRow.Cells[0].Value != null;
-				if (flag)
+				if (dataGridViewRow.Cells[0].Value != null)
 				{
-					bool flag2 = dataGridViewRow.Cells[1].Value != null && !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[1].Value.ToString());
-					if (flag2)
+					if (dataGridViewRow.Cells[1].Value != null && !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[1].Value.ToString()))
 					{
 						bool flag3 = false;
-						bool flag4 = dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347107)].Value != null;
-						if (flag4)
+						if (dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347107)].Value != null)
 						{
 							flag3 = !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347107)].Value.ToString());
 						}
 						bool flag5 = false;
-						bool flag6 = dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347015)].Value != null;
-						if (flag6)
+						if (dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347015)].Value != null)
 						{
 							flag5 = !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347015)].Value.ToString());
 						}
 						bool flag7 = false;
-						bool flag8 = dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value != null;
-						if (flag8)
+						if (dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value != null)
 						{
 							flag7 = !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value.ToString());
 						}
-						bool flag9 = flag3 & flag5 & flag7;
-						if (flag9)
+						if (flag3 & flag5 & flag7)
 						{
 							// When all three are set, the fifth cell must pass IsValidPattern and
 							// be a number above zero.
-							bool flag10 = !ModellerUtilities.IsValidPattern(Convert.ToString(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value));
-							if (flag10)
+							if (!ModellerUtilities.IsValidPattern(Convert.ToString(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value)))
 							{
 								this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347055), num));
 								result = true;
@@ -489,8 +462,7 @@ namespace WorkloadModeller
 							{
 								// Convert.ToInt32 throws if the text passed IsValidPattern but is
 								// not an integer.
-								bool flag11 = Convert.ToInt32(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value) <= 0;
-								if (flag11)
+								if (Convert.ToInt32(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value) <= 0)
 								{
 									this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347055), num));
 									result = true;
@@ -499,8 +471,7 @@ namespace WorkloadModeller
 						}
 						else
 						{
-							bool flag12 = flag3 | flag5 | flag7;
-							if (flag12)
+							if (flag3 | flag5 | flag7)
 							{
 								this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347485), num));
 								result = true;
@@ -514,8 +485,7 @@ namespace WorkloadModeller
 					}
 				}
 			}
-			bool flag13 = this.errorString.Count > 0;
-			if (flag13)
+			if (this.errorString.Count > 0)
 			{
 				StringBuilder stringBuilder = new StringBuilder(EmbeddedStringLoader.GetString(942347356));
 				stringBuilder.Append('\n');
@@ -531,8 +501,7 @@ namespace WorkloadModeller
 		}
 		private void btnOK_Click(object sender, EventArgs e)
 		{
-			bool flag = !this.validData();
-			if (!flag)
+			if (this.validData())
 			{
 				// Every existing mapping is deleted before the grid rows are inserted, so a failed
 				// insert partway through leaves the table partly written.
@@ -540,8 +509,7 @@ namespace WorkloadModeller
 				int num = 0;
 				foreach (DataGridViewRow dataGridViewRow in this.dgvMapping.Rows)
 				{
-					bool flag2 = dataGridViewRow.Cells[0].Value != null;
-					if (flag2)
+					if (dataGridViewRow.Cells[0].Value != null)
 					{
 						ModellerUtilities.Database.InsertIncidentVehicleMapping(Convert.ToString(dataGridViewRow.Cells[0].Value), Convert.ToString(dataGridViewRow.Cells[1].Value), Convert.ToString(dataGridViewRow.Cells[2].Value), Convert.ToString(dataGridViewRow.Cells[3].Value), Convert.ToString(dataGridViewRow.Cells[4].Value), Convert.ToString(dataGridViewRow.Cells[5].Value), this.WC);
 						num++;
@@ -550,8 +518,7 @@ namespace WorkloadModeller
 				string text = EmbeddedStringLoader.GetString(942347390);
 				// The count picks between the message for one saved row and the formatted message
 				// for any other count, zero included.
-				bool flag3 = num != 1;
-				if (flag3)
+				if (num != 1)
 				{
 					text = string.Format(EmbeddedStringLoader.GetString(942346735), num);
 				}

@@ -77,8 +77,7 @@ namespace WorkloadModeller
 		}
 		private void frmAttendance_Load(object sender, System.EventArgs e)
 		{
-			bool flag = ModellerUtilities.EnsureConnected(_desktop, true);
-			if (!flag)
+			if (!ModellerUtilities.EnsureConnected(_desktop, true))
 			{
 				Close();
 				return;
@@ -179,26 +178,22 @@ namespace WorkloadModeller
 				ModellerUtilities.ShowMessage("Please select a Workbook.", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
 				return;
 			}
-			bool flag = HasOptionSelected();
-			if (!flag)
+			if (!HasOptionSelected())
 			{
 				ModellerUtilities.ShowMessage("Please select a Person Attribute Category.", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
 				return;
 			}
-			bool flag2 = optionsPanel.Enabled & AllModeRadio().Checked && LimitCheck().Checked && (string.IsNullOrWhiteSpace(overlayNameTextBox.Text) | OverlayComboBox().SelectedIndex == -1);
-			if (flag2)
+			if (optionsPanel.Enabled & AllModeRadio().Checked && LimitCheck().Checked && (string.IsNullOrWhiteSpace(overlayNameTextBox.Text) | OverlayComboBox().SelectedIndex == -1))
 			{
 				ModellerUtilities.ShowMessage("Please select an overlay for the source feature.", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
 				return;
 			}
-			bool flag3 = CheckPrimary().Checked & CountComboBox().SelectedIndex == 1 & CountUpDown().Value == decimal.One;
-			if (flag3)
+			if (CheckPrimary().Checked & CountComboBox().SelectedIndex == 1 & CountUpDown().Value == decimal.One)
 			{
 				ModellerUtilities.ShowMessage("Please select less than 100% when rounding the Percentage.", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
 				return;
 			}
-			bool flag4 = System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(text.ToUpper(), "ALL", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0;
-			if (flag4)
+			if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(text.ToUpper(), "ALL", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
 			{
 				text = "Workbook NOT LIKE 'Summary%'";
 			}
@@ -233,8 +228,7 @@ namespace WorkloadModeller
 				}.ShowDialog();
 				return;
 			}
-			bool flag5 = ModellerUtilities.ChooseSaveFile(_desktop, EmbeddedStringLoader.GetString(942395388), colourWarningLabel);
-			if (flag5)
+			if (ModellerUtilities.ChooseSaveFile(_desktop, EmbeddedStringLoader.GetString(942395388), colourWarningLabel))
 			{
 				DialogResult = System.Windows.Forms.DialogResult.OK;
 			}
@@ -416,8 +410,7 @@ namespace WorkloadModeller
 		private void ValueTextBox_Leave(object sender, System.EventArgs e)
 		{
 			double num = 0.0;
-			bool flag = double.TryParse(ValueTextBox().Text, out num);
-			if (flag)
+			if (double.TryParse(ValueTextBox().Text, out num))
 			{
 				DesktopBridge.SetProfileString(_desktop, EmbeddedStringLoader.GetString(942361099), ValueTextBox().Text);
 				return;
