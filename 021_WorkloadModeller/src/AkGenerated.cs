@@ -70,7 +70,7 @@ internal static partial class AppUtilities
     private static long LookupRowId(string name, long id)
     {
         long rowId = -1L;
-        DataTable table = ModellerUtilities.Database.GetData((Select)33, name, id.ToString());
+        DataTable table = ModellerUtilities.Database.GetData(Select.HighestRecordId, name, id.ToString());
         if (table.Rows.Count > 0)
         {
             rowId = Convert.ToInt32(table.Rows[0][EmbeddedStringLoader.GetString(942299716)]);

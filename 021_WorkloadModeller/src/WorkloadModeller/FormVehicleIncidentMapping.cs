@@ -278,7 +278,7 @@ namespace WorkloadModeller
 			}
 			else
 			{
-				List<string> list = ModellerUtilities.GetColumnValues((Select)89, null, null, false, 0);
+				List<string> list = ModellerUtilities.GetColumnValues(Talbenor.WorkloadModeller.Database.Select.VehicleClasses_VehicleClass, null, null, false, 0);
 				this.vehicleColumn.Items.Clear();
 				this.responderColumn.Items.Clear();
 				// The blank entry lets the third column be left empty, and the marker lets it hold
@@ -290,14 +290,14 @@ namespace WorkloadModeller
 					this.vehicleColumn.Items.Add(item);
 					this.responderColumn.Items.Add(item);
 				}
-				List<string> list2 = ModellerUtilities.GetColumnValues((Select)46, null, null, false, 0);
+				List<string> list2 = ModellerUtilities.GetColumnValues(Talbenor.WorkloadModeller.Database.Select.IncidentTypeOriginal, null, null, false, 0);
 				this.vehicleTypeColumn.Items.Clear();
 				this.vehicleTypeColumn.Items.Add(EmbeddedStringLoader.GetString(942359374));
 				foreach (string item2 in list2)
 				{
 					this.vehicleTypeColumn.Items.Add(item2);
 				}
-				List<string> list3 = ModellerUtilities.GetColumnValues((Select)60, null, null, false, 1);
+				List<string> list3 = ModellerUtilities.GetColumnValues(Talbenor.WorkloadModeller.Database.Select.NamedPeriods, null, null, false, 1);
 				this.groupColumn.Items.Clear();
 				// Blank entry first so the last column may stay unset.
 				this.groupColumn.Items.Add(string.Empty);
@@ -327,7 +327,7 @@ namespace WorkloadModeller
 		{
 			this.dgvMapping.Rows.Clear();
 			this.errorString.Clear();
-			DataTable data = ModellerUtilities.Database.GetData((Select)92);
+			DataTable data = ModellerUtilities.Database.GetData(Talbenor.WorkloadModeller.Database.Select.VehicleIncidentMapping);
 			int i = 0;
 			while (i < data.Rows.Count)
 			{
@@ -505,7 +505,7 @@ namespace WorkloadModeller
 			{
 				// Every existing mapping is deleted before the grid rows are inserted, so a failed
 				// insert partway through leaves the table partly written.
-				ModellerUtilities.Database.Delete((Delete)12, null, null);
+				ModellerUtilities.Database.Delete(Delete.VehicleIncidentAssociationTable, null, null);
 				int num = 0;
 				foreach (DataGridViewRow dataGridViewRow in this.dgvMapping.Rows)
 				{
