@@ -28,11 +28,11 @@ namespace WorkloadModeller
 		internal DataGridViewTextBoxColumn spareColumn;
 		internal Label headerLabel;
 		internal DataGridViewComboBoxColumn vehicleColumn;
-		internal DataGridViewComboBoxColumn vehicleTypeColumn;
+		internal DataGridViewComboBoxColumn incidentTypeColumn;
 		internal DataGridViewComboBoxColumn responderColumn;
 		internal DataGridViewComboBoxColumn statusColumn;
 		internal DataGridViewTextBoxColumn quantityColumn;
-		internal DataGridViewComboBoxColumn groupColumn;
+		internal DataGridViewComboBoxColumn namedPeriodColumn;
 		private Button btnDefault;
 		private List<string> errorString = new List<string>();
 		/// <summary>
@@ -65,11 +65,11 @@ namespace WorkloadModeller
 			this.btnCancel = new Button();
 			this.dgvMapping = new DataGridView();
 			this.vehicleColumn = new DataGridViewComboBoxColumn();
-			this.vehicleTypeColumn = new DataGridViewComboBoxColumn();
+			this.incidentTypeColumn = new DataGridViewComboBoxColumn();
 			this.responderColumn = new DataGridViewComboBoxColumn();
 			this.statusColumn = new DataGridViewComboBoxColumn();
 			this.quantityColumn = new DataGridViewTextBoxColumn();
-			this.groupColumn = new DataGridViewComboBoxColumn();
+			this.namedPeriodColumn = new DataGridViewComboBoxColumn();
 			this.spareColumn = new DataGridViewTextBoxColumn();
 			this.headerLabel = new Label();
 			this.btnDefault = new Button();
@@ -97,11 +97,11 @@ namespace WorkloadModeller
 			DataGridViewColumn[] array = new DataGridViewColumn[]
 			{
 				this.vehicleColumn,
-				this.vehicleTypeColumn,
+				this.incidentTypeColumn,
 				this.responderColumn,
 				this.statusColumn,
 				this.quantityColumn,
-				this.groupColumn
+				this.namedPeriodColumn
 			};
 			this.dgvMapping.Columns.AddRange(array);
 			this.dgvMapping.EditMode = DataGridViewEditMode.EditOnKeystroke;
@@ -116,11 +116,11 @@ namespace WorkloadModeller
 			this.vehicleColumn.Name = "cInboundIncident";
 			this.vehicleColumn.SortMode = DataGridViewColumnSortMode.Automatic;
 			this.vehicleColumn.Width = 180;
-			this.vehicleTypeColumn.DividerWidth = 5;
-			this.vehicleTypeColumn.HeaderText = EmbeddedStringLoader.GetString(942347289);
-			this.vehicleTypeColumn.Name = "cOutboundIncident";
-			this.vehicleTypeColumn.SortMode = DataGridViewColumnSortMode.Automatic;
-			this.vehicleTypeColumn.Width = 150;
+			this.incidentTypeColumn.DividerWidth = 5;
+			this.incidentTypeColumn.HeaderText = EmbeddedStringLoader.GetString(942347289);
+			this.incidentTypeColumn.Name = "cOutboundIncident";
+			this.incidentTypeColumn.SortMode = DataGridViewColumnSortMode.Automatic;
+			this.incidentTypeColumn.Width = 150;
 			this.responderColumn.HeaderText = EmbeddedStringLoader.GetString(942347720);
 			this.responderColumn.Name = EmbeddedStringLoader.GetString(942347107);
 			this.responderColumn.SortMode = DataGridViewColumnSortMode.Automatic;
@@ -136,10 +136,10 @@ namespace WorkloadModeller
 			this.quantityColumn.MaxInputLength = 3;
 			this.quantityColumn.Name = EmbeddedStringLoader.GetString(942347039);
 			this.quantityColumn.Width = 70;
-			this.groupColumn.HeaderText = EmbeddedStringLoader.GetString(942347772);
-			this.groupColumn.Name = "cSeductionRule";
-			this.groupColumn.SortMode = DataGridViewColumnSortMode.Automatic;
-			this.groupColumn.Width = 150;
+			this.namedPeriodColumn.HeaderText = EmbeddedStringLoader.GetString(942347772);
+			this.namedPeriodColumn.Name = "cSeductionRule";
+			this.namedPeriodColumn.SortMode = DataGridViewColumnSortMode.Automatic;
+			this.namedPeriodColumn.Width = 150;
 			dataGridViewCellStyle2.Alignment = DataGridViewContentAlignment.MiddleCenter;
 			dataGridViewCellStyle2.NullValue = "0";
 			this.spareColumn.DefaultCellStyle = dataGridViewCellStyle2;
@@ -225,16 +225,16 @@ namespace WorkloadModeller
 				// columns would throw on the index.
 				if (array.GetUpperBound(0) > 3)
 				{
-					int num = 0;
-					int num2 = array.GetUpperBound(0) - 4;
+					int column = 0;
+					int lastColumn = array.GetUpperBound(0) - 4;
 					for (;;)
 					{
-						if (num > num2)
+						if (column > lastColumn)
 						{
 							break;
 						}
-						this.dgvMapping.Columns[num].Width = Convert.ToInt32(array[num + 4]);
-						num++;
+						this.dgvMapping.Columns[column].Width = Convert.ToInt32(array[column + 4]);
+						column++;
 					}
 				}
 			}
@@ -278,32 +278,32 @@ namespace WorkloadModeller
 			}
 			else
 			{
-				List<string> list = ModellerUtilities.GetColumnValues(Talbenor.WorkloadModeller.Database.Select.VehicleClasses_VehicleClass, null, null, false, 0);
+				List<string> vehicleClasses = ModellerUtilities.GetColumnValues(Talbenor.WorkloadModeller.Database.Select.VehicleClasses_VehicleClass, null, null, false, 0);
 				this.vehicleColumn.Items.Clear();
 				this.responderColumn.Items.Clear();
 				// The blank entry lets the third column be left empty, and the marker lets it hold
 				// the WC value.
 				this.responderColumn.Items.Add(string.Empty);
 				this.responderColumn.Items.Add(this.WC);
-				foreach (string item in list)
+				foreach (string vehicleClass in vehicleClasses)
 				{
-					this.vehicleColumn.Items.Add(item);
-					this.responderColumn.Items.Add(item);
+					this.vehicleColumn.Items.Add(vehicleClass);
+					this.responderColumn.Items.Add(vehicleClass);
 				}
-				List<string> list2 = ModellerUtilities.GetColumnValues(Talbenor.WorkloadModeller.Database.Select.IncidentTypeOriginal, null, null, false, 0);
-				this.vehicleTypeColumn.Items.Clear();
-				this.vehicleTypeColumn.Items.Add(EmbeddedStringLoader.GetString(942359374));
-				foreach (string item2 in list2)
+				List<string> incidentTypes = ModellerUtilities.GetColumnValues(Talbenor.WorkloadModeller.Database.Select.IncidentTypeOriginal, null, null, false, 0);
+				this.incidentTypeColumn.Items.Clear();
+				this.incidentTypeColumn.Items.Add(EmbeddedStringLoader.GetString(942359374));
+				foreach (string incidentType in incidentTypes)
 				{
-					this.vehicleTypeColumn.Items.Add(item2);
+					this.incidentTypeColumn.Items.Add(incidentType);
 				}
-				List<string> list3 = ModellerUtilities.GetColumnValues(Talbenor.WorkloadModeller.Database.Select.NamedPeriods, null, null, false, 1);
-				this.groupColumn.Items.Clear();
+				List<string> namedPeriods = ModellerUtilities.GetColumnValues(Talbenor.WorkloadModeller.Database.Select.NamedPeriods, null, null, false, 1);
+				this.namedPeriodColumn.Items.Clear();
 				// Blank entry first so the last column may stay unset.
-				this.groupColumn.Items.Add(string.Empty);
-				foreach (string item3 in list3)
+				this.namedPeriodColumn.Items.Add(string.Empty);
+				foreach (string namedPeriod in namedPeriods)
 				{
-					this.groupColumn.Items.Add(item3);
+					this.namedPeriodColumn.Items.Add(namedPeriod);
 				}
 				this.statusColumn.Items.Clear();
 				this.statusColumn.Items.Add(string.Empty);
@@ -339,7 +339,7 @@ namespace WorkloadModeller
 					// row added, Count is 2 and the new row is index 0.
 					int index = this.dgvMapping.Rows.Count - 2;
 					this.dgvMapping.Rows[index].Cells[0].Value = data.Rows[i][0];
-					if (this.vehicleTypeColumn.Items.Contains(data.Rows[i][1]))
+					if (this.incidentTypeColumn.Items.Contains(data.Rows[i][1]))
 					{
 						this.dgvMapping.Rows[index].Cells[1].Value = data.Rows[i][1];
 					}
@@ -383,7 +383,7 @@ namespace WorkloadModeller
 					}
 					if (data.Rows[i][5] != DBNull.Value)
 					{
-						if (this.groupColumn.Items.Contains(data.Rows[i][5]))
+						if (this.namedPeriodColumn.Items.Contains(data.Rows[i][5]))
 						{
 							this.dgvMapping.Rows[index].Cells[5].Value = data.Rows[i][5];
 						}
@@ -426,36 +426,36 @@ namespace WorkloadModeller
 		{
 			this.errorString.Clear();
 			bool result = false;
-			int num = 0;
+			int rowNumber = 0;
 			foreach (DataGridViewRow dataGridViewRow in this.dgvMapping.Rows)
 			{
-				num++;
+				rowNumber++;
 				if (dataGridViewRow.Cells[0].Value != null)
 				{
 					if (dataGridViewRow.Cells[1].Value != null && !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[1].Value.ToString()))
 					{
-						bool flag3 = false;
+						bool thirdSet = false;
 						if (dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347107)].Value != null)
 						{
-							flag3 = !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347107)].Value.ToString());
+							thirdSet = !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347107)].Value.ToString());
 						}
-						bool flag5 = false;
+						bool fourthSet = false;
 						if (dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347015)].Value != null)
 						{
-							flag5 = !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347015)].Value.ToString());
+							fourthSet = !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347015)].Value.ToString());
 						}
-						bool flag7 = false;
+						bool fifthSet = false;
 						if (dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value != null)
 						{
-							flag7 = !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value.ToString());
+							fifthSet = !string.IsNullOrWhiteSpace(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value.ToString());
 						}
-						if (flag3 & flag5 & flag7)
+						if (thirdSet & fourthSet & fifthSet)
 						{
 							// When all three are set, the fifth cell must pass IsValidPattern and
 							// be a number above zero.
 							if (!ModellerUtilities.IsValidPattern(Convert.ToString(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value)))
 							{
-								this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347055), num));
+								this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347055), rowNumber));
 								result = true;
 							}
 							else
@@ -464,23 +464,23 @@ namespace WorkloadModeller
 								// not an integer.
 								if (Convert.ToInt32(dataGridViewRow.Cells[EmbeddedStringLoader.GetString(942347039)].Value) <= 0)
 								{
-									this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347055), num));
+									this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347055), rowNumber));
 									result = true;
 								}
 							}
 						}
 						else
 						{
-							if (flag3 | flag5 | flag7)
+							if (thirdSet | fourthSet | fifthSet)
 							{
-								this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347485), num));
+								this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347485), rowNumber));
 								result = true;
 							}
 						}
 					}
 					else
 					{
-						this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347444), num));
+						this.errorString.Add(string.Format(EmbeddedStringLoader.GetString(942347444), rowNumber));
 						result = true;
 					}
 				}
@@ -506,23 +506,23 @@ namespace WorkloadModeller
 				// Every existing mapping is deleted before the grid rows are inserted, so a failed
 				// insert partway through leaves the table partly written.
 				ModellerUtilities.Database.Delete(Delete.VehicleIncidentAssociationTable, null, null);
-				int num = 0;
+				int savedCount = 0;
 				foreach (DataGridViewRow dataGridViewRow in this.dgvMapping.Rows)
 				{
 					if (dataGridViewRow.Cells[0].Value != null)
 					{
 						ModellerUtilities.Database.InsertIncidentVehicleMapping(Convert.ToString(dataGridViewRow.Cells[0].Value), Convert.ToString(dataGridViewRow.Cells[1].Value), Convert.ToString(dataGridViewRow.Cells[2].Value), Convert.ToString(dataGridViewRow.Cells[3].Value), Convert.ToString(dataGridViewRow.Cells[4].Value), Convert.ToString(dataGridViewRow.Cells[5].Value), this.WC);
-						num++;
+						savedCount++;
 					}
 				}
-				string text = EmbeddedStringLoader.GetString(942347390);
+				string message = EmbeddedStringLoader.GetString(942347390);
 				// The count picks between the message for one saved row and the formatted message
 				// for any other count, zero included.
-				if (num != 1)
+				if (savedCount != 1)
 				{
-					text = string.Format(EmbeddedStringLoader.GetString(942346735), num);
+					message = string.Format(EmbeddedStringLoader.GetString(942346735), savedCount);
 				}
-				ModellerUtilities.ShowMessage(text, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+				ModellerUtilities.ShowMessage(message, MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 				base.Close();
 			}
 		}

@@ -82,40 +82,40 @@ namespace WorkloadModeller
 				Close();
 				return;
 			}
-			string text = string.Empty;
+			string savedSelection = string.Empty;
 			if (ModellerUtilities.ExportMode == ModellerUtilities.ExportKind.Campaign)
 			{
 				ConfirmButton().Text = "Campaign Results";
 				Text = "Campaigns";
-				text = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942371734), string.Empty);
+				savedSelection = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942371734), string.Empty);
 				OpenCompareButton().Enabled = false;
 			}
 			else if (ModellerUtilities.ExportMode == ModellerUtilities.ExportKind.FlightPath)
 			{
 				ConfirmButton().Text = "Campaign Results";
 				Text = "Flight Paths";
-				text = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942361706), string.Empty);
+				savedSelection = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942361706), string.Empty);
 				colourWarningLabel.Text = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942361639), string.Empty);
 				OpenCompareButton().Enabled = false;
 			}
 			else if (ModellerUtilities.ExportMode == ModellerUtilities.ExportKind.Standard)
 			{
-				text = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942371734), string.Empty);
+				savedSelection = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942371734), string.Empty);
 			}
-			ModellerUtilities.PopulateTableCombo(_desktop, SelectionComboBox(), text);
-			string text2 = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942360785), "max").ToUpper() ?? string.Empty;
+			ModellerUtilities.PopulateTableCombo(_desktop, SelectionComboBox(), savedSelection);
+			string viewOption = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942360785), "max").ToUpper() ?? string.Empty;
 			string overlayName;
-			if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(text2, "STAFF", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
+			if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(viewOption, "STAFF", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
 			{
 				NoFilterRadio().Checked = true;
 				optionsPanel.Enabled = false;
 			}
-			else if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(text2, "ITEMS", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
+			else if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(viewOption, "ITEMS", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
 			{
 				ExcludeRadio().Checked = true;
 				optionsPanel.Enabled = true;
 			}
-			else if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(text2, "FEATURE", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
+			else if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(viewOption, "FEATURE", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
 			{
 				IncludeRadio().Checked = true;
 				optionsPanel.Enabled = true;
@@ -134,11 +134,11 @@ namespace WorkloadModeller
 			overlayName = DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942361474), string.Empty);
 			if (!string.IsNullOrEmpty(overlayName))
 			{
-				int num = DesktopBridge.FindListItemIndex(_desktop, overlayName, false);
-				if (num != -1)
+				int overlayIndex = DesktopBridge.FindListItemIndex(_desktop, overlayName, false);
+				if (overlayIndex != -1)
 				{
 					overlayNameTextBox.Text = overlayName;
-					DesktopBridge.FillOverlayComboBox(_desktop, OverlayComboBox(), num, true, DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942361415), string.Empty));
+					DesktopBridge.FillOverlayComboBox(_desktop, OverlayComboBox(), overlayIndex, true, DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942361415), string.Empty));
 				}
 			}
 			FifthOptionCheck().Checked = (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(DesktopBridge.GetProfileString(_desktop, EmbeddedStringLoader.GetString(942360934), EmbeddedStringLoader.GetString(942360668)), EmbeddedStringLoader.GetString(942360601), System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0);
@@ -172,8 +172,8 @@ namespace WorkloadModeller
 		}
 		private void ConfirmButton_Click(object sender, System.EventArgs e)
 		{
-			string text = System.Convert.ToString(SelectionComboBox().SelectedItem);
-			if (string.IsNullOrEmpty(text))
+			string workbookFilter = System.Convert.ToString(SelectionComboBox().SelectedItem);
+			if (string.IsNullOrEmpty(workbookFilter))
 			{
 				ModellerUtilities.ShowMessage("Please select a Workbook.", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
 				return;
@@ -193,15 +193,15 @@ namespace WorkloadModeller
 				ModellerUtilities.ShowMessage("Please select less than 100% when rounding the Percentage.", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation);
 				return;
 			}
-			if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(text.ToUpper(), "ALL", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
+			if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(workbookFilter.ToUpper(), "ALL", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
 			{
-				text = "Workbook NOT LIKE 'Summary%'";
+				workbookFilter = "Workbook NOT LIKE 'Summary%'";
 			}
 			else
 			{
-				text = "Workbook = '" + text;
+				workbookFilter = "Workbook = '" + workbookFilter;
 			}
-			ModellerUtilities.ScratchText = text;
+			ModellerUtilities.ScratchText = workbookFilter;
 			if (NoFilterRadio().Checked)
 			{
 				ModellerUtilities.SpareCounter = 3;
@@ -249,22 +249,22 @@ namespace WorkloadModeller
 		private void ModeRadio_CheckedChanged(object sender, System.EventArgs e)
 		{
 			optionsPanel.Enabled = (ExcludeRadio().Checked | IncludeRadio().Checked);
-			string text = string.Empty;
+			string viewOption = string.Empty;
 			if (NoFilterRadio().Checked)
 			{
-				text = "max";
+				viewOption = "max";
 			}
 			if (IncludeRadio().Checked)
 			{
-				text = EmbeddedStringLoader.GetString(942371937);
+				viewOption = EmbeddedStringLoader.GetString(942371937);
 			}
 			if (ExcludeRadio().Checked)
 			{
-				text = EmbeddedStringLoader.GetString(942371595);
+				viewOption = EmbeddedStringLoader.GetString(942371595);
 			}
-			if (!string.IsNullOrEmpty(text))
+			if (!string.IsNullOrEmpty(viewOption))
 			{
-				DesktopBridge.SetProfileString(_desktop, EmbeddedStringLoader.GetString(942360785), text);
+				DesktopBridge.SetProfileString(_desktop, EmbeddedStringLoader.GetString(942360785), viewOption);
 			}
 			ToggleCheck().Enabled = NoFilterRadio().Checked;
 			ValueTextBox().Enabled = NoFilterRadio().Checked;
