@@ -92,10 +92,10 @@ namespace WorkloadModeller
             // grid column in grid order. For example, "50,60,800,400,150,30" places the form at
             // 50,60, sizes it 800x400 and sets columns 0 and 1 to widths 150 and 30. FormClosing
             // writes the list in this same order.
-            string text = DesktopBridge.GetProfileString(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942374178), string.Empty);
-            if (!string.IsNullOrEmpty(text))
+            string savedLayout = DesktopBridge.GetProfileString(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942374178), string.Empty);
+            if (!string.IsNullOrEmpty(savedLayout))
             {
-                string[] array = text.Split(new char[]
+                string[] array = savedLayout.Split(new char[]
                 {
                     ','
                 });
@@ -127,9 +127,8 @@ namespace WorkloadModeller
                 // to upper bound minus 4, so six entries (upper bound 5) set columns 0 and 1.
                 if (array.GetUpperBound(0) > 3)
                 {
-                    int num = 0;
-                    int num2 = array.GetUpperBound(0) - 4;
-                    for (int i = num; i <= num2; i++)
+                    int lastColumn = array.GetUpperBound(0) - 4;
+                    for (int i = 0; i <= lastColumn; i++)
                     {
                         this.GetRulesGrid().Columns[i].Width = Convert.ToInt32(array[i + 4]);
                     }
@@ -265,28 +264,28 @@ namespace WorkloadModeller
         private void FillIncidentCombo()
         {
             this.GetIncidentCombo().Items.Clear();
-            List<string> list = ModellerUtilities.Database.IncidentTableTextColumns();
-            int num = -1;
-            string text = this.incidentField;
-            if (string.IsNullOrEmpty(text))
+            List<string> columns = ModellerUtilities.Database.IncidentTableTextColumns();
+            int matchIndex = -1;
+            string wantedField = this.incidentField;
+            if (string.IsNullOrEmpty(wantedField))
             {
-                text = EmbeddedStringLoader.GetString(942374433);
+                wantedField = EmbeddedStringLoader.GetString(942374433);
             }
-            int num2 = 0;
-            foreach (string text2 in list)
+            int index = 0;
+            foreach (string column in columns)
             {
-	            this.GetIncidentCombo().Items.Add(text2);
+	            this.GetIncidentCombo().Items.Add(column);
 	            // The comparison ignores case, kana type and width in the current culture. If
 	            // several columns match, the last one wins.
-	            if (CultureInfo.CurrentCulture.CompareInfo.Compare(text2.ToUpper() ?? string.Empty, text.ToUpper() ?? string.Empty, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+	            if (CultureInfo.CurrentCulture.CompareInfo.Compare(column.ToUpper() ?? string.Empty, wantedField.ToUpper() ?? string.Empty, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 	            {
-	                num = num2;
+	                matchIndex = index;
 	            }
-	            num2++;
+	            index++;
             }
-            if (num != -1)
+            if (matchIndex != -1)
             {
-                this.GetIncidentCombo().SelectedIndex = this.GetIncidentCombo().Items.IndexOf(list[num]);
+                this.GetIncidentCombo().SelectedIndex = this.GetIncidentCombo().Items.IndexOf(columns[matchIndex]);
             }
         }
 
@@ -303,14 +302,14 @@ namespace WorkloadModeller
                 return;
             }
             this.incidentField = this.GetIncidentCombo().Items[this.GetIncidentCombo().SelectedIndex].ToString();
-            string text = this.incidentField.ToUpper() ?? string.Empty;
+            string field = this.incidentField.ToUpper() ?? string.Empty;
             // Two field names read their values from dedicated tables; every other field reads the
             // distinct values of that incident column.
-            if (CultureInfo.CurrentCulture.CompareInfo.Compare(text, EmbeddedStringLoader.GetString(942374852), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+            if (CultureInfo.CurrentCulture.CompareInfo.Compare(field, EmbeddedStringLoader.GetString(942374852), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
             {
                 this.valueItems = ModellerUtilities.GetColumnValues(DbSelect.Table_full, null, null, false, 0);
             }
-            else if (CultureInfo.CurrentCulture.CompareInfo.Compare(text, EmbeddedStringLoader.GetString(942374879), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+            else if (CultureInfo.CurrentCulture.CompareInfo.Compare(field, EmbeddedStringLoader.GetString(942374879), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
             {
                 this.valueItems = ModellerUtilities.GetColumnValues(DbSelect.Table_partial, null, null, false, 0);
             }
@@ -322,11 +321,11 @@ namespace WorkloadModeller
             // ignoring case. A combo cell needs its stored value in its item list to show it.
             if (this.rulePk != -1)
             {
-                foreach (string text2 in ModellerUtilities.GetColumnValues(DbSelect.Table_filtered_incident_field_value, this.rulePk.ToString(), null, false, 0))
+                foreach (string storedValue in ModellerUtilities.GetColumnValues(DbSelect.Table_filtered_incident_field_value, this.rulePk.ToString(), null, false, 0))
                 {
-                    if (!this.valueItems.Contains(text2, StringComparer.OrdinalIgnoreCase))
+                    if (!this.valueItems.Contains(storedValue, StringComparer.OrdinalIgnoreCase))
                     {
-                        this.valueItems.Add(text2);
+                        this.valueItems.Add(storedValue);
                     }
                 }
             }
@@ -334,9 +333,9 @@ namespace WorkloadModeller
             // follows the list order.
             this.valueItems.Sort();
             this.ValueColumn.Items.Clear();
-            foreach (string item in this.valueItems)
+            foreach (string value in this.valueItems)
             {
-	            this.ValueColumn.Items.Add(item);
+	            this.ValueColumn.Items.Add(value);
             }
             this.GetRulesGrid().Enabled = true;
         }
@@ -350,25 +349,25 @@ namespace WorkloadModeller
             this.targetItems = ModellerUtilities.GetColumnValues(DbSelect.Table_incident_field_value, EmbeddedStringLoader.GetString(942363053), null, false, 0);
             if (this.rulePk != -1)
             {
-                foreach (string text in ModellerUtilities.GetColumnValues(DbSelect.Table_filtered_incident_field_text, this.rulePk.ToString(), null, false, 0))
+                foreach (string storedTarget in ModellerUtilities.GetColumnValues(DbSelect.Table_filtered_incident_field_text, this.rulePk.ToString(), null, false, 0))
                 {
-                    if (!this.targetItems.Contains(text, StringComparer.OrdinalIgnoreCase))
+                    if (!this.targetItems.Contains(storedTarget, StringComparer.OrdinalIgnoreCase))
                     {
-                        this.targetItems.Add(text);
+                        this.targetItems.Add(storedTarget);
                     }
                 }
             }
             this.targetItems.Sort();
             this.TargetColumn.Items.Clear();
-            foreach (string item in this.targetItems)
+            foreach (string target in this.targetItems)
             {
-	            this.TargetColumn.Items.Add(item);
+	            this.TargetColumn.Items.Add(target);
             }
             this.resultItems = ModellerUtilities.GetColumnValues(DbSelect.Table_site_names, null, null, false, 1);
             this.ResultColumn.Items.Clear();
-            foreach (string item2 in this.resultItems)
+            foreach (string result in this.resultItems)
             {
-	            this.ResultColumn.Items.Add(item2);
+	            this.ResultColumn.Items.Add(result);
             }
             this.scopeItems = ModellerUtilities.GetColumnValues(DbSelect.Table_circuit_types, null, null, false, 1);
             this.ScopeColumn.Items.Clear();
@@ -376,9 +375,9 @@ namespace WorkloadModeller
             // database.
             this.ScopeColumn.Items.Add(EmbeddedStringLoader.GetString(942362911));
             this.ScopeColumn.Items.Add(EmbeddedStringLoader.GetString(942362932));
-            foreach (string item3 in this.scopeItems)
+            foreach (string scope in this.scopeItems)
             {
-	            this.ScopeColumn.Items.Add(item3);
+	            this.ScopeColumn.Items.Add(scope);
             }
         }
 
@@ -408,9 +407,9 @@ namespace WorkloadModeller
                         this.valueItems.Add(this.xferBuffer);
                         this.valueItems.Sort();
                         this.ValueColumn.Items.Clear();
-                        foreach (string item2 in this.valueItems)
+                        foreach (string value in this.valueItems)
                         {
-	                        this.ValueColumn.Items.Add(item2);
+	                        this.ValueColumn.Items.Add(value);
                         }
                         this.GetRulesGrid().Rows[e.RowIndex].Cells[EmbeddedStringLoader.GetString(942362873)].Value = this.xferBuffer;
                     }
@@ -427,9 +426,9 @@ namespace WorkloadModeller
                         this.targetItems.Add(this.xferBuffer);
                         this.targetItems.Sort();
                         this.TargetColumn.Items.Clear();
-                        foreach (string item3 in this.targetItems)
+                        foreach (string target in this.targetItems)
                         {
-	                        this.TargetColumn.Items.Add(item3);
+	                        this.TargetColumn.Items.Add(target);
                         }
                         this.GetRulesGrid().Rows[e.RowIndex].Cells[EmbeddedStringLoader.GetString(942362774)].Value = this.xferBuffer;
                     }
