@@ -138,15 +138,13 @@ namespace WorkloadModeller
 			}
 			else
 			{
-				string text3 = text2;
-				if (string.Compare(text3, EmbeddedStringLoader.GetString(942377532), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+				if (string.Compare(text2, EmbeddedStringLoader.GetString(942377532), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 				{
 					GetListRadio().Checked = true;
 				}
 				else
 				{
-					string text4 = text2;
-					if (string.Compare(text4, EmbeddedStringLoader.GetString(942362173), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+					if (string.Compare(text2, EmbeddedStringLoader.GetString(942362173), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 					{
 						GetDatabaseRadio().Checked = true;
 					}
@@ -417,9 +415,8 @@ namespace WorkloadModeller
 			int num = DesktopBridge.SafeGetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942372033));
 			string a = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362178), string.Empty);
 			bool flag = false;
-			int num2 = 0;
-			int num3 = num - 1;
-			for (int i = num2; i <= num3; i++)
+			int lastItem = num - 1;
+			for (int i = 0; i <= lastItem; i++)
 			{
 				string text = DesktopBridge.SafeGetString(desktop, 5, i, EmbeddedStringLoader.GetString(942351397));
 				GetProfileCombo().Items.Add(text);
@@ -454,9 +451,8 @@ namespace WorkloadModeller
 			// always sits at index 0.
 			ListCombo.Items.Clear();
 			ListCombo.Items.Add(selectionSetText);
-			int num2 = 0;
-			int num3 = num - 1;
-			for (int i = num2; i <= num3; i++)
+			int lastItem = num - 1;
+			for (int i = 0; i <= lastItem; i++)
 			{
 				string text2 = DesktopBridge.SafeGetString(desktop, 5, i, EmbeddedStringLoader.GetString(942351397));
 				ListCombo.Items.Add(text2);
