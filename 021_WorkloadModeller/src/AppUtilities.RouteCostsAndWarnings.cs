@@ -104,8 +104,7 @@ internal static partial class AppUtilities
       }
       else
       {
-        string otherMode = modeText;
-        if (CultureInfo.CurrentCulture.CompareInfo.Compare(otherMode, EmbeddedStringLoader.GetString(942362173), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+        if (CultureInfo.CurrentCulture.CompareInfo.Compare(modeText, EmbeddedStringLoader.GetString(942362173), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
         {
           row += 1;
           sheet.Cells[row, 2] = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362563), string.Empty);

@@ -239,9 +239,8 @@ namespace WorkloadModeller
 			
 			else
 			{
-				string overBorderCheck = columnName;
 				
-				if (CultureInfo.CurrentCulture.CompareInfo.Compare(overBorderCheck, EmbeddedStringLoader.GetString(942345294), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+				if (CultureInfo.CurrentCulture.CompareInfo.Compare(columnName, EmbeddedStringLoader.GetString(942345294), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 				{
 					str = string.Format(EmbeddedStringLoader.GetString(942359134), GetGrid().Rows[row].Cells[column].Value);
 					valid = true;
@@ -249,9 +248,8 @@ namespace WorkloadModeller
 				
 				else
 				{
-					string numericCheck = columnName;
 					
-					if ((CultureInfo.CurrentCulture.CompareInfo.Compare(numericCheck, EmbeddedStringLoader.GetString(942345311), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0 || CultureInfo.CurrentCulture.CompareInfo.Compare(columnName, EmbeddedStringLoader.GetString(942345236), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) || CultureInfo.CurrentCulture.CompareInfo.Compare(columnName, EmbeddedStringLoader.GetString(942345257), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+					if ((CultureInfo.CurrentCulture.CompareInfo.Compare(columnName, EmbeddedStringLoader.GetString(942345311), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0 || CultureInfo.CurrentCulture.CompareInfo.Compare(columnName, EmbeddedStringLoader.GetString(942345236), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) || CultureInfo.CurrentCulture.CompareInfo.Compare(columnName, EmbeddedStringLoader.GetString(942345257), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 					{
 						// For the three numeric columns, empty input counts as valid and saves the
 						// same fixed string used for a blank name.
@@ -275,9 +273,8 @@ namespace WorkloadModeller
 					
 					else
 					{
-						string staffSystemCheck = columnName;
 						
-						if (CultureInfo.CurrentCulture.CompareInfo.Compare(staffSystemCheck, EmbeddedStringLoader.GetString(942345221), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+						if (CultureInfo.CurrentCulture.CompareInfo.Compare(columnName, EmbeddedStringLoader.GetString(942345221), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 						{
 							// An empty combo cell still counts as valid and saves a fixed value
 							// rather than an id.

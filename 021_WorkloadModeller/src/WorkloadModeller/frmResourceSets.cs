@@ -368,9 +368,8 @@ namespace WorkloadModeller
                 }
 
                 int num = 1;
-                int num3 = numberRequired;
 
-                while (num <= num3)  // generating extra rows for numbers
+                while (num <= numberRequired)  // generating extra rows for numbers
                 {
 
                     dataRow = resourceSet.NewRow();

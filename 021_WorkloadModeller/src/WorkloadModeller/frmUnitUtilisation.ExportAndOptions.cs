@@ -311,43 +311,37 @@ namespace WorkloadModeller
                 }
                 else
                 {
-                    string text5 = prefix;
-                    if ((CultureInfo.CurrentCulture.CompareInfo.Compare(text5, EmbeddedStringLoader.GetString(942387327), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
+                    if ((CultureInfo.CurrentCulture.CompareInfo.Compare(prefix, EmbeddedStringLoader.GetString(942387327), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
                     {
                         period = 5;
                     }
                     else
                     {
-                        string text10 = prefix;
-                        if ((CultureInfo.CurrentCulture.CompareInfo.Compare(text10, EmbeddedStringLoader.GetString(942387202), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
+                        if ((CultureInfo.CurrentCulture.CompareInfo.Compare(prefix, EmbeddedStringLoader.GetString(942387202), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
                         {
                             period = 10;
                         }
                         else
                         {
-                            string text15 = prefix;
-                            if ((CultureInfo.CurrentCulture.CompareInfo.Compare(text15, EmbeddedStringLoader.GetString(942387221), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
+                            if ((CultureInfo.CurrentCulture.CompareInfo.Compare(prefix, EmbeddedStringLoader.GetString(942387221), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
                             {
                                 period = 15;
                             }
                             else
                             {
-                                string text20 = prefix;
-                                if ((CultureInfo.CurrentCulture.CompareInfo.Compare(text20, EmbeddedStringLoader.GetString(942387224), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
+                                if ((CultureInfo.CurrentCulture.CompareInfo.Compare(prefix, EmbeddedStringLoader.GetString(942387224), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
                                 {
                                     period = 20;
                                 }
                                 else
                                 {
-                                    string text30 = prefix;
-                                    if ((CultureInfo.CurrentCulture.CompareInfo.Compare(text30, EmbeddedStringLoader.GetString(942387235), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
+                                    if ((CultureInfo.CurrentCulture.CompareInfo.Compare(prefix, EmbeddedStringLoader.GetString(942387235), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
                                     {
                                         period = 30;
                                     }
                                     else
                                     {
-                                        string text60 = prefix;
-                                        if ((CultureInfo.CurrentCulture.CompareInfo.Compare(text60, EmbeddedStringLoader.GetString(942387254), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
+                                        if ((CultureInfo.CurrentCulture.CompareInfo.Compare(prefix, EmbeddedStringLoader.GetString(942387254), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
                                         {
                                             period = 60;
                                         }
@@ -420,8 +414,7 @@ namespace WorkloadModeller
                 GetQueryDetailOption().Enabled = false;
                 return;
             }
-            string detailMode = upperMode;
-            if ((CultureInfo.CurrentCulture.CompareInfo.Compare(detailMode, EmbeddedStringLoader.GetString(942387329), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
+            if ((CultureInfo.CurrentCulture.CompareInfo.Compare(upperMode, EmbeddedStringLoader.GetString(942387329), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
             {
                 OptionsPanel.Enabled = false;
                 GetShowOptionCheckBox().Enabled = true;
@@ -429,8 +422,7 @@ namespace WorkloadModeller
                 GetQueryDetailOption().Enabled = false;
                 return;
             }
-            string queryMode = upperMode;
-            if ((CultureInfo.CurrentCulture.CompareInfo.Compare(queryMode, EmbeddedStringLoader.GetString(942387351), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
+            if ((CultureInfo.CurrentCulture.CompareInfo.Compare(upperMode, EmbeddedStringLoader.GetString(942387351), (CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType) | CompareOptions.IgnoreWidth) == 0))
             {
                 OptionsPanel.Enabled = false;
                 GetShowOptionCheckBox().Enabled = false;
