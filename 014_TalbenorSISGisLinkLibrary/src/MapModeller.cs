@@ -22,33 +22,33 @@ namespace Talbenor.SIS.GisLink.Library {
 		public void CreateAspectGrid(string list, double resolution) {
 			string cmd = "GisCreateAspectGrid";
 			object[] par = new object[2];
-			par[0] = (object)list;
-			par[1] = (object)resolution;
+			par[0] = list;
+			par[1] = resolution;
 			DoExecute(cmd, par);
 		}
 		public void CreateContourTheme(double hMajor, double hMinor) {
 			string cmd = "GisCreateContourTheme";
 			object[] par = new object[2];
-			par[0] = (object)hMajor;
-			par[1] = (object)hMinor;
+			par[0] = hMajor;
+			par[1] = hMinor;
 			DoExecute(cmd, par);
 		}
 		public void CreateDrapeBitmap(string name) {
 			string cmd = "GisCreateDrapeBitmap";
 			object[] par = new object[1];
-			par[0] = (object)name;
+			par[0] = name;
 			DoExecute(cmd, par);
 		}
 		public void CreateExtrudeTheme(string formula) {
 			string cmd = "GisCreateExtrudeTheme";
 			object[] par = new object[1];
-			par[0] = (object)formula;
+			par[0] = formula;
 			DoExecute(cmd, par);
 		}
 		public void CreateExtrusion(double height) {
 			string cmd = "GisCreateExtrusion";
 			object[] par = new object[1];
-			par[0] = (object)height;
+			par[0] = height;
 			DoExecute(cmd, par);
 		}
 		/// <summary>
@@ -63,14 +63,14 @@ namespace Talbenor.SIS.GisLink.Library {
 		public void CreateFormulaGrid(string formula) {
 			string cmd = "GisCreateFormulaGrid";
 			object[] par = new object[1];
-			par[0] = (object)formula;
+			par[0] = formula;
 			DoExecute(cmd, par);
 		}
 		public void CreateGradientGrid(string list, double resolution) {
 			string cmd = "GisCreateGradientGrid";
 			object[] par = new object[2];
-			par[0] = (object)list;
-			par[1] = (object)resolution;
+			par[0] = list;
+			par[1] = resolution;
 			DoExecute(cmd, par);
 		}
 		public void CreateGridFromQZone() {
@@ -85,26 +85,26 @@ namespace Talbenor.SIS.GisLink.Library {
 		public void CreateHotSpotGrid(string list, string formula, int kernel, int type, int unit2, int coincident, double bandwidth, double ox, double oy, double oz, double cx, double cy, int flags) {
 			string cmd = "GisCreateHotSpotGrid";
 			object[] par = new object[13];
-			par[0] = (object)list;
-			par[1] = (object)formula;
-			par[2] = (object)kernel;
-			par[3] = (object)type;
-			par[4] = (object)unit2;
-			par[5] = (object)coincident;
-			par[6] = (object)bandwidth;
-			par[7] = (object)ox;
-			par[8] = (object)oy;
-			par[9] = (object)oz;
-			par[10] = (object)cx;
-			par[11] = (object)cy;
-			par[12] = (object)flags;
+			par[0] = list;
+			par[1] = formula;
+			par[2] = kernel;
+			par[3] = type;
+			par[4] = unit2;
+			par[5] = coincident;
+			par[6] = bandwidth;
+			par[7] = ox;
+			par[8] = oy;
+			par[9] = oz;
+			par[10] = cx;
+			par[11] = cy;
+			par[12] = flags;
 			DoExecute(cmd, par);
 		}
 		public void CreateQZoneFromGrid(double v1, double v2) {
 			string cmd = "GisCreateQZoneFromGrid";
 			object[] par = new object[2];
-			par[0] = (object)v1;
-			par[1] = (object)v2;
+			par[0] = v1;
+			par[1] = v2;
 			DoExecute(cmd, par);
 		}
 		/// <summary>
@@ -114,21 +114,21 @@ namespace Talbenor.SIS.GisLink.Library {
 		public void CreateScatterGrid(string list, string formula, int mode, double ox, double oy, double oz, double cx, double cy) {
 			string cmd = "GisCreateScatterGrid";
 			object[] par = new object[8];
-			par[0] = (object)list;
-			par[1] = (object)formula;
-			par[2] = (object)mode;
-			par[3] = (object)ox;
-			par[4] = (object)oy;
-			par[5] = (object)oz;
-			par[6] = (object)cx;
-			par[7] = (object)cy;
+			par[0] = list;
+			par[1] = formula;
+			par[2] = mode;
+			par[3] = ox;
+			par[4] = oy;
+			par[5] = oz;
+			par[6] = cx;
+			par[7] = cy;
 			DoExecute(cmd, par);
 		}
 		public void CreateSlopeGrid(string list, double resolution) {
 			string cmd = "GisCreateSlopeGrid";
 			object[] par = new object[2];
-			par[0] = (object)list;
-			par[1] = (object)resolution;
+			par[0] = list;
+			par[1] = resolution;
 			DoExecute(cmd, par);
 		}
 		public void CreateSurface() {
@@ -143,107 +143,107 @@ namespace Talbenor.SIS.GisLink.Library {
 		public void CreateThiessen(string listOutput, string list, int bClipToCurItem) {
 			string cmd = "GisCreateThiessen";
 			object[] par = new object[3];
-			par[0] = (object)listOutput;
-			par[1] = (object)list;
-			par[2] = (object)bClipToCurItem;
+			par[0] = listOutput;
+			par[1] = list;
+			par[2] = bClipToCurItem;
 			DoExecute(cmd, par);
 		}
 		public void CreateTin(string list) {
 			string cmd = "GisCreateTin";
 			object[] par = new object[1];
-			par[0] = (object)list;
+			par[0] = list;
 			DoExecute(cmd, par);
 		}
 		public void CreateTinEx(string list, string formula, string aclass, int nFaces) {
 			string cmd = "GisCreateTinEx";
 			object[] par = new object[4];
-			par[0] = (object)list;
-			par[1] = (object)formula;
-			par[2] = (object)aclass;
-			par[3] = (object)nFaces;
+			par[0] = list;
+			par[1] = formula;
+			par[2] = aclass;
+			par[3] = nFaces;
 			DoExecute(cmd, par);
 		}
 		public void CreateTinFromGrid(double tol) {
 			string cmd = "GisCreateTinFromGrid";
 			object[] par = new object[1];
-			par[0] = (object)tol;
+			par[0] = tol;
 			DoExecute(cmd, par);
 		}
 		public void CreateViewshed(string list, double x, double y, double z, double r, int bQZone) {
 			string cmd = "GisCreateViewshed";
 			object[] par = new object[6];
-			par[0] = (object)list;
-			par[1] = (object)x;
-			par[2] = (object)y;
-			par[3] = (object)z;
-			par[4] = (object)r;
-			par[5] = (object)bQZone;
+			par[0] = list;
+			par[1] = x;
+			par[2] = y;
+			par[3] = z;
+			par[4] = r;
+			par[5] = bQZone;
 			DoExecute(cmd, par);
 		}
 		public void DecomposeGrid(string list) {
 			string cmd = "GisDecomposeGrid";
 			object[] par = new object[1];
-			par[0] = (object)list;
+			par[0] = list;
 			DoExecute(cmd, par);
 		}
 		public void Process(string cursor, string process) {
 			string cmd = "GisProcess";
 			object[] par = new object[2];
-			par[0] = (object)cursor;
-			par[1] = (object)process;
+			par[0] = cursor;
+			par[1] = process;
 			DoExecute(cmd, par);
 		}
 		public void SetGridItemValue(double x, double y, double z, double v) {
 			string cmd = "GisSetGridItemValue";
 			object[] par = new object[4];
-			par[0] = (object)x;
-			par[1] = (object)y;
-			par[2] = (object)z;
-			par[3] = (object)v;
+			par[0] = x;
+			par[1] = y;
+			par[2] = z;
+			par[3] = v;
 			DoExecute(cmd, par);
 		}
 		public void SnipTin(string list) {
 			string cmd = "GisSnipTin";
 			object[] par = new object[1];
-			par[0] = (object)list;
+			par[0] = list;
 			DoExecute(cmd, par);
 		}
 		public void SubdivideTin(int nIterations) {
 			string cmd = "GisSubdivideTin";
 			object[] par = new object[1];
-			par[0] = (object)nIterations;
+			par[0] = nIterations;
 			DoExecute(cmd, par);
 		}
 		public void SwdNewWindow3D(double xEye, double yEye, double zEye, double xLook, double yLook, double zLook) {
 			string cmd = "GisSwdNewWindow3D";
 			object[] par = new object[6];
-			par[0] = (object)xEye;
-			par[1] = (object)yEye;
-			par[2] = (object)zEye;
-			par[3] = (object)xLook;
-			par[4] = (object)yLook;
-			par[5] = (object)zLook;
+			par[0] = xEye;
+			par[1] = yEye;
+			par[2] = zEye;
+			par[3] = xLook;
+			par[4] = yLook;
+			par[5] = zLook;
 			DoExecute(cmd, par);
 		}
 		public void DrapeBitmap(string name) {
 			string cmd = "GisDrapeBitmap";
 			object[] par = new object[1];
-			par[0] = (object)name;
+			par[0] = name;
 			DoExecute(cmd, par);
 		}
 		public void ExportEcw(string filename, int w, int h, int compression) {
 			string cmd = "GisExportEcw";
 			object[] par = new object[4];
-			par[0] = (object)filename;
-			par[1] = (object)w;
-			par[2] = (object)h;
-			par[3] = (object)compression;
+			par[0] = filename;
+			par[1] = w;
+			par[2] = h;
+			par[3] = compression;
 			DoExecute(cmd, par);
 		}
 		public void ExportVrml(string filename) {
 			string cmd = "GisExportVrml";
 			object[] par = new object[1];
-			par[0] = (object)filename;
+			par[0] = filename;
 			DoExecute(cmd, par);
 		}
 		/// <summary>
@@ -253,13 +253,13 @@ namespace Talbenor.SIS.GisLink.Library {
 		public void Set3DView(int bSetView0, double xEye, double yEye, double zEye, double xLook, double yLook, double zLook) {
 			string cmd = "GisSet3DView";
 			object[] par = new object[7];
-			par[0] = (object)bSetView0;
-			par[1] = (object)xEye;
-			par[2] = (object)yEye;
-			par[3] = (object)zEye;
-			par[4] = (object)xLook;
-			par[5] = (object)yLook;
-			par[6] = (object)zLook;
+			par[0] = bSetView0;
+			par[1] = xEye;
+			par[2] = yEye;
+			par[3] = zEye;
+			par[4] = xLook;
+			par[5] = yLook;
+			par[6] = zLook;
 			DoExecute(cmd, par);
 		}
 		/// <summary>
@@ -271,9 +271,9 @@ namespace Talbenor.SIS.GisLink.Library {
 		public double GetGridItemValue(double x, double y, double z) {
 			string cmd = "GisGetGridItemValue";
 			object[] par = new object[3];
-			par[0] = (object)x;
-			par[1] = (object)y;
-			par[2] = (object)z;
+			par[0] = x;
+			par[1] = y;
+			par[2] = z;
 			double result = (double)DoRequest(cmd+"#", par);
 			return result;
 		}
