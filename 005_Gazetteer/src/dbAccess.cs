@@ -75,23 +75,23 @@ namespace Gazetteer
             {
                 this.Connection().Open();
             }
-            DataTable dataTable1;
+            DataTable tableList;
             string[] restrictions = new string[4];
             restrictions[3] = "TABLE";
             DataTable tablesSchema = this._connection.GetSchema("Tables", restrictions);
             DataTable viewsSchema = this._connection.GetSchema("Tables");
             this.Connection().Close();
-            DataTable dataTable2 = new DataTable();
-            dataTable2.Merge(tablesSchema);
-            dataTable2.Merge(viewsSchema);
-            dataTable1 = new DataTable();
-            dataTable1.Columns.Add("Owner", typeof(string));
-            dataTable1.Columns.Add("Table Name", typeof(string));
-            foreach (DataRow row in dataTable2.Rows)
+            DataTable allTables = new DataTable();
+            allTables.Merge(tablesSchema);
+            allTables.Merge(viewsSchema);
+            tableList = new DataTable();
+            tableList.Columns.Add("Owner", typeof(string));
+            tableList.Columns.Add("Table Name", typeof(string));
+            foreach (DataRow row in allTables.Rows)
             {
-                dataTable1.Rows.Add(null, row.ItemArray[2].ToString());
+                tableList.Rows.Add(null, row.ItemArray[2].ToString());
             }
-            return dataTable1;
+            return tableList;
         }
 
         public override List<GazetteerField> TableColumnsAsGazetteerFields(string schemaName, string tableName)
@@ -116,47 +116,47 @@ namespace Gazetteer
 
         private string dataTypeFromID(int id)
         {
-            string str = null;
+            string typeName = null;
             switch (id)
             {
                 case 2:
-                    str = "Short integer";
+                    typeName = "Short integer";
                     break;
                 case 3:
-                    str = "Long integer";
+                    typeName = "Long integer";
                     break;
                 case 4:
-                    str = "Single";
+                    typeName = "Single";
                     break;
                 case 5:
-                    str = "Double";
+                    typeName = "Double";
                     break;
                 case 7:
-                    str = "Date/Time";
+                    typeName = "Date/Time";
                     break;
                 case 11:
-                    str = "Boolean";
+                    typeName = "Boolean";
                     break;
                 case 17:
-                    str = "Auto-increment";
+                    typeName = "Auto-increment";
                     break;
                 case 72:
-                    str = "Long integer";
+                    typeName = "Long integer";
                     break;
                 case 128:
-                    str = "Long binary";
+                    typeName = "Long binary";
                     break;
                 case 130:
-                    str = "Text";
+                    typeName = "Text";
                     break;
                 case 131:
-                    str = "Exact decimal";
+                    typeName = "Exact decimal";
                     break;
                 default:
-                    str = "unknown type";
+                    typeName = "unknown type";
                     break;
             }
-            return str;
+            return typeName;
         }
 
         public override string GetWhereClause(
