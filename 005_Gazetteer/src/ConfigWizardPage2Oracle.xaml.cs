@@ -32,7 +32,7 @@ namespace Gazetteer
 
 
         /// <summary>
-        /// enable Search button if bot the server and user text are populated
+        /// enable Next button if bot the server and user text are populated
         /// </summary>
         private void OracleTextChanged(object sender, RoutedEventArgs e)
         {
@@ -47,7 +47,7 @@ namespace Gazetteer
         /// <summary>
         /// If the connection is passed move to the next page of the configuration wizard
         /// </summary>
-        private void bSearch_Click(object sender, RoutedEventArgs e)
+        private void bNext_Click(object sender, RoutedEventArgs e)
         {
             // A failed test leaves the wizard on this page and saves nothing.
             DB = new dbOracle(serverTextBox.Text, userTextBox.Text, passwordBox.Password);

@@ -32,7 +32,7 @@ namespace Gazetteer
         }
 
         /// <summary>
-        /// enable Search button if bot the server and user text are populated
+        /// enable Next button if bot the server and user text are populated
         /// </summary>
         private void PostgisTextChanged(object sender, RoutedEventArgs e)
         {
@@ -55,7 +55,7 @@ namespace Gazetteer
         /// <summary>
         /// If the connection is passed move to the next page of the configuration wizard
         /// </summary>
-        private void bSearch_Click(object sender, RoutedEventArgs e)
+        private void bNext_Click(object sender, RoutedEventArgs e)
         {
             DB = new dbPostGis();
 

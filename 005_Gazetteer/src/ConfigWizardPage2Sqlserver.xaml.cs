@@ -42,7 +42,7 @@ namespace Gazetteer
         }
 
         /// <summary>
-        /// enable Search button if relevant information have been provided in the controls
+        /// enable Next button if relevant information have been provided in the controls
         /// </summary>
         private void SqlServerTextChanged(object sender, RoutedEventArgs e)
         {
@@ -69,7 +69,7 @@ namespace Gazetteer
         /// <summary>
         /// If the connection is passed move to the next page of the configuration wizard
         /// </summary>
-        private void bSearch_Click(object sender, RoutedEventArgs e)
+        private void bNext_Click(object sender, RoutedEventArgs e)
         {
             // Index 0 means Windows authentication; user and password are still passed but the
             // flag decides their use.
