@@ -37,16 +37,16 @@ namespace Gazetteer
             gazcolumns = gazFields;
 
             //Filter the column names to just those holding numeric data
-            EastingColumnNames = FindValidColumnNames(gazFields);
+            ValidColumnNames = FindValidColumnNames(gazFields);
 
             BestColumnGuess();
 
-            eastingComboBox.ItemsSource = EastingColumnNames;
+            eastingComboBox.ItemsSource = ValidColumnNames;
             eastingComboBox.SelectedItem = GetBestEasting();
 
             // Northing uses the same numeric list as easting, so both boxes can name the same
             // column.
-            northingComboBox.ItemsSource = EastingColumnNames;
+            northingComboBox.ItemsSource = ValidColumnNames;
             northingComboBox.SelectedItem = GetBestNorthing();
         }
 
@@ -70,7 +70,7 @@ namespace Gazetteer
             _bestNorthing = value;
         }
 
-        private List<string> EastingColumnNames
+        private List<string> ValidColumnNames
         {
             get
             {
@@ -163,7 +163,7 @@ namespace Gazetteer
                 bestguessEasting.Insert(0, gazetteer.EastingField.Name);
             }
 
-            SetBestEasting((FindBestColumn(EastingColumnNames, bestguessEasting)));
+            SetBestEasting((FindBestColumn(ValidColumnNames, bestguessEasting)));
 
             List<string> bestGuessNorthing = new List<string>
             {
@@ -180,7 +180,7 @@ namespace Gazetteer
                 bestGuessNorthing.Insert(0, gazetteer.NorthingField.Name);
             }
 
-            SetBestNorthing(FindBestColumn(EastingColumnNames, bestGuessNorthing));
+            SetBestNorthing(FindBestColumn(ValidColumnNames, bestGuessNorthing));
         }
 
         //
