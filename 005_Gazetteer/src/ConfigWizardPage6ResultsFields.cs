@@ -23,12 +23,12 @@ namespace Gazetteer
         //for closing window
         [System.Runtime.InteropServices.DllImport("user32.dll")]
         static extern IntPtr GetActiveWindow();
-        IntPtr ptr = IntPtr.Zero;
+        IntPtr windowHandle = IntPtr.Zero;
 
         public ConfigWizardPage6ResultsFields(Gazetteer gaz, List<GazetteerField> tableColumns)
         {
             InitializeComponent();
-            ptr = GetActiveWindow();
+            windowHandle = GetActiveWindow();
 
             // Set up variables
             Gaz = gaz;
@@ -80,7 +80,7 @@ namespace Gazetteer
 
         private void btnCancel_Click(object sender, RoutedEventArgs e)
         {
-            Utils.CloseWindowWithPointer(ptr);
+            Utils.CloseWindowWithPointer(windowHandle);
         }
 
         private void btnBack_Click(object sender, RoutedEventArgs e)

@@ -16,12 +16,12 @@ namespace Gazetteer
         //for closing window
         [System.Runtime.InteropServices.DllImport("user32.dll")]
         static extern IntPtr GetActiveWindow();
-        IntPtr ptr = IntPtr.Zero;
+        IntPtr windowHandle = IntPtr.Zero;
 
         public ConfigWizardPage7Name(Gazetteer gaz)
         {
             InitializeComponent();
-            ptr = GetActiveWindow();
+            windowHandle = GetActiveWindow();
             Gaz = gaz;
             if (Gaz.Name != String.Empty)
             {
@@ -67,7 +67,7 @@ namespace Gazetteer
             // Save to the Loader temp gaz
             Loader.TempGazetteer = this.Gaz;
 
-            Utils.CloseWindowWithPointer(ptr);
+            Utils.CloseWindowWithPointer(windowHandle);
         }
 
         private bool NameExists()
@@ -88,7 +88,7 @@ namespace Gazetteer
 
         private void btnCancel_Click(object sender, RoutedEventArgs e)
         {
-            Utils.CloseWindowWithPointer(ptr);
+            Utils.CloseWindowWithPointer(windowHandle);
         }
 
         private void btnBack_Click(object sender, RoutedEventArgs e)

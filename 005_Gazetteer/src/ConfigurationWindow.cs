@@ -169,8 +169,8 @@ namespace Gazetteer
         {
             this.FileDropDown.IsOpen = false;
             //gazetteer selected
-            ConfigListGazetteerItem gl = (ConfigListGazetteerItem)gazetteerList.SelectedItem;
-            Gazetteer gaz = _gazetteerDefinitions.GetGazetteer(gl.GazetteerName);
+            ConfigListGazetteerItem selectedItem = (ConfigListGazetteerItem)gazetteerList.SelectedItem;
+            Gazetteer gaz = _gazetteerDefinitions.GetGazetteer(selectedItem.GazetteerName);
             _gazetteerDefinitions.Gazetteers.Remove(gaz);
             gazetteerList.ItemsSource = null;
             gazetteerList.ItemsSource = new ConfigListGazetteers(_gazetteerDefinitions);
@@ -189,32 +189,32 @@ namespace Gazetteer
         private void OpenDefinitionFile()
         {
             bool result = true;
-            Microsoft.Win32.OpenFileDialog o = new Microsoft.Win32.OpenFileDialog();
+            Microsoft.Win32.OpenFileDialog dialog = new Microsoft.Win32.OpenFileDialog();
             if (!String.IsNullOrWhiteSpace(_gazetteerDefinitions.GetDefinitionFile()))
-                o.InitialDirectory = _gazetteerDefinitions.GetDefinitionFile().Substring(0, _gazetteerDefinitions.GetDefinitionFile().LastIndexOf(@"\"));
-            o.CheckFileExists = true;
-            o.CheckPathExists = true;
-            o.Multiselect = false;            
-            o.Filter = "Lag Tag Settings File (*" + Loader.GAZ_SETTINGS_DEFINITION_EXT + ")|*" + Loader.GAZ_SETTINGS_DEFINITION_EXT + "|Lag Tag XML File (*.xml)|*.xml";
-            o.Title = "Open A Single Lag Tag Settings or XML File";
-            if (o.ShowDialog() == result)
+                dialog.InitialDirectory = _gazetteerDefinitions.GetDefinitionFile().Substring(0, _gazetteerDefinitions.GetDefinitionFile().LastIndexOf(@"\"));
+            dialog.CheckFileExists = true;
+            dialog.CheckPathExists = true;
+            dialog.Multiselect = false;            
+            dialog.Filter = "Lag Tag Settings File (*" + Loader.GAZ_SETTINGS_DEFINITION_EXT + ")|*" + Loader.GAZ_SETTINGS_DEFINITION_EXT + "|Lag Tag XML File (*.xml)|*.xml";
+            dialog.Title = "Open A Single Lag Tag Settings or XML File";
+            if (dialog.ShowDialog() == result)
             {
                 try
                 {
                     GazetteerDefinitions newDefFile = null;
-                    if (o.FileName.ToLower().EndsWith(Loader.GAZ_SETTINGS_DEFINITION_EXT.ToLower()))
+                    if (dialog.FileName.ToLower().EndsWith(Loader.GAZ_SETTINGS_DEFINITION_EXT.ToLower()))
                     {
-                        newDefFile = GazetteerDefinitions.Deserialize(System.IO.File.ReadAllText(o.FileName));                        
+                        newDefFile = GazetteerDefinitions.Deserialize(System.IO.File.ReadAllText(dialog.FileName));                        
                         //get the database objects for each gaz (will be null after deserialization)
                         newDefFile.ReconstituteDatabaseObjects();
-                        newDefFile.SetDefinitionFile(o.FileName);
+                        newDefFile.SetDefinitionFile(dialog.FileName);
 
                     }
                     else
                     {
                         newDefFile = new GazetteerDefinitions();                        
-                        newDefFile.LoadFromXmlFile(o.FileName);
-                        newDefFile.SetDefinitionFile(o.FileName);
+                        newDefFile.LoadFromXmlFile(dialog.FileName);
+                        newDefFile.SetDefinitionFile(dialog.FileName);
                     }                    
                     
                     this._gazetteerDefinitions = newDefFile;
@@ -232,17 +232,17 @@ namespace Gazetteer
         {
             bool result = true;
             this.FileDropDown.IsOpen = false;
-            Microsoft.Win32.SaveFileDialog o = new Microsoft.Win32.SaveFileDialog();
+            Microsoft.Win32.SaveFileDialog dialog = new Microsoft.Win32.SaveFileDialog();
             if (!String.IsNullOrWhiteSpace(_gazetteerDefinitions.GetDefinitionFile()))
-                o.InitialDirectory = _gazetteerDefinitions.GetDefinitionFile().Substring(0, _gazetteerDefinitions.GetDefinitionFile().LastIndexOf(@"\"));
-            o.CheckPathExists = true;
-            o.Filter = "Lag Tag Settings File (*" + Loader.GAZ_SETTINGS_DEFINITION_EXT + ")|*" + Loader.GAZ_SETTINGS_DEFINITION_EXT + "|All Files (*.*)|*.*";
-            o.Title = "Save As A Lag Tag Settings File";
-            if (o.ShowDialog() == result)
+                dialog.InitialDirectory = _gazetteerDefinitions.GetDefinitionFile().Substring(0, _gazetteerDefinitions.GetDefinitionFile().LastIndexOf(@"\"));
+            dialog.CheckPathExists = true;
+            dialog.Filter = "Lag Tag Settings File (*" + Loader.GAZ_SETTINGS_DEFINITION_EXT + ")|*" + Loader.GAZ_SETTINGS_DEFINITION_EXT + "|All Files (*.*)|*.*";
+            dialog.Title = "Save As A Lag Tag Settings File";
+            if (dialog.ShowDialog() == result)
             {
                 try
                 {                    
-                    System.IO.File.WriteAllText(o.FileName, this._gazetteerDefinitions.Serialize());
+                    System.IO.File.WriteAllText(dialog.FileName, this._gazetteerDefinitions.Serialize());
                 }
                 catch(Exception ex)
                 {                    
@@ -271,9 +271,9 @@ namespace Gazetteer
         private void btnOkay_Click(object sender, RoutedEventArgs e)
         {
             //okay - load the definitions into the loader
-            string def = Loader.GazetteerDefinitions.DefaultGazetteer;
+            string defaultGazetteer = Loader.GazetteerDefinitions.DefaultGazetteer;
             Loader.GazetteerDefinitions = this._gazetteerDefinitions;
-            Loader.GazetteerDefinitions.DefaultGazetteer = def;
+            Loader.GazetteerDefinitions.DefaultGazetteer = defaultGazetteer;
             
 
 
