@@ -119,32 +119,32 @@ namespace WorkloadModeller
 			// filled, because that fill looks up the list index from ProfileCombo.Text.
 			CboDiaLoadLabel();
 			DesktopBridge.FillOverlayComboBox(desktop, ValueCombo, DesktopBridge.FindListItemIndex(desktop, GetProfileCombo().Text, false), true, string.Empty);
-			string text = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362235), string.Empty);
+			string savedValue = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362235), string.Empty);
 			// The saved value is restored only if the freshly filled combo still offers it, so a
 			// stale entry leaves the combo text unchanged.
-			if (!string.IsNullOrEmpty(text) && ModellerUtilities.ComboContainsText(ValueCombo, text))
+			if (!string.IsNullOrEmpty(savedValue) && ModellerUtilities.ComboContainsText(ValueCombo, savedValue))
 			{
-				ValueCombo.Text = text;
+				ValueCombo.Text = savedValue;
 			}
 			DatabaseTextBox.Text = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362563), string.Empty);
 			FileCheck.Checked = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362557), EmbeddedStringLoader.GetString(942362335)) == EmbeddedStringLoader.GetString(942377513);
 			FileTextBox.Text = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362488), string.Empty);
 			// If the stored output mode matches none of the three known values, no radio button is
 			// checked. The related controls then stay as the designer left them.
-			string text2 = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362339), EmbeddedStringLoader.GetString(942377532)) ?? string.Empty;
-			if (string.Compare(text2, EmbeddedStringLoader.GetString(942362294), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+			string outputMode = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362339), EmbeddedStringLoader.GetString(942377532)) ?? string.Empty;
+			if (string.Compare(outputMode, EmbeddedStringLoader.GetString(942362294), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 			{
 				GetNoneRadio().Checked = true;
 			}
 			else
 			{
-				if (string.Compare(text2, EmbeddedStringLoader.GetString(942377532), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+				if (string.Compare(outputMode, EmbeddedStringLoader.GetString(942377532), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 				{
 					GetListRadio().Checked = true;
 				}
 				else
 				{
-					if (string.Compare(text2, EmbeddedStringLoader.GetString(942362173), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+					if (string.Compare(outputMode, EmbeddedStringLoader.GetString(942362173), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 					{
 						GetDatabaseRadio().Checked = true;
 					}
@@ -412,24 +412,24 @@ namespace WorkloadModeller
 		/// </summary>
 		private void CboDiaLoadLabel()
 		{
-			int num = DesktopBridge.SafeGetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942372033));
-			string a = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362178), string.Empty);
-			bool flag = false;
-			int lastItem = num - 1;
+			int itemCount = DesktopBridge.SafeGetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942372033));
+			string savedName = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942362178), string.Empty);
+			bool found = false;
+			int lastItem = itemCount - 1;
 			for (int i = 0; i <= lastItem; i++)
 			{
-				string text = DesktopBridge.SafeGetString(desktop, 5, i, EmbeddedStringLoader.GetString(942351397));
-				GetProfileCombo().Items.Add(text);
+				string listName = DesktopBridge.SafeGetString(desktop, 5, i, EmbeddedStringLoader.GetString(942351397));
+				GetProfileCombo().Items.Add(listName);
 				// The saved name is matched case-insensitively. The combo text is set only if a
 				// match was found, so an unknown saved name leaves the combo blank.
-				if (string.Compare(text ?? string.Empty, a ?? string.Empty, CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+				if (string.Compare(listName ?? string.Empty, savedName ?? string.Empty, CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
 				{
-					flag = true;
+					found = true;
 				}
 			}
-			if (flag)
+			if (found)
 			{
-				GetProfileCombo().Text = a;
+				GetProfileCombo().Text = savedName;
 			}
 		}
 
@@ -445,25 +445,25 @@ namespace WorkloadModeller
 
 		private void CboSheetLoadEventHandler()
 		{
-			int num = DesktopBridge.SafeGetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942372033));
-			string text = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942358772), string.Empty);
+			int itemCount = DesktopBridge.SafeGetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942372033));
+			string savedList = DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942358772), string.Empty);
 			// Items are cleared first so repeated loads do not duplicate entries. The placeholder
 			// always sits at index 0.
 			ListCombo.Items.Clear();
 			ListCombo.Items.Add(selectionSetText);
-			int lastItem = num - 1;
+			int lastItem = itemCount - 1;
 			for (int i = 0; i <= lastItem; i++)
 			{
-				string text2 = DesktopBridge.SafeGetString(desktop, 5, i, EmbeddedStringLoader.GetString(942351397));
-				ListCombo.Items.Add(text2);
+				string listName = DesktopBridge.SafeGetString(desktop, 5, i, EmbeddedStringLoader.GetString(942351397));
+				ListCombo.Items.Add(listName);
 			}
-			if (string.IsNullOrEmpty(text))
+			if (string.IsNullOrEmpty(savedList))
 			{
 				ListCombo.Text = selectionSetText;
 				return;
 			}
 			// The stored name is shown even if it is not among the listed items.
-			ListCombo.Text = text;
+			ListCombo.Text = savedList;
 		}
 
 		[System.Diagnostics.DebuggerNonUserCode]
