@@ -2582,28 +2582,19 @@ namespace WorkloadModeller
 
 			string charString = regVal.ToUpper() ?? string.Empty;
 
-			string a;
-			string a1;
-			string a2;
-			string a3;
-
-			a = charString;
-			if (string.Compare(a, "ASCII", CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) {
+			if (string.Compare(charString, "ASCII", CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) {
 				return Encoding.ASCII;
 	        }
 
-			a1 = charString;
-			if (string.Compare(a1, "UTF-7", CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) {
+			if (string.Compare(charString, "UTF-7", CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) {
 				return Encoding.UTF7;
 	        }
 
-			a2 = charString;
-			if (string.Compare(a2, "UTF-8", CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) {
+			if (string.Compare(charString, "UTF-8", CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) {
 				return Encoding.UTF8;
 	        }
 
-			a3 = charString;
-			if (string.Compare(a3, "UTF-16", CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) {
+			if (string.Compare(charString, "UTF-16", CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) {
 				return Encoding.Unicode;
 	        }
             return Encoding.Default;
