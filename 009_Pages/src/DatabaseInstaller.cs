@@ -73,19 +73,19 @@ public sealed partial class DatabaseInstaller
 	/// <summary> Review connection </summary>
 	public bool TestConnection()
 	{
-		bool flag = false;
+		bool connected = false;
 		try
 		{
 			var dbconnection = GetConnection();
 			dbconnection.Open();
 			dbconnection.Close();
-			flag = true;
+			connected = true;
 		}
 		catch (Exception e)
 		{
 			MessageBox.Show(e.Message, applicationName, MessageBoxButton.OK, MessageBoxImage.Exclamation);
 		}
-		return flag;
+		return connected;
 	}
 
 	/// <summary> Creates a new DataAdapter </summary>
@@ -148,7 +148,7 @@ public sealed partial class DatabaseInstaller
 	/// <summary> Executes the sentence and returns the object. </summary>
 	private object ExecuteScalar(string sql)
 	{
-		object obj = null;
+		object result = null;
 		DbCommand dbCommand = null;
 		try
 		{
@@ -177,7 +177,7 @@ public sealed partial class DatabaseInstaller
 				{
 					connection.Open();
 				}
-				obj = dbCommand.ExecuteScalar();
+				result = dbCommand.ExecuteScalar();
 			}
 			catch (Exception ex)
 			{
@@ -188,7 +188,7 @@ public sealed partial class DatabaseInstaller
 				connection.Close();
 			}
 		}
-		return obj;
+		return result;
 	}
 
 	/// <summary> Executes sentence directly on database. (For errors, sets LastError) </summary>
@@ -228,15 +228,15 @@ public sealed partial class DatabaseInstaller
 			res = dbCommand.ExecuteNonQuery();
 			dbCommand.Dispose();
 		}
-		catch (Exception ex2)
+		catch (Exception ex)
 		{
-			if (!ex2.Message.Contains(StringResolver.LookupString(778003861)) || !ignore)
+			if (!ex.Message.Contains(StringResolver.LookupString(778003861)) || !ignore)
 			{
 				if (logger is not null)
 				{
-					logger.Write(ex2.Message);
+					logger.Write(ex.Message);
 				}
-				LastError = ex2.Message;
+				LastError = ex.Message;
 			}
 			res = -1;
 		}
@@ -254,12 +254,12 @@ public sealed partial class DatabaseInstaller
 	public bool VerifySchema()
 	{
 		bool result = true;
-		DatabaseInstaller dbGeoUtilities = new DatabaseInstaller(host, port, database, adminUser, adminPassword);
+		DatabaseInstaller adminDatabase = new DatabaseInstaller(host, port, database, adminUser, adminPassword);
 		try
 		{
-			dbGeoUtilities.GetConnection().Open();
+			adminDatabase.GetConnection().Open();
 
-			if (!((bool)dbGeoUtilities.ExecuteScalar(string.Format(StringResolver.LookupString(778003840), controlSchema))))
+			if (!((bool)adminDatabase.ExecuteScalar(string.Format(StringResolver.LookupString(778003840), controlSchema))))
 			{
 				if (logger is not null)
 				{
@@ -268,7 +268,7 @@ public sealed partial class DatabaseInstaller
 				result = false;
 			}
 
-			if (!((bool)dbGeoUtilities.ExecuteScalar(string.Format(StringResolver.LookupString(778003840), archiveSchema))))
+			if (!((bool)adminDatabase.ExecuteScalar(string.Format(StringResolver.LookupString(778003840), archiveSchema))))
 			{
 				if (logger is not null)
 				{
@@ -277,7 +277,7 @@ public sealed partial class DatabaseInstaller
 				result = false;
 			}
 			
-			if (!((bool)dbGeoUtilities.ExecuteScalar(string.Format(StringResolver.LookupString(778003714), archiveSchema, archiveTable))))
+			if (!((bool)adminDatabase.ExecuteScalar(string.Format(StringResolver.LookupString(778003714), archiveSchema, archiveTable))))
 			{
 				if (logger is not null)
 				{
@@ -285,7 +285,7 @@ public sealed partial class DatabaseInstaller
 				}
 				result = false;
 			}
-			dbGeoUtilities.GetConnection().Close();
+			adminDatabase.GetConnection().Close();
 		}
 		catch (Exception ex)
 		{
@@ -731,9 +731,9 @@ public sealed partial class DatabaseInstaller
 	public DataTable GetTableCatalog()
 	{
 		string sentence = string.Format(StringResolver.LookupString(778003340), controlSchema, archiveSchema, userName);
-		DatabaseInstaller dbdGEOUtilities = new DatabaseInstaller(host, port, database, adminUser, adminPassword);
-		dbdGEOUtilities.GetConnection().Open();
-		DataTable dataTable = dbdGEOUtilities.ExecuteQuery(sentence);
+		DatabaseInstaller adminDatabase = new DatabaseInstaller(host, port, database, adminUser, adminPassword);
+		adminDatabase.GetConnection().Open();
+		DataTable dataTable = adminDatabase.ExecuteQuery(sentence);
 		if (dataTable != null)
 		{
 			dataTable.Columns[0].ColumnName = StringResolver.LookupString(778005630);
@@ -741,7 +741,7 @@ public sealed partial class DatabaseInstaller
 			dataTable.Columns[2].ColumnName = StringResolver.LookupString(778005605);
 		}
 		
-		dbdGEOUtilities.GetConnection().Close();
+		adminDatabase.GetConnection().Close();
 		return dataTable;
 
 	}
@@ -813,21 +813,21 @@ public sealed partial class DatabaseInstaller
 	private string ProcessArchiveTable(TableDefinition table)
 	{
 		string result = null;
-		string text = null;
-		text = ExecuteTableStatements(table.Schema, table.Name);
-		if (text != null && result == null)
+		string stepError = null;
+		stepError = ExecuteTableStatements(table.Schema, table.Name);
+		if (stepError != null && result == null)
 		{
-			result = text;
+			result = stepError;
 		}
-		text = ExecuteControlStatements(table.Schema, table.Name);
-		if (text != null && result == null)
+		stepError = ExecuteControlStatements(table.Schema, table.Name);
+		if (stepError != null && result == null)
 		{
-			result = text;
+			result = stepError;
 		}
-		text = BuildArchiveObjects(table.Schema, table.Name, $"{StringResolver.LookupString(778005915)}{table.Name}");
-		if (text != null && result == null)
+		stepError = BuildArchiveObjects(table.Schema, table.Name, $"{StringResolver.LookupString(778005915)}{table.Name}");
+		if (stepError != null && result == null)
 		{
-			result = text;
+			result = stepError;
 		}
 		return result;
 	}
@@ -1035,32 +1035,32 @@ public sealed partial class DatabaseInstaller
 		return result;
 	}
 
-	private string BuildArchiveObjects(string schemap, string tablep, string tableap)
+	private string BuildArchiveObjects(string schema, string table, string controlTable)
 	{
 		StringBuilder sb;
-		bool flag;
+		bool firstColumn;
 		string result = null;
-		List<string> attributeTable = GetColumnNames(controlSchema, tableap);
-		List<string> attributeTable2 = GetColumnNames(schemap, tablep);
+		List<string> controlColumns = GetColumnNames(controlSchema, controlTable);
+		List<string> tableColumns = GetColumnNames(schema, table);
 		
 		sb = new StringBuilder();
-		sb.AppendFormat(StringResolver.LookupString(778005354), schemap, tablep);
+		sb.AppendFormat(StringResolver.LookupString(778005354), schema, table);
 		sb.AppendLine();
 		sb.AppendLine(StringResolver.LookupString(778005305));
 		sb.AppendLine(StringResolver.LookupString(778007773));
 		sb.AppendLine(StringResolver.LookupString(778007759));
 		sb.AppendLine(StringResolver.LookupString(778007746));
-		sb.AppendFormat(StringResolver.LookupString(778007776), controlSchema, tableap);
+		sb.AppendFormat(StringResolver.LookupString(778007776), controlSchema, controlTable);
 		sb.AppendLine();
-		flag = true;
-		foreach (string name in attributeTable)
+		firstColumn = true;
+		foreach (string name in controlColumns)
 		{
 			if (name.ToLower() != StringResolver.LookupString(778007685))
 			{
-				if (flag)
+				if (firstColumn)
 				{
 					sb.Append(name);
-					flag = false;
+					firstColumn = false;
 				}
 				else
 				{
@@ -1070,58 +1070,58 @@ public sealed partial class DatabaseInstaller
 		}
 		sb.AppendLine();
 		sb.AppendLine(StringResolver.LookupString(778007723));
-		flag = true;
-		foreach (string name2 in attributeTable2)
+		firstColumn = true;
+		foreach (string name in tableColumns)
 		{
-			if (name2.ToLower() != StringResolver.LookupString(778007685))
+			if (name.ToLower() != StringResolver.LookupString(778007685))
 			{
-				if (flag)
+				if (firstColumn)
 				{
-					sb.Append(StringResolver.LookupString(778007642) + name2);
-					flag = false;
+					sb.Append(StringResolver.LookupString(778007642) + name);
+					firstColumn = false;
 				}
 				else
 				{
-					sb.Append(StringResolver.LookupString(778007631) + name2);
+					sb.Append(StringResolver.LookupString(778007631) + name);
 				}
 			}
 		}
 		sb.AppendLine(StringResolver.LookupString(778007618));
 		sb.AppendLine(StringResolver.LookupString(778007609));
 		sb.AppendLine(StringResolver.LookupString(778007590));
-		sb.AppendFormat(StringResolver.LookupString(778007776), controlSchema, tableap);
+		sb.AppendFormat(StringResolver.LookupString(778007776), controlSchema, controlTable);
 		sb.AppendLine();
-		flag = true;
-		foreach (string name3 in attributeTable)
+		firstColumn = true;
+		foreach (string name in controlColumns)
 		{
-			if (name3.ToLower() != StringResolver.LookupString(778007685))
+			if (name.ToLower() != StringResolver.LookupString(778007685))
 			{
-				if (flag)
+				if (firstColumn)
 				{
-					sb.Append(name3);
-					flag = false;
+					sb.Append(name);
+					firstColumn = false;
 				}
 				else
 				{
-					sb.AppendFormat(StringResolver.LookupString(778007735), name3);
+					sb.AppendFormat(StringResolver.LookupString(778007735), name);
 				}
 			}
 		}
 		sb.AppendLine();
 		sb.AppendLine(StringResolver.LookupString(778007723));
-		flag = true;
-		foreach (string name4 in attributeTable2)
+		firstColumn = true;
+		foreach (string name in tableColumns)
 		{
-			if (name4.ToLower() != StringResolver.LookupString(778007685))
+			if (name.ToLower() != StringResolver.LookupString(778007685))
 			{
-				if (flag)
+				if (firstColumn)
 				{
-					sb.Append(StringResolver.LookupString(778007642) + name4);
-					flag = false;
+					sb.Append(StringResolver.LookupString(778007642) + name);
+					firstColumn = false;
 				}
 				else
 				{
-					sb.Append(StringResolver.LookupString(778007631) + name4);
+					sb.Append(StringResolver.LookupString(778007631) + name);
 				}
 			}
 		}
@@ -1149,13 +1149,13 @@ public sealed partial class DatabaseInstaller
 		}
 					
 		sb.Length = 0;
-		sb.AppendFormat(StringResolver.LookupString(778008169), tablep);
+		sb.AppendFormat(StringResolver.LookupString(778008169), table);
 		sb.AppendLine();
 		sb.AppendLine(StringResolver.LookupString(778008072));
-		sb.AppendFormat(StringResolver.LookupString(778008543), schemap, tablep);
+		sb.AppendFormat(StringResolver.LookupString(778008543), schema, table);
 		sb.AppendLine();
 		sb.AppendLine(StringResolver.LookupString(778008525));
-		sb.AppendFormat(StringResolver.LookupString(778008569), schemap, tablep);
+		sb.AppendFormat(StringResolver.LookupString(778008569), schema, table);
 		ExecuteNonQuery(sb.ToString(), true);
 		
 		if (LastError != null && result == null)
@@ -1264,9 +1264,9 @@ public sealed partial class DatabaseInstaller
 		return host;
 	}
 
-	public void SetHost(string s)
+	public void SetHost(string value)
 	{
-		host = s;
+		host = value;
 	}
 
 	public string GetPort()
@@ -1274,9 +1274,9 @@ public sealed partial class DatabaseInstaller
 		return port;
 	}
 
-	public void SetPort(string s)
+	public void SetPort(string value)
 	{
-		port = s;
+		port = value;
 	}
 
 	public string GetDatabase()
@@ -1284,9 +1284,9 @@ public sealed partial class DatabaseInstaller
 		return database;
 	}
 
-	public void SetDatabase(string s)
+	public void SetDatabase(string value)
 	{
-		database = s;
+		database = value;
 	}
 
 	public string GetUserName()
@@ -1294,9 +1294,9 @@ public sealed partial class DatabaseInstaller
 		return userName;
 	}
 
-	public void SetUserName(string s)
+	public void SetUserName(string value)
 	{
-		userName = s;
+		userName = value;
 	}
 
 	public string GetPassword()
@@ -1304,9 +1304,9 @@ public sealed partial class DatabaseInstaller
 		return password;
 	}
 
-	public void SetPassword(string s)
+	public void SetPassword(string value)
 	{
-		password = s;
+		password = value;
 	}
 
 	public AppContext GetLogger() => logger;
