@@ -64,7 +64,7 @@ namespace WorkloadModeller
         private void btnOk_Click(object sender, EventArgs e)
         {
             // Set when a ticked group fails to save, and used to keep the dialog open.
-            bool flag = false;
+            bool saveFailed = false;
             // At least one of the two groups must be ticked, or nothing is written and the dialog
             // stays open.
             if (!(this.GetFirstGroupCheckBox().Checked || this.GetSecondGroupCheckBox().Checked))
@@ -113,18 +113,18 @@ namespace WorkloadModeller
                 }
                 // A sub-option is stored from its own tick, whatever the state of its group.
                 // frmViewName_Load masks it with the option tick when it reads it back.
-                string str = EmbeddedStringLoader.GetString(942360601);
+                string subOptionSetting = EmbeddedStringLoader.GetString(942360601);
                 if (!this.FirstGroupSubOptionCheckBox.Checked)
                 {
-                    str = EmbeddedStringLoader.GetString(942360668);
+                    subOptionSetting = EmbeddedStringLoader.GetString(942360668);
                 }
-                DesktopBridge.SetProfileString(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942293367), str);
-                str = EmbeddedStringLoader.GetString(942360601);
+                DesktopBridge.SetProfileString(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942293367), subOptionSetting);
+                subOptionSetting = EmbeddedStringLoader.GetString(942360601);
                 if (!this.SecondGroupSubOptionCheckBox.Checked)
                 {
-                    str = EmbeddedStringLoader.GetString(942360668);
+                    subOptionSetting = EmbeddedStringLoader.GetString(942360668);
                 }
-                DesktopBridge.SetProfileString(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942293289), str);
+                DesktopBridge.SetProfileString(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942293289), subOptionSetting);
                 // True once either table is saved. It is set regardless of whether an overlay was
                 // added, so the desktop refresh below runs after any successful save.
                 bool save = false;
@@ -142,7 +142,7 @@ namespace WorkloadModeller
                     }
                     else
                     {
-                        flag = true;
+                        saveFailed = true;
                     }
                 }
                 if (this.GetSecondGroupCheckBox().Checked)
@@ -156,7 +156,7 @@ namespace WorkloadModeller
                     }
                     else
                     {
-                        flag = true;
+                        saveFailed = true;
                     }
                 }
                 if (save)
@@ -169,7 +169,7 @@ namespace WorkloadModeller
                     ClassWorkloadModeller.SisDesktop = ClassWorkloadModeller.SisApplication.TakeoverDesktop();
                 }
                 Cursor.Current = Cursors.Default;
-                if (!flag)
+                if (!saveFailed)
                 {
                     Close();
                 }
@@ -183,44 +183,43 @@ namespace WorkloadModeller
         /// </summary>
         private bool SaveFuturework(string workName, bool saveWork, bool inAttendance, bool viewWork)
         {
-            bool flag = false;
             // The label used in every message tells the user which of the two groups the problem
             // belongs to.
-            string str = EmbeddedStringLoader.GetString(942380093);
+            string groupLabel = EmbeddedStringLoader.GetString(942380093);
             if (inAttendance)
             {
-                str = EmbeddedStringLoader.GetString(942381205);
+                groupLabel = EmbeddedStringLoader.GetString(942381205);
             }
-            bool flag2 = false;
+            bool built = false;
             // A null or empty name is rejected before any database call.
             if (string.IsNullOrEmpty(workName))
             {
-                ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942293595) + str + EmbeddedStringLoader.GetString(942293516), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-                return flag;
+                ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942293595) + groupLabel + EmbeddedStringLoader.GetString(942293516), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                return false;
             }
             // TableNameOk results used here: -2 is reported with the reserved-prefix message, and
             // -1 with a separate message. Any other value lets the save go on.
-            int num = ModellerUtilities.Database.TableNameOk(workName);
+            int nameCheck = ModellerUtilities.Database.TableNameOk(workName);
             // Compares at most the first three characters. For example, "ab" is compared whole,
             // while "abcdef" is compared as "ABC".
-            string str2 = workName.Length >= 3 ? workName.Substring(0, 3).ToUpper() : workName.ToUpper();
+            string namePrefix = workName.Length >= 3 ? workName.Substring(0, 3).ToUpper() : workName.ToUpper();
             // Uses non-short-circuit | so all three tests are evaluated. Any match rejects the
             // name with the same message.
-            if ((CultureInfo.CurrentCulture.CompareInfo.Compare(str2, EmbeddedStringLoader.GetString(942293520), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) | (CultureInfo.CurrentCulture.CompareInfo.Compare(str2, EmbeddedStringLoader.GetString(942293530), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) | (num == -2))
+            if ((CultureInfo.CurrentCulture.CompareInfo.Compare(namePrefix, EmbeddedStringLoader.GetString(942293520), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) | (CultureInfo.CurrentCulture.CompareInfo.Compare(namePrefix, EmbeddedStringLoader.GetString(942293530), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) | (nameCheck == -2))
             {
-                ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942293548) + str + EmbeddedStringLoader.GetString(942293516), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-                return flag;
+                ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942293548) + groupLabel + EmbeddedStringLoader.GetString(942293516), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                return false;
             }
-            if (num == -1)
+            if (nameCheck == -1)
             {
-                ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942293977) + str + EmbeddedStringLoader.GetString(942293892), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
-                return flag;
+                ModellerUtilities.ShowMessage(EmbeddedStringLoader.GetString(942293977) + groupLabel + EmbeddedStringLoader.GetString(942293892), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                return false;
             }
             // Answering No leaves the existing table untouched, returns false and keeps the dialog
             // open.
             if (ModellerUtilities.Database.TableExists(workName) && (ModellerUtilities.ShowMessage(string.Format(EmbeddedStringLoader.GetString(942293945), workName) + EmbeddedStringLoader.GetString(942293848), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.No))
             {
-                return flag;
+                return false;
             }
             // Runs whether or not the table exists. At this point either there was no table or the
             // user agreed to overwrite it.
@@ -231,18 +230,18 @@ namespace WorkloadModeller
             {
                 if (!ModellerUtilities.Database.CreateTable(ClassWorkloadModeller.SisDesktop, TableType.TBL_INATTENDANCE_WORKLOAD, workName, string.Empty))
                 {
-                    return flag;
+                    return false;
                 }
-                flag2 = ModellerUtilities.Database.PopulateTable(ClassWorkloadModeller.SisDesktop, TableType.TBL_INATTENDANCE_WORKLOAD, workName, this.TableName);
+                built = ModellerUtilities.Database.PopulateTable(ClassWorkloadModeller.SisDesktop, TableType.TBL_INATTENDANCE_WORKLOAD, workName, this.TableName);
             }
             else
             {
-                flag2 = ModellerUtilities.Database.CreateTable(ClassWorkloadModeller.SisDesktop, TableType.TBL_FUTURE_WORKLOAD, workName, this.TableName);
+                built = ModellerUtilities.Database.CreateTable(ClassWorkloadModeller.SisDesktop, TableType.TBL_FUTURE_WORKLOAD, workName, this.TableName);
             }
             // An overlay is added only if the table was built and the option is ticked. The hot
             // spot grid needs the mask returned by AddOverlay, so it cannot be built without the
             // overlay.
-            if (flag2 && saveWork)
+            if (built && saveWork)
             {
                 int mask = ModellerUtilities.Database.AddOverlay(ClassWorkloadModeller.SisDesktop, workName, workName, ModellerUtilities.DefaultSheetName, ModellerUtilities.ChartScale, false);
                 if (viewWork)
@@ -250,7 +249,7 @@ namespace WorkloadModeller
                     ModellerUtilities.BuildHotSpotGrid(ClassWorkloadModeller.SisDesktop, mask);
                 }
             }
-            return flag2;
+            return built;
         }
 
         /// <summary>
