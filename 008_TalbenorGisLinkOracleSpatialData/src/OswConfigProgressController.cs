@@ -81,26 +81,26 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
     /// </summary>
     private Queue<AnnotatedDbCommand> GetConfigDbCommands()
     {
-      WarehouseConfigTableCommands wc = (Model as IWarehouseProgressConfig).ConfigCommands;
+      WarehouseConfigTableCommands configCommands = (Model as IWarehouseProgressConfig).ConfigCommands;
       string tableName = (Model as IWarehouseProgressConfig).Table;
 
       var commands = new List<AnnotatedDbCommand>();
 
-      if (wc.HasFlag(WarehouseConfigTableCommands.IsCompatible))
+      if (configCommands.HasFlag(WarehouseConfigTableCommands.IsCompatible))
       {
         // Chech if the compat check should return in file style.
-        bool esriFileStyle = wc.HasFlag(WarehouseConfigTableCommands.EsriFileStyle);
+        bool esriFileStyle = configCommands.HasFlag(WarehouseConfigTableCommands.EsriFileStyle);
 
         var esriCompat = new EsriTableCompatibilifier(tableName, Db, esriFileStyle);
         commands.AddRange(esriCompat.GetCommands());
       }
 
-      if (wc.HasFlag(WarehouseConfigTableCommands.IsMapinfoStyled))
+      if (configCommands.HasFlag(WarehouseConfigTableCommands.IsMapinfoStyled))
       {
         TableCompatibilifer mapCompat;
         // With the style sheet flag set, both XML files are read at this point, so a missing or
         // bad file fails while the queue is being built, not while a command runs.
-        bool lookupXmlForWeight = wc.HasFlag(WarehouseConfigTableCommands.UseStyleSheet);
+        bool lookupXmlForWeight = configCommands.HasFlag(WarehouseConfigTableCommands.UseStyleSheet);
 
         if(lookupXmlForWeight)
         {

@@ -90,8 +90,8 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
     {
       using (IModeller sis = e.Modeller)
       {
-        IGisLinkShowable sse = new OswSpatialExtentsForm(sis, SisProfileNamespace);
-        sse.Show();
+        IGisLinkShowable setExtents = new OswSpatialExtentsForm(sis, SisProfileNamespace);
+        setExtents.Show();
       }
     }
   }
