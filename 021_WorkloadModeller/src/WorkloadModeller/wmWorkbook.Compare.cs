@@ -324,12 +324,12 @@ namespace WorkloadModeller
                         string text3 = null;
                         string text4 = null;
                         string text5 = null;
-                        string text6 = this.ClassifyEntry(array[0], ref text, ref text2, ref text3, ref text4, ref text5);
+                        string entryKind = this.ClassifyEntry(array[0], ref text, ref text2, ref text3, ref text4, ref text5);
                         string commandText = null;
                         // For Rota Zones entries the first nine characters of the name are
                         // dropped, so only the text after that prefix is stored as the target
                         // name.
-                        if (CultureInfo.CurrentCulture.CompareInfo.Compare(text6, "Rota Zones", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
+                        if (CultureInfo.CurrentCulture.CompareInfo.Compare(entryKind, "Rota Zones", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
                         {
                             array[0] = array[0].Substring(9, array[0].Length - 9);
                         }
@@ -348,7 +348,7 @@ namespace WorkloadModeller
                                 i,
                                 scenarioIndex,
                                 EscapeSqlText(array[0]),
-                                EscapeSqlText(text6),
+                                EscapeSqlText(entryKind),
                                 EscapeSqlText(array[1]),
                                 EscapeSqlText(array[4]),
                                 SqlNumericLiteral(text),
@@ -366,7 +366,7 @@ namespace WorkloadModeller
                                 i,
                                 scenarioIndex,
                                 EscapeSqlText(array[0]),
-                                EscapeSqlText(text6),
+                                EscapeSqlText(entryKind),
                                 EscapeSqlText(array[1]),
                                 EscapeSqlText(array[4]),
                                 EscapeSqlText(array[5]),
@@ -382,13 +382,13 @@ namespace WorkloadModeller
                         {
                             // By default a new column is placed after the highest ColumnOrder
                             // already in ScenarioOutputLocations.
-                            string text7 = "(SELECT MAX(ColumnOrder) FROM ScenarioOutputLocations) + 1";
+                            string columnOrder = "(SELECT MAX(ColumnOrder) FROM ScenarioOutputLocations) + 1";
                             // A leading plus in the fourth column switches the placement to follow
                             // OutputLocations instead, and the plus is removed before the value is
                             // stored.
                             if (array[3].StartsWith("+"))
                             {
-                                text7 = "(SELECT MAX(ColumnOrder) FROM OutputLocations) + 1";
+                                columnOrder = "(SELECT MAX(ColumnOrder) FROM OutputLocations) + 1";
                                 array[3] = array[3].Substring(1, array[3].Length - 1);
                             }
                             StringBuilder stringBuilder = new StringBuilder("REPLACE     INTO { \r\n                    \"ScenarioOutputLocations\" (ColumnOrder,TargetOrder,TargetName,ColumnName,Scenario,Category,SubCategories,Attended,NotAttendable,NotAttended,TotalJobs,JobsAttendedPC,Team,Zone,Sector)\r\n                    VALUES ((CASE WHEN EXISTS(SELECT TargetName FROM ScenarioOutputLocations WHERE TargetName = '{1}' AND TargetOrder = {2}) THEN \r\n                        (SELECT ColumnOrder FROM ScenarioOutputLocations WHERE TargetName = '{1}' AND TargetOrder = {2}\r\n                        ) ELSE (");
@@ -401,7 +401,7 @@ namespace WorkloadModeller
                             i,
                             scenarioIndex,
                             EscapeSqlText(array[0]),
-                            EscapeSqlText(text6),
+                            EscapeSqlText(entryKind),
                             SqlNumericLiteral(array[1]),
                             EscapeSqlText(array[4]),
                             EscapeSqlText(array[5]),
@@ -412,7 +412,7 @@ namespace WorkloadModeller
                             SqlNumericLiteral(text3),
                             SqlNumericLiteral(text4),
                             EscapeSqlText(text5),
-                            text7
+                            columnOrder
                             });
                             // With details enabled and an eighth column present, an extra Attained
                             // Percentage row is added to the same statement.
@@ -457,7 +457,7 @@ namespace WorkloadModeller
                             result = false;
                         }
                         // Only entries classified as Key contribute to the column labels.
-                        if (CultureInfo.CurrentCulture.CompareInfo.Compare(text6, "Key", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0 && !this.columnLabels.Contains(array[0]))
+                        if (CultureInfo.CurrentCulture.CompareInfo.Compare(entryKind, "Key", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0 && !this.columnLabels.Contains(array[0]))
                         {
                             this.columnLabels.Add(array[0]);
                         }
