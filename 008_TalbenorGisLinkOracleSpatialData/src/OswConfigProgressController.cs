@@ -119,8 +119,7 @@ namespace Talbenor.GisLink.OracleSpatialDataWarehouse
         commands.AddRange(mapCompat.GetCommands());
       }
 
-      Queue<AnnotatedDbCommand> commandQ = new Queue<AnnotatedDbCommand>(commands);
-      return commandQ;
+      return new Queue<AnnotatedDbCommand>(commands);
     }
 
     /// <summary>
