@@ -50,8 +50,8 @@ namespace GisLinkAddIn
         public static void PopulateOverlaysCombo(Desktop sis, ComboBox cb, int minStatus, string defaultName)
         {
             cb.Items.Clear();
-            int num = sis.GetInt(4, 0, "_nOverlay&");
-            for (int n = 0; n < num; n++)
+            int overlayCount = sis.GetInt(4, 0, "_nOverlay&");
+            for (int n = 0; n < overlayCount; n++)
             {
                 Overlay overlay = new Overlay(sis, n);
                 if (overlay.DatasetNo > 0 && overlay.Status >= minStatus)
@@ -73,8 +73,8 @@ namespace GisLinkAddIn
         {
             cb.Items.Clear();
             int dataset = sis.GetDataset();
-            int num = sis.GetInt(4, 0, "_nOverlay&");
-            for (int n = 0; n < num; n++)
+            int overlayCount = sis.GetInt(4, 0, "_nOverlay&");
+            for (int n = 0; n < overlayCount; n++)
             {
                 if (sis.GetInt(5, n, "_nDataset&") == dataset)
                 {
@@ -118,8 +118,8 @@ namespace GisLinkAddIn
         /// <summary>The index of the named object list with this name, or -1.</summary>
         public static int NolNumber(Desktop sis, string nolName)
         {
-            int num = sis.GetNumNol();
-            for (int i = 0; i < num; i++)
+            int nolCount = sis.GetNumNol();
+            for (int i = 0; i < nolCount; i++)
             {
                 if (string.Equals(sis.GetStr(8, i, "_name$"), nolName, StringComparison.OrdinalIgnoreCase))
                 {
@@ -135,8 +135,8 @@ namespace GisLinkAddIn
         /// </summary>
         public static int GetListIndex(Desktop sis, string list, int id, int datasetNo)
         {
-            int num = sis.GetListSize(list);
-            for (int i = 0; i < num; i++)
+            int listSize = sis.GetListSize(list);
+            for (int i = 0; i < listSize; i++)
             {
                 sis.OpenList(list, i);
                 if (sis.GetInt(0, 0, "_id&") == id && sis.GetDataset() == datasetNo)

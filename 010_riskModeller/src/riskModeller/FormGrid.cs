@@ -362,9 +362,9 @@ namespace riskModeller
                                     // create locus to speed up intersection tests
                                     _sis.CreateLocusFromItem(@"PolygonLocus", 2, 2);
 
-                                    int num = _sis.ScanList(@"CellsIntersectingItemList", @"AllGridCellsList", "", @"PolygonLocus");
+                                    int intersectingCells = _sis.ScanList(@"CellsIntersectingItemList", @"AllGridCellsList", "", @"PolygonLocus");
 
-                                    if (num > 0)
+                                    if (intersectingCells > 0)
                                     {
                                         // Accumulates the union of the cells hit by every selected
                                         // item.

@@ -674,8 +674,8 @@ namespace riskModeller
             if (_overlays != null)
                 _overlays.Clear();
             _overlays = new List<Overlay>();
-            int num = _sis.GetInt(Library.LibItem.Overlay, 0, "_nOverlay&");
-            for (int n = 0; n < num; n++)
+            int overlayCount = _sis.GetInt(Library.LibItem.Overlay, 0, "_nOverlay&");
+            for (int n = 0; n < overlayCount; n++)
             {
                 Overlay overlay = new Overlay(_sis, n);
                 if (overlay.DatasetNo > 0 && overlay.Status >= minStatus)

@@ -188,7 +188,7 @@ namespace riskModeller {
 			/// and appending them again after the width.
 			/// </summary>
 			public string PenWithWidth(int index, double mm, bool fixedWidth) {
-				string b = _pens[index];
+				string pen = _pens[index];
 				// Width is stored in hundredths of a millimetre: 1.5 mm gives 150, or -150 when
 				// fixed width is requested.
 				int w = Convert.ToInt32(mm * 100.0);
@@ -199,7 +199,7 @@ namespace riskModeller {
 				}
 				// Throws on fallback pens such as "Black", whose length is below two; on longer
 				// non-JSON text the result is not JSON.
-				return string.Format("{0},\"Width\":{1}}}}}", b.Substring(0, b.Length - 2), w);
+				return string.Format("{0},\"Width\":{1}}}}}", pen.Substring(0, pen.Length - 2), w);
 			}
 
 			/// <summary>
@@ -207,63 +207,63 @@ namespace riskModeller {
 			/// index yields an empty string.
 			/// </summary>
 			public string ColourTitle(int index) {
-				string b = "";
+				string title = "";
 				if (_levels.Count == 3) {
 					switch (index) {
 						case 0:
-							b = "Low";
+							title = "Low";
 							break;
 						case 1:
-							b = "Medium";
+							title = "Medium";
 							break;
 						case 2:
-							b = "High";
+							title = "High";
 							break;
 					}
 				} else if (_levels.Count == 5) {
 					switch (index) {
 						case 0:
-							b = "Very Low";
+							title = "Very Low";
 							break;
 						case 1:
-							b = "Low";
+							title = "Low";
 							break;
 						case 2:
-							b = "Medium";
+							title = "Medium";
 							break;
 						case 3:
-							b = "High";
+							title = "High";
 							break;
 						case 4:
-							b = "Very High";
+							title = "Very High";
 							break;
 					}
 				} else if (_levels.Count == 7) {
 					switch (index) {
 						case 0:
-							b = "Very Low";
+							title = "Very Low";
 							break;
 						case 1:
-							b = "Low";
+							title = "Low";
 							break;
 						case 2:
-							b = "Low-Medium";
+							title = "Low-Medium";
 							break;
 						case 3:
-							b = "Medium";
+							title = "Medium";
 							break;
 						case 4:
-							b = "Medium-High";
+							title = "Medium-High";
 							break;
 						case 5:
-							b = "High";
+							title = "High";
 							break;
 						case 6:
-							b = "Very High";
+							title = "Very High";
 							break;
 					}
 				}
-				return b;
+				return title;
 			}
 
 			public override string ToString() {
