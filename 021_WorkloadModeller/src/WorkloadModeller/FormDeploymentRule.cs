@@ -219,8 +219,8 @@ namespace WorkloadModeller
                 deploymentRule.Name = this.NameBox.Text;
                 deploymentRule.Comment = this.CommentBox.Text;
                 deploymentRule.incidentField = this.incidentField;
-                bool flag = true;
-                if (deploymentRule.loadFromGrid(this.GetRulesGrid(), ref flag))
+                bool rulesAreComplete = true;
+                if (deploymentRule.loadFromGrid(this.GetRulesGrid(), ref rulesAreComplete))
                 {
                     ModellerUtilities.Database.Delete(Delete.Table_deployment_rule_deployment_rule, deploymentRule.Name, null);
                     if (deploymentRule.InsertIntoDatabase())
@@ -248,8 +248,8 @@ namespace WorkloadModeller
                 deploymentRule2.Name = this.NameBox.Text;
                 deploymentRule2.Comment = this.CommentBox.Text;
                 deploymentRule2.incidentField = this.incidentField;
-                bool flag = true;
-                if (deploymentRule2.loadFromGrid(this.GetRulesGrid(), ref flag) && deploymentRule2.InsertIntoDatabase())
+                bool rulesAreComplete = true;
+                if (deploymentRule2.loadFromGrid(this.GetRulesGrid(), ref rulesAreComplete) && deploymentRule2.InsertIntoDatabase())
                 {
                     this.Close();
                 }
@@ -489,42 +489,42 @@ namespace WorkloadModeller
         private void TestButton_Click(object sender, EventArgs e)
         {
             DeploymentRule deploymentRule = new DeploymentRule(string.Empty, null);
-            bool flag = true;
-            if (deploymentRule.loadFromGrid(this.GetRulesGrid(), ref flag))
+            bool rulesAreComplete = true;
+            if (deploymentRule.loadFromGrid(this.GetRulesGrid(), ref rulesAreComplete))
             {
-                // A false flag from loadFromGrid leads to a question, and the test proceeds only
-                // if the user answers Yes.
-                if (!flag && ModellerUtilities.ShowMessage(string.Format(EmbeddedStringLoader.GetString(942374784), EmbeddedStringLoader.GetString(942362984)), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.No)
+                // A false rulesAreComplete from loadFromGrid leads to a question, and the test
+                // proceeds only if the user answers Yes.
+                if (!rulesAreComplete && ModellerUtilities.ShowMessage(string.Format(EmbeddedStringLoader.GetString(942374784), EmbeddedStringLoader.GetString(942362984)), MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.No)
                 {
                     return;
                 }
                 // Reads SelectedIndex directly. The grid is enabled only while a field is
                 // selected, so this runs with an index other than -1 in normal use.
                 deploymentRule.incidentField = this.GetIncidentCombo().Items[this.GetIncidentCombo().SelectedIndex].ToString();
-                string text = ModellerUtilities.Database.CreateFilteredView(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942362110), false, string.Empty);
-                if (!string.IsNullOrEmpty(text))
+                string filteredView = ModellerUtilities.Database.CreateFilteredView(ClassWorkloadModeller.SisDesktop, EmbeddedStringLoader.GetString(942362110), false, string.Empty);
+                if (!string.IsNullOrEmpty(filteredView))
                 {
-                    long num = ModellerUtilities.Database.Count(Count.Table_filtered_incident_site, text, string.Empty);
+                    long incidentCount = ModellerUtilities.Database.Count(Count.Table_filtered_incident_site, filteredView, string.Empty);
                     // The count must be positive, both for there to be anything to test and to
                     // keep the percentage below from dividing by zero.
-                    if (num > 0L)
+                    if (incidentCount > 0L)
                     {
                         Cursor.Current = Cursors.WaitCursor;
-                        string text2 = null;
-                        int filterSetID = 0;
-                        int num2 = 0;
-                        // True means every incident is covered. Otherwise text2 names the
-                        // uncovered results and num2 is how many, shown as a share of the total.
-                        // For example, 30 uncovered of 120 gives 25.0.
-                        if (deploymentRule.TestCoverage(text, ref text2, ref filterSetID, ref num2))
+                        string testReport = null;
+                        int testedCount = 0;
+                        int matchCount = 0;
+                        // True means every incident is covered. Otherwise testReport names the
+                        // uncovered results and matchCount, the incidents matched, is shown as a
+                        // share of the total. For example, 30 of 120 gives 25.0.
+                        if (deploymentRule.TestCoverage(filteredView, ref testReport, ref testedCount, ref matchCount))
                         {
                             Cursor.Current = Cursors.Default;
-                            ModellerUtilities.ShowMessage(string.Format(EmbeddedStringLoader.GetString(942374746), num), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+                            ModellerUtilities.ShowMessage(string.Format(EmbeddedStringLoader.GetString(942374746), incidentCount), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
                         }
                         else
                         {
 	                        ModellerUtilities.SpareCounter = 6;
-	                        frmResults frmResults = new frmResults(text2, string.Format(EmbeddedStringLoader.GetString(942374677), num2, num, (double)num2 / (double)num * 100.0))
+	                        frmResults frmResults = new frmResults(testReport, string.Format(EmbeddedStringLoader.GetString(942374677), matchCount, incidentCount, (double)matchCount / (double)incidentCount * 100.0))
 	                        {
 	                            StartPosition = FormStartPosition.CenterParent
 	                        };
@@ -538,7 +538,7 @@ namespace WorkloadModeller
                     }
                     // The view created for this test is dropped whenever it was created, whether
                     // the count was zero, the coverage was full or the results were shown.
-                    ModellerUtilities.Database.DropView(text);
+                    ModellerUtilities.Database.DropView(filteredView);
                 }
             }
         }
