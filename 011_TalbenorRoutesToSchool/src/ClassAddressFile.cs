@@ -224,20 +224,20 @@ namespace Talbenor.RoutesToSchool
                 // Letters map to values by subtracting 64, so "AB" gives 1 * 26 + 2 = 28 and "D"
                 // gives 0 * 26 + 4.
                 string sCol = colRef.ToUpper();
-                int iRes = 0;
-                int iInt = 0;
+                int first = 0;
+                int second = 0;
 
                 if (colRef.Length == 2)
                 {
-                    iRes = (sCol[0] - 64);
-                    iInt = (sCol[1] - 64);
+                    first = (sCol[0] - 64);
+                    second = (sCol[1] - 64);
                 }
                 else
                 {
-                    iInt = (sCol[0] - 64);
+                    second = (sCol[0] - 64);
                 }
 
-                ret = (iRes * 26 + iInt);
+                ret = (first * 26 + second);
             }
             return ret;
         }

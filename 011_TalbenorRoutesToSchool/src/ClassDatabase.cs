@@ -28,7 +28,7 @@ namespace Talbenor.RoutesToSchool
         /// </summary>
         public DataTable RunQuery(string sqlStmt)
         {
-            DataTable dt1 = new DataTable();
+            DataTable table = new DataTable();
             DbCommand myCmd = this.Connection.CreateCommand();
             // Two minutes, allowing for slow queries against a file database.
             myCmd.CommandTimeout = 120;
@@ -38,7 +38,7 @@ namespace Talbenor.RoutesToSchool
             try
             {
                 this.Connection.Open();
-                da.Fill(dt1);
+                da.Fill(table);
                 this.Connection.Close();
             }
             catch (Exception)
@@ -53,7 +53,7 @@ namespace Talbenor.RoutesToSchool
                     this.Connection.Close();
                 }
             }
-            return dt1;
+            return table;
 
         }
         #endregion

@@ -11,7 +11,7 @@ namespace Talbenor.RoutesToSchool
     public partial class FormAddressFileStructure : Form
     {
         private Excel.Worksheet worksheet;
-        private ClassAddressFile parentThing;
+        private ClassAddressFile addressFile;
         private Desktop mySis;
 
         public FormAddressFileStructure(
@@ -20,7 +20,7 @@ namespace Talbenor.RoutesToSchool
             InitializeComponent();
 
             worksheet = xlWs;
-            parentThing = parent;
+            addressFile = parent;
             mySis = sis;
         }
 
@@ -39,7 +39,7 @@ namespace Talbenor.RoutesToSchool
 
             for (c = 0; c < ncol; c++)
             {
-                columnLabel = parentThing.ExcelColRef(c + 1);
+                columnLabel = addressFile.ExcelColRef(c + 1);
                 newCol = new DataGridViewTextBoxColumn();
                 // Sorting is blocked so row 0 of the grid stays the sheet's first row, which
                 // fillComboBox reads.
@@ -79,7 +79,7 @@ namespace Talbenor.RoutesToSchool
             dataGridView.ClearSelection();
 
             // Setting Checked raises CheckedChanged only when the value changes, so header_clicked
-            // updates parentThing here only when a header row is detected.
+            // updates addressFile here only when a header row is detected.
             checkBoxFirstRowHeader.Checked = hasHeaderRow;
 
             // These calls must follow the preview fill because fillComboBox reads row 0 of the
@@ -177,10 +177,10 @@ namespace Talbenor.RoutesToSchool
 
                 // Each stored index equals the Excel column number, because item 0 is "[none]" and
                 // item n is column n. A value of 0 means the column is not used.
-                parentThing.AddressColumn  = comboBoxAddress.SelectedIndex;
-                parentThing.PostcodeColumn = comboBoxPostcode.SelectedIndex;
-                parentThing.Xcolumn        = comboBoxEasting.SelectedIndex;
-                parentThing.Ycolumn        = comboBoxNorthing.SelectedIndex;
+                addressFile.AddressColumn  = comboBoxAddress.SelectedIndex;
+                addressFile.PostcodeColumn = comboBoxPostcode.SelectedIndex;
+                addressFile.Xcolumn        = comboBoxEasting.SelectedIndex;
+                addressFile.Ycolumn        = comboBoxNorthing.SelectedIndex;
 
                 DialogResult = DialogResult.OK;
                 Close();
@@ -192,7 +192,7 @@ namespace Talbenor.RoutesToSchool
             cb.Items.Clear();
 
             int i  = 0;
-            int ic = 0;
+            int selectedIndex = 0;
 
             cb.Items.Add("[none]");
 
@@ -203,7 +203,7 @@ namespace Talbenor.RoutesToSchool
                 if (dataGridView.Rows[0].Cells[i].Value != null)
                 {
                     s = string.Format("{0}: {1}",
-                                      parentThing.ExcelColRef(i + 1),
+                                      addressFile.ExcelColRef(i + 1),
                                       dataGridView.Rows[0].Cells[i].Value.ToString());
 
                     // The saved setting is the displayed text, e.g. "B: Postcode", compared
@@ -212,7 +212,7 @@ namespace Talbenor.RoutesToSchool
                     if (s.ToUpper() == profileSetting.ToUpper())
                     {
                         // Items.Count before the Add is the index the entry is about to take.
-                        ic = cb.Items.Count;
+                        selectedIndex = cb.Items.Count;
                     }
                 }
                 // Blank first-row cells still get an empty entry, so each item's index stays equal
@@ -220,7 +220,7 @@ namespace Talbenor.RoutesToSchool
                 cb.Items.Add(s);
             }
 
-            cb.SelectedIndex = ic;
+            cb.SelectedIndex = selectedIndex;
         }
 
         private void fillGazs(string profileSetting)
@@ -229,7 +229,7 @@ namespace Talbenor.RoutesToSchool
             // to a string list and sort that.
 
             List<string> fieldNames = new List<string>();
-            int ic = 0;
+            int selectedIndex = 0;
 
             foreach (Gazetteer.GazetteerField gazField in Loader.AddressGaz.SearchFields)
             {
@@ -255,18 +255,18 @@ namespace Talbenor.RoutesToSchool
             comboBoxAddressFields.Items.Clear();
             comboBoxAddressFields.Items.Add("[none]");
 
-            ic = 0;
+            selectedIndex = 0;
 
             foreach (string s in fieldNames)
             {
                 if (s.ToUpper() == profileSetting.ToUpper())
                 {
-                    ic = comboBoxAddressFields.Items.Count;
+                    selectedIndex = comboBoxAddressFields.Items.Count;
                 }
                 comboBoxAddressFields.Items.Add(s);
             }
 
-            comboBoxAddressFields.SelectedIndex = ic;
+            comboBoxAddressFields.SelectedIndex = selectedIndex;
         }
 
         private void eastingSelected(object sender, EventArgs e)
@@ -337,7 +337,7 @@ namespace Talbenor.RoutesToSchool
 
         private void header_clicked(object sender, EventArgs e)
         {
-            parentThing.HasHeaderRow = checkBoxFirstRowHeader.Checked;
+            addressFile.HasHeaderRow = checkBoxFirstRowHeader.Checked;
         }
     }
 }

@@ -413,10 +413,10 @@ namespace Talbenor.RoutesToSchool
                                         {
                                             if (worksheet.Cells[rowIndex, addressFile.Xcolumn].Value != null && worksheet.Cells[rowIndex, addressFile.Ycolumn].Value != null)
                                             {
-                                                string value1 = worksheet.Cells[rowIndex, addressFile.Xcolumn].Value.ToString();
-                                                string value2 = worksheet.Cells[rowIndex, addressFile.Ycolumn].Value.ToString();
+                                                string xText = worksheet.Cells[rowIndex, addressFile.Xcolumn].Value.ToString();
+                                                string yText = worksheet.Cells[rowIndex, addressFile.Ycolumn].Value.ToString();
 
-                                                if (Double.TryParse(value1, out xc) && Double.TryParse(value2, out yc))
+                                                if (Double.TryParse(xText, out xc) && Double.TryParse(yText, out yc))
                                                 {
                                                     validExcelAddress = true;
                                                 }
