@@ -308,17 +308,14 @@ namespace WorkloadModeller
 		}
 		private bool HasOptionSelected()
 		{
-			bool result;
 			if (optionsPanel.Enabled & AllModeRadio().Checked)
 			{
 				if (!FourthOptionCheck().Checked & !ThirdOptionCheck().Checked & !SecondOptionCheck().Checked & !FirstOptionCheck().Checked & !LimitCheck().Checked)
 				{
-					result = false;
-					return result;
+					return false;
 				}
 			}
-			result = true;
-			return result;
+			return true;
 		}
 		private void FifthOptionCheck_CheckedChanged(object sender, System.EventArgs e)
 		{

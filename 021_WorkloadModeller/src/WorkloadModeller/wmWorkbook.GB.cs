@@ -16,7 +16,6 @@ namespace WorkloadModeller
             // The type is reset before the checks, so a workbook that fails any of them is
             // reported as not recognized rather than keeping the type from an earlier open.
             currentWorkbookType = wmWorkbookType.NotRecognized;
-            wmWorkbookType result = wmWorkbookType.NotRecognized;
             try
             {
                 if (System.IO.File.Exists(filePath) == true)
@@ -172,8 +171,7 @@ namespace WorkloadModeller
             catch (Exception)
             {
             }
-            result = currentWorkbookType;
-            return result;
+            return currentWorkbookType;
         }
     }
 }
