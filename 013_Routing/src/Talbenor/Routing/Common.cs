@@ -17,8 +17,8 @@ namespace Talbenor.Routing {
             return m.Groups["Extension"].ToString();
         }
         public static string GetFileNameFirstPartFromFullPath(string FileName) {
-            Match group1_result_match = Regex.Match(FileName, @"(.*)[\\/](?<Group1>.*)\.(.*)", RegexOptions.IgnoreCase);
-            return group1_result_match.Groups["Group1"].ToString();
+            Match match = Regex.Match(FileName, @"(.*)[\\/](?<Group1>.*)\.(.*)", RegexOptions.IgnoreCase);
+            return match.Groups["Group1"].ToString();
         }
         public static string GetLastFolderFromPath(string Path) {
             int position = Path.LastIndexOfAny(new[] { '\\', '/' });

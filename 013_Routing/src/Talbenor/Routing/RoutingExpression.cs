@@ -74,12 +74,12 @@ namespace Talbenor.Routing {
             int nolId = GetNolId(Sis, LocalRoutingNolName);
 
             // now add the data
-            ExpressionData d = new ExpressionData(NodeName +@"\" + ExpressionName + @"\", Description, Expression, Units);
-            var s = new DataContainer();
-            s.DataObject = d;
-            var j = JsonConvert.SerializeObject(s);
+            ExpressionData data = new ExpressionData(NodeName +@"\" + ExpressionName + @"\", Description, Expression, Units);
+            var container = new DataContainer();
+            container.DataObject = data;
+            var json = JsonConvert.SerializeObject(container);
             Sis.SetStr(2, 0, "$ncid", LocalRoutingNolName);
-            Sis.DefineNolObject("Routing_Expression", FullName, j);
+            Sis.DefineNolObject("Routing_Expression", FullName, json);
             Sis.NolSave(nolId);
             // re-set the nolid as before
             Sis.SetStr(2, 0, "$ncid", ncidTemp);
@@ -100,24 +100,24 @@ namespace Talbenor.Routing {
                 int nolId = GetNolId(Sis, LocalRoutingNolName);
 
                 // load it here so if we are only adding the 3rd party expression (not calling .save) it works
-                ExpressionData d = new ExpressionData();
-                d.Description = Name3rdParty;
-                d.Value = new ExpressionValue();
+                ExpressionData data = new ExpressionData();
+                data.Description = Name3rdParty;
+                data.Value = new ExpressionValue();
                 string FileNameOnly;
                 if (Name3rdParty == "Network Builder") {
-                    d.Value.Expression = string.Format(@"FileExists(""{0}"")", Filename.Replace(":", "::"));
+                    data.Value.Expression = string.Format(@"FileExists(""{0}"")", Filename.Replace(":", "::"));
                     FileNameOnly = Common.GetFileNameFirstPartFromFullPath(Filename);
                 } else {
-                    d.Value.Expression = string.Format(@"PathExists(""{0}"")", Filename.Replace(":", "::"));
+                    data.Value.Expression = string.Format(@"PathExists(""{0}"")", Filename.Replace(":", "::"));
                     FileNameOnly = Common.GetLastFolderFromPath(Filename);
                 }
 
                 // now add the data
-                var s = new DataContainer();
-                s.DataObject = d;
-                var j = JsonConvert.SerializeObject(s);
+                var container = new DataContainer();
+                container.DataObject = data;
+                var json = JsonConvert.SerializeObject(container);
                 Sis.SetStr(2, 0, "$ncid", LocalRoutingNolName);
-                Sis.DefineNolObject("Routing_Expression", string.Format("Shrtname\\{0}_{1}", Name3rdParty, FileNameOnly), j);
+                Sis.DefineNolObject("Routing_Expression", string.Format("Shrtname\\{0}_{1}", Name3rdParty, FileNameOnly), json);
                 Sis.NolSave(nolId);
                 // re-set the nolid as before
                 Sis.SetStr(2, 0, "$ncid", ncidTemp);

@@ -286,10 +286,10 @@ namespace Talbenor.Routing{
       }
       if (networkOverlayTextBox != null)
       {
-        string overlayNmae = sis.GetProfileStr("RoutingExpressionOverlayName", string.Empty);
+        string overlayName = sis.GetProfileStr("RoutingExpressionOverlayName", string.Empty);
         // The saved overlay name is restored only if a visible overlay with that name still
         // exists.
-        if (overlayNmae != string.Empty && GetOverlayNo(sis, overlayNmae) != -1)
+        if (overlayName != string.Empty && GetOverlayNo(sis, overlayName) != -1)
         {
           networkOverlayTextBox.Text = sis.GetProfileStr("RoutingExpressionOverlayName", string.Empty);
         }
@@ -705,9 +705,9 @@ namespace Talbenor.Routing{
     {
       lb.Items.Clear();
 
-      foreach (string exprn in Directory.GetDirectories(AppDomain.CurrentDomain.BaseDirectory + "\\Valhalla"))
+      foreach (string folder in Directory.GetDirectories(AppDomain.CurrentDomain.BaseDirectory + "\\Valhalla"))
       {
-        RoutingExpression rExpr = new RoutingExpression() { FullName = Common.GetLastFolderFromPath(exprn), Expression = string.Format("Valhalla, {0}", exprn.Replace("\\", "$$")) };
+        RoutingExpression rExpr = new RoutingExpression() { FullName = Common.GetLastFolderFromPath(folder), Expression = string.Format("Valhalla, {0}", folder.Replace("\\", "$$")) };
         lb.Items.Add(rExpr);
       }
 
