@@ -319,21 +319,21 @@ namespace WorkloadModeller
 		}
 		private void FifthOptionCheck_CheckedChanged(object sender, System.EventArgs e)
 		{
-			string text = EmbeddedStringLoader.GetString(942360601);
+			string setting = EmbeddedStringLoader.GetString(942360601);
 			if (!FifthOptionCheck().Checked)
 			{
-				text = EmbeddedStringLoader.GetString(942360668);
+				setting = EmbeddedStringLoader.GetString(942360668);
 			}
-			DesktopBridge.SetProfileString(_desktop, EmbeddedStringLoader.GetString(942360934), text);
+			DesktopBridge.SetProfileString(_desktop, EmbeddedStringLoader.GetString(942360934), setting);
 		}
 		private void SixthOptionCheck_CheckedChanged(object sender, System.EventArgs e)
 		{
-			string text = EmbeddedStringLoader.GetString(942360601);
+			string setting = EmbeddedStringLoader.GetString(942360601);
 			if (!SixthOptionCheck().Checked)
 			{
-				text = EmbeddedStringLoader.GetString(942360668);
+				setting = EmbeddedStringLoader.GetString(942360668);
 			}
-			DesktopBridge.SetProfileString(_desktop, EmbeddedStringLoader.GetString(942360868), text);
+			DesktopBridge.SetProfileString(_desktop, EmbeddedStringLoader.GetString(942360868), setting);
 		}
 		private void OpenCompareButton_Click(object sender, System.EventArgs e)
 		{
@@ -344,17 +344,17 @@ namespace WorkloadModeller
 		}
 		private void UpdateModeControls()
 		{
-			bool flag = OtherModeRadio().Checked;
-			modeHintLabel.Enabled = flag;
-			ListComboBox().Enabled = flag;
-			optionsLabel.Enabled = (!flag);
-			FourthOptionCheck().Enabled = (!flag);
-			ThirdOptionCheck().Enabled = (!flag);
-			SecondOptionCheck().Enabled = (!flag);
-			FirstOptionCheck().Enabled = (!flag);
-			LimitCheck().Enabled = (!flag);
-			SetOverlayControlsEnabled(!flag & LimitCheck().Checked);
-			ModellerUtilities.SpareFlag = flag;
+			bool otherMode = OtherModeRadio().Checked;
+			modeHintLabel.Enabled = otherMode;
+			ListComboBox().Enabled = otherMode;
+			optionsLabel.Enabled = (!otherMode);
+			FourthOptionCheck().Enabled = (!otherMode);
+			ThirdOptionCheck().Enabled = (!otherMode);
+			SecondOptionCheck().Enabled = (!otherMode);
+			FirstOptionCheck().Enabled = (!otherMode);
+			LimitCheck().Enabled = (!otherMode);
+			SetOverlayControlsEnabled(!otherMode & LimitCheck().Checked);
+			ModellerUtilities.SpareFlag = otherMode;
 		}
 		private void DisplayModeRadio_CheckedChanged(object sender, System.EventArgs e)
 		{
@@ -406,8 +406,8 @@ namespace WorkloadModeller
 		}
 		private void ValueTextBox_Leave(object sender, System.EventArgs e)
 		{
-			double num = 0.0;
-			if (double.TryParse(ValueTextBox().Text, out num))
+			double number = 0.0;
+			if (double.TryParse(ValueTextBox().Text, out number))
 			{
 				DesktopBridge.SetProfileString(_desktop, EmbeddedStringLoader.GetString(942361099), ValueTextBox().Text);
 				return;
