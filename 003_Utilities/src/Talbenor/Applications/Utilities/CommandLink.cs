@@ -44,12 +44,12 @@ namespace Talbenor.Applications.Utilities
             set
             {
                 commandIcon = value;
-                IntPtr intPtr = IntPtr.Zero;
+                IntPtr iconHandle = IntPtr.Zero;
                 if (commandIcon != null)
                 {
-                    intPtr = commandIcon.Handle;
+                    iconHandle = commandIcon.Handle;
                 }
-                SendMessage(new HandleRef(this, Handle), 247, 1, intPtr.ToInt32());
+                SendMessage(new HandleRef(this, Handle), 247, 1, iconHandle.ToInt32());
             }
         }
 
