@@ -514,16 +514,16 @@ namespace WorkloadModeller
                     }
                     if (!string.IsNullOrEmpty(array[0]))
                     {
-                        string text = null;
+                        string entryKind = null;
                         // The name is upper-cased and then compared ignoring case, so any
                         // capitalisation of Rota Zones matches; every other entry counts as Key.
                         if (CultureInfo.CurrentCulture.CompareInfo.Compare(array[0].ToUpper(), "Rota Zones", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
                         {
-                            text = "Rota Zones";
+                            entryKind = "Rota Zones";
                         }
                         else
                         {
-                            text = "Key";
+                            entryKind = "Key";
                         }
                         string commandText = null;
                         // Rows without a fourth-column value go to ScenarioUtilisations with the
@@ -571,7 +571,7 @@ namespace WorkloadModeller
                             this.LastError = ex2.Message;
                             result = false;
                         }
-                        if (CultureInfo.CurrentCulture.CompareInfo.Compare(text, "Key", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0 && !this.columnLabels.Contains(array[0]))
+                        if (CultureInfo.CurrentCulture.CompareInfo.Compare(entryKind, "Key", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0 && !this.columnLabels.Contains(array[0]))
                         {
                             this.columnLabels.Add(array[0]);
                         }
