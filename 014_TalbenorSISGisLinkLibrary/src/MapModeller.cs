@@ -274,8 +274,7 @@ namespace Talbenor.SIS.GisLink.Library {
 			par[0] = x;
 			par[1] = y;
 			par[2] = z;
-			double result = (double)DoRequest(cmd+"#", par);
-			return result;
+			return (double)DoRequest(cmd+"#", par);
 		}
 		/// <summary>
 		/// The "$" suffix asks for a string result, and the cast passes through a null value. No
@@ -285,14 +284,12 @@ namespace Talbenor.SIS.GisLink.Library {
 		public string Get3DEye() {
 			string cmd = "GisGet3DEye";
 			object[] par = new object[0];
-			string result = (string)DoRequest(cmd+"$", par);
-			return result;
+			return (string)DoRequest(cmd+"$", par);
 		}
 		public string Get3DLook() {
 			string cmd = "GisGet3DLook";
 			object[] par = new object[0];
-			string result = (string)DoRequest(cmd+"$", par);
-			return result;
+			return (string)DoRequest(cmd+"$", par);
 		}
 		#endregion
 
