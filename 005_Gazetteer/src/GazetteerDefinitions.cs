@@ -382,7 +382,7 @@ namespace Gazetteer
             {
                 sis.SetProfileStr(Loader.LastDefinitionFile, string.IsNullOrWhiteSpace(_definitionfile) ? string.Empty : _definitionfile);
 
-                sis.SetProfileStr(Loader.GazetteerDefinitionsXml, Serialize());
+                sis.SetProfileStr(Loader.GazetteerDefinitionsJson, Serialize());
 
                 Loader.SIS.Dispose();
                 Loader.SIS = null;

@@ -182,7 +182,7 @@ namespace Gazetteer
             // empty Gazetteers list.
             g_GazetteerDefinitions = new GazetteerDefinitions();
             string definitionsFileName = g_Sis.GetProfileStr(LastDefinitionFile, string.Empty);
-            string gazetteersJson = g_Sis.GetProfileStr(GazetteerDefinitionsXml, string.Empty);
+            string gazetteersJson = g_Sis.GetProfileStr(GazetteerDefinitionsJson, string.Empty);
             // The desktop from the click is disposed once the two profile strings are read; the
             // SIS getter takes over a fresh one when next needed.
             g_Sis.Dispose();

@@ -15,6 +15,6 @@ namespace Gazetteer
         /// <summary>
         /// Profile key of the definitions themselves, as JSON
         /// </summary>
-        public const string GazetteerDefinitionsXml = "GazetteerDefinitions";
+        public const string GazetteerDefinitionsJson = "GazetteerDefinitions";
     }
 }

@@ -90,7 +90,7 @@ namespace Talbenor.RoutesToSchool
             try
             {
                 string definitionsFile = desktop.GetProfileStr(Gazetteer.Loader.LastDefinitionFile, string.Empty);
-                string json = desktop.GetProfileStr(Gazetteer.Loader.GazetteerDefinitionsXml, string.Empty);
+                string json = desktop.GetProfileStr(Gazetteer.Loader.GazetteerDefinitionsJson, string.Empty);
                 if (!string.IsNullOrWhiteSpace(definitionsFile) && File.Exists(definitionsFile))
                 {
                     if (definitionsFile.ToLower().EndsWith(Gazetteer.Loader.GAZ_SETTINGS_DEFINITION_EXT))

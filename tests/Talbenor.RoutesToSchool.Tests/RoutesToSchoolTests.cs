@@ -81,7 +81,7 @@ public class RoutesToSchoolTests : IDisposable
             gaz.ResultFields.AddRange(new[] { fields[0], fields[2] });
             var definitions = new GazetteerDefinitions();
             definitions.Gazetteers.Add(gaz);
-            host.Document.Profile[Gazetteer.Loader.GazetteerDefinitionsXml] = definitions.Serialize();
+            host.Document.Profile[Gazetteer.Loader.GazetteerDefinitionsJson] = definitions.Serialize();
         }
         host.Load(typeof(Loader));
         Loader.AddressGaz = null;
