@@ -210,7 +210,7 @@ internal static partial class AppUtilities
       DesktopBridge.GetOverlaySchema(desktop, (short)overlay, EmbeddedStringLoader.GetString(942297862));
       DesktopBridge.LoadSchema(desktop, EmbeddedStringLoader.GetString(942297862));
       string caption, code;
-      string fieldName = DesktopBridge.SafeGetString(desktop, (short)12, ReportId, EmbeddedStringLoader.GetString(942351416));
+      string fieldName = DesktopBridge.SafeGetString(desktop, 12, ReportId, EmbeddedStringLoader.GetString(942351416));
       string filter;
       foreach (Allocation entry in Entries)
       {
@@ -803,10 +803,10 @@ internal static partial class AppUtilities
       {
         return true;
       }
-      int count = DesktopBridge.SafeGetInt(desktop, (short)4, 0, EmbeddedStringLoader.GetString(942372033));
+      int count = DesktopBridge.SafeGetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942372033));
       for (int i = 0; i <= count - 1; i++)
       {
-        string name = DesktopBridge.SafeGetString(desktop, (short)5, i, EmbeddedStringLoader.GetString(942351397));
+        string name = DesktopBridge.SafeGetString(desktop, 5, i, EmbeddedStringLoader.GetString(942351397));
         if (CultureInfo.CurrentCulture.CompareInfo.Compare(name ?? string.Empty, selectedName ?? string.Empty, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
         {
           pendingCount = i;

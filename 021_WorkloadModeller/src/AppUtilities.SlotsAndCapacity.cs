@@ -235,7 +235,7 @@ internal static partial class AppUtilities
         {
             // These values are kept so that RestoreSlotValues can put them back. SavedSlots must
             // hold at least SlotCount items.
-            SavedSlots[i] = DesktopBridge.SafeGetInt(desktop, (short)5, i, EmbeddedStringLoader.GetString(942358187));
+            SavedSlots[i] = DesktopBridge.SafeGetInt(desktop, 5, i, EmbeddedStringLoader.GetString(942358187));
         }
     }
 
@@ -247,7 +247,7 @@ internal static partial class AppUtilities
             // still redrawn.
             try
             {
-                DesktopBridge.SafeSetInt(desktop, (short)5, i, EmbeddedStringLoader.GetString(942358187), SavedSlots[i]);
+                DesktopBridge.SafeSetInt(desktop, 5, i, EmbeddedStringLoader.GetString(942358187), SavedSlots[i]);
             }
             catch
             {
@@ -261,7 +261,7 @@ internal static partial class AppUtilities
     {
         for (int i = 0, loopTo = SlotCount - 1; i <= loopTo; i++)
         {
-            DesktopBridge.SafeSetInt(desktop, (short)5, i, EmbeddedStringLoader.GetString(942358187), 0);
+            DesktopBridge.SafeSetInt(desktop, 5, i, EmbeddedStringLoader.GetString(942358187), 0);
         }
 
         DesktopBridge.RedrawView(desktop, 1);
@@ -269,7 +269,7 @@ internal static partial class AppUtilities
 
     private static void SetSlotValue(int LayerIndex, int Value)
     {
-        DesktopBridge.SafeSetInt(desktop, (short)5, LayerIndex, EmbeddedStringLoader.GetString(942358187), Value);
+        DesktopBridge.SafeSetInt(desktop, 5, LayerIndex, EmbeddedStringLoader.GetString(942358187), Value);
         DesktopBridge.RedrawView(desktop, 1);
     }
 
@@ -278,7 +278,7 @@ internal static partial class AppUtilities
         // returns the index of the first active layer that yields items, or -1 if none
         for (int i = 0, loopTo = SlotCount - 1; i <= loopTo; i++)
         {
-            if (DesktopBridge.SafeGetInt(desktop, (short)5, i, EmbeddedStringLoader.GetString(942358144)) == 1)
+            if (DesktopBridge.SafeGetInt(desktop, 5, i, EmbeddedStringLoader.GetString(942358144)) == 1)
             {
                 long Found = DesktopBridge.ScanOverlay(desktop, EmbeddedStringLoader.GetString(942303458), i, EmbeddedStringLoader.GetString(942294451), string.Empty);
                 // The scan list is cleared before the result is checked, so no list is left behind
@@ -379,7 +379,7 @@ internal static partial class AppUtilities
             DesktopBridge.GetOverlaySchema(desktop, CurrentDrawingLayerIndex, EmbeddedStringLoader.GetString(942297862));
             DesktopBridge.LoadSchema(desktop, EmbeddedStringLoader.GetString(942297862));
 
-            string Expression = DesktopBridge.SafeGetString(desktop, (short)12, ReportId, EmbeddedStringLoader.GetString(942351416));
+            string Expression = DesktopBridge.SafeGetString(desktop, 12, ReportId, EmbeddedStringLoader.GetString(942351416));
             string ColumnList;
             if (CultureInfo.CurrentCulture.CompareInfo.Compare(ModellerUtilities.Database.DatabaseType, EmbeddedStringLoader.GetString(942352577), CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
             {
@@ -425,7 +425,7 @@ internal static partial class AppUtilities
                 {
                     RecordUpdated = RecordUpdated + 1;
                     SelectNearestNode(LayerId, PosX, PosY);
-                    string NodeName = DesktopBridge.SafeEvaluateString(desktop, (short)0, 0, FieldName);
+                    string NodeName = DesktopBridge.SafeEvaluateString(desktop, 0, 0, FieldName);
                     NewRow[EmbeddedStringLoader.GetString(942393505)] = NodeName;
                 }
                 else
@@ -462,8 +462,8 @@ internal static partial class AppUtilities
             for (int NodeIndex = 0, loopTo = i - 1; NodeIndex <= loopTo; NodeIndex++)
             {
                 DesktopBridge.OpenList(desktop, EmbeddedStringLoader.GetString(942303622), NodeIndex);
-                double BB_X2 = DesktopBridge.SafeGetFloat(desktop, (short)0, 0, EmbeddedStringLoader.GetString(942357054));
-                double BB_Y2 = DesktopBridge.SafeGetFloat(desktop, (short)0, 0, EmbeddedStringLoader.GetString(942357441));
+                double BB_X2 = DesktopBridge.SafeGetFloat(desktop, 0, 0, EmbeddedStringLoader.GetString(942357054));
+                double BB_Y2 = DesktopBridge.SafeGetFloat(desktop, 0, 0, EmbeddedStringLoader.GetString(942357441));
                 double D = ModellerUtilities.Distance2D(dX, dY, BB_X2, BB_Y2);
                 // A strict less-than keeps the earliest node when two are equally close.
                 if (D < DIST)
@@ -714,7 +714,7 @@ internal static partial class AppUtilities
         {
             DesktopBridge.GetOverlaySchema(desktop, CurrentDrawingLayerIndex, EmbeddedStringLoader.GetString(942297862));
             DesktopBridge.LoadSchema(desktop, EmbeddedStringLoader.GetString(942297862));
-            string ColumnList = DesktopBridge.SafeGetString(desktop, (short)12, ReportId, EmbeddedStringLoader.GetString(942351416)) + EmbeddedStringLoader.GetString(942304215);
+            string ColumnList = DesktopBridge.SafeGetString(desktop, 12, ReportId, EmbeddedStringLoader.GetString(942351416)) + EmbeddedStringLoader.GetString(942304215);
             DesktopBridge.OpenListCursor(desktop, EmbeddedStringLoader.GetString(942303733), EmbeddedStringLoader.GetString(942385455), ColumnList);
             for (int i = 0, loopTo = RecordCounter - 1; i <= loopTo; i++)
             {
@@ -730,7 +730,7 @@ internal static partial class AppUtilities
                     {
                         SelectNearestNode(LayerId, PosX, PosY);
                     }
-                    NodeName = DesktopBridge.SafeGetString(desktop, (short)0, 0, FieldName);
+                    NodeName = DesktopBridge.SafeGetString(desktop, 0, 0, FieldName);
                 }
                 // A name that matches no entry is silently ignored by IncrementCount.
                 IncrementCount(NodeName);
@@ -769,7 +769,7 @@ internal static partial class AppUtilities
         {
             DesktopBridge.GetOverlaySchema(desktop, CurrentDrawingLayerIndex, EmbeddedStringLoader.GetString(942297862));
             DesktopBridge.LoadSchema(desktop, EmbeddedStringLoader.GetString(942297862));
-            string ColumnList = DesktopBridge.SafeGetString(desktop, (short)12, ReportId, EmbeddedStringLoader.GetString(942351416)) + EmbeddedStringLoader.GetString(942304215);
+            string ColumnList = DesktopBridge.SafeGetString(desktop, 12, ReportId, EmbeddedStringLoader.GetString(942351416)) + EmbeddedStringLoader.GetString(942304215);
             DesktopBridge.OpenListCursor(desktop, EmbeddedStringLoader.GetString(942303733), EmbeddedStringLoader.GetString(942385455), ColumnList);
             for (int i = 0, loopTo = RecordCounter - 1; i <= loopTo; i++)
             {
@@ -783,7 +783,7 @@ internal static partial class AppUtilities
                     {
                         SelectNearestNode(LayerId, PosX, PosY);
                     }
-                    NodeName = DesktopBridge.SafeGetString(desktop, (short)0, 0, FieldName);
+                    NodeName = DesktopBridge.SafeGetString(desktop, 0, 0, FieldName);
                 }
                 // A name that is still the placeholder after the lookup is not added to the table,
                 // and a message is shown for each such item.
@@ -935,7 +935,7 @@ internal static partial class AppUtilities
             for (int i = 0, loopTo = RecordCounter - 1; i <= loopTo; i++)
             {
                 DesktopBridge.OpenList(desktop, EmbeddedStringLoader.GetString(942385455), i);
-                string NodeName = DesktopBridge.SafeGetString(desktop, (short)0, 0, FieldName);
+                string NodeName = DesktopBridge.SafeGetString(desktop, 0, 0, FieldName);
                 // The item named LoName itself is skipped, so the table lists only the other names
                 // found inside the circle.
                 if (CultureInfo.CurrentCulture.CompareInfo.Compare(NodeName ?? string.Empty, LoName ?? string.Empty, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
@@ -977,7 +977,7 @@ internal static partial class AppUtilities
             Expression.Append(FirstField);
             Expression.Append(EmbeddedStringLoader.GetString(942297980));
             Expression.Append(SecondField);
-            Label = DesktopBridge.SafeEvaluateString(desktop, (short)0, 0, Expression.ToString());
+            Label = DesktopBridge.SafeEvaluateString(desktop, 0, 0, Expression.ToString());
         }
         return Label;
     }

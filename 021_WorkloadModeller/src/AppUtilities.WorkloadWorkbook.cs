@@ -237,7 +237,7 @@ internal static partial class AppUtilities {
             currentIncidentNo = DesktopBridge.AddInternalOverlay(desktop, EmbeddedStringLoader.GetString(942298234));
             // Redraw is turned off during the run and switched back on near the end. The same call
             // follows the overlay creation below.
-            DesktopBridge.SafeSetInt(desktop, (short)4, 0, EmbeddedStringLoader.GetString(942407635), System.Convert.ToInt32(false));
+            DesktopBridge.SafeSetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942407635), System.Convert.ToInt32(false));
             listName = EmbeddedStringLoader.GetString(942298149);
         } else {
             listName = string.Empty;
@@ -245,14 +245,14 @@ internal static partial class AppUtilities {
         }
         addOverlay = System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(DesktopBridge.GetProfileString(desktop, EmbeddedStringLoader.GetString(942358413), EmbeddedStringLoader.GetString(942360668)), EmbeddedStringLoader.GetString(942360601), System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0;
         if (addOverlay) {
-            outputIndex = DesktopBridge.SafeGetInt(desktop, (short)4, 0, EmbeddedStringLoader.GetString(942372033));
+            outputIndex = DesktopBridge.SafeGetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942372033));
             DesktopBridge.CreateInternalOverlay(desktop, EmbeddedStringLoader.GetString(942298170), (short)outputIndex);
-            DesktopBridge.SafeSetInt(desktop, (short)4, 0, EmbeddedStringLoader.GetString(942407635), System.Convert.ToInt32(false));
+            DesktopBridge.SafeSetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942407635), System.Convert.ToInt32(false));
             if (!string.IsNullOrEmpty(ModellerUtilities.DefaultSheetName)) {
-                DesktopBridge.SafeSetString(desktop, (short)5, outputIndex, EmbeddedStringLoader.GetString(942385784), ModellerUtilities.DefaultSheetName);
+                DesktopBridge.SafeSetString(desktop, 5, outputIndex, EmbeddedStringLoader.GetString(942385784), ModellerUtilities.DefaultSheetName);
                 // A chart scale within 0.001 of zero is treated as unset, so no value is written.
                 if (System.Math.Abs(ModellerUtilities.ChartScale) > 0.001) {
-                    DesktopBridge.SafeSetFloat(desktop, (short)5, outputIndex, EmbeddedStringLoader.GetString(942407677), ModellerUtilities.ChartScale);
+                    DesktopBridge.SafeSetFloat(desktop, 5, outputIndex, EmbeddedStringLoader.GetString(942407677), ModellerUtilities.ChartScale);
                 }
             }
         }
@@ -905,7 +905,7 @@ internal static partial class AppUtilities {
         attendance.Clear();
         pendingItems.Clear();
         // Redraw is turned back on here, after being off for the whole run.
-        DesktopBridge.SafeSetInt(desktop, (short)4, 0, EmbeddedStringLoader.GetString(942407635), System.Convert.ToInt32(true));
+        DesktopBridge.SafeSetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942407635), System.Convert.ToInt32(true));
         if (currentIncidentNo >= 0 | outputIndex >= 0) {
             DesktopBridge.RedrawView(desktop, 1);
         }

@@ -444,18 +444,18 @@ internal static partial class AppUtilities
 		if (logEnabled)
 		{
 			currentIncidentNo = DesktopBridge.AddInternalOverlay(desktop, string.Format(EmbeddedStringLoader.GetString(942299415), outputTable));
-			int overlayItem = DesktopBridge.SafeGetInt(desktop, (short)5, currentIncidentNo, EmbeddedStringLoader.GetString(942357460));
+			int overlayItem = DesktopBridge.SafeGetInt(desktop, 5, currentIncidentNo, EmbeddedStringLoader.GetString(942357460));
 			if (useAlternative)
 			{
-				DesktopBridge.SafeSetString(desktop, (short)6, overlayItem, EmbeddedStringLoader.GetString(942299441), EmbeddedStringLoader.GetString(942404865));
+				DesktopBridge.SafeSetString(desktop, 6, overlayItem, EmbeddedStringLoader.GetString(942299441), EmbeddedStringLoader.GetString(942404865));
 			}
 			else {
-				DesktopBridge.SafeSetString(desktop, (short)6, overlayItem, EmbeddedStringLoader.GetString(942299441), EmbeddedStringLoader.GetString(942404942));
+				DesktopBridge.SafeSetString(desktop, 6, overlayItem, EmbeddedStringLoader.GetString(942299441), EmbeddedStringLoader.GetString(942404942));
 			}
-			DesktopBridge.SafeSetString(desktop, (short)6, overlayItem, EmbeddedStringLoader.GetString(942299849), outputTable);
+			DesktopBridge.SafeSetString(desktop, 6, overlayItem, EmbeddedStringLoader.GetString(942299849), outputTable);
 			// Turns a desktop integer setting off for the run. It is set back on at 608 whether or
 			// not the run was cancelled.
-			DesktopBridge.SafeSetInt(desktop, (short)4, 0, EmbeddedStringLoader.GetString(942407635), Convert.ToInt32(false));
+			DesktopBridge.SafeSetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942407635), Convert.ToInt32(false));
 		}
 		else {
 			currentIncidentNo = -1;
@@ -697,7 +697,7 @@ internal static partial class AppUtilities
 			}
 		}
 		pendingItems.Clear();
-		DesktopBridge.SafeSetInt(desktop, (short)4, 0, EmbeddedStringLoader.GetString(942407635), Convert.ToInt32(true));
+		DesktopBridge.SafeSetInt(desktop, 4, 0, EmbeddedStringLoader.GetString(942407635), Convert.ToInt32(true));
 		if (currentIncidentNo >= 0) { DesktopBridge.RedrawView(desktop, 1); }
 		timer.Stop();
 		if (ModellerUtilities.UseDateLabels)

@@ -460,7 +460,7 @@ namespace WorkloadModeller
             {
                 return;
             }
-            if ( (long)ModellerUtilities.Database.Count( Count.RowsEx, filterSortedView, string.Empty ) == 0L )
+            if ( ModellerUtilities.Database.Count( Count.RowsEx, filterSortedView, string.Empty ) == 0L )
             {
                 ModellerUtilities.Database.DropView( filterSortedView );
                 ModellerUtilities.ShowMessage( EmbeddedStringLoader.GetString( 942381836 ), MessageBoxButtons.OK, MessageBoxIcon.Exclamation );

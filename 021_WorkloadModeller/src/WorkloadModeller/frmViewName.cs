@@ -165,7 +165,7 @@ namespace WorkloadModeller
                     // handle reflects the new tables and overlays. Any other code holding the old
                     // SisDesktop reference is left with a disposed object.
                     ClassWorkloadModeller.SisDesktop.Redraw(1);
-                    ((SisProduct)ClassWorkloadModeller.SisDesktop).Dispose();
+                    ClassWorkloadModeller.SisDesktop.Dispose();
                     ClassWorkloadModeller.SisDesktop = ClassWorkloadModeller.SisApplication.TakeoverDesktop();
                 }
                 Cursor.Current = Cursors.Default;
