@@ -830,13 +830,13 @@ internal static class DesktopBridge
   /// Wrapper to get the schema of an overlay
   /// </summary>
   /// <param name="desktop">instance of the GisLink desktop object</param>
-  /// <param name="t"></param>
+  /// <param name="overlay"></param>
   /// <param name="listName"></param>
-  public static void GetOverlaySchema(Desktop desktop, int t, string listName)
+  public static void GetOverlaySchema(Desktop desktop, int overlay, string listName)
   {
     try
     {
-      desktop.GetOverlaySchema(t, listName);
+      desktop.GetOverlaySchema(overlay, listName);
     }
     catch (Exception)
     {
