@@ -97,21 +97,21 @@ namespace WorkloadModeller
             // scenariocomparisons202401011230455.sqlite.
             this.lastSelection = ModellerUtilities.RoamingFolder + "\\scenariocomparisons" + DateTime.Now.ToString("yyyyMMddHHmmssf") + ".sqlite";
             string connectionString = ModellerUtilities.WrapInDelimiters(this.lastSelection);
-            SQLiteConnection sQLiteConnection = new SQLiteConnection();
-            sQLiteConnection.ConnectionString = connectionString;
-            SQLiteCommand sQLiteCommand = null;
+            SQLiteConnection connection = new SQLiteConnection();
+            connection.ConnectionString = connectionString;
+            SQLiteCommand command = null;
             try
             {
-                sQLiteConnection.Open();
-                sQLiteCommand = sQLiteConnection.CreateCommand();
+                connection.Open();
+                command = connection.CreateCommand();
                 // Blank statements are skipped, so an empty resource query does not cause an
                 // execution error.
                 foreach (string statement in statements)
                 {
                     if (!string.IsNullOrWhiteSpace(statement))
                     {
-                        sQLiteCommand.CommandText = statement;
-                        sQLiteCommand.ExecuteNonQuery();
+                        command.CommandText = statement;
+                        command.ExecuteNonQuery();
                     }
                 }
             }
@@ -148,13 +148,13 @@ namespace WorkloadModeller
                     switch (this.workbookType)
                     {
                         case wmWorkbookType.AnalysisAttendanceByTargets:
-                            this.ExportWorkbook(sQLiteCommand, scenarios, outputFile);
+                            this.ExportWorkbook(command, scenarios, outputFile);
                             break;
                         case wmWorkbookType.UtilisationByStation:
-                            this.ExportPerModelWorkbook(sQLiteCommand, scenarios, outputFile);
+                            this.ExportPerModelWorkbook(command, scenarios, outputFile);
                             break;
                         case wmWorkbookType.AnalysisAttendanceByCoalescedTargets:
-                            this.ExportSummaryWorkbook(sQLiteCommand, scenarios, outputFile);
+                            this.ExportSummaryWorkbook(command, scenarios, outputFile);
                             break;
                         default:
                             this.LastError = "Cannot perform comparison - unknown source type specified.";
@@ -171,10 +171,10 @@ namespace WorkloadModeller
             // This cleanup runs on every path that got past opening the database, whether the
             // export succeeded or not.
             this.ClearLookupTables();
-            sQLiteCommand.Dispose();
-            sQLiteCommand = null;
-            sQLiteConnection.Close();
-            sQLiteConnection.Dispose();
+            command.Dispose();
+            command = null;
+            connection.Close();
+            connection.Dispose();
             // A failure to delete the working database is ignored; in that case lastSelection
             // still holds its path.
             try
@@ -288,19 +288,19 @@ namespace WorkloadModeller
                 this.columnLabels = new List<string>();
             }
             bool result = true;
-            SQLiteConnection sQLiteConnection = new SQLiteConnection();
-            sQLiteConnection.ConnectionString = connectionString;
+            SQLiteConnection connection = new SQLiteConnection();
+            connection.ConnectionString = connectionString;
             try
             {
-                sQLiteConnection.Open();
+                connection.Open();
             }
             catch (Exception ex)
             {
                 ModellerUtilities.ShowMessage("Error opening working database: " + ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 return false;
             }
-            SQLiteCommand sQLiteCommand = sQLiteConnection.CreateCommand();
-            ModellerUtilities.ExecuteSqlNonQuery(sQLiteCommand);
+            SQLiteCommand command = connection.CreateCommand();
+            ModellerUtilities.ExecuteSqlNonQuery(command);
             // Worksheets are indexed from 1 in Excel, so this is the second sheet of the workbook.
             Excel.Worksheet worksheet = (Excel.Worksheet)workbook.Worksheets[2];
             Excel.Range usedRange = worksheet.UsedRange;
@@ -423,10 +423,10 @@ namespace WorkloadModeller
                             stringBuilder.AppendFormat(";", new object[0]);
                             commandText = stringBuilder.ToString();
                         }
-                        sQLiteCommand.CommandText = commandText;
+                        command.CommandText = commandText;
                         try
                         {
-                            sQLiteCommand.ExecuteNonQuery();
+                            command.ExecuteNonQuery();
                             if (this.recordedKeys != null)
                             {
                                 int num;
@@ -464,12 +464,12 @@ namespace WorkloadModeller
                     }
                 }
             }
-            if (sQLiteCommand != null)
+            if (command != null)
             {
-                sQLiteCommand.Dispose();
+                command.Dispose();
             }
-            sQLiteConnection.Close();
-            sQLiteConnection.Dispose();
+            connection.Close();
+            connection.Dispose();
             return result;
         }
 
@@ -488,19 +488,19 @@ namespace WorkloadModeller
                 this.columnLabels = new List<string>();
             }
             bool result = true;
-            SQLiteConnection sQLiteConnection = new SQLiteConnection();
-            sQLiteConnection.ConnectionString = connectionString;
+            SQLiteConnection connection = new SQLiteConnection();
+            connection.ConnectionString = connectionString;
             try
             {
-                sQLiteConnection.Open();
+                connection.Open();
             }
             catch (Exception ex)
             {
                 ModellerUtilities.ShowMessage("Error opening working database: " + ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 return false;
             }
-            SQLiteCommand sQLiteCommand = sQLiteConnection.CreateCommand();
-            ModellerUtilities.ExecuteSqlNonQuery(sQLiteCommand);
+            SQLiteCommand command = connection.CreateCommand();
+            ModellerUtilities.ExecuteSqlNonQuery(command);
             Excel.Worksheet worksheet = (Excel.Worksheet)workbook.Worksheets[2];
             Excel.Range usedRange = worksheet.UsedRange;
             if (usedRange.Rows.Count > 1)
@@ -551,10 +551,10 @@ namespace WorkloadModeller
                             EscapeSqlText(array[3])
                             });
                         }
-                        sQLiteCommand.CommandText = commandText;
+                        command.CommandText = commandText;
                         try
                         {
-                            sQLiteCommand.ExecuteNonQuery();
+                            command.ExecuteNonQuery();
                             if (this.recordedKeys != null)
                             {
                                 // Every key here is recorded with 0 as its number, so entries
@@ -578,12 +578,12 @@ namespace WorkloadModeller
                     }
                 }
             }
-            if (sQLiteCommand != null)
+            if (command != null)
             {
-                sQLiteCommand.Dispose();
+                command.Dispose();
             }
-            sQLiteConnection.Close();
-            sQLiteConnection.Dispose();
+            connection.Close();
+            connection.Dispose();
             return result;
         }
 
@@ -594,35 +594,35 @@ namespace WorkloadModeller
         private bool ImportCoalescedSheets(Excel.Workbook workbook, string connectionString, int scenarioIndex)
         {
             bool result = true;
-            SQLiteConnection sQLiteConnection = new SQLiteConnection();
-            sQLiteConnection.ConnectionString = connectionString;
+            SQLiteConnection connection = new SQLiteConnection();
+            connection.ConnectionString = connectionString;
             try
             {
-                sQLiteConnection.Open();
+                connection.Open();
             }
             catch (Exception ex)
             {
                 ModellerUtilities.ShowMessage("Error opening working database: " + ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 return false;
             }
-            SQLiteCommand sQLiteCommand = sQLiteConnection.CreateCommand();
-            ModellerUtilities.ExecuteSqlNonQuery(sQLiteCommand);
-            List<string> list = null;
-            List<string> list2 = new List<string>();
+            SQLiteCommand command = connection.CreateCommand();
+            ModellerUtilities.ExecuteSqlNonQuery(command);
+            List<string> columnNames = null;
+            List<string> newColumnNames = new List<string>();
             // For the base the name list starts empty; for alternatives it starts with the
             // ColumnName values already stored, so ImportSheet can tell which columns already
             // exist.
             if (scenarioIndex == 0)
             {
-                list = new List<string>();
+                columnNames = new List<string>();
             }
             else
             {
-                list = this.ReadStringColumn(sQLiteCommand, "ColumnName");
+                columnNames = this.ReadStringColumn(command, "ColumnName");
             }
             for (int i = 2; i <= 9; i++)
             {
-                if (!this.ImportSheet(workbook, sQLiteCommand, scenarioIndex, i, list, list2))
+                if (!this.ImportSheet(workbook, command, scenarioIndex, i, columnNames, newColumnNames))
                 {
                     result = false;
                     break;
@@ -633,28 +633,28 @@ namespace WorkloadModeller
             // as a new integer column.
             if (scenarioIndex == 0)
             {
-                foreach (string current in list)
+                foreach (string columnName in columnNames)
                 {
                     // Column names come from spreadsheet data, so they are quoted as identifiers
                     // rather than inserted as written.
-                    sQLiteCommand.CommandText = string.Format("ALTER TABLE \"ScenarioOutputLocations\" DROP COLUMN {0};", QuoteSqlIdentifier(current));
-                    sQLiteCommand.ExecuteNonQuery();
+                    command.CommandText = string.Format("ALTER TABLE \"ScenarioOutputLocations\" DROP COLUMN {0};", QuoteSqlIdentifier(columnName));
+                    command.ExecuteNonQuery();
                 }
             }
             else
             {
-                foreach (string current2 in list2)
+                foreach (string newColumnName in newColumnNames)
                 {
-                    sQLiteCommand.CommandText = string.Format("ALTER TABLE \"ScenarioOutputLocations\" ADD COLUMN {0} INT", QuoteSqlIdentifier(current2));
-                    sQLiteCommand.ExecuteNonQuery();
+                    command.CommandText = string.Format("ALTER TABLE \"ScenarioOutputLocations\" ADD COLUMN {0} INT", QuoteSqlIdentifier(newColumnName));
+                    command.ExecuteNonQuery();
                 }
             }
-            if (sQLiteCommand != null)
+            if (command != null)
             {
-                sQLiteCommand.Dispose();
+                command.Dispose();
             }
-            sQLiteConnection.Close();
-            sQLiteConnection.Dispose();
+            connection.Close();
+            connection.Dispose();
             return result;
         }
 
