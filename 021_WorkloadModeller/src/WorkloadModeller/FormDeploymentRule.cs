@@ -244,12 +244,12 @@ namespace WorkloadModeller
                     ModellerUtilities.ShowMessage(this.NameBox.Text + EmbeddedStringLoader.GetString(942373899), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                     return;
                 }
-                DeploymentRule deploymentRule2 = new DeploymentRule(string.Empty, null);
-                deploymentRule2.Name = this.NameBox.Text;
-                deploymentRule2.Comment = this.CommentBox.Text;
-                deploymentRule2.incidentField = this.incidentField;
+                DeploymentRule deploymentRule = new DeploymentRule(string.Empty, null);
+                deploymentRule.Name = this.NameBox.Text;
+                deploymentRule.Comment = this.CommentBox.Text;
+                deploymentRule.incidentField = this.incidentField;
                 bool rulesAreComplete = true;
-                if (deploymentRule2.loadFromGrid(this.GetRulesGrid(), ref rulesAreComplete) && deploymentRule2.InsertIntoDatabase())
+                if (deploymentRule.loadFromGrid(this.GetRulesGrid(), ref rulesAreComplete) && deploymentRule.InsertIntoDatabase())
                 {
                     this.Close();
                 }
@@ -417,11 +417,11 @@ namespace WorkloadModeller
                 else if (e.ColumnIndex == 3)
                 {
                     this.xferBuffer = Convert.ToString(this.GetRulesGrid().Rows[e.RowIndex].Cells[EmbeddedStringLoader.GetString(942362774)].Value);
-                    FormWildCard formWildCard2 = new FormWildCard(this)
+                    FormWildCard formWildCard = new FormWildCard(this)
                     {
                         StartPosition = FormStartPosition.CenterParent
                     };
-                    if (formWildCard2.ShowDialog() == DialogResult.OK)
+                    if (formWildCard.ShowDialog() == DialogResult.OK)
                     {
                         this.targetItems.Add(this.xferBuffer);
                         this.targetItems.Sort();
