@@ -367,13 +367,13 @@ namespace WorkloadModeller
                     publicDefinition = Convert.ToString(source.Rows[i].Cells[EmbeddedStringLoader.GetString(942375761)].Value);
                 }
 
-                int num = 1;
+                int copy = 1;
 
-                while (num <= numberRequired)  // generating extra rows for numbers
+                while (copy <= numberRequired)  // generating extra rows for numbers
                 {
 
                     dataRow = resourceSet.NewRow();
-                    if (num == 1)
+                    if (copy == 1)
                     {
                         dataRow[EmbeddedStringLoader.GetString(942364133)] = source.Rows[i].Cells[EmbeddedStringLoader.GetString(942364133)].Value;
                     }
@@ -407,7 +407,7 @@ namespace WorkloadModeller
                         dataRow[EmbeddedStringLoader.GetString(942376164)] = publicDefinition;
                     }
                     resourceSet.Rows.Add(dataRow);
-                    num += 1;
+                    copy += 1;
                 }
             }
             return resourceSet;
