@@ -14,11 +14,5 @@ namespace Oracle.ManagedDataAccess.Client
 
         /// <summary>The ORA error number; 024's interpreter reads it by this name.</summary>
         public int Number { get; }
-
-        /// <summary>029 compares the ORA number against this property.</summary>
-        public override int ErrorCode
-        {
-            get { return Number; }
-        }
     }
 }
