@@ -163,38 +163,33 @@ Public Class ArchiveTable
         adapter.UpdateCommand = builder.GetUpdateCommand()
         adapter.DeleteCommand = builder.GetDeleteCommand()
 
-        Try
-            _oracle.Connection.Open()
-            adapter.Fill(dt)
-            _oracle.Connection.Close()
+        _oracle.Connection.Open()
+        adapter.Fill(dt)
+        _oracle.Connection.Close()
 
-            Dim updated As Boolean = False
+        Dim updated As Boolean = False
 
-            For i As Integer = 0 To dt.Rows.Count - 1
-                ' The table name is compared as stored, so catalog rows must hold it in uppercase
-                ' to match.
-                If dt.Rows(i).Item("BASE_TABLE_NAME").ToString = _sourceTableName And _
-                   dt.Rows(i).Item("BASE_SCHEMA").ToString.ToUpper = _sourceTableSchema Then
-                    SetTableRowValues(dt, i)
-                    updated = True
-                    Exit For
-                End If
-            Next
-
-            If Not updated Then
-                Dim noNew As Integer = dt.Rows.Count
-                ' The new row's index equals the old row count, which is why noNew is read before
-                ' the add.
-                dt.Rows.Add()
-                SetTableRowValues(dt, noNew)
+        For i As Integer = 0 To dt.Rows.Count - 1
+            ' The table name is compared as stored, so catalog rows must hold it in uppercase
+            ' to match.
+            If dt.Rows(i).Item("BASE_TABLE_NAME").ToString = _sourceTableName And _
+               dt.Rows(i).Item("BASE_SCHEMA").ToString.ToUpper = _sourceTableSchema Then
+                SetTableRowValues(dt, i)
+                updated = True
+                Exit For
             End If
+        Next
 
-            adapter.Update(dt)
-            _oracle.Connection.Close()
+        If Not updated Then
+            Dim noNew As Integer = dt.Rows.Count
+            ' The new row's index equals the old row count, which is why noNew is read before
+            ' the add.
+            dt.Rows.Add()
+            SetTableRowValues(dt, noNew)
+        End If
 
-        Catch ex As Exception
-            Throw
-        End Try
+        adapter.Update(dt)
+        _oracle.Connection.Close()
     End Sub
 
     Private Sub SetTableRowValues(ByRef dt As DataTable, ByVal rowNo As Integer)

@@ -10,34 +10,26 @@ Public Class Encryption
 
     Public Function DecryptFromBase64String(ByVal stringToDecrypt As String, ByVal sEncryptionKey As String) As String
         Dim inputByteArray(stringToDecrypt.Length) As Byte
-        Try
-            key = System.Text.Encoding.UTF8.GetBytes(Left(sEncryptionKey, 8))
-            Dim des As New DESCryptoServiceProvider()
-            inputByteArray = Convert.FromBase64String(stringToDecrypt)
-            Dim ms As New System.IO.MemoryStream()
-            Dim cs As New CryptoStream(ms, des.CreateDecryptor(key, IV), CryptoStreamMode.Write)
-            cs.Write(inputByteArray, 0, inputByteArray.Length)
-            cs.FlushFinalBlock()
-            Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
-            Return encoding.GetString(ms.ToArray)
-        Catch e As System.Exception
-            Throw
-        End Try
+        key = System.Text.Encoding.UTF8.GetBytes(Left(sEncryptionKey, 8))
+        Dim des As New DESCryptoServiceProvider()
+        inputByteArray = Convert.FromBase64String(stringToDecrypt)
+        Dim ms As New System.IO.MemoryStream()
+        Dim cs As New CryptoStream(ms, des.CreateDecryptor(key, IV), CryptoStreamMode.Write)
+        cs.Write(inputByteArray, 0, inputByteArray.Length)
+        cs.FlushFinalBlock()
+        Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
+        Return encoding.GetString(ms.ToArray)
     End Function
     ' Encrypt a string and return it as base64
     Public Function EncryptToBase64String(ByVal stringToEncrypt As String, ByVal SEncryptionKey As String) As String
-        Try
-            key = System.Text.Encoding.UTF8.GetBytes(Left(SEncryptionKey, 8))
-            Dim des As New DESCryptoServiceProvider()
-            Dim inputByteArray() As Byte = Encoding.UTF8.GetBytes(stringToEncrypt)
-            Dim ms As New System.IO.MemoryStream()
-            Dim cs As New CryptoStream(ms, des.CreateEncryptor(key, IV), CryptoStreamMode.Write)
-            cs.Write(inputByteArray, 0, inputByteArray.Length)
-            cs.FlushFinalBlock()
-            Return Convert.ToBase64String(ms.ToArray)
-        Catch e As System.Exception
-            Throw
-        End Try
+        key = System.Text.Encoding.UTF8.GetBytes(Left(SEncryptionKey, 8))
+        Dim des As New DESCryptoServiceProvider()
+        Dim inputByteArray() As Byte = Encoding.UTF8.GetBytes(stringToEncrypt)
+        Dim ms As New System.IO.MemoryStream()
+        Dim cs As New CryptoStream(ms, des.CreateEncryptor(key, IV), CryptoStreamMode.Write)
+        cs.Write(inputByteArray, 0, inputByteArray.Length)
+        cs.FlushFinalBlock()
+        Return Convert.ToBase64String(ms.ToArray)
     End Function
 
 End Class

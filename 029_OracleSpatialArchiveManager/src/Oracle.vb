@@ -320,8 +320,6 @@ Public Class Oracle
         Try
             Connection.Open()
             command.ExecuteNonQuery()
-        Catch ex As OracleException
-            Throw
         Finally
             Connection.Close()
         End Try
