@@ -281,9 +281,7 @@ Public Class ArchiveTable
     End Sub
 
     Public Sub DeactivateArchiving()
-        Dim sql As String = ""
-
-        sql = String.Format("DROP TRIGGER {0}.{1}", _sourceTableSchema, InsertTriggerName)
+        Dim sql As String = String.Format("DROP TRIGGER {0}.{1}", _sourceTableSchema, InsertTriggerName)
         Try
             _oracle.ExecuteNonQueryCommand(sql)
         Catch ex As Exception
@@ -319,7 +317,5 @@ Public Class ArchiveTable
         ' This is reached only if all three drops succeeded or found no trigger, so the catalog
         ' row stays when a drop fails.
         _oracle.ExecuteNonQueryCommand(sql)
-
-        Return
     End Sub
 End Class

@@ -157,7 +157,6 @@ Public Class ArchiveWizardAero
     Private Sub ButtonSpatialOwnerTest_Click(sender As Object, e As EventArgs) Handles ButtonTestOracleSpatialUserLogin.Click
         Cursor.Current = Cursors.WaitCursor
         ButtonTestOracleSpatialUserLogin.Enabled = False
-        Dim oServer As String = Me.TextBoxOracleServer.Text
         Dim oSpatialUsrID As String = Me.TextBoxOracleSpatialOwnerUserName.Text
         Dim oSpatialPwd As String = Me.TextBoxOracleSpatialOwnerPassword.Text
         _oracle = New Oracle(OracleService, oSpatialUsrID, oSpatialPwd)
@@ -167,7 +166,7 @@ Public Class ArchiveWizardAero
             _oracle.Connection = _oracle.Connection             ' Forces the establishment of a connection
             If _oracle.TestConnection(Message) Then             ' Test if the Oracle connection is accessible
                 Dim enc As New Encryption()
-                My.Settings.OracleService = oServer
+                My.Settings.OracleService = OracleService
                 My.Settings.OracleSpatialOwnerUserName = oSpatialUsrID
                 ' Settings are saved only after a successful test, so failed credentials never
                 ' replace stored ones. The password is kept encrypted as Base64.

@@ -17,8 +17,7 @@ Public Class Encryption
         Dim cs As New CryptoStream(ms, des.CreateDecryptor(key, IV), CryptoStreamMode.Write)
         cs.Write(inputByteArray, 0, inputByteArray.Length)
         cs.FlushFinalBlock()
-        Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
-        Return encoding.GetString(ms.ToArray)
+        Return System.Text.Encoding.UTF8.GetString(ms.ToArray)
     End Function
     ' Encrypt a string and return it as base64
     Public Function EncryptToBase64String(ByVal stringToEncrypt As String, ByVal SEncryptionKey As String) As String
