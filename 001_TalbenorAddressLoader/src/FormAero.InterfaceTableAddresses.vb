@@ -11,7 +11,7 @@ Partial Public Class FormAero
     Inherits System.Windows.Forms.Form
 
 
-    'VSTS 87136: moved sql statements for DL records to a dedicated function
+    'the sql statements for DL records are built in a dedicated function
     Private Function populateInterfaceTableAddressFields(ByVal tableName As String) As Boolean
         ' Rows per progress step. The bar has 200 steps, so 1,000,000 rows gives 5000 rows per
         ' step. CInt rounds to the nearest whole number with ties to even, so 250 rows gives 1 row
@@ -28,7 +28,7 @@ Partial Public Class FormAero
         LabelProgress.Text = "Concatenating addresses"
         LabelProgress.Visible = True
 
-        'need to enclose the column in double quotes in postgres
+        'format the column name for the database (PostGIS folds it to lower case)
         _lpiAddressColumn = dbFormatObjectName(_lpiAddressColumn)
         'toggle the transaction commit based depending on the database used
         Dim intValue As Integer = 0
@@ -221,8 +221,8 @@ Partial Public Class FormAero
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Number)) = False Or IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Suffix)) = False Then
                 ' After a start number or suffix, a hyphen is added when an end number or suffix
-                ' follows, otherwise a space. The test at 198 does the same for the secondary part
-                ' with the condition inverted.
+                ' follows, otherwise a space. The secondary part's test above does the same with
+                ' the condition inverted.
                 If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Number)) = False Or IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Suffix)) = False Then
                     stb.Append("-")
                 Else
