@@ -5,7 +5,7 @@ Imports System.Text
 
 <GisLinkProgramAttribute("Book Plotter", "{""FeatureName"":""SIS|GL|BookPlotter""}")> _
 Public Class BookPlotter
-    Private ReadOnly SISAppnp As Talbenor.SIS.GisLink.Library.SisApplication
+    Private ReadOnly _sisApplication As Talbenor.SIS.GisLink.Library.SisApplication
 
     Public Shared AppDataLocal As String
     ''' <summary>
@@ -14,11 +14,11 @@ Public Class BookPlotter
     Public Shared gvars As BookPlotterParameters
 
     Sub New(ByVal SISApplication As Talbenor.SIS.GisLink.Library.SisApplication)
-        SISAppnp = SISApplication
-        ' Needs SISAppnp set first, since it takes over the desktop to read the values for the
+        _sisApplication = SISApplication
+        ' Needs _sisApplication set first, since it takes over the desktop to read the values for the
         ' folder name.
         setAppDataLocal()
-        Dim ribg As SisRibbonGroup = SISAppnp.RibbonGroup
+        Dim ribg As SisRibbonGroup = _sisApplication.RibbonGroup
 
         ribg.Text() = ResourceStrings.GetString(-268128436)
         ribg.Icon = Resources2.GetIcon1()
@@ -108,7 +108,7 @@ Public Class BookPlotter
         saveGridMenuItem.Class = ResourceStrings.GetString(-268128793)
         saveGridMenuItem.Image = Resources2.GetBitmap()
 
-        SISAppnp.ContextMenu.MenuItems.Add(saveGridMenuItem)
+        _sisApplication.ContextMenu.MenuItems.Add(saveGridMenuItem)
 
 
         ' Must come before setCustomParams, which clears and fills the lists on gvars.
@@ -121,7 +121,7 @@ Public Class BookPlotter
         ' always disposed in Finally.
         Dim Sis As Talbenor.SIS.GisLink.Library.Desktop = Nothing
         Try
-            Sis = SISAppnp.TakeoverDesktop()
+            Sis = _sisApplication.TakeoverDesktop()
 
             DesktopCalls.TryCreatePropertyFilter(Sis, ResourceStrings.GetString(-268128817), ResourceStrings.GetString(-268128782))
 
@@ -159,10 +159,10 @@ Public Class BookPlotter
             Exit Sub
         End If
 
-        Dim fNew As New FormBookPlotter(e.Desktop, Me)
-        fNew.StartPosition = FormStartPosition.CenterScreen
-        fNew.ShowDialog()
-        fNew.Dispose()
+        Dim plotForm As New FormBookPlotter(e.Desktop, Me)
+        plotForm.StartPosition = FormStartPosition.CenterScreen
+        plotForm.ShowDialog()
+        plotForm.Dispose()
         e.Desktop.Dispose() 'we opened this desktop, so Dispose() it...
     End Sub
 
@@ -176,10 +176,10 @@ Public Class BookPlotter
         End If
 
         Dim sis As Talbenor.SIS.GisLink.Library.Desktop = e.Desktop
-        Dim bp_SISAppnp As New FormUserGrid(SISAppnp, sis)
-        bp_SISAppnp.StartPosition = FormStartPosition.CenterScreen
-        bp_SISAppnp.ShowDialog()
-        bp_SISAppnp.Dispose()
+        Dim gridForm As New FormUserGrid(_sisApplication, sis)
+        gridForm.StartPosition = FormStartPosition.CenterScreen
+        gridForm.ShowDialog()
+        gridForm.Dispose()
     End Sub
     Private Sub OnKeyMapClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         If IsNothing(e.Desktop) Then
@@ -189,7 +189,7 @@ Public Class BookPlotter
 
         ' The trigger is added before the item is created, and OnKeyMapTrigger removes itself on
         ' its first run, so it fires once per click.
-        SISAppnp.AddTrigger(ResourceStrings.GetString(-268129282), AddressOf OnKeyMapTrigger)
+        _sisApplication.AddTrigger(ResourceStrings.GetString(-268129282), AddressOf OnKeyMapTrigger)
 
         Dim sis As Talbenor.SIS.GisLink.Library.Desktop = e.Desktop
         DesktopCalls.CreateGroup(sis, String.Empty)
@@ -203,23 +203,23 @@ Public Class BookPlotter
     End Sub
 
     Private Sub OnKeyMapTrigger(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
-        Dim Sis As Talbenor.SIS.GisLink.Library.Desktop = SISAppnp.TakeoverDesktop()
+        Dim Sis As Talbenor.SIS.GisLink.Library.Desktop = _sisApplication.TakeoverDesktop()
         DesktopCalls.DeselectAll(Sis)
         Sis.Dispose()
 
         ' Removal must match the handler passed to AddTrigger.
-        SISAppnp.RemoveTrigger(ResourceStrings.GetString(-268129282), AddressOf OnKeyMapTrigger)
+        _sisApplication.RemoveTrigger(ResourceStrings.GetString(-268129282), AddressOf OnKeyMapTrigger)
     End Sub
     Private Sub OnAddTextClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
         If IsNothing(e.Desktop) Then
             MsgBox(ResourceStrings.GetString(-268129332), MsgBoxStyle.Information, gvars.appTitle)
             Exit Sub
         End If
-        Dim bp_SIS As New FormTextAndPageNumbers(SISAppnp, e.Desktop, Me)
-        bp_SIS.StartPosition = FormStartPosition.CenterScreen
+        Dim textForm As New FormTextAndPageNumbers(_sisApplication, e.Desktop, Me)
+        textForm.StartPosition = FormStartPosition.CenterScreen
         ' Shown non-modal, so the form stays open beside the map. It gets Me so it can call
         ' Takeover.
-        bp_SIS.Show()
+        textForm.Show()
     End Sub
 
     Private Sub ShowOverlapStyles(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
@@ -227,10 +227,10 @@ Public Class BookPlotter
             MsgBox(ResourceStrings.GetString(-268129332), MsgBoxStyle.Information, gvars.appTitle)
             Exit Sub
         End If
-        Dim bp_SIS As New FormOverlapStyles(e.Desktop)
-        bp_SIS.StartPosition = FormStartPosition.CenterScreen
-        bp_SIS.ShowDialog()
-        bp_SIS.Dispose()
+        Dim stylesForm As New FormOverlapStyles(e.Desktop)
+        stylesForm.StartPosition = FormStartPosition.CenterScreen
+        stylesForm.ShowDialog()
+        stylesForm.Dispose()
     End Sub
 
     Private Sub OnSaveGridClick(ByVal Sender As Object, ByVal e As Talbenor.SIS.GisLink.Library.SisClickArgs)
@@ -692,7 +692,7 @@ Public Class BookPlotter
     ''' </summary>
     Public Sub Takeover(ByRef Sis As Talbenor.SIS.GisLink.Library.Desktop)
         Sis.Dispose()
-        Sis = SISAppnp.TakeoverDesktop()
+        Sis = _sisApplication.TakeoverDesktop()
     End Sub
 #End Region
 
@@ -714,7 +714,7 @@ Public Class BookPlotter
     Private Sub setAppDataLocal()
         Dim sis_tmp As Talbenor.SIS.GisLink.Library.Desktop = Nothing
         Try
-            sis_tmp = SISAppnp.TakeoverDesktop()
+            sis_tmp = _sisApplication.TakeoverDesktop()
             Dim histVerDt As Integer = sis_tmp.GetInt(2, 0, ResourceStrings.GetString(-268131489))
             Dim histVerDtb As Integer = sis_tmp.GetInt(2, 0, ResourceStrings.GetString(-268131484))
             ' The folder name depends on the two values read above, so it differs between product
