@@ -254,8 +254,8 @@ Public Class BookPlotter
         ' the sheet details file.
         If CInt(e.Desktop.Evaluate(0, 0, ResourceStrings.GetString(-268129747))) = 0 Then
 
-            Dim sEx As String = DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268129737))
-            If sEx = String.Empty Then
+            Dim gridDefinition As String = DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268129737))
+            If gridDefinition = String.Empty Then
                 DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268129571), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
                 Exit Sub
             End If
@@ -277,9 +277,9 @@ Public Class BookPlotter
             Dim dX1, dY1, dZ1, dX2, dY2, dZ2 As Double
             DesktopCalls.TrySplitExtent(e.Desktop, dX1, dY1, dZ1, dX2, dY2, dZ2, DesktopCalls.GetListExtent(e.Desktop, ResourceStrings.GetString(-268129660)))
 
-            ' sEx must hold at least four comma-separated fields: columns, rows, then the two
-            ' values written as the second header line.
-            Dim Values() As String = sEx.Split(",")
+            ' gridDefinition must hold at least four comma-separated fields: columns, rows, then the
+            ' two values written as the second header line.
+            Dim Values() As String = gridDefinition.Split(",")
             Dim nCols As Integer = CInt(Values(0))
             Dim nRows As Integer = CInt(Values(1))
             ' The array has nRows + 1 slots and slot 0 is never used, so rows stay 1-based to
@@ -288,11 +288,11 @@ Public Class BookPlotter
 
             Dim selListName As String = ResourceStrings.GetString(-268129958)
             Dim selTargetString As String = ResourceStrings.GetString(-268129945)
-            Dim sw As System.Text.StringBuilder
-            Dim pgNoColIdx As Integer = 0
-            Dim pageManager As List(Of pageReference) = New List(Of pageReference)
+            Dim rowCells As System.Text.StringBuilder
+            Dim cellPageNo As Integer = 0
+            Dim pageReferences As List(Of pageReference) = New List(Of pageReference)
             For i = 1 To nRows
-                sw = New System.Text.StringBuilder()
+                rowCells = New System.Text.StringBuilder()
                 For j = 1 To nCols
                     DesktopCalls.TryCreatePropertyFilter(e.Desktop, selListName, selTargetString & CStr(i) & ResourceStrings.GetString(-268129929) & CStr(j))
                     Dim nSels As Integer = DesktopCalls.ScanList(e.Desktop, ResourceStrings.GetString(-268130020), _
@@ -308,21 +308,21 @@ Public Class BookPlotter
                     ElseIf nSels = 1 Then
                         ' Each row becomes one digit per column, 1 for a sheet and 0 for a gap.
                         ' Four columns with only the middle two filled give "0110".
-                        sw.Append("1")
+                        rowCells.Append("1")
                         ' This counter runs across the whole grid row by row and is never reset
                         ' per row. In a 3 by 2 grid with cells (1,2) and (2,1) filled, those cells
                         ' get 1 and 2.
-                        pgNoColIdx += 1
+                        cellPageNo += 1
                         Dim pgNo As String = DesktopCalls.GetListItemText(e.Desktop, ResourceStrings.GetString(-268130020), 0, ResourceStrings.GetString(-268129795))
 
-                        Dim pR As pageReference = New pageReference(pgNoColIdx, pgNo)
-                        pageManager.Add(pR)
+                        Dim pR As pageReference = New pageReference(cellPageNo, pgNo)
+                        pageReferences.Add(pR)
                         DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268130020))
                     Else
-                        sw.Append("0")
+                        rowCells.Append("0")
                     End If
                 Next
-                nCells(i) = sw.ToString
+                nCells(i) = rowCells.ToString
             Next
 
             Dim SISSave As System.Windows.Forms.SaveFileDialog = New Windows.Forms.SaveFileDialog
@@ -344,11 +344,11 @@ Public Class BookPlotter
                     Next
 
                     ' The page list section is written only when at least one cell held a sheet.
-                    If pageManager.Count > 0 Then
+                    If pageReferences.Count > 0 Then
                         TxtWriter.WriteLine(ResourceStrings.GetString(-268130236))
                         Dim pR As pageReference
 
-                        For Each pR In pageManager
+                        For Each pR In pageReferences
                             TxtWriter.WriteLine(CStr(pR.pageNo) & ResourceStrings.GetString(-268130218) & pR.pageRef)
                         Next
                     End If
@@ -376,8 +376,8 @@ Public Class BookPlotter
             If SISSave.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Dim TxtWriter As StreamWriter = Nothing
                 Try
-                    Dim mapscales As String = String.Empty
-                    Dim multiple_map_scales As Boolean = False
+                    Dim template As String = String.Empty
+                    Dim multipleTemplates As Boolean = False
                     TxtWriter = File.CreateText(SISSave.FileName)
                     'write the column names
                     TxtWriter.WriteLine(ResourceStrings.GetString(-268130100))
@@ -405,14 +405,14 @@ Public Class BookPlotter
                         'the remaining attributes....
                         TxtWriter.WriteLine(ResourceStrings.GetString(-268130366))
                         TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130350), System.Security.SecurityElement.Escape(DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130309)))))
-                        ' mapscales keeps the first item's value and every block writes that
+                        ' template keeps the first item's value and every block writes that
                         ' value. A different scale on a later item only sets the warning flag.
                         If i = 0 Then
-                            mapscales = DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130421))
+                            template = DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130421))
                         Else
-                            If (DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130421)) <> mapscales) Then multiple_map_scales = True
+                            If (DesktopCalls.ReadString(e.Desktop, 0, 0, ResourceStrings.GetString(-268130421)) <> template) Then multipleTemplates = True
                         End If
-                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130402), System.Security.SecurityElement.Escape(mapscales)))
+                        TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130402), System.Security.SecurityElement.Escape(template)))
                         TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130371), DesktopCalls.ReadInt(e.Desktop, 0, 0, ResourceStrings.GetString(-268130746))))
                         TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130730), DesktopCalls.ReadInt(e.Desktop, 0, 0, ResourceStrings.GetString(-268130691))))
 
@@ -424,8 +424,8 @@ Public Class BookPlotter
                     TxtWriter.Close()
                     DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
 
-                    If multiple_map_scales = True Then
-                        DesktopExtensions.ShowTopMostMessage(String.Format(ResourceStrings.GetString(-268130775), mapscales, ResourceStrings.GetString(-268130585)), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
+                    If multipleTemplates = True Then
+                        DesktopExtensions.ShowTopMostMessage(String.Format(ResourceStrings.GetString(-268130775), template, ResourceStrings.GetString(-268130585)), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
                     End If
                 Catch ex As Exception
                     DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268130194) & ex.Message, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, gvars.appTitle)
@@ -446,16 +446,16 @@ Public Class BookPlotter
 
         Dim value As String = String.Empty
 
-        Dim diologBrowseFile As New OpenFileDialog()
-        diologBrowseFile.Title = ResourceStrings.GetString(-268130576)
-        diologBrowseFile.Filter = ResourceStrings.GetString(-268130668)
-        diologBrowseFile.FilterIndex = 0
-        diologBrowseFile.Multiselect = False
-        diologBrowseFile.CheckFileExists = True
-        diologBrowseFile.FileName = String.Empty
+        Dim gridFileDialog As New OpenFileDialog()
+        gridFileDialog.Title = ResourceStrings.GetString(-268130576)
+        gridFileDialog.Filter = ResourceStrings.GetString(-268130668)
+        gridFileDialog.FilterIndex = 0
+        gridFileDialog.Multiselect = False
+        gridFileDialog.CheckFileExists = True
+        gridFileDialog.FileName = String.Empty
 
-        If diologBrowseFile.ShowDialog() = DialogResult.OK Then
-            value = diologBrowseFile.FileName
+        If gridFileDialog.ShowDialog() = DialogResult.OK Then
+            value = gridFileDialog.FileName
         End If
 
         If Not (String.IsNullOrWhiteSpace(value)) Then
@@ -477,37 +477,37 @@ Public Class BookPlotter
                     Dim arr() As String = headerLine1.Split(",")
                     ' Header values go through CInt and Double.Parse, so a malformed header throws
                     ' into the Catch before any overlay is created.
-                    Dim NumRows As Integer = CInt(arr(0))
-                    Dim numColumns As Integer = CInt(arr(1))
+                    Dim numColumns As Integer = CInt(arr(0))
+                    Dim numRows As Integer = CInt(arr(1))
 
                     arr = headerLine2.Split(",")
                     Dim boxwidthInM As Double = Double.Parse(arr(0).Trim())
                     Dim boxheightInM As Double = Double.Parse(arr(1).Trim())
 
                     arr = headerLine3.Split(",")
-                    Dim northingx As Double = Double.Parse(arr(0).Trim)
-                    Dim northingy As Double = Double.Parse(arr(1).Trim)
+                    Dim originX As Double = Double.Parse(arr(0).Trim)
+                    Dim originY As Double = Double.Parse(arr(1).Trim)
 
                     ' Skips the occupancy lines and the line after them. Every line left is read
                     ' one per rectangle below.
-                    For i As Integer = 1 To numColumns
+                    For i As Integer = 1 To numRows
                         TxtReader.ReadLine()
                     Next
 
                     TxtReader.ReadLine()
-                    Dim propagationSheetType As Integer = e.Desktop.GetInt(4, 0, ResourceStrings.GetString(-268129033))
-                    e.Desktop.CreateInternalOverlay(ResourceStrings.GetString(-268130946), propagationSheetType)
-                    e.Desktop.SetInt(4, 0, ResourceStrings.GetString(-268131066), propagationSheetType)
+                    Dim overlayPosition As Integer = e.Desktop.GetInt(4, 0, ResourceStrings.GetString(-268129033))
+                    e.Desktop.CreateInternalOverlay(ResourceStrings.GetString(-268130946), overlayPosition)
+                    e.Desktop.SetInt(4, 0, ResourceStrings.GetString(-268131066), overlayPosition)
 
                     Dim r, c As Integer
                     Dim x1, y1 As Double
-                    For r = 0 To numColumns - 1
-                        For c = 0 To NumRows - 1
+                    For r = 0 To numRows - 1
+                        For c = 0 To numColumns - 1
                             ' Columns advance right from the left x and rows go down from the top
                             ' y, one box per step. With left x 1000, top y 5000, box 200 by 300, r
                             ' = 0 and c = 1 give a rectangle from 1200,4700 to 1400,5000.
-                            x1 = northingx + c * boxwidthInM
-                            y1 = northingy - (r + 1) * boxheightInM
+                            x1 = originX + c * boxwidthInM
+                            y1 = originY - (r + 1) * boxheightInM
 
                             e.Desktop.CreateRectangle(x1, y1, x1 + boxwidthInM, y1 + boxheightInM)
 
@@ -515,7 +515,7 @@ Public Class BookPlotter
                             e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129348), ResourceStrings.GetString(-268131014))
                             e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130851), r + 1)
                             e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130836), c + 1)
-                            e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129737), String.Format(ResourceStrings.GetString(-268130821), NumRows, numColumns, boxwidthInM, boxheightInM))
+                            e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268129737), String.Format(ResourceStrings.GetString(-268130821), numColumns, numRows, boxwidthInM, boxheightInM))
 
                             ' Each rectangle takes the next line and uses only the text between
                             ' the first and second "=". Once the file runs out, ReadLine returns
@@ -538,11 +538,11 @@ Public Class BookPlotter
                     TxtReader.Close()
                 End Try
             Else
-                Dim propagationSheetType As Integer = e.Desktop.GetInt(4, 0, ResourceStrings.GetString(-268129033))
+                Dim overlayPosition As Integer = e.Desktop.GetInt(4, 0, ResourceStrings.GetString(-268129033))
                 ' The overlay is created before the XML is loaded, so a file that fails to load
                 ' still leaves an empty overlay.
-                e.Desktop.CreateInternalOverlay(ResourceStrings.GetString(-268130943), propagationSheetType)
-                e.Desktop.SetInt(4, 0, ResourceStrings.GetString(-268131066), propagationSheetType)
+                e.Desktop.CreateInternalOverlay(ResourceStrings.GetString(-268130943), overlayPosition)
+                e.Desktop.SetInt(4, 0, ResourceStrings.GetString(-268131066), overlayPosition)
 
                 Dim dom As New System.Xml.XmlDocument()
                 Try
@@ -559,10 +559,10 @@ Public Class BookPlotter
 
                         ' These nodes are required. A missing one makes SelectSingleNode return
                         ' Nothing, InnerText throws, and the import stops at this page.
-                        Dim lce As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131252)).InnerText
-                        Dim lee As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131240)).InnerText
-                        Dim lpre As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131241)).InnerText
-                        Dim lpe As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131229)).InnerText
+                        Dim title As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131252)).InnerText
+                        Dim template As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131240)).InnerText
+                        Dim scale As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131241)).InnerText
+                        Dim mode As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131229)).InnerText
 
                         Dim llx As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131202)).InnerText
                         Dim urx As String = rootNode.SelectSingleNode(ResourceStrings.GetString(-268131328)).InnerText
@@ -585,20 +585,20 @@ Public Class BookPlotter
                                 e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130472), CInt(pageNo))
                             End If
 
-                            If (Not String.IsNullOrWhiteSpace(lpe)) Then
-                                e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130691), CInt(lpe))
+                            If (Not String.IsNullOrWhiteSpace(mode)) Then
+                                e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130691), CInt(mode))
                             End If
 
-                            If (Not String.IsNullOrWhiteSpace(lpre)) Then
-                                e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130746), CInt(lpre))
+                            If (Not String.IsNullOrWhiteSpace(scale)) Then
+                                e.Desktop.SetInt(0, 0, ResourceStrings.GetString(-268130746), CInt(scale))
                             End If
 
-                            If (Not String.IsNullOrWhiteSpace(lce)) Then
-                                e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268130309), lce)
+                            If (Not String.IsNullOrWhiteSpace(title)) Then
+                                e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268130309), title)
                             End If
 
-                            If (Not String.IsNullOrWhiteSpace(lee)) Then
-                                e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268130421), lee)
+                            If (Not String.IsNullOrWhiteSpace(template)) Then
+                                e.Desktop.SetStr(0, 0, ResourceStrings.GetString(-268130421), template)
                             End If
 
                             e.Desktop.UpdateItem()
@@ -698,9 +698,9 @@ Public Class BookPlotter
 
     Private Sub SisCreateGridRectangle(ByVal Sis As Talbenor.SIS.GisLink.Library.Desktop, _
                                         ByVal overlayname As String, ByVal extent As String)
-        Dim propagationSheetType As Integer = Sis.GetInt(4, 0, ResourceStrings.GetString(-268129033))
-        Sis.CreateInternalOverlay(overlayname, propagationSheetType)
-        Sis.SetInt(4, 0, ResourceStrings.GetString(-268131066), propagationSheetType)
+        Dim overlayPosition As Integer = Sis.GetInt(4, 0, ResourceStrings.GetString(-268129033))
+        Sis.CreateInternalOverlay(overlayname, overlayPosition)
+        Sis.SetInt(4, 0, ResourceStrings.GetString(-268131066), overlayPosition)
 
 
         Dim dX1, dY1, dZ1, dX2, dY2, dZ2 As Double
