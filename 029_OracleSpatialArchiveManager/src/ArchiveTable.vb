@@ -181,11 +181,11 @@ Public Class ArchiveTable
         Next
 
         If Not updated Then
-            Dim noNew As Integer = dt.Rows.Count
-            ' The new row's index equals the old row count, which is why noNew is read before
+            Dim newRowNo As Integer = dt.Rows.Count
+            ' The new row's index equals the old row count, which is why newRowNo is read before
             ' the add.
             dt.Rows.Add()
-            SetTableRowValues(dt, noNew)
+            SetTableRowValues(dt, newRowNo)
         End If
 
         adapter.Update(dt)

@@ -366,13 +366,13 @@ Public Class ArchiveWizardAero
         Dim dt As DataTable = _oracle.ExecuteQueryCommand(sql.ToString())
 
         ' Get the existing archived tables (having just awoken the archive management user)
-        Dim ARCHIVE_METADATA_EXISTS As Boolean
+        Dim archiveMetadataExists As Boolean
         Try
             ' If the management user did not exist on entry, _archiveManager is still Nothing
             ' here. The resulting exception is caught, so every table shows as not archived.
-            ARCHIVE_METADATA_EXISTS = _archiveManager.TableExists(ARCHIVE_METADATA_TABLENAME)
+            archiveMetadataExists = _archiveManager.TableExists(ARCHIVE_METADATA_TABLENAME)
         Catch ex As Exception
-            ARCHIVE_METADATA_EXISTS = False
+            archiveMetadataExists = False
         End Try
 
         ' populate the spatial tables datagridview
@@ -386,7 +386,7 @@ Public Class ArchiveWizardAero
 
             Dim userSelected As Boolean = False
             Dim isArchived As Boolean = False
-            If ARCHIVE_METADATA_EXISTS Then
+            If archiveMetadataExists Then
                 ' Single quotes in the name are doubled so the literal stays closed. LOWER on both
                 ' sides makes the match ignore case.
                 Dim sqlselect As String = String.Format("SELECT COUNT(*) FROM ARCHIVE_METADATA WHERE LOWER(BASE_TABLE_NAME) = LOWER('{0}')", dr(0).ToString().Replace("'", "''"))
@@ -467,7 +467,7 @@ Public Class ArchiveWizardAero
         WizardPage6_Tasks.AllowNext = False
         WizardPage6_Tasks.AllowCancel = False ' operations should not be cancelled once started
 
-        Dim result_tasks As Boolean = False
+        Dim anyTaskFailed As Boolean = False
         ' Initialise
         ListBoxLog.Items.Clear()
         ListBoxLog.Visible = True
@@ -511,15 +511,15 @@ Public Class ArchiveWizardAero
             PictureBoxCreateManagementUserFail.Visible = False
             PictureBoxCreateManagementUserPass.Visible = True
         Else
-            result_tasks = True
+            anyTaskFailed = True
             PictureBoxCreateManagementUserFail.Visible = True
             PictureBoxCreateManagementUserPass.Visible = False
         End If
         Me.Refresh()
 
-        ' Each step runs only if every earlier step succeeded. result_tasks becomes True on the
+        ' Each step runs only if every earlier step succeeded. anyTaskFailed becomes True on the
         ' first failure.
-        If Not result_tasks Then
+        If Not anyTaskFailed Then
             Try
                 result = CreateArchiveUser()
             Catch ex As Exception
@@ -530,14 +530,14 @@ Public Class ArchiveWizardAero
                 PictureBoxCreateArchiveUserFail.Visible = False
                 PictureBoxCreateArchiveUserPass.Visible = True
             Else
-                result_tasks = True
+                anyTaskFailed = True
                 PictureBoxCreateArchiveUserFail.Visible = True
                 PictureBoxCreateArchiveUserPass.Visible = False
             End If
         End If
         Me.Refresh()
 
-        If Not result_tasks Then
+        If Not anyTaskFailed Then
             Try
                 result = CreateMetaDataTable()
             Catch ex As Exception
@@ -548,14 +548,14 @@ Public Class ArchiveWizardAero
                 PictureBoxCreateMetadataFail.Visible = False
                 PictureBoxCreateMetadataPass.Visible = True
             Else
-                result_tasks = True
+                anyTaskFailed = True
                 PictureBoxCreateMetadataFail.Visible = True
                 PictureBoxCreateMetadataPass.Visible = False
             End If
             Me.Refresh()
         End If
 
-        If Not result_tasks Then
+        If Not anyTaskFailed Then
             Dim ArchiveTablesSucceeded As Boolean = True
             For Each dataGridRow As DataGridViewRow In Me.DataGridViewSpatialTables.Rows
                 ' Only rows whose selection differs from the loaded state are touched. A failure
@@ -595,7 +595,7 @@ Public Class ArchiveWizardAero
 
         ' After a failure Commit is enabled again so the steps can be retried. On success the
         ' Cancel button becomes Close.
-        If result_tasks Then
+        If anyTaskFailed Then
             WizardPage6_Tasks.AllowNext = True
             Log("Archive management operations are unable to complete")
         Else

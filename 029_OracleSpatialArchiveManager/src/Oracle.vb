@@ -201,17 +201,17 @@ Public Class Oracle
         End Try
 
         ' Create the columns
-        DropSql = New StringBuilder
-        DropSql.Append(String.Format("ALTER TABLE {0}.{1} ", CheckName(Schema), CheckName(TableName)))
-        DropSql.Append("ADD (")
-        DropSql.Append("     CREATED_BY VARCHAR2(200), ")
-        DropSql.Append("     DATE_CREATED DATE, ")
-        DropSql.Append("     PREVIOUSLY_ARCHIVED VARCHAR2(1), ")
-        DropSql.Append("     VALID_TO DATE, ")
-        DropSql.Append("     ARCHIVE_REASON VARCHAR2(1))")
+        Dim AddSql As New StringBuilder
+        AddSql.Append(String.Format("ALTER TABLE {0}.{1} ", CheckName(Schema), CheckName(TableName)))
+        AddSql.Append("ADD (")
+        AddSql.Append("     CREATED_BY VARCHAR2(200), ")
+        AddSql.Append("     DATE_CREATED DATE, ")
+        AddSql.Append("     PREVIOUSLY_ARCHIVED VARCHAR2(1), ")
+        AddSql.Append("     VALID_TO DATE, ")
+        AddSql.Append("     ARCHIVE_REASON VARCHAR2(1))")
 
         Try
-            ExecuteNonQueryCommand(DropSql.ToString)
+            ExecuteNonQueryCommand(AddSql.ToString)
             RaiseEvent Log(String.Format("Successfully created archive columns on table {0}", TableName))
         Catch ex As Exception
             ' column creation failed, report the error and continue
