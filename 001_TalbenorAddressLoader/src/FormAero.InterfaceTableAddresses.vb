@@ -266,8 +266,7 @@ Partial Public Class FormAero
                 intCount += 1
                 intState += 1
                 Dim stb1 As New StringBuilder
-                Dim updateCommand As System.Data.IDbCommand = CType(targetConnection, System.Data.IDbCommand)
-                updateCommand.Parameters.Clear()
+                targetConnection.Parameters.Clear()
                 stb1.Append("UPDATE ")
                 stb1.Append(tableName)
                 stb1.Append(" SET ")
@@ -299,7 +298,7 @@ Partial Public Class FormAero
                     stb1.Append(dbParameterMarker("addr"))
                     ' Parameters are added in the order their markers appear in the SQL (addr,
                     ' then pk). Access needs this because its "?" markers are matched by position.
-                    addCommandParameter(updateCommand, "addr", strAddress)
+                    addCommandParameter(targetConnection, "addr", strAddress)
 
 
                     'if the database is postgis, then update the address vectors
@@ -318,7 +317,7 @@ Partial Public Class FormAero
                 'add the pkey clause
                 stb1.Append(" WHERE PK = ")
                 stb1.Append(dbParameterMarker("pk"))
-                addCommandParameter(updateCommand, "pk", sourceReader.Item("pk"))
+                addCommandParameter(targetConnection, "pk", sourceReader.Item("pk"))
 
                 'update the database
                 targetConnection.CommandText = stb1.ToString
