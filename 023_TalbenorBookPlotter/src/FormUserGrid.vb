@@ -47,7 +47,7 @@ Public Class FormUserGrid
     Private maxDim As String
     Private field1 As String
     Private field2 As String
-    Private pagePoint As String
+    Private coverExtent As String
     Private overlapOff As Boolean = False
 
     Public Sub New(ByVal sisApp As SisApplication,
@@ -192,7 +192,7 @@ Public Class FormUserGrid
 
     End Sub
 
-    'Check the content of the margin and map values.  Returns false if not a valid entry.
+    'Check the content of the cell size and count values.  Returns false if not a valid entry.
     Private Function SetUserGrid(ByVal inputBox As TextBox,
                                  ByVal propName As String,
                                  ByVal canBeZeroLength As Boolean) As Boolean
@@ -223,7 +223,7 @@ Public Class FormUserGrid
 
     End Function
 
-    'Check the content of the margin and map values.  Returns false if not a valid entry.
+    'Check the content of the cell size and count values.  Returns false if not a valid entry.
     Private Function SetUserInt(ByVal inputBox As TextBox,
                                 ByVal propName As String,
                                 ByVal canBeZeroLength As Boolean) As Boolean
@@ -253,8 +253,8 @@ Public Class FormUserGrid
 
     End Function
 
-    'Sets East Margin property value, or displays error message if not succesful.
-    Private Sub SetEastMargin(ByVal sender As System.Object,
+    'Sets the cell height property value, or displays error message if not succesful.
+    Private Sub SetCellHeight(ByVal sender As System.Object,
                               ByVal e As System.EventArgs) Handles CellHeightBox.Leave
         ' An empty box is accepted on leaving it; OK demands a value.
         If Not SetUserGrid(CellHeightBox, ResourceStrings.GetString(-268135774), True) Then
@@ -262,24 +262,24 @@ Public Class FormUserGrid
         End If
     End Sub
 
-    'Sets West Margin property value, or displays error message if not succesful.
-    Private Sub SetWestMargin(ByVal sender As System.Object,
+    'Sets the cell width property value, or displays error message if not succesful.
+    Private Sub SetCellWidth(ByVal sender As System.Object,
                               ByVal e As System.EventArgs) Handles CellWidthBox.Leave
         If Not SetUserGrid(CellWidthBox, ResourceStrings.GetString(-268136101), True) Then
             DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268136327), MessageBoxButtons.OK, MessageBoxIcon.Hand, BookPlotter.gvars.appTitle)
         End If
     End Sub
 
-    'Sets Length property value, or displays error message if not succesful.
-    Private Sub SetLength(ByVal sender As System.Object,
+    'Sets the row count property value, or displays error message if not succesful.
+    Private Sub SetRowCount(ByVal sender As System.Object,
                           ByVal e As System.EventArgs) Handles RowCountBox.Leave
         If Not SetUserInt(RowCountBox, ResourceStrings.GetString(-268135690), True) Then
             DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268136393), MessageBoxButtons.OK, MessageBoxIcon.Hand, BookPlotter.gvars.appTitle)
         End If
     End Sub
 
-    'Sets Width property value, or displays error message if not succesful.
-    Private Sub SetWidth(ByVal sender As System.Object,
+    'Sets the column count property value, or displays error message if not succesful.
+    Private Sub SetColumnCount(ByVal sender As System.Object,
                          ByVal e As System.EventArgs) Handles ColumnCountBox.Leave
         If Not SetUserInt(ColumnCountBox, ResourceStrings.GetString(-268135720), True) Then
             DesktopExtensions.ShowTopMostMessage(ResourceStrings.GetString(-268136419), MessageBoxButtons.OK, MessageBoxIcon.Hand, BookPlotter.gvars.appTitle)
@@ -301,13 +301,11 @@ Public Class FormUserGrid
                 Exit Sub
             End If
 
-            ' ciLength comes from ColumnCountBox and ciWidth from RowCountBox; northMargin is the
-            ' cell width and southMargin the cell height. CInt rounds half to even, so "2.5" gives
-            ' 2.
-            Dim ciLength As Integer = CInt(ColumnCountBox.Text)
-            Dim ciWidth As Integer = CInt(RowCountBox.Text)
-            Dim northMargin As Double = CDbl(CellWidthBox.Text)
-            Dim southMargin As Double = CDbl(CellHeightBox.Text)
+            ' CInt rounds half to even, so "2.5" gives 2.
+            Dim columnCount As Integer = CInt(ColumnCountBox.Text)
+            Dim rowCount As Integer = CInt(RowCountBox.Text)
+            Dim cellWidth As Double = CDbl(CellWidthBox.Text)
+            Dim cellHeight As Double = CDbl(CellHeightBox.Text)
 
             'String to be input into the report script.
             Dim squashVar As String = ColumnCountBox.Text & ResourceStrings.GetString(-268130228) &
@@ -326,15 +324,15 @@ Public Class FormUserGrid
             ' Columns advance in +X from 0 and rows go down from 0. A cell at row r and column c
             ' spans X from c·w to (c+1)·w and Y from −r·h to −(r+1)·h. Two columns of 50 and three
             ' rows of 40 cover X 0..100 and Y 0..−120.
-            For miLength As Integer = 0 To ciLength - 1 Step 1
-                For miWidth As Integer = 0 To ciWidth - 1 Step 1
-                    Dim rectXMin As Double = northMargin * miLength
-                    Dim rectYMax As Double = -(southMargin * miWidth)
+            For column As Integer = 0 To columnCount - 1 Step 1
+                For row As Integer = 0 To rowCount - 1 Step 1
+                    Dim rectXMin As Double = cellWidth * column
+                    Dim rectYMax As Double = -(cellHeight * row)
                     DesktopCalls.CreateRectangle(m_desktop,
                                                  rectXMin,
                                                  rectYMax,
-                                                 rectXMin + northMargin,
-                                                 rectYMax - southMargin)
+                                                 rectXMin + cellWidth,
+                                                 rectYMax - cellHeight)
 
                     ' These writes go to the rectangle just created; row and column numbers are
                     ' stored 1-based.
@@ -346,10 +344,10 @@ Public Class FormUserGrid
                                              ResourceStrings.GetString(-268131014))
                     DesktopCalls.WriteInt(m_desktop, 0, 0,
                                           ResourceStrings.GetString(-268130851),
-                                          miWidth + 1)
+                                          row + 1)
                     DesktopCalls.WriteInt(m_desktop, 0, 0,
                                           ResourceStrings.GetString(-268130836),
-                                          miLength + 1)
+                                          column + 1)
                     DesktopCalls.WriteString(m_desktop, 0, 0,
                                              ResourceStrings.GetString(-268129737),
                                              squashVar)
@@ -452,13 +450,13 @@ Public Class FormUserGrid
                                                                   Me.m_desktop.GetListExtent(ResourceStrings.GetString(-268112150)))
 
                         ' This overwrites the minX, minY, maxX and maxY fields with the raw
-                        ' pagePoint extent; they keep these values until XYcalculation runs again.
+                        ' coverExtent; they keep these values until XYcalculation runs again.
                         DesktopCalls.TrySplitExtent(Me.m_desktop, minX, minY, listZ,
                                                                   maxX, maxY, listZ,
-                                                                  pagePoint)
+                                                                  coverExtent)
 
                         ' Shifts the whole block so that the amount by which pages run past the
-                        ' right and bottom of pagePoint's extent is split evenly on both sides.
+                        ' right and bottom of coverExtent is split evenly on both sides.
                         ' Pages spanning 0..1200 over a view of 0..1000 move left by 100, to
                         ' −100..1100.
                         Me.m_desktop.MoveList(ResourceStrings.GetString(-268112150), -(Math.Abs(listMaxX - maxX) / 2),
@@ -477,7 +475,7 @@ Public Class FormUserGrid
                         End If
                         ' Numbering runs last, after pages are moved and removed, so the numbers
                         ' follow the final layout.
-                        InnerMargin(ResourceStrings.GetString(-268112150), areaMapY, areaMapX)
+                        NumberPages(ResourceStrings.GetString(-268112150), areaMapY, areaMapX)
                     End If
 
                 Case 2
@@ -861,14 +859,14 @@ Public Class FormUserGrid
             Select Case ModeComboBox.SelectedIndex
 
                 Case 0, 1
-                    pagePoint = m_desktop.GetDisplayExtent()
-                    Dim extent As String = pagePoint
+                    coverExtent = m_desktop.GetDisplayExtent()
+                    Dim extent As String = coverExtent
                     ' Mode 1 covers the selection's extent; the other modes cover the display
-                    ' extent. pagePoint holds the same extent as extent.
+                    ' extent. coverExtent holds the same extent as extent.
                     If ModeComboBox.SelectedIndex = 1 And itemSelected Then
                         m_desktop.SelectList(ResourceStrings.GetString(-268135914))
                         extent = m_desktop.GetListExtent(ResourceStrings.GetString(-268135914))
-                        pagePoint = extent
+                        coverExtent = extent
                     End If
 
                     m_desktop.CreateInternalOverlay(ResourceStrings.GetString(-268112272), 0)
@@ -961,9 +959,9 @@ Public Class FormUserGrid
     ''' column line touches are numbered. Both distances are the ground page size, with Y passed
     ''' first.
     ''' </summary>
-    Private Sub InnerMargin(ByVal listName As String,
-                            ByVal overlapDistanceY As Double,
-                            ByVal overlapDistanceX As Double)
+    Private Sub NumberPages(ByVal listName As String,
+                            ByVal pageSizeY As Double,
+                            ByVal pageSizeX As Double)
 
         ' An exception stops numbering without a message and skips removing the temporary overlay.
         Try
@@ -1019,7 +1017,7 @@ Public Class FormUserGrid
 
             ' The first row line sits half a page below the top. For an extent 1000 high and a
             ' page of 300, the lines fall at 850, 550 and 250.
-            itemY = maxY1 - overlapDistanceY / 2
+            itemY = maxY1 - pageSizeY / 2
             While itemY > minY1
 
                 ' For axes type 1, each line end is taken from another pair of properties of a
@@ -1067,7 +1065,7 @@ Public Class FormUserGrid
                 ' so empty rows use no numbers.
                 If m_desktop.ScanList(ResourceStrings.GetString(-268112774), ResourceStrings.GetString(-268112459), String.Empty, ResourceStrings.GetString(-268112790)) > 0 Then
 
-                    itemX = minX1 + overlapDistanceX / 2
+                    itemX = minX1 + pageSizeX / 2
                     While itemX < maxX1
 
                         If m_desktop.GetAxesType() = 1 Then
@@ -1126,11 +1124,11 @@ Public Class FormUserGrid
                             m_desktop.Delete(ResourceStrings.GetString(-268112778))
                         End If
 
-                        itemX += overlapDistanceX
+                        itemX += pageSizeX
                     End While
                 End If
 
-                itemY -= overlapDistanceY
+                itemY -= pageSizeY
             End While
 
             m_desktop.RemoveOverlay(m_desktop.GetInt(4, 0, ResourceStrings.GetString(-268131066)))
