@@ -311,7 +311,7 @@ Public Class Loader
             ' and (0,0) to (1,-1) gives -45 + 360 = 315.
             Dim Angle = ComputeAngleFromPoints(x1, y1, x2, y2)
 
-            Angle = NormalizeAngle(Angle)
+            Angle = DegreesToRadians(Angle)
             Dim Distance = PointsDistance(x1, y1, x2, y2)
             ' The axes are moved to the first pick and turned toward the second, so the new area
             ' is built in that rotated frame.
@@ -502,7 +502,7 @@ Public Class Loader
         Return Math.Sqrt(Math.Pow((dX2 - dX1), 2) + Math.Pow((dY2 - dY1), 2))
     End Function
 
-    Private Function NormalizeAngle(ByRef dAngle As Double) As Double
+    Private Function DegreesToRadians(ByRef dAngle As Double) As Double
         Return dAngle / 180 * Math.PI
     End Function
 
