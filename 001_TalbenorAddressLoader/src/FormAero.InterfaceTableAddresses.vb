@@ -17,10 +17,10 @@ Partial Public Class FormAero
         ' step. CInt rounds to the nearest whole number with ties to even, so 250 rows gives 1 row
         ' per step; 100 rows or fewer would give 0, so a step is at least 1 row. Keep the divisor equal
         ' to ProgressBar1.Maximum.
-        Dim endPercent As Integer = Math.Max(1, CInt(countRecords(tableName) / 200))
+        Dim rowsPerStep As Integer = Math.Max(1, CInt(countRecords(tableName) / 200))
 
 
-        Dim intState As Integer = 0
+        Dim rowsInStep As Integer = 0
         ProgressBar1.Minimum = 0
         ProgressBar1.Maximum = 200
         ProgressBar1.Value = 0
@@ -31,16 +31,16 @@ Partial Public Class FormAero
         'format the column name for the database (PostGIS folds it to lower case)
         _lpiAddressColumn = dbFormatObjectName(_lpiAddressColumn)
         'toggle the transaction commit based depending on the database used
-        Dim intValue As Integer = 0
+        Dim batchSize As Integer = 0
         ' The reader is expected to return "pk" and every address field read in the loop below.
         Dim strSQL As String = buildGetInterfaceAddressFieldsSql(tableName)
 
         'declare generic objects for this routine
-        Dim sourceConnection As Object = Nothing
-        Dim targetConnection As Object = Nothing
+        Dim updateConnection As Object = Nothing
+        Dim updateCommand As Object = Nothing
         Dim transaction As Object = Nothing
         Dim sourceReader As Object = Nothing
-        Dim intCount As Integer = 0
+        Dim rowsInBatch As Integer = 0
 
         Select Case _DatabaseType
             Case Enums.databaseType.Access
@@ -49,29 +49,29 @@ Partial Public Class FormAero
                 If openAccessConnection() = False Then Return False
 
                 Try
-                    Dim sourceCommand1 As New OleDb.OleDbCommand(strSQL, _oledbConnection)
+                    Dim sourceCommand As New OleDb.OleDbCommand(strSQL, _oledbConnection)
                     ' A timeout of 0 makes the command wait without limit, which a select over the
                     ' whole table may need.
-                    sourceCommand1.CommandTimeout = 0
-                    sourceReader = sourceCommand1.ExecuteReader
+                    sourceCommand.CommandTimeout = 0
+                    sourceReader = sourceCommand.ExecuteReader
                 Catch exOleDb As Exception
                     myMsgBox(exOleDb.Message, MsgBoxStyle.Critical, _appName)
                     Return False
                 End Try
 
-                sourceConnection = New System.Data.OleDb.OleDbConnection(_connectionString)
-                sourceConnection.open()
-                targetConnection = New System.Data.OleDb.OleDbCommand
-                targetConnection.Connection = sourceConnection
+                updateConnection = New System.Data.OleDb.OleDbConnection(_connectionString)
+                updateConnection.open()
+                updateCommand = New System.Data.OleDb.OleDbCommand
+                updateCommand.Connection = updateConnection
             Case Enums.databaseType.Postgis
 
                 'get the value that dictates when to commit the transaction
-                intValue = _transactionSize
+                batchSize = _transactionSize
                 ' A negative size means the default of 10000. Zero means no transaction is begun,
-                ' so each update stands on its own. Access never sets intValue, so it always runs
+                ' so each update stands on its own. Access never sets batchSize, so it always runs
                 ' without a transaction.
-                If intValue < 0 Then
-                    intValue = 10000
+                If batchSize < 0 Then
+                    batchSize = 10000
                 End If
 
                 'open the postgis connection
@@ -90,19 +90,19 @@ Partial Public Class FormAero
 
                 'use a separate connection to process update statements. this avoids the 
                 'issue where a connection cannot be used for more than one purpose
-                sourceConnection = New Npgsql.NpgsqlConnection(_connectionString)
-                sourceConnection.Open()
-                If intValue > 0 Then
-                    transaction = sourceConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
+                updateConnection = New Npgsql.NpgsqlConnection(_connectionString)
+                updateConnection.Open()
+                If batchSize > 0 Then
+                    transaction = updateConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
                 End If
-                targetConnection = New Npgsql.NpgsqlCommand
-                targetConnection.Connection = sourceConnection
+                updateCommand = New Npgsql.NpgsqlCommand
+                updateCommand.Connection = updateConnection
 
             Case Enums.databaseType.SqlServer, Enums.databaseType.SqlServer2005
                 'get the value that dictates when to commit the transaction
-                intValue = _transactionSize
-                If intValue < 0 Then
-                    intValue = 10000
+                batchSize = _transactionSize
+                If batchSize < 0 Then
+                    batchSize = 10000
                 End If
 
                 If _sqlConnection.State <> ConnectionState.Open Then
@@ -111,18 +111,18 @@ Partial Public Class FormAero
 
                 'use a separate connection to process update statements. this avoids the 
                 'issue where a connection cannot be used for more than one purpose
-                sourceConnection = New System.Data.SqlClient.SqlConnection(_connectionString)
-                sourceConnection.open()
-                targetConnection = New System.Data.SqlClient.SqlCommand
-                ' intValue cannot be negative here, so <> 0 is the same test as the > 0 used for
+                updateConnection = New System.Data.SqlClient.SqlConnection(_connectionString)
+                updateConnection.open()
+                updateCommand = New System.Data.SqlClient.SqlCommand
+                ' batchSize cannot be negative here, so <> 0 is the same test as the > 0 used for
                 ' the other databases.
-                If intValue <> 0 Then
-                    transaction = sourceConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
+                If batchSize <> 0 Then
+                    transaction = updateConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
                     ' SqlClient requires a command on a connection with a pending local
                     ' transaction to carry that transaction.
-                    targetConnection.transaction = transaction
+                    updateCommand.transaction = transaction
                 End If
-                targetConnection.connection = sourceConnection
+                updateCommand.connection = updateConnection
 
 
                 Dim cmd As New System.Data.SqlClient.SqlCommand(strSQL, _sqlConnection)
@@ -132,14 +132,14 @@ Partial Public Class FormAero
                 Catch exSQL As Exception
                     myMsgBox(exSQL.Message, MsgBoxStyle.Information, _appName)
                     ' Closing the update connection also rolls back its transaction.
-                    sourceConnection.Close()
+                    updateConnection.Close()
                     Return False
                 End Try
             Case Enums.databaseType.Oracle
                 'get the value that dictates when to commit the transaction
-                intValue = _transactionSize
-                If intValue < 0 Then
-                    intValue = 10000
+                batchSize = _transactionSize
+                If batchSize < 0 Then
+                    batchSize = 10000
                 End If
                 If _oracleConnection.State <> ConnectionState.Open Then
                     _oracleConnection.Open()
@@ -156,14 +156,14 @@ Partial Public Class FormAero
                     Return False
                 End Try
 
-                sourceConnection = New Oracle.ManagedDataAccess.Client.OracleConnection(_connectionString)
-                sourceConnection.open()
-                If intValue > 0 Then
-                    transaction = sourceConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
+                updateConnection = New Oracle.ManagedDataAccess.Client.OracleConnection(_connectionString)
+                updateConnection.open()
+                If batchSize > 0 Then
+                    transaction = updateConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
                 End If
-                targetConnection = New Oracle.ManagedDataAccess.Client.OracleCommand
-                targetConnection.transaction = transaction
-                targetConnection.Connection = sourceConnection
+                updateCommand = New Oracle.ManagedDataAccess.Client.OracleCommand
+                updateCommand.transaction = transaction
+                updateCommand.Connection = updateConnection
             Case Else
                 myMsgBox("Database support not implemented in populateInterfaceTableAddressFields()", MsgBoxStyle.Critical, _appName)
         End Select
@@ -175,80 +175,80 @@ Partial Public Class FormAero
             ' The select must return the key under the name "pk". It is read here and bound again
             ' for the WHERE clause.
             Dim primaryKey As String = sourceReader.Item("pk").ToString
-            Dim stb As New StringBuilder
+            Dim addressText As New StringBuilder
             ' The address is built in a fixed order. From PAO start 12, PAO end 14, a street, a
             ' town and a postcode, this gives "12-14 HIGH STREET, SOMETOWN, AB1 2CD". Each text
             ' part is followed by ", " and each number range by a space.
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Organisation)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Organisation))
-                stb.Append(", ")
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Organisation))
+                addressText.Append(", ")
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Start_Number)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Start_Number).ToString)
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Start_Number).ToString)
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Start_Suffix)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Start_Suffix))
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Start_Suffix))
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Start_Number)) = False Or IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Start_Suffix)) = False Then
                 If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Number)) = True And IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Suffix)) = True Then
-                    stb.Append(" ")
+                    addressText.Append(" ")
                 Else
-                    stb.Append("-")
+                    addressText.Append("-")
                 End If
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Number)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Number).ToString)
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Number).ToString)
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Suffix)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Suffix))
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Suffix))
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Number)) = False Or IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_End_Suffix)) = False Then
-                stb.Append(" ")
+                addressText.Append(" ")
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Text)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Text))
-                stb.Append(", ")
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Sao_Text))
+                addressText.Append(", ")
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Text)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Text))
-                stb.Append(", ")
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Text))
+                addressText.Append(", ")
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Number)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Number).ToString)
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Number).ToString)
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Suffix)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Suffix))
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Suffix))
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Number)) = False Or IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_Start_Suffix)) = False Then
                 ' After a start number or suffix, a hyphen is added when an end number or suffix
                 ' follows, otherwise a space. The secondary part's test above does the same with
                 ' the condition inverted.
                 If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Number)) = False Or IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Suffix)) = False Then
-                    stb.Append("-")
+                    addressText.Append("-")
                 Else
-                    stb.Append(" ")
+                    addressText.Append(" ")
                 End If
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Number)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Number).ToString)
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Number).ToString)
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Suffix)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Suffix))
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Suffix))
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Number)) = False Or IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Pao_End_Suffix)) = False Then
-                stb.Append(" ")
+                addressText.Append(" ")
             End If
             If IsDBNull(sourceReader.Item(dbFormatObjectName(_addressBaseColumnNo.if_lpi_Street_Descriptor))) = False Then
-                stb.Append(sourceReader.Item(dbFormatObjectName(_addressBaseColumnNo.if_lpi_Street_Descriptor)))
-                stb.Append(", ")
+                addressText.Append(sourceReader.Item(dbFormatObjectName(_addressBaseColumnNo.if_lpi_Street_Descriptor)))
+                addressText.Append(", ")
             End If
             If IsDBNull(sourceReader.Item(dbFormatObjectName(_addressBaseColumnNo.if_lpi_Street_Locality))) = False Then
-                stb.Append(sourceReader.Item(dbFormatObjectName(_addressBaseColumnNo.if_lpi_Street_Locality)))
-                stb.Append(", ")
+                addressText.Append(sourceReader.Item(dbFormatObjectName(_addressBaseColumnNo.if_lpi_Street_Locality)))
+                addressText.Append(", ")
             End If
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Street_Town)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Street_Town))
-                stb.Append(", ")
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Street_Town))
+                addressText.Append(", ")
             End If
 
             'Check the length of the postcode
@@ -256,22 +256,22 @@ Partial Public Class FormAero
             ' The postcode is appended last, with no trailing separator. Its length is kept so
             ' truncation can preserve it.
             If IsDBNull(sourceReader.Item(_addressBaseColumnNo.if_lpi_Blpu_Postcode)) = False Then
-                stb.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Blpu_Postcode))
+                addressText.Append(sourceReader.Item(_addressBaseColumnNo.if_lpi_Blpu_Postcode))
                 postcodeLength = sourceReader.Item(_addressBaseColumnNo.if_lpi_Blpu_Postcode).ToString.Length
             End If
 
             ' A row whose address fields are all null is skipped. It counts toward neither the
             ' batch nor the progress step.
-            If stb.Length > 0 Then
-                intCount += 1
-                intState += 1
-                Dim stb1 As New StringBuilder
-                targetConnection.Parameters.Clear()
-                stb1.Append("UPDATE ")
-                stb1.Append(tableName)
-                stb1.Append(" SET ")
-                If stb.Length > 0 Then
-                    Dim strAddress As String = stb.ToString.Trim
+            If addressText.Length > 0 Then
+                rowsInBatch += 1
+                rowsInStep += 1
+                Dim updateSql As New StringBuilder
+                updateCommand.Parameters.Clear()
+                updateSql.Append("UPDATE ")
+                updateSql.Append(tableName)
+                updateSql.Append(" SET ")
+                If addressText.Length > 0 Then
+                    Dim strAddress As String = addressText.ToString.Trim
 
                     ' replace any double gaps with a single.
                     While strAddress.Contains("  ")
@@ -293,61 +293,61 @@ Partial Public Class FormAero
                         End If
                     End If
 
-                    stb1.Append(_lpiAddressColumn)
-                    stb1.Append("=")
-                    stb1.Append(dbParameterMarker("addr"))
+                    updateSql.Append(_lpiAddressColumn)
+                    updateSql.Append("=")
+                    updateSql.Append(dbParameterMarker("addr"))
                     ' Parameters are added in the order their markers appear in the SQL (addr,
                     ' then pk). Access needs this because its "?" markers are matched by position.
-                    addCommandParameter(targetConnection, "addr", strAddress)
+                    addCommandParameter(updateCommand, "addr", strAddress)
 
 
                     'if the database is postgis, then update the address vectors
                     If _databaseType = Enums.databaseType.Postgis Then
-                        stb1.Append(", ")
-                        stb1.Append(_lpiAddressColumn)
-                        stb1.Append("_vector = to_tsvector(")
+                        updateSql.Append(", ")
+                        updateSql.Append(_lpiAddressColumn)
+                        updateSql.Append("_vector = to_tsvector(")
                         ' The same "addr" parameter serves both markers. This clause is built only
                         ' for PostGIS, where parameters are matched by name, so no second
                         ' parameter is added.
-                        stb1.Append(dbParameterMarker("addr"))
-                        stb1.Append(") ")
+                        updateSql.Append(dbParameterMarker("addr"))
+                        updateSql.Append(") ")
                     End If
                 End If
 
                 'add the pkey clause
-                stb1.Append(" WHERE PK = ")
-                stb1.Append(dbParameterMarker("pk"))
-                addCommandParameter(targetConnection, "pk", sourceReader.Item("pk"))
+                updateSql.Append(" WHERE PK = ")
+                updateSql.Append(dbParameterMarker("pk"))
+                addCommandParameter(updateCommand, "pk", sourceReader.Item("pk"))
 
                 'update the database
-                targetConnection.CommandText = stb1.ToString
+                updateCommand.CommandText = updateSql.ToString
                 Try
-                    targetConnection.ExecuteNonQuery()
+                    updateCommand.ExecuteNonQuery()
                     'handle the commit event if the transaction size param has been set
-                    If intValue > 0 Then
-                        ' Commits every intValue updates; with 10000, commits happen after rows
+                    If batchSize > 0 Then
+                        ' Commits every batchSize updates; with 10000, commits happen after rows
                         ' 10000, 20000 and so on. The remainder is committed after the loop. The
                         ' new transaction must be attached to the command again, because SqlClient
                         ' rejects a command that lacks the connection's pending transaction.
-                        If intCount = intValue Then
+                        If rowsInBatch = batchSize Then
                             transaction.Commit()
                             transaction.dispose()
-                            transaction = sourceConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
-                            targetConnection.transaction = transaction
-                            targetConnection.connection = sourceConnection
-                            intCount = 0
+                            transaction = updateConnection.BeginTransaction(System.Data.IsolationLevel.Serializable)
+                            updateCommand.transaction = transaction
+                            updateCommand.connection = updateConnection
+                            rowsInBatch = 0
                         End If
                     End If
                 Catch exp As Exception
                     ' Only the current batch is rolled back. Batches committed earlier stay in the
                     ' table.
                     _log.Write(exp.Message)
-                    If intValue > 0 Then
+                    If batchSize > 0 Then
                         transaction.Rollback()
                         transaction.Dispose()
                     End If
                     sourceReader.Close()
-                    sourceConnection.Close()
+                    updateConnection.Close()
                     Select Case _DatabaseType
                         Case Enums.databaseType.Access
                             _oledbConnection.Close()
@@ -362,8 +362,8 @@ Partial Public Class FormAero
                     LabelProgress.Visible = False
                     Return False
                 End Try
-                If intState = endPercent Then
-                    ' Rounding in endPercent can produce more than 200 steps (250 rows at 1 per
+                If rowsInStep = rowsPerStep Then
+                    ' Rounding in rowsPerStep can produce more than 200 steps (250 rows at 1 per
                     ' step gives 250). Setting Value above Maximum throws, so the value is capped
                     ' instead.
                     If ProgressBar1.Value < ProgressBar1.Maximum Then
@@ -374,7 +374,7 @@ Partial Public Class FormAero
                     ' including any that set _loadStatus to cancelled. The check at the top of the
                     ' loop sees the change on the next row.
                     Application.DoEvents()
-                    intState = 0
+                    rowsInStep = 0
                 End If
             End If
         End While
@@ -386,29 +386,29 @@ Partial Public Class FormAero
 
         Select Case _DatabaseType
             Case Enums.databaseType.Access
-                sourceConnection.Close()
+                updateConnection.Close()
                 _oledbConnection.Close()
             Case Enums.databaseType.Postgis
-                If intValue > 0 Then
+                If batchSize > 0 Then
                     transaction.Commit()
                     transaction.Dispose()
                 End If
-                sourceConnection.Close()
+                updateConnection.Close()
                 _postgisConnection.Close()
             Case Enums.databaseType.SqlServer, Enums.databaseType.SqlServer2005
-                If intValue > 0 Then
+                If batchSize > 0 Then
                     transaction.Commit()
                     transaction.Dispose()
                 End If
-                sourceConnection.Close()
+                updateConnection.Close()
                 _sqlConnection.Close()
             Case Enums.databaseType.Oracle
-                If intValue > 0 Then
+                If batchSize > 0 Then
                     transaction.Commit()
                     transaction.Dispose()
                 End If
 
-                sourceConnection.Close()
+                updateConnection.Close()
                 _oracleconnection.Close()
             Case Else
                 myMsgBox("Database support not implemented in populateInterfaceTableAddressFields()", MsgBoxStyle.Critical, _appName)
