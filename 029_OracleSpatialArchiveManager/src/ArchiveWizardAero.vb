@@ -22,7 +22,7 @@ Public Class ArchiveWizardAero
     ''' Sizes in MB, as written in the tablespace log message.
     ''' </summary>
     Private Const DEFAULT_DATAFILE_SIZE As Integer = 100
-    Private Const DEFAULT_AUTEXTEND_SIZE As Integer = 10
+    Private Const DEFAULT_AUTOEXTEND_SIZE As Integer = 10
     Private Const DEFAULT_ARCHIVE_TABLESPACE As String = "SPATIAL_ARCHIVE"
     Private Const ARCHIVE_METADATA_TABLENAME As String = "ARCHIVE_METADATA"
     ''' <summary>
@@ -676,8 +676,8 @@ Public Class ArchiveWizardAero
                 ' "Created tablespace SPATIAL_ARCHIVE using datafile SPATIAL_ARCHIVE01.DBF, 100MB
                 ' Autoextent 10".
                 If Not _archiveManager.TableSpaceExists(DEFAULT_ARCHIVE_TABLESPACE) Then
-                    _archiveManager.CreateTableSpace(DEFAULT_ARCHIVE_TABLESPACE, DEFAULT_ARCHIVE_DATAFILE_NAME, DEFAULT_DATAFILE_SIZE, DEFAULT_AUTEXTEND_SIZE)
-                    Log(String.Format("Created tablespace {0} using datafile {1}, {2}MB Autoextent {3}", DEFAULT_ARCHIVE_TABLESPACE, DEFAULT_ARCHIVE_DATAFILE_NAME, DEFAULT_DATAFILE_SIZE, DEFAULT_AUTEXTEND_SIZE))
+                    _archiveManager.CreateTableSpace(DEFAULT_ARCHIVE_TABLESPACE, DEFAULT_ARCHIVE_DATAFILE_NAME, DEFAULT_DATAFILE_SIZE, DEFAULT_AUTOEXTEND_SIZE)
+                    Log(String.Format("Created tablespace {0} using datafile {1}, {2}MB Autoextent {3}", DEFAULT_ARCHIVE_TABLESPACE, DEFAULT_ARCHIVE_DATAFILE_NAME, DEFAULT_DATAFILE_SIZE, DEFAULT_AUTOEXTEND_SIZE))
                 Else
                     Log(String.Format("Skipped create tablespace {0}", DEFAULT_ARCHIVE_TABLESPACE))
                 End If
