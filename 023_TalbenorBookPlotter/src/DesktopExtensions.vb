@@ -8,7 +8,7 @@ Module DesktopExtensions
   ''' Success is a return of -1. On an exception all six outputs are set to -1 and False is
   ''' returned, and since -1 is also a valid coordinate, callers must check the result.
   ''' </summary>
-  Function TrySplitExtent(ByVal gis As Library.Desktop, ByRef dbX As Double, ByRef dbY As Double, ByRef dbZ As Double, ByRef dbIX As Double, ByRef dbIY As Double, ByRef dbIZ As Double, ByVal strExtent As String) As Boolean
+  Function TrySplitExtent(ByVal gis As Library.Desktop, ByRef dbX1 As Double, ByRef dbY1 As Double, ByRef dbZ1 As Double, ByRef dbX2 As Double, ByRef dbY2 As Double, ByRef dbZ2 As Double, ByVal strExtent As String) As Boolean
 
     Dim bRes As Boolean = False
 
@@ -18,14 +18,14 @@ Module DesktopExtensions
     ' culture is put back.
     System.Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
     Try
-      bRes = gis.SplitExtent(dbX, dbY, dbZ, dbIX, dbIY, dbIZ, strExtent) = -1
+      bRes = gis.SplitExtent(dbX1, dbY1, dbZ1, dbX2, dbY2, dbZ2, strExtent) = -1
     Catch
-      dbX = -1
-      dbY = -1
-      dbZ = -1
-      dbIX = -1
-      dbIY = -1
-      dbIZ = -1
+      dbX1 = -1
+      dbY1 = -1
+      dbZ1 = -1
+      dbX2 = -1
+      dbY2 = -1
+      dbZ2 = -1
       bRes = False
     End Try
     'Return the culture back to the original state
@@ -61,9 +61,9 @@ Module DesktopExtensions
 
   End Function
 
-  Function FindLayerIndexByName(ByVal gis As Library.Desktop, ByVal strDataset As String, ByVal bExcludeImage As Boolean) As Integer
+  Function FindLayerIndexByName(ByVal gis As Library.Desktop, ByVal strLayerName As String, ByVal bExcludeImage As Boolean) As Integer
 
-    Dim nTevesIndex As Integer = -1
+    Dim nLayerIndex As Integer = -1
 
     For nIndex As Integer = 0 To gis.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES) - 1
       Dim nDatasetClass As Integer = gis.GetInt(5, nIndex, Library.Desktop.constMPINFO_DATASETCLASS)
@@ -72,13 +72,13 @@ Module DesktopExtensions
       If bExcludeImage And nDatasetClass = 0 Then
         Continue For
       End If
-      If gis.GetStr(5, nIndex, Library.Desktop.constMPINFO_TEVES) = strDataset Then
-        nTevesIndex = nIndex
+      If gis.GetStr(5, nIndex, Library.Desktop.constMPINFO_TEVES) = strLayerName Then
+        nLayerIndex = nIndex
         Exit For
       End If
     Next
 
-    Return nTevesIndex
+    Return nLayerIndex
 
   End Function
 
@@ -129,19 +129,19 @@ Module DesktopExtensions
     gis.SetPhotoWorldCentre(newCenterX, newCenterY, currentZ)
   End Sub
 
-  Function FindLayerIndexById(ByVal gis As Library.Desktop, ByVal nDatasetClass As Integer, ByVal bExcludeImage As Boolean) As Integer
+  Function FindLayerIndexById(ByVal gis As Library.Desktop, ByVal nDatasetNo As Integer, ByVal bExcludeImage As Boolean) As Integer
 
     For nIndex As Integer = 0 To gis.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES) - 1
       ' A layer whose queries throw is skipped, and the search goes on to the next index.
       Try
 
-        Dim nDatasetClass_i As Integer = gis.GetInt(5, nIndex, Library.Desktop.constMPINFO_DATASETCLASS)
-        If bExcludeImage And nDatasetClass_i = 0 Then
+        Dim nDatasetClass As Integer = gis.GetInt(5, nIndex, Library.Desktop.constMPINFO_DATASETCLASS)
+        If bExcludeImage And nDatasetClass = 0 Then
           Continue For
         End If
 
         Dim nDataset As Integer = gis.GetInt(5, nIndex, Library.Desktop.constMPINFO_DATASET)
-        If nDataset = nDatasetClass Then
+        If nDataset = nDatasetNo Then
           Return nIndex
         End If
       Catch
@@ -257,9 +257,9 @@ Module DesktopExtensions
     For i As Integer = 0 To gis.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES) - 1
       Dim strValue As String = gis.GetStr(5, i, Library.Desktop.constMPINFO_TEVES)
 
-      Dim TevesListViewItem As New ListViewItem()
-      TevesListViewItem.Text = strValue
-      listview.Items.Add(TevesListViewItem)
+      Dim layerItem As New ListViewItem()
+      layerItem.Text = strValue
+      listview.Items.Add(layerItem)
     Next
 
   End Sub

@@ -371,8 +371,8 @@ Partial Public Class FormBookPlotter
             For i = 0 To _gisDesktop.GetNumSelEx() - 1
                 tilePageRef += 1
                 _gisDesktop.OpenSel(i)
-                Dim imageNo As Integer = _gisDesktop.GetDataset()
-                Dim LayerNo As Integer = DesktopExtensions.FindLayerIndexById(_gisDesktop, imageNo, True)
+                Dim datasetNo As Integer = _gisDesktop.GetDataset()
+                Dim LayerNo As Integer = DesktopExtensions.FindLayerIndexById(_gisDesktop, datasetNo, True)
                 AddCentrePoint(scale, LayerNo, tilePageRef)
             Next
         Else
