@@ -41,30 +41,30 @@ Public Class Loader
             outlinemenu.MinSelection = 1
             APP.ContextMenu.MenuItems.Add(outlinemenu)
 
-            Dim TB_NoticeDesigner As New SisRibbonButton("SIS|GL|HT_OUT_Notices",
+            Dim TB_Notices As New SisRibbonButton("SIS|GL|HT_OUT_Notices",
                                                         New SisClickHandler(AddressOf LaunchShowTools))
 
-            TB_NoticeDesigner.Help = "SIS|GL|HT_OUT_Notices"
-            TB_NoticeDesigner.Description = "SIS|GL|HT_OUT_TXT_Notices"
-            TB_NoticeDesigner.Icon = ResourceHelper.GetIcon10()
-            TB_NoticeDesigner.LargeImage = True
-            TB_NoticeDesigner.MinSelection = 0
-            TB_NoticeDesigner.MaxSelection = -1
-            TB_NoticeDesigner.Class = "SIS|GL|ACCComAttrib"
-            rbGroup.Controls.Add(TB_NoticeDesigner)
+            TB_Notices.Help = "SIS|GL|HT_OUT_Notices"
+            TB_Notices.Description = "SIS|GL|HT_OUT_TXT_Notices"
+            TB_Notices.Icon = ResourceHelper.GetIcon10()
+            TB_Notices.LargeImage = True
+            TB_Notices.MinSelection = 0
+            TB_Notices.MaxSelection = -1
+            TB_Notices.Class = "SIS|GL|ACCComAttrib"
+            rbGroup.Controls.Add(TB_Notices)
 
             Dim OutlineGroup As New SisRibbonControlGroup
 
-            Dim TB_PointMarkers As New SisRibbonButton("SIS|GL|AutoOutline", New SisClickHandler(AddressOf TOOL_AutoOutline))
-            TB_PointMarkers.Help = "SIS|GL|HT_PointMarkers_help"
-            TB_PointMarkers.Description = "SIS|GL|HT_PointMarkers_Desc"
-            TB_PointMarkers.Icon = ResourceHelper.GetIcon02()
-            TB_PointMarkers.LargeImage = False
-            TB_PointMarkers.MinSelection = 1
-            TB_PointMarkers.MaxSelection = 1
-            TB_PointMarkers.MinStatus = 2
-            TB_PointMarkers.Class = "SIS|GL|Housing_Drop"
-            OutlineGroup.Controls.Add(TB_PointMarkers)
+            Dim TB_AutoOutlineWithSchema As New SisRibbonButton("SIS|GL|AutoOutline", New SisClickHandler(AddressOf TOOL_AutoOutline))
+            TB_AutoOutlineWithSchema.Help = "SIS|GL|HT_PointMarkers_help"
+            TB_AutoOutlineWithSchema.Description = "SIS|GL|HT_PointMarkers_Desc"
+            TB_AutoOutlineWithSchema.Icon = ResourceHelper.GetIcon02()
+            TB_AutoOutlineWithSchema.LargeImage = False
+            TB_AutoOutlineWithSchema.MinSelection = 1
+            TB_AutoOutlineWithSchema.MaxSelection = 1
+            TB_AutoOutlineWithSchema.MinStatus = 2
+            TB_AutoOutlineWithSchema.Class = "SIS|GL|Housing_Drop"
+            OutlineGroup.Controls.Add(TB_AutoOutlineWithSchema)
 
             Dim TB_DrawBoundary As New SisRibbonButton("SIS|GL|DrawBoundary", New SisClickHandler(AddressOf TOOL_HT_Annotate))
             TB_DrawBoundary.Help = "SIS|GL|DrawBoundary"
@@ -76,70 +76,70 @@ Public Class Loader
             TB_DrawBoundary.Class = "SIS|GL|ACCComAttrib"
             OutlineGroup.Controls.Add(TB_DrawBoundary)
 
-            Dim TB_PlotSubAreas As New SisRibbonButton("SIS|GL|PlotSubAreas", New SisClickHandler(AddressOf TOOL_ShowAttributes))
-            TB_PlotSubAreas.Help = "SIS|GL|PlotSubAreas"
-            TB_PlotSubAreas.Description = "SIS|GL|PlotSubAreas_Desc"
-            TB_PlotSubAreas.Icon = ResourceHelper.GetIcon07()
-            TB_PlotSubAreas.LargeImage = False
-            TB_PlotSubAreas.MinSelection = 1
-            TB_PlotSubAreas.MaxSelection = 1
-            TB_PlotSubAreas.Class = "SIS|GL|ACCComAttrib"
-            OutlineGroup.Controls.Add(TB_PlotSubAreas)
+            Dim TB_ShowAttributes As New SisRibbonButton("SIS|GL|PlotSubAreas", New SisClickHandler(AddressOf TOOL_ShowAttributes))
+            TB_ShowAttributes.Help = "SIS|GL|PlotSubAreas"
+            TB_ShowAttributes.Description = "SIS|GL|PlotSubAreas_Desc"
+            TB_ShowAttributes.Icon = ResourceHelper.GetIcon07()
+            TB_ShowAttributes.LargeImage = False
+            TB_ShowAttributes.MinSelection = 1
+            TB_ShowAttributes.MaxSelection = 1
+            TB_ShowAttributes.Class = "SIS|GL|ACCComAttrib"
+            OutlineGroup.Controls.Add(TB_ShowAttributes)
 
-            Dim Tb_LabelSubArea As New SisRibbonButton("SIS|GL|LabelSubArea", New SisClickHandler(AddressOf TOOL_DisperseAllPoints))
-            Tb_LabelSubArea.Help = "SIS|Gl|LabelSubArea"
-            Tb_LabelSubArea.Description = "SIS|GL|LabelSubArea_Desc"
-            Tb_LabelSubArea.Icon = ResourceHelper.GetIcon05()
-            Tb_LabelSubArea.LargeImage = False
-            Tb_LabelSubArea.MinSelection = 0
-            Tb_LabelSubArea.MaxSelection = -1
-            Tb_LabelSubArea.Class = "SIS|GL|ACCComAttrib"
-            OutlineGroup.Controls.Add(Tb_LabelSubArea)
+            Dim TB_DisperseAllPoints As New SisRibbonButton("SIS|GL|LabelSubArea", New SisClickHandler(AddressOf TOOL_DisperseAllPoints))
+            TB_DisperseAllPoints.Help = "SIS|Gl|LabelSubArea"
+            TB_DisperseAllPoints.Description = "SIS|GL|LabelSubArea_Desc"
+            TB_DisperseAllPoints.Icon = ResourceHelper.GetIcon05()
+            TB_DisperseAllPoints.LargeImage = False
+            TB_DisperseAllPoints.MinSelection = 0
+            TB_DisperseAllPoints.MaxSelection = -1
+            TB_DisperseAllPoints.Class = "SIS|GL|ACCComAttrib"
+            OutlineGroup.Controls.Add(TB_DisperseAllPoints)
             rbGroup.Controls.Add(OutlineGroup)
 
 
             Dim DrawingSheet As New SisRibbonControlGroup
 
-            Dim TB_CreateLayout As New SisRibbonButton("SIS|GL|ArrangeSheets", New SisClickHandler(AddressOf TOOL_NeighbourNotification))
-            TB_CreateLayout.Help = "SIS|GL|ArrangeSheets"
-            TB_CreateLayout.Description = "SIS|GL|HT_ArrangeSheets_Desc"
-            TB_CreateLayout.Icon = ResourceHelper.GetIcon08()
-            TB_CreateLayout.LargeImage = False
-            TB_CreateLayout.MinSelection = 1
-            TB_CreateLayout.MaxSelection = -1
-            TB_CreateLayout.MinStatus = 2
-            TB_CreateLayout.Class = "SIS|GL|ACCComAttrib"
-            DrawingSheet.Controls.Add(TB_CreateLayout)
+            Dim TB_NeighbourNotification As New SisRibbonButton("SIS|GL|ArrangeSheets", New SisClickHandler(AddressOf TOOL_NeighbourNotification))
+            TB_NeighbourNotification.Help = "SIS|GL|ArrangeSheets"
+            TB_NeighbourNotification.Description = "SIS|GL|HT_ArrangeSheets_Desc"
+            TB_NeighbourNotification.Icon = ResourceHelper.GetIcon08()
+            TB_NeighbourNotification.LargeImage = False
+            TB_NeighbourNotification.MinSelection = 1
+            TB_NeighbourNotification.MaxSelection = -1
+            TB_NeighbourNotification.MinStatus = 2
+            TB_NeighbourNotification.Class = "SIS|GL|ACCComAttrib"
+            DrawingSheet.Controls.Add(TB_NeighbourNotification)
 
-            Dim TB_Annotate As New SisRibbonButton("SIS|GL|HT_AutoAnalyse", New SisClickHandler(AddressOf TOOL_PolyCentroid))
-            TB_Annotate.Help = "SIS|GL|HT_AutoAnalyse"
-            TB_Annotate.Description = "SIS|GL|HT_AutoAnl_Desc1"
-            TB_Annotate.Icon = ResourceHelper.GetIcon04()
-            TB_Annotate.LargeImage = False
-            TB_Annotate.MinSelection = 0
-            TB_Annotate.MaxSelection = -1
-            TB_Annotate.Class = "SIS|GL|ACCComAttrib"
-            DrawingSheet.Controls.Add(TB_Annotate)
+            Dim TB_PolyCentroid As New SisRibbonButton("SIS|GL|HT_AutoAnalyse", New SisClickHandler(AddressOf TOOL_PolyCentroid))
+            TB_PolyCentroid.Help = "SIS|GL|HT_AutoAnalyse"
+            TB_PolyCentroid.Description = "SIS|GL|HT_AutoAnl_Desc1"
+            TB_PolyCentroid.Icon = ResourceHelper.GetIcon04()
+            TB_PolyCentroid.LargeImage = False
+            TB_PolyCentroid.MinSelection = 0
+            TB_PolyCentroid.MaxSelection = -1
+            TB_PolyCentroid.Class = "SIS|GL|ACCComAttrib"
+            DrawingSheet.Controls.Add(TB_PolyCentroid)
 
-            Dim TB_AnnotateAdvanced As New SisRibbonButton("SIS|GL|HT_AutoAnalyse3DVF", New SisClickHandler(AddressOf TOOL_NewRotatedArea))
-            TB_AnnotateAdvanced.Help = "SIS|GL|HT_AutoAnalyse3DVF"
-            TB_AnnotateAdvanced.Description = "SIS|GL|HT_AutoAdvAnno_Desc"
-            TB_AnnotateAdvanced.Icon = ResourceHelper.GetIcon03()
-            TB_AnnotateAdvanced.LargeImage = False
-            TB_AnnotateAdvanced.MinSelection = -1
-            TB_AnnotateAdvanced.MaxSelection = -1
-            TB_AnnotateAdvanced.Class = "SIS|GL|ACCComAttrib"
-            DrawingSheet.Controls.Add(TB_AnnotateAdvanced)
+            Dim TB_NewRotatedArea As New SisRibbonButton("SIS|GL|HT_AutoAnalyse3DVF", New SisClickHandler(AddressOf TOOL_NewRotatedArea))
+            TB_NewRotatedArea.Help = "SIS|GL|HT_AutoAnalyse3DVF"
+            TB_NewRotatedArea.Description = "SIS|GL|HT_AutoAdvAnno_Desc"
+            TB_NewRotatedArea.Icon = ResourceHelper.GetIcon03()
+            TB_NewRotatedArea.LargeImage = False
+            TB_NewRotatedArea.MinSelection = -1
+            TB_NewRotatedArea.MaxSelection = -1
+            TB_NewRotatedArea.Class = "SIS|GL|ACCComAttrib"
+            DrawingSheet.Controls.Add(TB_NewRotatedArea)
 
-            Dim TB_LegalAreas As New SisRibbonButton("SIS|GL|HT_LegalAreas", New SisClickHandler(AddressOf TOOL_DisperseSelectedPoints))
-            TB_LegalAreas.Help = "SIS|GL|HT_LegalAreas"
-            TB_LegalAreas.Description = "SIS|GL|HT_LegalAreas_Desc"
-            TB_LegalAreas.Icon = ResourceHelper.GetIcon06()
-            TB_LegalAreas.LargeImage = False
-            TB_LegalAreas.MinSelection = 1
-            TB_LegalAreas.MaxSelection = -1
-            TB_LegalAreas.Class = "SIS|GL|ACCComAttrib"
-            DrawingSheet.Controls.Add(TB_LegalAreas)
+            Dim TB_DisperseSelectedPoints As New SisRibbonButton("SIS|GL|HT_LegalAreas", New SisClickHandler(AddressOf TOOL_DisperseSelectedPoints))
+            TB_DisperseSelectedPoints.Help = "SIS|GL|HT_LegalAreas"
+            TB_DisperseSelectedPoints.Description = "SIS|GL|HT_LegalAreas_Desc"
+            TB_DisperseSelectedPoints.Icon = ResourceHelper.GetIcon06()
+            TB_DisperseSelectedPoints.LargeImage = False
+            TB_DisperseSelectedPoints.MinSelection = 1
+            TB_DisperseSelectedPoints.MaxSelection = -1
+            TB_DisperseSelectedPoints.Class = "SIS|GL|ACCComAttrib"
+            DrawingSheet.Controls.Add(TB_DisperseSelectedPoints)
             rbGroup.Controls.Add(DrawingSheet)
 
             ' Runs after the ribbon is built; it catches its own errors, so it cannot undo the
