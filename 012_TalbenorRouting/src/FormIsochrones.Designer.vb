@@ -25,44 +25,44 @@ Partial Class FormIsochrones
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormIsochrones))
         Me.ModeComboBox = New System.Windows.Forms.ComboBox()
         Me.ModeLabel = New System.Windows.Forms.Label()
-        Me.SaveStateCheckBox = New System.Windows.Forms.CheckBox()
-        Me.ReverseCheckBox = New System.Windows.Forms.CheckBox()
-        Me.HintLabel = New System.Windows.Forms.Label()
-        Me.SpeedTextBox = New System.Windows.Forms.TextBox()
-        Me.LimitLabel = New System.Windows.Forms.Label()
-        Me.SpeedLimitCheckBox = New System.Windows.Forms.CheckBox()
+        Me.DisplayAsRnetCheckBox = New System.Windows.Forms.CheckBox()
+        Me.DissolveBoundariesCheckBox = New System.Windows.Forms.CheckBox()
+        Me.StepLabel = New System.Windows.Forms.Label()
+        Me.StepTextBox = New System.Windows.Forms.TextBox()
+        Me.DissolveAreasLabel = New System.Windows.Forms.Label()
+        Me.DissolveAreasCheckBox = New System.Windows.Forms.CheckBox()
         Me.SpeedHintLabel = New System.Windows.Forms.Label()
         Me.DistanceHintLabel = New System.Windows.Forms.Label()
         Me.TimeHintLabel = New System.Windows.Forms.Label()
-        Me.StartLabel = New System.Windows.Forms.Label()
-        Me.UnitsLabel = New System.Windows.Forms.Label()
-        Me.OptionsLabel = New System.Windows.Forms.Label()
-        Me.OverlayLabel = New System.Windows.Forms.Label()
-        Me.OverlayComboBox = New System.Windows.Forms.ComboBox()
-        Me.MergeCheckBox = New System.Windows.Forms.CheckBox()
+        Me.ImpedanceLabel = New System.Windows.Forms.Label()
+        Me.ClosePolygonsLabel = New System.Windows.Forms.Label()
+        Me.DistanceLabel = New System.Windows.Forms.Label()
+        Me.IntervalsLabel = New System.Windows.Forms.Label()
+        Me.ImpedanceComboBox = New System.Windows.Forms.ComboBox()
+        Me.ClosePolygonsCheckBox = New System.Windows.Forms.CheckBox()
         Me.DistanceTextBox = New System.Windows.Forms.TextBox()
-        Me.OriginsTextBox = New System.Windows.Forms.TextBox()
+        Me.IntervalsTextBox = New System.Windows.Forms.TextBox()
         Me.OptionsTabs = New System.Windows.Forms.TabControl()
-        Me.OverlayTab = New System.Windows.Forms.TabPage()
+        Me.SisTab = New System.Windows.Forms.TabPage()
         Me.PickedOverlayTextBox = New System.Windows.Forms.TextBox()
         Me.PickOverlayButton = New System.Windows.Forms.Button()
         Me.OverlayCaptionLabel = New System.Windows.Forms.Label()
         Me.LayersLabel = New System.Windows.Forms.Label()
-        Me.OverlayTypeComboBox = New System.Windows.Forms.ComboBox()
-        Me.ThemeTree = New System.Windows.Forms.TreeView()
+        Me.SpatialFilterComboBox = New System.Windows.Forms.ComboBox()
+        Me.ExpressionTree = New System.Windows.Forms.TreeView()
         Me.NegateCheckBox = New System.Windows.Forms.CheckBox()
         Me.BufferTextBox = New System.Windows.Forms.TextBox()
         Me.ThresholdLabel = New System.Windows.Forms.Label()
-        Me.ListTab = New System.Windows.Forms.TabPage()
-        Me.RouteListBox = New System.Windows.Forms.ListBox()
-        Me.FilterTab = New System.Windows.Forms.TabPage()
-        Me.FilterListBox = New System.Windows.Forms.ListBox()
+        Me.OsrmTab = New System.Windows.Forms.TabPage()
+        Me.OsrmListBox = New System.Windows.Forms.ListBox()
+        Me.ValhallaTab = New System.Windows.Forms.TabPage()
+        Me.ValhallaListBox = New System.Windows.Forms.ListBox()
         Me.CancelButton = New System.Windows.Forms.Button()
         Me.OkButton = New System.Windows.Forms.Button()
         Me.OptionsTabs.SuspendLayout()
-        Me.OverlayTab.SuspendLayout()
-        Me.ListTab.SuspendLayout()
-        Me.FilterTab.SuspendLayout()
+        Me.SisTab.SuspendLayout()
+        Me.OsrmTab.SuspendLayout()
+        Me.ValhallaTab.SuspendLayout()
         Me.SuspendLayout()
         '
         'ModeComboBox
@@ -84,60 +84,60 @@ Partial Class FormIsochrones
         Me.ModeLabel.TabIndex = 56
         Me.ModeLabel.Text = "Isochrone Profile:"
         '
-        'SaveStateCheckBox
+        'DisplayAsRnetCheckBox
         '
-        Me.SaveStateCheckBox.AutoSize = True
-        Me.SaveStateCheckBox.Location = New System.Drawing.Point(142, 577)
-        Me.SaveStateCheckBox.Name = "SaveStateCheckBox"
-        Me.SaveStateCheckBox.Size = New System.Drawing.Size(116, 17)
-        Me.SaveStateCheckBox.TabIndex = 55
-        Me.SaveStateCheckBox.Text = "Display as RNET"
-        Me.SaveStateCheckBox.UseVisualStyleBackColor = True
+        Me.DisplayAsRnetCheckBox.AutoSize = True
+        Me.DisplayAsRnetCheckBox.Location = New System.Drawing.Point(142, 577)
+        Me.DisplayAsRnetCheckBox.Name = "DisplayAsRnetCheckBox"
+        Me.DisplayAsRnetCheckBox.Size = New System.Drawing.Size(116, 17)
+        Me.DisplayAsRnetCheckBox.TabIndex = 55
+        Me.DisplayAsRnetCheckBox.Text = "Display as RNET"
+        Me.DisplayAsRnetCheckBox.UseVisualStyleBackColor = True
         '
-        'ReverseCheckBox
+        'DissolveBoundariesCheckBox
         '
-        Me.ReverseCheckBox.AutoSize = True
-        Me.ReverseCheckBox.CheckAlign = System.Drawing.ContentAlignment.MiddleRight
-        Me.ReverseCheckBox.Location = New System.Drawing.Point(167, 472)
-        Me.ReverseCheckBox.Name = "ReverseCheckBox"
-        Me.ReverseCheckBox.Size = New System.Drawing.Size(138, 17)
-        Me.ReverseCheckBox.TabIndex = 54
-        Me.ReverseCheckBox.Text = "Dissolve Boundaries"
-        Me.ReverseCheckBox.UseVisualStyleBackColor = True
+        Me.DissolveBoundariesCheckBox.AutoSize = True
+        Me.DissolveBoundariesCheckBox.CheckAlign = System.Drawing.ContentAlignment.MiddleRight
+        Me.DissolveBoundariesCheckBox.Location = New System.Drawing.Point(167, 472)
+        Me.DissolveBoundariesCheckBox.Name = "DissolveBoundariesCheckBox"
+        Me.DissolveBoundariesCheckBox.Size = New System.Drawing.Size(138, 17)
+        Me.DissolveBoundariesCheckBox.TabIndex = 54
+        Me.DissolveBoundariesCheckBox.Text = "Dissolve Boundaries"
+        Me.DissolveBoundariesCheckBox.UseVisualStyleBackColor = True
         '
-        'HintLabel
+        'StepLabel
         '
-        Me.HintLabel.AutoSize = True
-        Me.HintLabel.Location = New System.Drawing.Point(197, 449)
-        Me.HintLabel.Name = "HintLabel"
-        Me.HintLabel.Size = New System.Drawing.Size(88, 13)
-        Me.HintLabel.TabIndex = 53
-        Me.HintLabel.Text = "Maximum Retries"
+        Me.StepLabel.AutoSize = True
+        Me.StepLabel.Location = New System.Drawing.Point(197, 449)
+        Me.StepLabel.Name = "StepLabel"
+        Me.StepLabel.Size = New System.Drawing.Size(88, 13)
+        Me.StepLabel.TabIndex = 53
+        Me.StepLabel.Text = "Maximum Retries"
         '
-        'SpeedTextBox
+        'StepTextBox
         '
-        Me.SpeedTextBox.Location = New System.Drawing.Point(291, 446)
-        Me.SpeedTextBox.Name = "SpeedTextBox"
-        Me.SpeedTextBox.Size = New System.Drawing.Size(41, 20)
-        Me.SpeedTextBox.TabIndex = 38
+        Me.StepTextBox.Location = New System.Drawing.Point(291, 446)
+        Me.StepTextBox.Name = "StepTextBox"
+        Me.StepTextBox.Size = New System.Drawing.Size(41, 20)
+        Me.StepTextBox.TabIndex = 38
         '
-        'LimitLabel
+        'DissolveAreasLabel
         '
-        Me.LimitLabel.AutoSize = True
-        Me.LimitLabel.Location = New System.Drawing.Point(14, 472)
-        Me.LimitLabel.Name = "LimitLabel"
-        Me.LimitLabel.Size = New System.Drawing.Size(73, 13)
-        Me.LimitLabel.TabIndex = 52
-        Me.LimitLabel.Text = "Dissolve Areas"
+        Me.DissolveAreasLabel.AutoSize = True
+        Me.DissolveAreasLabel.Location = New System.Drawing.Point(14, 472)
+        Me.DissolveAreasLabel.Name = "DissolveAreasLabel"
+        Me.DissolveAreasLabel.Size = New System.Drawing.Size(73, 13)
+        Me.DissolveAreasLabel.TabIndex = 52
+        Me.DissolveAreasLabel.Text = "Dissolve Areas"
         '
-        'SpeedLimitCheckBox
+        'DissolveAreasCheckBox
         '
-        Me.SpeedLimitCheckBox.AutoSize = True
-        Me.SpeedLimitCheckBox.Location = New System.Drawing.Point(142, 472)
-        Me.SpeedLimitCheckBox.Name = "SpeedLimitCheckBox"
-        Me.SpeedLimitCheckBox.Size = New System.Drawing.Size(15, 14)
-        Me.SpeedLimitCheckBox.TabIndex = 39
-        Me.SpeedLimitCheckBox.UseVisualStyleBackColor = True
+        Me.DissolveAreasCheckBox.AutoSize = True
+        Me.DissolveAreasCheckBox.Location = New System.Drawing.Point(142, 472)
+        Me.DissolveAreasCheckBox.Name = "DissolveAreasCheckBox"
+        Me.DissolveAreasCheckBox.Size = New System.Drawing.Size(15, 14)
+        Me.DissolveAreasCheckBox.TabIndex = 39
+        Me.DissolveAreasCheckBox.UseVisualStyleBackColor = True
         '
         'SpeedHintLabel
         '
@@ -172,59 +172,59 @@ Partial Class FormIsochrones
         Me.TimeHintLabel.TabIndex = 47
         Me.TimeHintLabel.Text = "(15, 15a, 2b, 15 10, 15:30)"
         '
-        'StartLabel
+        'ImpedanceLabel
         '
-        Me.StartLabel.AutoSize = True
-        Me.StartLabel.Location = New System.Drawing.Point(14, 522)
-        Me.StartLabel.Name = "StartLabel"
-        Me.StartLabel.Size = New System.Drawing.Size(97, 13)
-        Me.StartLabel.TabIndex = 46
-        Me.StartLabel.Text = "Unit Impedance List:"
+        Me.ImpedanceLabel.AutoSize = True
+        Me.ImpedanceLabel.Location = New System.Drawing.Point(14, 522)
+        Me.ImpedanceLabel.Name = "ImpedanceLabel"
+        Me.ImpedanceLabel.Size = New System.Drawing.Size(97, 13)
+        Me.ImpedanceLabel.TabIndex = 46
+        Me.ImpedanceLabel.Text = "Unit Impedance List:"
         '
-        'UnitsLabel
+        'ClosePolygonsLabel
         '
-        Me.UnitsLabel.AutoSize = True
-        Me.UnitsLabel.Location = New System.Drawing.Point(14, 497)
-        Me.UnitsLabel.Name = "UnitsLabel"
-        Me.UnitsLabel.Size = New System.Drawing.Size(112, 13)
-        Me.UnitsLabel.TabIndex = 44
-        Me.UnitsLabel.Text = "Measurement System:"
+        Me.ClosePolygonsLabel.AutoSize = True
+        Me.ClosePolygonsLabel.Location = New System.Drawing.Point(14, 497)
+        Me.ClosePolygonsLabel.Name = "ClosePolygonsLabel"
+        Me.ClosePolygonsLabel.Size = New System.Drawing.Size(112, 13)
+        Me.ClosePolygonsLabel.TabIndex = 44
+        Me.ClosePolygonsLabel.Text = "Measurement System:"
         '
-        'OptionsLabel
+        'DistanceLabel
         '
-        Me.OptionsLabel.AutoSize = True
-        Me.OptionsLabel.Location = New System.Drawing.Point(14, 449)
-        Me.OptionsLabel.Name = "OptionsLabel"
-        Me.OptionsLabel.Size = New System.Drawing.Size(120, 13)
-        Me.OptionsLabel.TabIndex = 43
-        Me.OptionsLabel.Text = "Maximum Distance (m):"
+        Me.DistanceLabel.AutoSize = True
+        Me.DistanceLabel.Location = New System.Drawing.Point(14, 449)
+        Me.DistanceLabel.Name = "DistanceLabel"
+        Me.DistanceLabel.Size = New System.Drawing.Size(120, 13)
+        Me.DistanceLabel.TabIndex = 43
+        Me.DistanceLabel.Text = "Maximum Distance (m):"
         '
-        'OverlayLabel
+        'IntervalsLabel
         '
-        Me.OverlayLabel.AutoSize = True
-        Me.OverlayLabel.Location = New System.Drawing.Point(14, 371)
-        Me.OverlayLabel.Name = "OverlayLabel"
-        Me.OverlayLabel.Size = New System.Drawing.Size(69, 13)
-        Me.OverlayLabel.TabIndex = 41
-        Me.OverlayLabel.Text = "Maximum Cost:"
+        Me.IntervalsLabel.AutoSize = True
+        Me.IntervalsLabel.Location = New System.Drawing.Point(14, 371)
+        Me.IntervalsLabel.Name = "IntervalsLabel"
+        Me.IntervalsLabel.Size = New System.Drawing.Size(69, 13)
+        Me.IntervalsLabel.TabIndex = 41
+        Me.IntervalsLabel.Text = "Maximum Cost:"
         '
-        'OverlayComboBox
+        'ImpedanceComboBox
         '
-        Me.OverlayComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.OverlayComboBox.FormattingEnabled = True
-        Me.OverlayComboBox.Location = New System.Drawing.Point(142, 519)
-        Me.OverlayComboBox.Name = "OverlayComboBox"
-        Me.OverlayComboBox.Size = New System.Drawing.Size(232, 21)
-        Me.OverlayComboBox.TabIndex = 42
+        Me.ImpedanceComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ImpedanceComboBox.FormattingEnabled = True
+        Me.ImpedanceComboBox.Location = New System.Drawing.Point(142, 519)
+        Me.ImpedanceComboBox.Name = "ImpedanceComboBox"
+        Me.ImpedanceComboBox.Size = New System.Drawing.Size(232, 21)
+        Me.ImpedanceComboBox.TabIndex = 42
         '
-        'MergeCheckBox
+        'ClosePolygonsCheckBox
         '
-        Me.MergeCheckBox.AutoSize = True
-        Me.MergeCheckBox.Location = New System.Drawing.Point(142, 497)
-        Me.MergeCheckBox.Name = "MergeCheckBox"
-        Me.MergeCheckBox.Size = New System.Drawing.Size(15, 14)
-        Me.MergeCheckBox.TabIndex = 40
-        Me.MergeCheckBox.UseVisualStyleBackColor = True
+        Me.ClosePolygonsCheckBox.AutoSize = True
+        Me.ClosePolygonsCheckBox.Location = New System.Drawing.Point(142, 497)
+        Me.ClosePolygonsCheckBox.Name = "ClosePolygonsCheckBox"
+        Me.ClosePolygonsCheckBox.Size = New System.Drawing.Size(15, 14)
+        Me.ClosePolygonsCheckBox.TabIndex = 40
+        Me.ClosePolygonsCheckBox.UseVisualStyleBackColor = True
         '
         'DistanceTextBox
         '
@@ -233,43 +233,43 @@ Partial Class FormIsochrones
         Me.DistanceTextBox.Size = New System.Drawing.Size(41, 20)
         Me.DistanceTextBox.TabIndex = 37
         '
-        'OriginsTextBox
+        'IntervalsTextBox
         '
-        Me.OriginsTextBox.Location = New System.Drawing.Point(142, 368)
-        Me.OriginsTextBox.Name = "OriginsTextBox"
-        Me.OriginsTextBox.Size = New System.Drawing.Size(232, 20)
-        Me.OriginsTextBox.TabIndex = 36
+        Me.IntervalsTextBox.Location = New System.Drawing.Point(142, 368)
+        Me.IntervalsTextBox.Name = "IntervalsTextBox"
+        Me.IntervalsTextBox.Size = New System.Drawing.Size(232, 20)
+        Me.IntervalsTextBox.TabIndex = 36
         '
         'OptionsTabs
         '
-        Me.OptionsTabs.Controls.Add(Me.OverlayTab)
-        Me.OptionsTabs.Controls.Add(Me.ListTab)
-        Me.OptionsTabs.Controls.Add(Me.FilterTab)
+        Me.OptionsTabs.Controls.Add(Me.SisTab)
+        Me.OptionsTabs.Controls.Add(Me.OsrmTab)
+        Me.OptionsTabs.Controls.Add(Me.ValhallaTab)
         Me.OptionsTabs.Location = New System.Drawing.Point(12, 12)
         Me.OptionsTabs.Name = "OptionsTabs"
         Me.OptionsTabs.SelectedIndex = 0
         Me.OptionsTabs.Size = New System.Drawing.Size(366, 350)
         Me.OptionsTabs.TabIndex = 57
         '
-        'OverlayTab
+        'SisTab
         '
-        Me.OverlayTab.Controls.Add(Me.PickedOverlayTextBox)
-        Me.OverlayTab.Controls.Add(Me.PickOverlayButton)
-        Me.OverlayTab.Controls.Add(Me.OverlayCaptionLabel)
-        Me.OverlayTab.Controls.Add(Me.LayersLabel)
-        Me.OverlayTab.Controls.Add(Me.OverlayTypeComboBox)
-        Me.OverlayTab.Controls.Add(Me.ThemeTree)
-        Me.OverlayTab.Controls.Add(Me.NegateCheckBox)
-        Me.OverlayTab.Controls.Add(Me.BufferTextBox)
-        Me.OverlayTab.Controls.Add(Me.ThresholdLabel)
-        Me.OverlayTab.Location = New System.Drawing.Point(4, 22)
-        Me.OverlayTab.Name = "OverlayTab"
-        Me.OverlayTab.Padding = New System.Windows.Forms.Padding(3)
-        Me.OverlayTab.Size = New System.Drawing.Size(358, 324)
-        Me.OverlayTab.TabIndex = 0
-        Me.OverlayTab.Tag = "SIS"
-        Me.OverlayTab.Text = "Points"
-        Me.OverlayTab.UseVisualStyleBackColor = True
+        Me.SisTab.Controls.Add(Me.PickedOverlayTextBox)
+        Me.SisTab.Controls.Add(Me.PickOverlayButton)
+        Me.SisTab.Controls.Add(Me.OverlayCaptionLabel)
+        Me.SisTab.Controls.Add(Me.LayersLabel)
+        Me.SisTab.Controls.Add(Me.SpatialFilterComboBox)
+        Me.SisTab.Controls.Add(Me.ExpressionTree)
+        Me.SisTab.Controls.Add(Me.NegateCheckBox)
+        Me.SisTab.Controls.Add(Me.BufferTextBox)
+        Me.SisTab.Controls.Add(Me.ThresholdLabel)
+        Me.SisTab.Location = New System.Drawing.Point(4, 22)
+        Me.SisTab.Name = "SisTab"
+        Me.SisTab.Padding = New System.Windows.Forms.Padding(3)
+        Me.SisTab.Size = New System.Drawing.Size(358, 324)
+        Me.SisTab.TabIndex = 0
+        Me.SisTab.Tag = "SIS"
+        Me.SisTab.Text = "Points"
+        Me.SisTab.UseVisualStyleBackColor = True
         '
         'PickedOverlayTextBox
         '
@@ -313,26 +313,26 @@ Partial Class FormIsochrones
         Me.LayersLabel.TabIndex = 2
         Me.LayersLabel.Text = "Use layers:"
         '
-        'OverlayTypeComboBox
+        'SpatialFilterComboBox
         '
-        Me.OverlayTypeComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.OverlayTypeComboBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
-        Me.OverlayTypeComboBox.FormattingEnabled = True
-        Me.OverlayTypeComboBox.Location = New System.Drawing.Point(79, 239)
-        Me.OverlayTypeComboBox.Name = "OverlayTypeComboBox"
-        Me.OverlayTypeComboBox.Size = New System.Drawing.Size(237, 23)
-        Me.OverlayTypeComboBox.TabIndex = 1
+        Me.SpatialFilterComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.SpatialFilterComboBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
+        Me.SpatialFilterComboBox.FormattingEnabled = True
+        Me.SpatialFilterComboBox.Location = New System.Drawing.Point(79, 239)
+        Me.SpatialFilterComboBox.Name = "SpatialFilterComboBox"
+        Me.SpatialFilterComboBox.Size = New System.Drawing.Size(237, 23)
+        Me.SpatialFilterComboBox.TabIndex = 1
         '
-        'ThemeTree
+        'ExpressionTree
         '
-        Me.ThemeTree.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.ExpressionTree.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ThemeTree.DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawAll
-        Me.ThemeTree.Location = New System.Drawing.Point(6, 6)
-        Me.ThemeTree.Name = "ThemeTree"
-        Me.ThemeTree.Size = New System.Drawing.Size(344, 227)
-        Me.ThemeTree.TabIndex = 0
+        Me.ExpressionTree.DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawAll
+        Me.ExpressionTree.Location = New System.Drawing.Point(6, 6)
+        Me.ExpressionTree.Name = "ExpressionTree"
+        Me.ExpressionTree.Size = New System.Drawing.Size(344, 227)
+        Me.ExpressionTree.TabIndex = 0
         '
         'NegateCheckBox
         '
@@ -365,51 +365,51 @@ Partial Class FormIsochrones
         Me.ThresholdLabel.TabIndex = 38
         Me.ThresholdLabel.Text = "Obstacle"
         '
-        'ListTab
+        'OsrmTab
         '
-        Me.ListTab.Controls.Add(Me.RouteListBox)
-        Me.ListTab.Location = New System.Drawing.Point(4, 22)
-        Me.ListTab.Name = "ListTab"
-        Me.ListTab.Padding = New System.Windows.Forms.Padding(3)
-        Me.ListTab.Size = New System.Drawing.Size(358, 324)
-        Me.ListTab.TabIndex = 1
-        Me.ListTab.Tag = "OSRM"
-        Me.ListTab.Text = "Overlays"
-        Me.ListTab.UseVisualStyleBackColor = True
+        Me.OsrmTab.Controls.Add(Me.OsrmListBox)
+        Me.OsrmTab.Location = New System.Drawing.Point(4, 22)
+        Me.OsrmTab.Name = "OsrmTab"
+        Me.OsrmTab.Padding = New System.Windows.Forms.Padding(3)
+        Me.OsrmTab.Size = New System.Drawing.Size(358, 324)
+        Me.OsrmTab.TabIndex = 1
+        Me.OsrmTab.Tag = "OSRM"
+        Me.OsrmTab.Text = "Overlays"
+        Me.OsrmTab.UseVisualStyleBackColor = True
         '
-        'RouteListBox
+        'OsrmListBox
         '
-        Me.RouteListBox.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.OsrmListBox.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.RouteListBox.FormattingEnabled = True
-        Me.RouteListBox.Location = New System.Drawing.Point(6, 6)
-        Me.RouteListBox.Name = "lbOsrmExpression"
-        Me.RouteListBox.Size = New System.Drawing.Size(314, 303)
-        Me.RouteListBox.TabIndex = 1
+        Me.OsrmListBox.FormattingEnabled = True
+        Me.OsrmListBox.Location = New System.Drawing.Point(6, 6)
+        Me.OsrmListBox.Name = "lbOsrmExpression"
+        Me.OsrmListBox.Size = New System.Drawing.Size(314, 303)
+        Me.OsrmListBox.TabIndex = 1
         '
-        'FilterTab
+        'ValhallaTab
         '
-        Me.FilterTab.Controls.Add(Me.FilterListBox)
-        Me.FilterTab.Location = New System.Drawing.Point(4, 22)
-        Me.FilterTab.Name = "FilterTab"
-        Me.FilterTab.Padding = New System.Windows.Forms.Padding(3)
-        Me.FilterTab.Size = New System.Drawing.Size(358, 324)
-        Me.FilterTab.TabIndex = 2
-        Me.FilterTab.Tag = "VALHALLA"
-        Me.FilterTab.Text = "Properties"
-        Me.FilterTab.UseVisualStyleBackColor = True
+        Me.ValhallaTab.Controls.Add(Me.ValhallaListBox)
+        Me.ValhallaTab.Location = New System.Drawing.Point(4, 22)
+        Me.ValhallaTab.Name = "ValhallaTab"
+        Me.ValhallaTab.Padding = New System.Windows.Forms.Padding(3)
+        Me.ValhallaTab.Size = New System.Drawing.Size(358, 324)
+        Me.ValhallaTab.TabIndex = 2
+        Me.ValhallaTab.Tag = "VALHALLA"
+        Me.ValhallaTab.Text = "Properties"
+        Me.ValhallaTab.UseVisualStyleBackColor = True
         '
-        'FilterListBox
+        'ValhallaListBox
         '
-        Me.FilterListBox.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.ValhallaListBox.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.FilterListBox.FormattingEnabled = True
-        Me.FilterListBox.Location = New System.Drawing.Point(6, 6)
-        Me.FilterListBox.Name = "lbValhallaExpression"
-        Me.FilterListBox.Size = New System.Drawing.Size(314, 303)
-        Me.FilterListBox.TabIndex = 1
+        Me.ValhallaListBox.FormattingEnabled = True
+        Me.ValhallaListBox.Location = New System.Drawing.Point(6, 6)
+        Me.ValhallaListBox.Name = "lbValhallaExpression"
+        Me.ValhallaListBox.Size = New System.Drawing.Size(314, 303)
+        Me.ValhallaListBox.TabIndex = 1
         '
         'CancelButton
         '
@@ -442,69 +442,69 @@ Partial Class FormIsochrones
         Me.Controls.Add(Me.OptionsTabs)
         Me.Controls.Add(Me.ModeComboBox)
         Me.Controls.Add(Me.ModeLabel)
-        Me.Controls.Add(Me.SaveStateCheckBox)
-        Me.Controls.Add(Me.ReverseCheckBox)
-        Me.Controls.Add(Me.HintLabel)
-        Me.Controls.Add(Me.SpeedTextBox)
-        Me.Controls.Add(Me.LimitLabel)
-        Me.Controls.Add(Me.SpeedLimitCheckBox)
+        Me.Controls.Add(Me.DisplayAsRnetCheckBox)
+        Me.Controls.Add(Me.DissolveBoundariesCheckBox)
+        Me.Controls.Add(Me.StepLabel)
+        Me.Controls.Add(Me.StepTextBox)
+        Me.Controls.Add(Me.DissolveAreasLabel)
+        Me.Controls.Add(Me.DissolveAreasCheckBox)
         Me.Controls.Add(Me.SpeedHintLabel)
         Me.Controls.Add(Me.DistanceHintLabel)
         Me.Controls.Add(Me.TimeHintLabel)
-        Me.Controls.Add(Me.StartLabel)
-        Me.Controls.Add(Me.UnitsLabel)
-        Me.Controls.Add(Me.OptionsLabel)
-        Me.Controls.Add(Me.OverlayLabel)
-        Me.Controls.Add(Me.OverlayComboBox)
-        Me.Controls.Add(Me.MergeCheckBox)
+        Me.Controls.Add(Me.ImpedanceLabel)
+        Me.Controls.Add(Me.ClosePolygonsLabel)
+        Me.Controls.Add(Me.DistanceLabel)
+        Me.Controls.Add(Me.IntervalsLabel)
+        Me.Controls.Add(Me.ImpedanceComboBox)
+        Me.Controls.Add(Me.ClosePolygonsCheckBox)
         Me.Controls.Add(Me.DistanceTextBox)
-        Me.Controls.Add(Me.OriginsTextBox)
+        Me.Controls.Add(Me.IntervalsTextBox)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "FormIsochrones"
         Me.Text = "Isochrones Dialog"
         Me.OptionsTabs.ResumeLayout(False)
-        Me.OverlayTab.ResumeLayout(False)
-        Me.OverlayTab.PerformLayout()
-        Me.ListTab.ResumeLayout(False)
-        Me.FilterTab.ResumeLayout(False)
+        Me.SisTab.ResumeLayout(False)
+        Me.SisTab.PerformLayout()
+        Me.OsrmTab.ResumeLayout(False)
+        Me.ValhallaTab.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
     Friend WithEvents ModeComboBox As System.Windows.Forms.ComboBox
     Friend WithEvents ModeLabel As System.Windows.Forms.Label
-    Friend WithEvents SaveStateCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents ReverseCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents HintLabel As System.Windows.Forms.Label
-    Friend WithEvents SpeedTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents LimitLabel As System.Windows.Forms.Label
-    Friend WithEvents SpeedLimitCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents DisplayAsRnetCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents DissolveBoundariesCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents StepLabel As System.Windows.Forms.Label
+    Friend WithEvents StepTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents DissolveAreasLabel As System.Windows.Forms.Label
+    Friend WithEvents DissolveAreasCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents SpeedHintLabel As System.Windows.Forms.Label
     Friend WithEvents DistanceHintLabel As System.Windows.Forms.Label
     Friend WithEvents TimeHintLabel As System.Windows.Forms.Label
-    Friend WithEvents StartLabel As System.Windows.Forms.Label
-    Friend WithEvents UnitsLabel As System.Windows.Forms.Label
-    Friend WithEvents OptionsLabel As System.Windows.Forms.Label
-    Friend WithEvents OverlayLabel As System.Windows.Forms.Label
-    Friend WithEvents OverlayComboBox As System.Windows.Forms.ComboBox
-    Friend WithEvents MergeCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents ImpedanceLabel As System.Windows.Forms.Label
+    Friend WithEvents ClosePolygonsLabel As System.Windows.Forms.Label
+    Friend WithEvents DistanceLabel As System.Windows.Forms.Label
+    Friend WithEvents IntervalsLabel As System.Windows.Forms.Label
+    Friend WithEvents ImpedanceComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents ClosePolygonsCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents DistanceTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents OriginsTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents IntervalsTextBox As System.Windows.Forms.TextBox
     Friend WithEvents OptionsTabs As System.Windows.Forms.TabControl
-    Friend WithEvents OverlayTab As System.Windows.Forms.TabPage
+    Friend WithEvents SisTab As System.Windows.Forms.TabPage
     Friend WithEvents PickedOverlayTextBox As System.Windows.Forms.TextBox
     Friend WithEvents PickOverlayButton As System.Windows.Forms.Button
     Friend WithEvents OverlayCaptionLabel As System.Windows.Forms.Label
     Friend WithEvents LayersLabel As System.Windows.Forms.Label
-    Friend WithEvents OverlayTypeComboBox As System.Windows.Forms.ComboBox
-    Friend WithEvents ThemeTree As System.Windows.Forms.TreeView
+    Friend WithEvents SpatialFilterComboBox As System.Windows.Forms.ComboBox
+    Friend WithEvents ExpressionTree As System.Windows.Forms.TreeView
     Friend WithEvents NegateCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents BufferTextBox As System.Windows.Forms.TextBox
     Friend WithEvents ThresholdLabel As System.Windows.Forms.Label
-    Friend WithEvents ListTab As System.Windows.Forms.TabPage
-    Friend WithEvents RouteListBox As System.Windows.Forms.ListBox
-    Friend WithEvents FilterTab As System.Windows.Forms.TabPage
-    Friend WithEvents FilterListBox As System.Windows.Forms.ListBox
+    Friend WithEvents OsrmTab As System.Windows.Forms.TabPage
+    Friend WithEvents OsrmListBox As System.Windows.Forms.ListBox
+    Friend WithEvents ValhallaTab As System.Windows.Forms.TabPage
+    Friend WithEvents ValhallaListBox As System.Windows.Forms.ListBox
     Friend WithEvents CancelButton As System.Windows.Forms.Button
     Friend WithEvents OkButton As System.Windows.Forms.Button
 End Class

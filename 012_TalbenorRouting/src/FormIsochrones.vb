@@ -25,27 +25,27 @@ Public Class FormIsochrones
         RoutingHelpers.InitialiseRoutingPanel(sisDesktop, RoutingCommand.Isochrone, Me)
 
         'if there are points in the dialogue then keep them
-        OriginsTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochronePoints, String.Empty)
+        IntervalsTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochronePoints, String.Empty)
 
         'restore values
         DistanceTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistance, gsDefaultIsochroneDistance)
-        SpeedTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistanceStep, gsDefaultIsochroneStep)
+        StepTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistanceStep, gsDefaultIsochroneStep)
         BufferTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingRetries, "0")
 
         'restore booleans
-        SaveStateCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDisplayAsRnet, gsYes) = gsYes, True, False)
+        DisplayAsRnetCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDisplayAsRnet, gsYes) = gsYes, True, False)
 
         'restore the state of the various controls linked to the dissolve options checkbox
-        ReverseCheckBox.Enabled = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDissolveBoundaries, gsNo) = gsYes, True, False)
-        SpeedLimitCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingArcClosePath, gsNo) = gsYes, True, False)
+        DissolveBoundariesCheckBox.Enabled = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDissolveBoundaries, gsNo) = gsYes, True, False)
+        DissolveAreasCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingArcClosePath, gsNo) = gsYes, True, False)
 
-        MergeCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingCheckboxGenerateObstacles, gsNo) = gsYes, True, False)
+        ClosePolygonsCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingCheckboxGenerateObstacles, gsNo) = gsYes, True, False)
 
         'initialise commands
         sisDesktop.CreateListFromSelection(gslTab)
 
         ' Must follow CreateListFromSelection, because the combo reads the selected items.
-        FillImpedanceCombo(OverlayComboBox)
+        FillImpedanceCombo(ImpedanceComboBox)
         RestoreMode()
         ' A silent check, so OK starts disabled when the saved values are incomplete.
         OkButton.Enabled = CheckDialogue(False)
@@ -54,7 +54,7 @@ Public Class FormIsochrones
 
     Private Sub FormIsochrones_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
 
-        ThemeTree.Focus()
+        ExpressionTree.Focus()
 
     End Sub
 
@@ -66,11 +66,11 @@ Public Class FormIsochrones
 
     End Sub
 
-    Private Sub ThemeTree_DrawNode(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawTreeNodeEventArgs) Handles ThemeTree.DrawNode
+    Private Sub ExpressionTree_DrawNode(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawTreeNodeEventArgs) Handles ExpressionTree.DrawNode
 
         ' The selected node is drawn blue while the tree lacks focus, so the choice stays visible.
         ' All other cases use default drawing.
-        If ((e.State And TreeNodeStates.Selected) <> 0) And Not ThemeTree.Focused Then
+        If ((e.State And TreeNodeStates.Selected) <> 0) And Not ExpressionTree.Focused Then
 
             ' Mono repaints a node on every ForeColor set, so it is set only when it changes.
             If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
@@ -84,12 +84,12 @@ Public Class FormIsochrones
 
     End Sub
 
-    Private Sub ThemeTree_BeforeSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles ThemeTree.BeforeSelect
+    Private Sub ExpressionTree_BeforeSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles ExpressionTree.BeforeSelect
 
         ' Reset the old selection's colour before marking the new node.
-        If Not IsNothing(ThemeTree.SelectedNode) Then
+        If Not IsNothing(ExpressionTree.SelectedNode) Then
 
-            ThemeTree.SelectedNode.ForeColor = Color.Black
+            ExpressionTree.SelectedNode.ForeColor = Color.Black
 
         End If
         e.Node.ForeColor = Color.Blue
@@ -137,7 +137,7 @@ Public Class FormIsochrones
 
         If RoutingExpressions.GetSelectedRoutingExpression(OptionsTabs, layerName, field, expression, description) Then
 
-            If layerName = RoutingExpressionSource.Points AndAlso Not RoutingHelpers.ValidateSpatialFilter(sisDesktop, OverlayTypeComboBox, costPointData) Then
+            If layerName = RoutingExpressionSource.Points AndAlso Not RoutingHelpers.ValidateSpatialFilter(sisDesktop, SpatialFilterComboBox, costPointData) Then
                 Return
             End If
 
@@ -155,10 +155,10 @@ Public Class FormIsochrones
 
             Dim routes As List(Of String) = New List(Of String)()
             Dim num_sel As Integer = sisDesktop.GetNumSel()
-            Dim text As String = CStr(OverlayComboBox.SelectedItem)
+            Dim text As String = CStr(ImpedanceComboBox.SelectedItem)
 
-            Dim close_polys As Boolean = Me.MergeCheckBox.Checked
-            Dim removeBoundaries As Boolean = Me.ReverseCheckBox.Checked
+            Dim close_polys As Boolean = Me.ClosePolygonsCheckBox.Checked
+            Dim removeBoundaries As Boolean = Me.DissolveBoundariesCheckBox.Checked
             ' A maximum under 0.001 skips buffering, and the raw route items are tagged as they
             ' are.
             Dim skipBuffer As Boolean = maxDistance < 0.001
@@ -191,7 +191,7 @@ Public Class FormIsochrones
             ' at one step per interval. Example: 3 origins and 4 intervals give 12, or 16 with
             ' merging.
             ucnt = num_sel * isochroneValues.Count
-            If Me.MergeCheckBox.Checked Then
+            If Me.ClosePolygonsCheckBox.Checked Then
                 ucnt = (num_sel + 1) * isochroneValues.Count
             End If
 
@@ -371,7 +371,7 @@ Public Class FormIsochrones
                             ' With dissolving on, a step of 0.1 or less merges boundaries
                             ' directly. Otherwise an overlap is built, plus a halo when boundaries
                             ' are removed.
-                            If Me.SpeedLimitCheckBox.Checked Then
+                            If Me.DissolveAreasCheckBox.Checked Then
 
                                 sisDesktop.SelectItem()
                                 If Not buildOverlap Then
@@ -550,7 +550,7 @@ Public Class FormIsochrones
 
             End If
 
-            If SaveStateCheckBox.Checked = True Then
+            If DisplayAsRnetCheckBox.Checked = True Then
 
                 ImportArcsAndSetTheme(index, isochroneValues, field, layerName, expression)
 
@@ -690,7 +690,7 @@ Public Class FormIsochrones
             ' A valid maximum resets the step to a fifth of it and saves both. Example: 1000 gives
             ' 200.
             distanceStep = maxDistance / 5
-            Me.SpeedTextBox.Text = String.Format(gsDistanceFormat, distanceStep)
+            Me.StepTextBox.Text = String.Format(gsDistanceFormat, distanceStep)
             sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistanceStep, distanceStep.ToString())
             sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistance, maxDistance.ToString())
 
@@ -701,9 +701,9 @@ Public Class FormIsochrones
         End If
     End Sub
 
-    Private Sub SpeedTextBox_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles SpeedTextBox.Leave
+    Private Sub StepTextBox_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles StepTextBox.Leave
 
-        If RoutingHelpers.TryParseNonNegativeDouble(SpeedTextBox.Text, True, distanceStep) = True Then
+        If RoutingHelpers.TryParseNonNegativeDouble(StepTextBox.Text, True, distanceStep) = True Then
 
             sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistanceStep, distanceStep.ToString())
 
@@ -714,11 +714,11 @@ Public Class FormIsochrones
         End If
     End Sub
 
-    Private Sub OriginsTextBox_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles OriginsTextBox.Leave
+    Private Sub IntervalsTextBox_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles IntervalsTextBox.Leave
 
         Dim invalid As Boolean
 
-        isochroneValues = ParseIsochrones(OriginsTextBox.Text, invalid)
+        isochroneValues = ParseIsochrones(IntervalsTextBox.Text, invalid)
 
         If isochroneValues.Count = 0 Then
             sisDesktop.ShowUI(gsErrorTitle, gsErrorNoPosConstraintFound)
@@ -730,7 +730,7 @@ Public Class FormIsochrones
 
         End If
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochronePoints, OriginsTextBox.Text)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochronePoints, IntervalsTextBox.Text)
 
     End Sub
 
@@ -744,23 +744,23 @@ Public Class FormIsochrones
         End If
     End Sub
 
-    Private Sub SaveStateCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles SaveStateCheckBox.CheckedChanged
+    Private Sub DisplayAsRnetCheckBox_CheckedChanged(sender As Object, e As EventArgs) Handles DisplayAsRnetCheckBox.CheckedChanged
 
         Dim restore As String = gsNo
-        If Me.SaveStateCheckBox.Checked Then
+        If Me.DisplayAsRnetCheckBox.Checked Then
             restore = gsYes
         End If
         sisDesktop.SetProfileStr(gdProfileEntry.RoutingDisplayAsRnet, restore)
 
     End Sub
 
-    Private Sub SpeedLimitCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SpeedLimitCheckBox.CheckedChanged
+    Private Sub DissolveAreasCheckBox_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles DissolveAreasCheckBox.CheckedChanged
 
-        If Me.SpeedLimitCheckBox.Checked Then
+        If Me.DissolveAreasCheckBox.Checked Then
 
             Try
                 Dim isoint As Double = CDbl(Me.DistanceTextBox.Text)
-                Dim limitDist As Double = CDbl(Me.SpeedTextBox.Text)
+                Dim limitDist As Double = CDbl(Me.StepTextBox.Text)
 
                 ' Below 50 the step equals the maximum. From 50 up the step is at least 50.
                 ' Example: a maximum of 30 gives 30, and a maximum of 500 with a step of 20 gives
@@ -773,24 +773,24 @@ Public Class FormIsochrones
                     limitDist = 50
                 End If
 
-                Me.SpeedTextBox.Text = String.Format(gsDistanceFormat, limitDist)
+                Me.StepTextBox.Text = String.Format(gsDistanceFormat, limitDist)
                 sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistanceStep, CStr(limitDist))
                 sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistance, CStr(isoint))
 
             Catch
 
-                ' Unreadable text leaves ReverseCheckBox as it was.
+                ' Unreadable text leaves DissolveBoundariesCheckBox as it was.
                 sisDesktop.ShowUI(gsErrorTitle, gsErrorInvalidIsochroneMaximum)
                 Exit Sub
 
             End Try
-            Me.ReverseCheckBox.Enabled = True
+            Me.DissolveBoundariesCheckBox.Enabled = True
 
         Else
 
             ' Dissolving boundaries is only available while this box is ticked.
-            Me.ReverseCheckBox.Enabled = False
-            Me.ReverseCheckBox.Checked = False
+            Me.DissolveBoundariesCheckBox.Enabled = False
+            Me.DissolveBoundariesCheckBox.Checked = False
 
         End If
 
@@ -804,7 +804,7 @@ Public Class FormIsochrones
     Private Function CheckDialogue(ByVal showMessage As Boolean) As Boolean
         Dim invalid As Boolean
 
-        isochroneValues = ParseIsochrones(OriginsTextBox.Text, invalid)
+        isochroneValues = ParseIsochrones(IntervalsTextBox.Text, invalid)
 
         If isochroneValues.Count = 0 Then
             If showMessage Then
@@ -824,7 +824,7 @@ Public Class FormIsochrones
             End If
             Return False
 
-        ElseIf Not RoutingHelpers.TryParseNonNegativeDouble(SpeedTextBox.Text, True, distanceStep) Then
+        ElseIf Not RoutingHelpers.TryParseNonNegativeDouble(StepTextBox.Text, True, distanceStep) Then
             If showMessage Then
                 sisDesktop.ShowUI(gsErrorTitle, gsErrorInvalidIsochroneIncrements)
             End If
@@ -1143,7 +1143,7 @@ Public Class FormIsochrones
         ' item's values.
         Dim halo As New IsochroneInputs(sisDesktop)
         ' The step is read straight from the text box, so non-numeric text throws here.
-        sisDesktop.CreateBufferFromItems(gslOverlapTemp, 0.0, RoutingHelpers.ConvertToGroundDistance(sisDesktop, CDbl(SpeedTextBox.Text)))
+        sisDesktop.CreateBufferFromItems(gslOverlapTemp, 0.0, RoutingHelpers.ConvertToGroundDistance(sisDesktop, CDbl(StepTextBox.Text)))
         sisDesktop.AddToList(gslRboth)
 
         halo.Apply()
@@ -1409,7 +1409,7 @@ Public Class FormIsochrones
 
             ' gwTheme is only stored by ImportArcsAndSetTheme when RNET display is on, which is
             ' why the same check applies here.
-            If SaveStateCheckBox.Checked Then
+            If DisplayAsRnetCheckBox.Checked Then
 
                 sisDesktop.SetStr(5, overlayIndex, gsLabelText, gslLabeltxt)
                 sisDesktop.SetStr(5, overlayIndex, gsBdfText, gslLabeltxt)
@@ -1424,9 +1424,9 @@ Public Class FormIsochrones
 
         Dim layerName As String = String.Empty
 
-        If (OverlayTypeComboBox.SelectedIndex() > 0) Then
+        If (SpatialFilterComboBox.SelectedIndex() > 0) Then
 
-            layerName = OverlayTypeComboBox.SelectedItem.ToString()
+            layerName = SpatialFilterComboBox.SelectedItem.ToString()
         End If
 
         sisDesktop.SetProfileStr(gdProfileEntry.RoutingCostPointOverlay, layerName)
@@ -1447,15 +1447,15 @@ Public Class FormIsochrones
         sisDesktop.SetProfileStr(gdProfileEntry.RoutingExpressionField, expressionField)
 
         Dim unitName As String = String.Empty
-        If (OverlayComboBox.SelectedIndex() > 0) Then
+        If (ImpedanceComboBox.SelectedIndex() > 0) Then
 
-            unitName = OverlayComboBox.SelectedItem.ToString()
+            unitName = ImpedanceComboBox.SelectedItem.ToString()
         End If
 
         sisDesktop.SetProfileStr(gdProfileEntry.RoutingMeasurementUnit, unitName)
 
         Dim profile_value As String = gsNo
-        If ReverseCheckBox.Checked Then
+        If DissolveBoundariesCheckBox.Checked Then
 
             profile_value = gsYes
 
@@ -1464,7 +1464,7 @@ Public Class FormIsochrones
         sisDesktop.SetProfileStr(gdProfileEntry.RoutingDissolveBoundaries, profile_value)
 
         profile_value = gsNo
-        If SpeedLimitCheckBox.Checked Then
+        If DissolveAreasCheckBox.Checked Then
 
             profile_value = gsYes
 
@@ -1473,7 +1473,7 @@ Public Class FormIsochrones
         sisDesktop.SetProfileStr(gdProfileEntry.RoutingArcClosePath, profile_value)
 
         profile_value = gsNo
-        If Me.MergeCheckBox.Checked Then
+        If Me.ClosePolygonsCheckBox.Checked Then
 
             profile_value = gsYes
 
@@ -1482,7 +1482,7 @@ Public Class FormIsochrones
         sisDesktop.SetProfileStr(gdProfileEntry.RoutingCheckboxGenerateObstacles, profile_value)
 
         profile_value = gsNo
-        If Me.SaveStateCheckBox.Checked Then
+        If Me.DisplayAsRnetCheckBox.Checked Then
 
             profile_value = gsYes
 
