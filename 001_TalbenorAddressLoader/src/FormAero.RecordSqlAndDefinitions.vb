@@ -534,18 +534,18 @@ Partial Public Class FormAero
               End Try
 
             Case "update"
-              Dim asFieldsLength As Integer = fields.GetUpperBound(0)
-              Dim rangeStartColumn As String = Nothing
-              Dim rangeEndColumn As String = Nothing
-              Dim permittedChangeTypes As String = Nothing
-              If asFieldsLength >= 1 Then rangeStartColumn = fields(1)     'Probably the UPRN column
-              If asFieldsLength >= 2 Then rangeEndColumn = fields(2)       'Probably the UPRN range end column
-              If asFieldsLength >= 3 Then permittedChangeTypes = fields(3) 'Permitted change types for this update
+              Dim lastFieldIndex As Integer = fields.GetUpperBound(0)
+              Dim columnName As String = Nothing
+              Dim action As String = Nothing
+              Dim oldColumnName As String = Nothing
+              If lastFieldIndex >= 1 Then columnName = fields(1)    'The column the update changes
+              If lastFieldIndex >= 2 Then action = fields(2)        'NEW, DELETE or RENAME
+              If lastFieldIndex >= 3 Then oldColumnName = fields(3) 'The column's old name, for RENAME
 
-              'If the rangeStartColumn and rangeEndColumn are set, add the update to the current table
-              If Not String.IsNullOrWhiteSpace(rangeStartColumn) And Not String.IsNullOrWhiteSpace(rangeEndColumn) Then
+              'If the columnName and action are set, add the update to the current table
+              If Not String.IsNullOrWhiteSpace(columnName) And Not String.IsNullOrWhiteSpace(action) Then
 
-                Dim colUpdateInfo As New ColUpdate(rangeStartColumn, rangeEndColumn, permittedChangeTypes)
+                Dim colUpdateInfo As New ColUpdate(columnName, action, oldColumnName)
                 curTable.updates.Add(colUpdateInfo)
               End If
 
