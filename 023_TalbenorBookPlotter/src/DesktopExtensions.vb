@@ -12,7 +12,7 @@ Module DesktopExtensions
 
     Dim bRes As Boolean = False
 
-    'Get the current culture and remove group separators
+    'Get the current culture
     Dim currentCulture As Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
     ' The thread culture is InvariantCulture only while SplitExtent runs, then the caller's
     ' culture is put back.
@@ -40,7 +40,7 @@ Module DesktopExtensions
 
     Dim bRes As Boolean = False
 
-    'Get the current culture and remove group separators
+    'Get the current culture
     Dim currentCulture As Globalization.CultureInfo = System.Threading.Thread.CurrentThread.CurrentCulture
     ' The thread culture is InvariantCulture only while SplitPos runs, then the caller's culture
     ' is put back.
