@@ -66,7 +66,7 @@ Public Class Loader
             TB_AutoOutlineWithSchema.Class = "SIS|GL|Housing_Drop"
             OutlineGroup.Controls.Add(TB_AutoOutlineWithSchema)
 
-            Dim TB_DrawBoundary As New SisRibbonButton("SIS|GL|DrawBoundary", New SisClickHandler(AddressOf TOOL_HT_Annotate))
+            Dim TB_DrawBoundary As New SisRibbonButton("SIS|GL|DrawBoundary", New SisClickHandler(AddressOf TOOL_DrawBoundary))
             TB_DrawBoundary.Help = "SIS|GL|DrawBoundary"
             TB_DrawBoundary.Description = "SIS|GL|HT_DrawBoundary_Desc"
             TB_DrawBoundary.Icon = ResourceHelper.GetIcon09()
@@ -379,17 +379,17 @@ Public Class Loader
         SIS = Nothing
     End Sub
 
-    Private Sub TOOL_HT_Annotate(ByVal sender As Object, ByVal e As SisClickArgs)
+    Private Sub TOOL_DrawBoundary(ByVal sender As Object, ByVal e As SisClickArgs)
         ' These stay registered until the next selection change or pen selection; both handlers
         ' remove all three.
-        APP.AddTrigger("PEN_SEL", AddressOf HideAutoAnnotate)
-        APP.AddTrigger("NEW_SEL", AddressOf AutoAnnotate)
-        APP.AddTrigger("REMOVE_SEL", AddressOf AutoAnnotate)
+        APP.AddTrigger("PEN_SEL", AddressOf CancelDrawBoundary)
+        APP.AddTrigger("NEW_SEL", AddressOf StyleSelectedBoundary)
+        APP.AddTrigger("REMOVE_SEL", AddressOf StyleSelectedBoundary)
         e.Desktop.DoCommand("SIS|GL|SEL_CAD")
         e.Desktop.Dispose()
     End Sub
 
-    Private Sub AutoAnnotate(ByVal sender As Object, ByVal e As SisTriggerArgs)
+    Private Sub StyleSelectedBoundary(ByVal sender As Object, ByVal e As SisTriggerArgs)
 
         SIS.CreateListFromSelection("SIS|BZ|SelList")
         ' Only item 0 of the list is opened, so only that item is restyled.
@@ -401,17 +401,17 @@ Public Class Loader
         SIS.DoCommand("SIS|GL|VIEWAXES")
         SchemaDialog.ShowAttributes()
 
-        APP.RemoveTrigger("PEN_SEL", AddressOf HideAutoAnnotate)
-        APP.RemoveTrigger("NEW_SEL", AddressOf AutoAnnotate)
-        APP.RemoveTrigger("REMOVE_SEL", AddressOf AutoAnnotate)
+        APP.RemoveTrigger("PEN_SEL", AddressOf CancelDrawBoundary)
+        APP.RemoveTrigger("NEW_SEL", AddressOf StyleSelectedBoundary)
+        APP.RemoveTrigger("REMOVE_SEL", AddressOf StyleSelectedBoundary)
         SIS.Dispose()
         SIS = Nothing
     End Sub
 
-    Private Sub HideAutoAnnotate(ByVal sender As Object, ByVal e As SisTriggerArgs)
-        APP.RemoveTrigger("PEN_SEL", AddressOf HideAutoAnnotate)
-        APP.RemoveTrigger("NEW_SEL", AddressOf AutoAnnotate)
-        APP.RemoveTrigger("REMOVE_SEL", AddressOf AutoAnnotate)
+    Private Sub CancelDrawBoundary(ByVal sender As Object, ByVal e As SisTriggerArgs)
+        APP.RemoveTrigger("PEN_SEL", AddressOf CancelDrawBoundary)
+        APP.RemoveTrigger("NEW_SEL", AddressOf StyleSelectedBoundary)
+        APP.RemoveTrigger("REMOVE_SEL", AddressOf StyleSelectedBoundary)
         SIS.Dispose()
         SIS = Nothing
     End Sub
