@@ -1,19 +1,19 @@
 ''' <summary>
-''' One requested change to a column. Name and rename are held in upper case, so later comparisons
+''' One requested change to a column. Name and old name are held in upper case, so later comparisons
 ''' must use upper case too.
 ''' </summary>
 Public Class ColUpdate
     Dim _columnName As String
     Dim _action As String
-    Dim _columnRename As String
+    Dim _oldColumnName As String
 
-    Public Sub New(columnName As String, columnAction As String, columnRename As String)
+    Public Sub New(columnName As String, columnAction As String, oldColumnName As String)
         _columnName = columnName.ToUpper
         ' Set through the property so the action is checked and upper-cased. An unknown action
         ' makes the constructor throw.
         action = columnAction
-        ' The rename is optional and stays Nothing when not given.
-        If Not IsNothing(columnRename) Then _columnRename = columnRename.ToUpper
+        ' The old name is optional and stays Nothing when not given.
+        If Not IsNothing(oldColumnName) Then _oldColumnName = oldColumnName.ToUpper
     End Sub
 
     Public ReadOnly Property columnName As String
@@ -34,9 +34,9 @@ Public Class ColUpdate
             _action = newAction
         End Set
     End Property
-    Public ReadOnly Property columnRename As String
+    Public ReadOnly Property oldColumnName As String
         Get
-            Return _columnRename
+            Return _oldColumnName
         End Get
     End Property
 End Class

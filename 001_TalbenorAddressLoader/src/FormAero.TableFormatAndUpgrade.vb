@@ -213,10 +213,10 @@ Partial Public Class FormAero
               Dim drindSql As String = makeDropIndexSql(tablename, update.columnName)
               If drindSql <> "" Then sql.Add(drindSql)
               sql.Add(String.Format("ALTER TABLE {0} DROP COLUMN {1}", tablename, dbFormatFieldName(update.columnName)))
-            ' columnRename holds the current column name and columnName the name after the
-            ' upgrade, as the sp_rename and RENAME COLUMN statements show.
+            ' oldColumnName holds the current column name and columnName the name after the
+            ' upgrade.
             Case "RENAME"
-              addToBothLogs(String.Format("Renaming column {0}.{1}", tablename, dbFormatFieldName(update.columnRename)), False)
+              addToBothLogs(String.Format("Renaming column {0}.{1}", tablename, dbFormatFieldName(update.oldColumnName)), False)
               Select Case _databaseType
                 Case Enums.databaseType.Access
                   'Access does not support renaming of columns, need to add new and copy data ...
@@ -241,15 +241,15 @@ Partial Public Class FormAero
                   ' Order matters: add the new column, copy the data across, drop any index on the
                   ' old column, and only then drop the old column.
                   If newcolumnAdded = False Then
-                    sql.Add(String.Format("UPDATE {0} SET {1} = {2}", tablename, dbFormatFieldName(update.columnName), dbFormatFieldName(update.columnRename)))
-                    Dim drindSql As String = makeDropIndexSql(tablename, update.columnRename)
+                    sql.Add(String.Format("UPDATE {0} SET {1} = {2}", tablename, dbFormatFieldName(update.columnName), dbFormatFieldName(update.oldColumnName)))
+                    Dim drindSql As String = makeDropIndexSql(tablename, update.oldColumnName)
                     If drindSql <> "" Then sql.Add(drindSql)
-                    sql.Add(String.Format("ALTER TABLE {0} DROP COLUMN {1}", tablename, dbFormatFieldName(update.columnRename)))
+                    sql.Add(String.Format("ALTER TABLE {0} DROP COLUMN {1}", tablename, dbFormatFieldName(update.oldColumnName)))
                   End If
                 Case Enums.databaseType.SqlServer, Enums.databaseType.SqlServer2005
-                  sql.Add(String.Format("EXEC sp_rename '{0}.{1}', '{2}', 'COLUMN';", tablename, dbFormatFieldName(update.columnRename), dbFormatFieldName(update.columnName)))
+                  sql.Add(String.Format("EXEC sp_rename '{0}.{1}', '{2}', 'COLUMN';", tablename, dbFormatFieldName(update.oldColumnName), dbFormatFieldName(update.columnName)))
                 Case Enums.databaseType.Postgis, Enums.databaseType.Oracle
-                  sql.Add(String.Format("ALTER TABLE {0} RENAME COLUMN {1} TO {2}", tablename, dbFormatFieldName(update.columnRename), dbFormatFieldName(update.columnName)))
+                  sql.Add(String.Format("ALTER TABLE {0} RENAME COLUMN {1} TO {2}", tablename, dbFormatFieldName(update.oldColumnName), dbFormatFieldName(update.columnName)))
               End Select
           End Select
 
@@ -331,16 +331,16 @@ Partial Public Class FormAero
               Case "RENAME"
                 Dim columnFound As Boolean = False
                 For Each currentColumn As columnInfo In _addressBaseTables(fileNo).columns
-                  If currentColumn.Name.ToUpper = update.columnRename.ToUpper Then
+                  If currentColumn.Name.ToUpper = update.oldColumnName.ToUpper Then
                     columnFound = True
-                    addToBothLogs(String.Format("Renaming {0} as {1}", update.columnRename, update.columnName), False)
+                    addToBothLogs(String.Format("Renaming {0} as {1}", update.oldColumnName, update.columnName), False)
                     currentColumn.Name = update.columnName
 
                     Exit For
                   End If
                 Next
                 If Not columnFound Then
-                  addToBothLogs(String.Format("'{0}' not found in {1} definition", update.columnRename, definitiveFormatName(_addressdata)), False)
+                  addToBothLogs(String.Format("'{0}' not found in {1} definition", update.oldColumnName, definitiveFormatName(_addressdata)), False)
                   result = False
                 End If
             End Select
