@@ -389,7 +389,7 @@ Public Class ArchiveWizardAero
             If archiveMetadataExists Then
                 ' Single quotes in the name are doubled so the literal stays closed. LOWER on both
                 ' sides makes the match ignore case.
-                Dim sqlselect As String = String.Format("SELECT COUNT(*) FROM ARCHIVE_METADATA WHERE LOWER(BASE_TABLE_NAME) = LOWER('{0}')", dr(0).ToString().Replace("'", "''"))
+                Dim sqlselect As String = String.Format("SELECT COUNT(*) FROM {0} WHERE LOWER(BASE_TABLE_NAME) = LOWER('{1}')", ARCHIVE_METADATA_TABLENAME, dr(0).ToString().Replace("'", "''"))
                 ' Only a count of exactly one marks the table as archived. Zero or any other count
                 ' leaves it unticked.
                 userSelected = _archiveManager.ExecuteScalarCommand(sqlselect) = "1"
@@ -801,9 +801,9 @@ Public Class ArchiveWizardAero
 
             Try
                 _archiveManager.ExecuteNonQueryCommand(sql.ToString())
-                Log("Created Metadata Table ARCHIVE_METADATA")
+                Log(String.Format("Created Metadata Table {0}", ARCHIVE_METADATA_TABLENAME))
             Catch ex As Exception
-                Log("Failed to create Metadata TableARCHIVE_METADATA")
+                Log(String.Format("Failed to create Metadata Table{0}", ARCHIVE_METADATA_TABLENAME))
                 Log(ex.Message)
                 Return False        ' failure
             End Try
