@@ -8,7 +8,7 @@ Public Class Loader
 
     Private m_MainDlgVisible As Boolean = False
     Private m_CadExportOpen As Boolean = False
-    Private m_doingnewareaworld As Boolean = False
+    Private m_NewRotatedAreaRunning As Boolean = False
 
     Public Shared APP As SisApplication
 
@@ -284,16 +284,16 @@ Public Class Loader
     ''' <summary> begin process </summary>
     Private Sub TOOL_NewRotatedArea(ByVal sender As Object, ByVal e As SisClickArgs)
         ' Guards against a second run while the two picks or the new-area command are pending;
-        ' every exit path clears it, or RemoveCursor does.
-        If Not m_doingnewareaworld Then
+        ' every exit path clears it, or EndNewRotatedArea does.
+        If Not m_NewRotatedAreaRunning Then
 
-            m_doingnewareaworld = True
+            m_NewRotatedAreaRunning = True
             e.Desktop.Dispose()
             SIS.SetStr(2, 0, "Cursor", "MoveLoc")
             Dim x1, y1, x2, y2, ret As Double
             ' A zero result ends the tool here, clearing the flag so the button works again.
             If SIS.GetPosEx(x1, y1, ret) = 0 Then
-                m_doingnewareaworld = False
+                m_NewRotatedAreaRunning = False
                 SIS.Dispose()
                 SIS = Nothing
                 Exit Sub
@@ -301,7 +301,7 @@ Public Class Loader
             End If
             SIS.SetStr(2, 0, "Cursor", "RotateLoc")
             If SIS.GetPosEx(x2, y2, ret) = 0 Then
-                m_doingnewareaworld = False
+                m_NewRotatedAreaRunning = False
                 SIS.Dispose()
                 SIS = Nothing
                 Exit Sub
@@ -322,9 +322,9 @@ Public Class Loader
                 ' All three triggers are registered before the command starts, so whichever ends
                 ' it first restores the axes; registration errors are ignored so the command still
                 ' runs.
-                APP.AddTrigger("GET_CLICK_POS_END", AddressOf RemoveCursor)
-                APP.AddTrigger("CANCEL", AddressOf RemoveCursor)
-                APP.AddTrigger("NEW_AREA", AddressOf RemoveCursor)
+                APP.AddTrigger("GET_CLICK_POS_END", AddressOf EndNewRotatedArea)
+                APP.AddTrigger("CANCEL", AddressOf EndNewRotatedArea)
+                APP.AddTrigger("NEW_AREA", AddressOf EndNewRotatedArea)
             Catch
             End Try
             SIS.DoCommand("SIS|GL|NEW_AREA")
@@ -335,9 +335,9 @@ Public Class Loader
         End If
     End Sub
 
-    Private Sub RemoveCursor(ByVal sender As Object, ByVal e As SisTriggerArgs)
+    Private Sub EndNewRotatedArea(ByVal sender As Object, ByVal e As SisTriggerArgs)
         ' Cleared first so the tool can be used again even if the item update below throws.
-        m_doingnewareaworld = False
+        m_NewRotatedAreaRunning = False
 
         Try
             SIS.OpenSel(0)
@@ -353,9 +353,9 @@ Public Class Loader
         SIS.DoCommand("SIS|GL|VIEWAXES")
 
         ' All three are removed together, so only the first trigger to fire does this cleanup.
-        APP.RemoveTrigger("GET_CLICK_POS_END", AddressOf RemoveCursor)
-        APP.RemoveTrigger("CANCEL", AddressOf RemoveCursor)
-        APP.RemoveTrigger("NEW_AREA", AddressOf RemoveCursor)
+        APP.RemoveTrigger("GET_CLICK_POS_END", AddressOf EndNewRotatedArea)
+        APP.RemoveTrigger("CANCEL", AddressOf EndNewRotatedArea)
+        APP.RemoveTrigger("NEW_AREA", AddressOf EndNewRotatedArea)
         SIS.Dispose()
         SIS = Nothing
 
