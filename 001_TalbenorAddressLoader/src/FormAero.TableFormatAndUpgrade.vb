@@ -164,8 +164,8 @@ Partial Public Class FormAero
     Dim result As Boolean = True
     Dim columnInputFiles As New List(Of tableInfo)
     If readColumnsInfoFile(_upgradeTableToFormat, columnInputFiles, Nothing) Then
-      Dim addressBaseColumnNo As New addressBaseColumnNo(_upgradeTableToFormat)
-      addToBothLogs(String.Format("Upgrading table(s) to {0}", addressBaseColumnNo.formatName), False)
+      Dim targetFormat As New addressBaseColumnNo(_upgradeTableToFormat)
+      addToBothLogs(String.Format("Upgrading table(s) to {0}", targetFormat.formatName), False)
       For Each columnInputFile As tableInfo In columnInputFiles
         Dim tablename As String = columnInputFile.name
         'if there is just on table being created
@@ -298,8 +298,8 @@ Partial Public Class FormAero
 
       Dim columnInputFiles As New List(Of tableInfo)
       If readColumnsInfoFile(_upgradeSqlToFormat, columnInputFiles, Nothing) Then
-        Dim addressBaseColumnNo As New addressBaseColumnNo(_upgradeSqlToFormat)
-        addToBothLogs(String.Format("Changing SQL to match {0}", addressBaseColumnNo.formatName), False)
+        Dim targetFormat As New addressBaseColumnNo(_upgradeSqlToFormat)
+        addToBothLogs(String.Format("Changing SQL to match {0}", targetFormat.formatName), False)
         ' Definitions are paired with _addressBaseTables by position, so both must list the tables
         ' in the same order and the definition file must hold at least as many tables.
         For fileNo As Integer = 0 To _addressBaseTables.Count - 1
