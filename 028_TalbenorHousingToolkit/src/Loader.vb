@@ -7,7 +7,7 @@ Public Class Loader
     Public Const BOUNDARY_BRUSH As String = "B_HT_0:0:0_255:255:0"
 
     Private m_MainDlgVisible As Boolean = False
-    Private m_CadExportOpen As Boolean = False
+    Private m_NoticeTriggersRegistered As Boolean = False
     Private m_NewRotatedAreaRunning As Boolean = False
 
     Public Shared APP As SisApplication
@@ -189,7 +189,7 @@ Public Class Loader
         Else
             APP.RemoveTrigger("SIS|GL|TOG_ANNO", AddressOf hideForm)
             APP.RemoveTrigger("SIS|GL|NEW_AREA", AddressOf LaunchShowTools)
-            m_CadExportOpen = False
+            m_NoticeTriggersRegistered = False
         End If
     End Sub
 
@@ -198,10 +198,10 @@ Public Class Loader
 
         ' The flag keeps the two triggers from being registered twice; hideForm removes them and
         ' clears it.
-        If Not m_CadExportOpen Then
+        If Not m_NoticeTriggersRegistered Then
             APP.AddTrigger("SIS|GL|TOG_ANNO", AddressOf hideForm)
             APP.AddTrigger("SIS|GL|NEW_AREA", AddressOf LaunchShowTools)
-            m_CadExportOpen = True
+            m_NoticeTriggersRegistered = True
         End If
         Dim AreaKey As Integer = SIS.GetInt(4, 0, "xDefaultArea")   'zero based index.
         ' A negative default area means there is none, so the default sheet scale is left as it
