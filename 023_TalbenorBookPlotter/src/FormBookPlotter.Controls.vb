@@ -13,22 +13,22 @@ Partial Public Class FormBookPlotter
     Friend WithEvents Wizard As AeroWizard.WizardControl
     Friend WithEvents IntroPage As AeroWizard.WizardPage
     Friend WithEvents SheetGroup As System.Windows.Forms.GroupBox
-    Friend WithEvents PlotLabel As System.Windows.Forms.Label
+    Friend WithEvents BackgroundColourLabel As System.Windows.Forms.Label
     ''' <summary>
     ''' NumericUpDown.Value is a Decimal held between Minimum and Maximum, so it must be converted
-    ''' before it is used as a whole copy count.
+    ''' before it is used as a whole number.
     ''' </summary>
-    Friend WithEvents CopiesBox As System.Windows.Forms.NumericUpDown
-    Friend WithEvents PortraitOption As System.Windows.Forms.RadioButton
-    Friend WithEvents LandscapeOption As System.Windows.Forms.RadioButton
-    Friend WithEvents SizeOption As System.Windows.Forms.RadioButton
-    Friend WithEvents ColourCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents FrameCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents BackgroundColourBox As System.Windows.Forms.NumericUpDown
+    Friend WithEvents PpiBackgroundOption As System.Windows.Forms.RadioButton
+    Friend WithEvents PpiFilterItemOption As System.Windows.Forms.RadioButton
+    Friend WithEvents PpiShowAllOption As System.Windows.Forms.RadioButton
+    Friend WithEvents PpiVariableThresholdCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents RestrictUserGridCheck As System.Windows.Forms.CheckBox
     Friend WithEvents BrowseButton As System.Windows.Forms.Button
     Friend WithEvents PathBox As System.Windows.Forms.TextBox
-    Friend WithEvents A4Option As System.Windows.Forms.RadioButton
-    Friend WithEvents A3Option As System.Windows.Forms.RadioButton
-    Friend WithEvents A2Option As System.Windows.Forms.RadioButton
+    Friend WithEvents PagePerItemOption As System.Windows.Forms.RadioButton
+    Friend WithEvents UserGridOption As System.Windows.Forms.RadioButton
+    Friend WithEvents SelectedItemsOption As System.Windows.Forms.RadioButton
     Friend WithEvents CustomOption As System.Windows.Forms.RadioButton
     Friend WithEvents PrintPage As AeroWizard.WizardPage
     Friend WithEvents PreviewPage As AeroWizard.WizardPage
@@ -103,8 +103,8 @@ Partial Public Class FormBookPlotter
     Friend WithEvents GroupBoxBackground As System.Windows.Forms.GroupBox
     Friend WithEvents ListViewLayouts As System.Windows.Forms.ListView
     Friend WithEvents RadioButtonByRanges As System.Windows.Forms.RadioButton
-    Friend WithEvents RadioButtonPrintAsWMF As System.Windows.Forms.RadioButton
+    Friend WithEvents ViewExtentOption As System.Windows.Forms.RadioButton
     Friend WithEvents SetValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents WizardControl1 As AeroWizard.WizardControl
-    Friend WithEvents WizardPageSelectData As AeroWizard.WizardPage
+    Friend WithEvents ExtentPage As AeroWizard.WizardPage
 End Class

@@ -10,21 +10,21 @@ Partial Public Class FormBookPlotter
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormBookPlotter))
         Me.WizardControl1 = New AeroWizard.WizardControl()
-        Me.WizardPageSelectData = New AeroWizard.WizardPage()
+        Me.ExtentPage = New AeroWizard.WizardPage()
         Me.GroupBoxBackground = New System.Windows.Forms.GroupBox()
-        Me.PlotLabel = New System.Windows.Forms.Label()
-        Me.CopiesBox = New System.Windows.Forms.NumericUpDown()
-        Me.PortraitOption = New System.Windows.Forms.RadioButton()
-        Me.LandscapeOption = New System.Windows.Forms.RadioButton()
-        Me.SizeOption = New System.Windows.Forms.RadioButton()
-        Me.ColourCheck = New System.Windows.Forms.CheckBox()
-        Me.FrameCheck = New System.Windows.Forms.CheckBox()
+        Me.BackgroundColourLabel = New System.Windows.Forms.Label()
+        Me.BackgroundColourBox = New System.Windows.Forms.NumericUpDown()
+        Me.PpiBackgroundOption = New System.Windows.Forms.RadioButton()
+        Me.PpiFilterItemOption = New System.Windows.Forms.RadioButton()
+        Me.PpiShowAllOption = New System.Windows.Forms.RadioButton()
+        Me.PpiVariableThresholdCheck = New System.Windows.Forms.CheckBox()
+        Me.RestrictUserGridCheck = New System.Windows.Forms.CheckBox()
         Me.BrowseButton = New System.Windows.Forms.Button()
         Me.PathBox = New System.Windows.Forms.TextBox()
-        Me.A4Option = New System.Windows.Forms.RadioButton()
-        Me.A3Option = New System.Windows.Forms.RadioButton()
-        Me.A2Option = New System.Windows.Forms.RadioButton()
-        Me.RadioButtonPrintAsWMF = New System.Windows.Forms.RadioButton()
+        Me.PagePerItemOption = New System.Windows.Forms.RadioButton()
+        Me.UserGridOption = New System.Windows.Forms.RadioButton()
+        Me.SelectedItemsOption = New System.Windows.Forms.RadioButton()
+        Me.ViewExtentOption = New System.Windows.Forms.RadioButton()
         Me.PrintPage = New AeroWizard.WizardPage()
         Me.PaperRadio = New System.Windows.Forms.RadioButton()
         Me.ScaleRadio = New System.Windows.Forms.RadioButton()
@@ -88,9 +88,9 @@ Partial Public Class FormBookPlotter
         Me.GetTitleLabel = New System.Windows.Forms.Label()
         Me.GetFooterLabel = New System.Windows.Forms.Label()
         CType(Me.WizardControl1, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.WizardPageSelectData.SuspendLayout()
+        Me.ExtentPage.SuspendLayout()
         Me.GroupBoxBackground.SuspendLayout()
-        CType(Me.CopiesBox, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.BackgroundColourBox, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.PrintPage.SuspendLayout()
         Me.OptionsGroup.SuspendLayout()
         Me.MarginGroup.SuspendLayout()
@@ -103,7 +103,7 @@ Partial Public Class FormBookPlotter
         'WizardControl1
         Me.WizardControl1.Location = New System.Drawing.Point(0, 0)
         Me.WizardControl1.Name = "WizardControl1"
-        Me.WizardControl1.Pages.Add(Me.WizardPageSelectData)
+        Me.WizardControl1.Pages.Add(Me.ExtentPage)
         Me.WizardControl1.Pages.Add(Me.PrintPage)
         Me.WizardControl1.Pages.Add(Me.PreviewPage)
         Me.WizardControl1.Pages.Add(Me.SetupPage)
@@ -113,88 +113,88 @@ Partial Public Class FormBookPlotter
         Me.WizardControl1.TabIndex = 0
         Me.WizardControl1.Title = "Wizard Title"
         Me.WizardControl1.TitleIcon = CType(resources.GetObject("WizardControl1.TitleIcon"),System.Drawing.Icon)
-        'WizardPageSelectData
-        Me.WizardPageSelectData.Controls.Add(Me.GroupBoxBackground)
-        Me.WizardPageSelectData.Controls.Add(Me.ColourCheck)
-        Me.WizardPageSelectData.Controls.Add(Me.FrameCheck)
-        Me.WizardPageSelectData.Controls.Add(Me.BrowseButton)
-        Me.WizardPageSelectData.Controls.Add(Me.PathBox)
-        Me.WizardPageSelectData.Controls.Add(Me.A4Option)
-        Me.WizardPageSelectData.Controls.Add(Me.A3Option)
-        Me.WizardPageSelectData.Controls.Add(Me.A2Option)
-        Me.WizardPageSelectData.Controls.Add(Me.RadioButtonPrintAsWMF)
-        Me.WizardPageSelectData.Name = "WizardPageSelectData"
-        Me.WizardPageSelectData.Size = New System.Drawing.Size(397, 337)
-        Me.WizardPageSelectData.TabIndex = 0
-        Me.WizardPageSelectData.Text = "Print Settings"
+        'ExtentPage
+        Me.ExtentPage.Controls.Add(Me.GroupBoxBackground)
+        Me.ExtentPage.Controls.Add(Me.PpiVariableThresholdCheck)
+        Me.ExtentPage.Controls.Add(Me.RestrictUserGridCheck)
+        Me.ExtentPage.Controls.Add(Me.BrowseButton)
+        Me.ExtentPage.Controls.Add(Me.PathBox)
+        Me.ExtentPage.Controls.Add(Me.PagePerItemOption)
+        Me.ExtentPage.Controls.Add(Me.UserGridOption)
+        Me.ExtentPage.Controls.Add(Me.SelectedItemsOption)
+        Me.ExtentPage.Controls.Add(Me.ViewExtentOption)
+        Me.ExtentPage.Name = "WizardPageSelectData"
+        Me.ExtentPage.Size = New System.Drawing.Size(397, 337)
+        Me.ExtentPage.TabIndex = 0
+        Me.ExtentPage.Text = "Print Settings"
         'GroupBoxBackground
-        Me.GroupBoxBackground.Controls.Add(Me.PlotLabel)
-        Me.GroupBoxBackground.Controls.Add(Me.CopiesBox)
-        Me.GroupBoxBackground.Controls.Add(Me.PortraitOption)
-        Me.GroupBoxBackground.Controls.Add(Me.LandscapeOption)
-        Me.GroupBoxBackground.Controls.Add(Me.SizeOption)
+        Me.GroupBoxBackground.Controls.Add(Me.BackgroundColourLabel)
+        Me.GroupBoxBackground.Controls.Add(Me.BackgroundColourBox)
+        Me.GroupBoxBackground.Controls.Add(Me.PpiBackgroundOption)
+        Me.GroupBoxBackground.Controls.Add(Me.PpiFilterItemOption)
+        Me.GroupBoxBackground.Controls.Add(Me.PpiShowAllOption)
         Me.GroupBoxBackground.Location = New System.Drawing.Point(25, 206)
         Me.GroupBoxBackground.Name = "GroupBoxBackground"
         Me.GroupBoxBackground.Size = New System.Drawing.Size(268, 95)
         Me.GroupBoxBackground.TabIndex = 17
         Me.GroupBoxBackground.TabStop = False
         Me.GroupBoxBackground.Text = "Background"
-        'PlotLabel
-        Me.PlotLabel.AutoSize = True
-        Me.PlotLabel.Location = New System.Drawing.Point(94, 67)
-        Me.PlotLabel.Name = "PlotLabel"
-        Me.PlotLabel.Size = New System.Drawing.Size(62, 15)
-        Me.PlotLabel.TabIndex = 4
-        Me.PlotLabel.Text = "(0-255): "
-        'CopiesBox
-        Me.CopiesBox.Location = New System.Drawing.Point(160, 65)
-        Me.CopiesBox.Maximum = New Decimal(New Integer() {255, 0, 0, 0})
-        Me.CopiesBox.Name = "CopiesBox"
-        Me.CopiesBox.Size = New System.Drawing.Size(43, 23)
-        Me.CopiesBox.TabIndex = 3
-        'PortraitOption
-        Me.PortraitOption.AutoSize = True
-        Me.PortraitOption.Location = New System.Drawing.Point(6, 65)
-        Me.PortraitOption.Name = "PortraitOption"
-        Me.PortraitOption.Size = New System.Drawing.Size(84, 19)
-        Me.PortraitOption.TabIndex = 2
-        Me.PortraitOption.TabStop = True
-        Me.PortraitOption.Text = "Color Key: "
-        Me.PortraitOption.UseVisualStyleBackColor = True
-        'LandscapeOption
-        Me.LandscapeOption.AutoSize = True
-        Me.LandscapeOption.Location = New System.Drawing.Point(6, 42)
-        Me.LandscapeOption.Name = "LandscapeOption"
-        Me.LandscapeOption.Size = New System.Drawing.Size(137, 19)
-        Me.LandscapeOption.TabIndex = 1
-        Me.LandscapeOption.TabStop = True
-        Me.LandscapeOption.Text = "Transparent Image"
-        Me.LandscapeOption.UseVisualStyleBackColor = True
-        'SizeOption
-        Me.SizeOption.AutoSize = True
-        Me.SizeOption.Location = New System.Drawing.Point(6, 19)
-        Me.SizeOption.Name = "SizeOption"
-        Me.SizeOption.Size = New System.Drawing.Size(94, 19)
-        Me.SizeOption.TabIndex = 0
-        Me.SizeOption.TabStop = True
-        Me.SizeOption.Text = "Print Fronted"
-        Me.SizeOption.UseVisualStyleBackColor = True
-        'ColourCheck
-        Me.ColourCheck.AutoSize = True
-        Me.ColourCheck.Location = New System.Drawing.Point(25, 183)
-        Me.ColourCheck.Name = "ColourCheck"
-        Me.ColourCheck.Size = New System.Drawing.Size(152, 19)
-        Me.ColourCheck.TabIndex = 16
-        Me.ColourCheck.Text = "Print with Background"
-        Me.ColourCheck.UseVisualStyleBackColor = True
-        'FrameCheck
-        Me.FrameCheck.AutoSize = True
-        Me.FrameCheck.Location = New System.Drawing.Point(25, 124)
-        Me.FrameCheck.Name = "FrameCheck"
-        Me.FrameCheck.Size = New System.Drawing.Size(200, 19)
-        Me.FrameCheck.TabIndex = 15
-        Me.FrameCheck.Text = "Print Entire Layout (Rasters Only)"
-        Me.FrameCheck.UseVisualStyleBackColor = True
+        'BackgroundColourLabel
+        Me.BackgroundColourLabel.AutoSize = True
+        Me.BackgroundColourLabel.Location = New System.Drawing.Point(94, 67)
+        Me.BackgroundColourLabel.Name = "PlotLabel"
+        Me.BackgroundColourLabel.Size = New System.Drawing.Size(62, 15)
+        Me.BackgroundColourLabel.TabIndex = 4
+        Me.BackgroundColourLabel.Text = "(0-255): "
+        'BackgroundColourBox
+        Me.BackgroundColourBox.Location = New System.Drawing.Point(160, 65)
+        Me.BackgroundColourBox.Maximum = New Decimal(New Integer() {255, 0, 0, 0})
+        Me.BackgroundColourBox.Name = "CopiesBox"
+        Me.BackgroundColourBox.Size = New System.Drawing.Size(43, 23)
+        Me.BackgroundColourBox.TabIndex = 3
+        'PpiBackgroundOption
+        Me.PpiBackgroundOption.AutoSize = True
+        Me.PpiBackgroundOption.Location = New System.Drawing.Point(6, 65)
+        Me.PpiBackgroundOption.Name = "PortraitOption"
+        Me.PpiBackgroundOption.Size = New System.Drawing.Size(84, 19)
+        Me.PpiBackgroundOption.TabIndex = 2
+        Me.PpiBackgroundOption.TabStop = True
+        Me.PpiBackgroundOption.Text = "Color Key: "
+        Me.PpiBackgroundOption.UseVisualStyleBackColor = True
+        'PpiFilterItemOption
+        Me.PpiFilterItemOption.AutoSize = True
+        Me.PpiFilterItemOption.Location = New System.Drawing.Point(6, 42)
+        Me.PpiFilterItemOption.Name = "LandscapeOption"
+        Me.PpiFilterItemOption.Size = New System.Drawing.Size(137, 19)
+        Me.PpiFilterItemOption.TabIndex = 1
+        Me.PpiFilterItemOption.TabStop = True
+        Me.PpiFilterItemOption.Text = "Transparent Image"
+        Me.PpiFilterItemOption.UseVisualStyleBackColor = True
+        'PpiShowAllOption
+        Me.PpiShowAllOption.AutoSize = True
+        Me.PpiShowAllOption.Location = New System.Drawing.Point(6, 19)
+        Me.PpiShowAllOption.Name = "SizeOption"
+        Me.PpiShowAllOption.Size = New System.Drawing.Size(94, 19)
+        Me.PpiShowAllOption.TabIndex = 0
+        Me.PpiShowAllOption.TabStop = True
+        Me.PpiShowAllOption.Text = "Print Fronted"
+        Me.PpiShowAllOption.UseVisualStyleBackColor = True
+        'PpiVariableThresholdCheck
+        Me.PpiVariableThresholdCheck.AutoSize = True
+        Me.PpiVariableThresholdCheck.Location = New System.Drawing.Point(25, 183)
+        Me.PpiVariableThresholdCheck.Name = "ColourCheck"
+        Me.PpiVariableThresholdCheck.Size = New System.Drawing.Size(152, 19)
+        Me.PpiVariableThresholdCheck.TabIndex = 16
+        Me.PpiVariableThresholdCheck.Text = "Print with Background"
+        Me.PpiVariableThresholdCheck.UseVisualStyleBackColor = True
+        'RestrictUserGridCheck
+        Me.RestrictUserGridCheck.AutoSize = True
+        Me.RestrictUserGridCheck.Location = New System.Drawing.Point(25, 124)
+        Me.RestrictUserGridCheck.Name = "FrameCheck"
+        Me.RestrictUserGridCheck.Size = New System.Drawing.Size(200, 19)
+        Me.RestrictUserGridCheck.TabIndex = 15
+        Me.RestrictUserGridCheck.Text = "Print Entire Layout (Rasters Only)"
+        Me.RestrictUserGridCheck.UseVisualStyleBackColor = True
         'BrowseButton
         Me.BrowseButton.Location = New System.Drawing.Point(296, 97)
         Me.BrowseButton.Name = "BrowseButton"
@@ -208,42 +208,42 @@ Partial Public Class FormBookPlotter
         Me.PathBox.ReadOnly = True
         Me.PathBox.Size = New System.Drawing.Size(265, 23)
         Me.PathBox.TabIndex = 13
-        'A4Option
-        Me.A4Option.AutoSize = True
-        Me.A4Option.Location = New System.Drawing.Point(3, 160)
-        Me.A4Option.Name = "A4Option"
-        Me.A4Option.Size = New System.Drawing.Size(98, 19)
-        Me.A4Option.TabIndex = 12
-        Me.A4Option.TabStop = True
-        Me.A4Option.Text = "Select Printer"
-        Me.A4Option.UseVisualStyleBackColor = True
-        'A3Option
-        Me.A3Option.AutoSize = True
-        Me.A3Option.Location = New System.Drawing.Point(3, 75)
-        Me.A3Option.Name = "A3Option"
-        Me.A3Option.Size = New System.Drawing.Size(118, 19)
-        Me.A3Option.TabIndex = 11
-        Me.A3Option.TabStop = True
-        Me.A3Option.Text = "Printer File (PRN)"
-        Me.A3Option.UseVisualStyleBackColor = True
-        'A2Option
-        Me.A2Option.AutoSize = True
-        Me.A2Option.Location = New System.Drawing.Point(3, 39)
-        Me.A2Option.Name = "A2Option"
-        Me.A2Option.Size = New System.Drawing.Size(159, 19)
-        Me.A2Option.TabIndex = 10
-        Me.A2Option.TabStop = True
-        Me.A2Option.Text = "Printing to PDF Format"
-        Me.A2Option.UseVisualStyleBackColor = True
-        'RadioButtonPrintAsWMF
-        Me.RadioButtonPrintAsWMF.AutoSize = True
-        Me.RadioButtonPrintAsWMF.Location = New System.Drawing.Point(3, 3)
-        Me.RadioButtonPrintAsWMF.Name = "RadioButtonPrintAsWMF"
-        Me.RadioButtonPrintAsWMF.Size = New System.Drawing.Size(143, 19)
-        Me.RadioButtonPrintAsWMF.TabIndex = 9
-        Me.RadioButtonPrintAsWMF.TabStop = True
-        Me.RadioButtonPrintAsWMF.Text = "Print as WMF Format"
-        Me.RadioButtonPrintAsWMF.UseVisualStyleBackColor = True
+        'PagePerItemOption
+        Me.PagePerItemOption.AutoSize = True
+        Me.PagePerItemOption.Location = New System.Drawing.Point(3, 160)
+        Me.PagePerItemOption.Name = "A4Option"
+        Me.PagePerItemOption.Size = New System.Drawing.Size(98, 19)
+        Me.PagePerItemOption.TabIndex = 12
+        Me.PagePerItemOption.TabStop = True
+        Me.PagePerItemOption.Text = "Select Printer"
+        Me.PagePerItemOption.UseVisualStyleBackColor = True
+        'UserGridOption
+        Me.UserGridOption.AutoSize = True
+        Me.UserGridOption.Location = New System.Drawing.Point(3, 75)
+        Me.UserGridOption.Name = "A3Option"
+        Me.UserGridOption.Size = New System.Drawing.Size(118, 19)
+        Me.UserGridOption.TabIndex = 11
+        Me.UserGridOption.TabStop = True
+        Me.UserGridOption.Text = "Printer File (PRN)"
+        Me.UserGridOption.UseVisualStyleBackColor = True
+        'SelectedItemsOption
+        Me.SelectedItemsOption.AutoSize = True
+        Me.SelectedItemsOption.Location = New System.Drawing.Point(3, 39)
+        Me.SelectedItemsOption.Name = "A2Option"
+        Me.SelectedItemsOption.Size = New System.Drawing.Size(159, 19)
+        Me.SelectedItemsOption.TabIndex = 10
+        Me.SelectedItemsOption.TabStop = True
+        Me.SelectedItemsOption.Text = "Printing to PDF Format"
+        Me.SelectedItemsOption.UseVisualStyleBackColor = True
+        'ViewExtentOption
+        Me.ViewExtentOption.AutoSize = True
+        Me.ViewExtentOption.Location = New System.Drawing.Point(3, 3)
+        Me.ViewExtentOption.Name = "RadioButtonPrintAsWMF"
+        Me.ViewExtentOption.Size = New System.Drawing.Size(143, 19)
+        Me.ViewExtentOption.TabIndex = 9
+        Me.ViewExtentOption.TabStop = True
+        Me.ViewExtentOption.Text = "Print as WMF Format"
+        Me.ViewExtentOption.UseVisualStyleBackColor = True
         'PrintPage
         Me.PrintPage.Controls.Add(Me.PaperRadio)
         Me.PrintPage.Controls.Add(Me.ScaleRadio)
@@ -777,11 +777,11 @@ Partial Public Class FormBookPlotter
         Me.Name = "FormBookPlotter"
         Me.Text = "FormBookPlotter"
         CType(Me.WizardControl1, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.WizardPageSelectData.ResumeLayout(False)
-        Me.WizardPageSelectData.PerformLayout()
+        Me.ExtentPage.ResumeLayout(False)
+        Me.ExtentPage.PerformLayout()
         Me.GroupBoxBackground.ResumeLayout(False)
         Me.GroupBoxBackground.PerformLayout()
-        CType(Me.CopiesBox, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.BackgroundColourBox, System.ComponentModel.ISupportInitialize).EndInit()
         Me.PrintPage.ResumeLayout(False)
         Me.PrintPage.PerformLayout()
         Me.OptionsGroup.ResumeLayout(False)

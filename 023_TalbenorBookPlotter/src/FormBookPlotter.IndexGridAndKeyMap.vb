@@ -613,28 +613,28 @@ Partial Public Class FormBookPlotter
 
 #End Region
 
-    Private Sub UpdateExtentOption(sender As Object, e As WizardPageConfirmEventArgs) Handles WizardPageSelectData.Commit
+    Private Sub UpdateExtentOption(sender As Object, e As WizardPageConfirmEventArgs) Handles ExtentPage.Commit
         ' The suffix check ignores case because the path is uppercased first.
-        If A3Option.Checked And PathBox.Text.ToUpper.EndsWith(ResourceStrings.GetString(-268138582)) Then
+        If UserGridOption.Checked And PathBox.Text.ToUpper.EndsWith(ResourceStrings.GetString(-268138582)) Then
             _hasMatrixSuffix = True
         Else
             _hasMatrixSuffix = False
         End If
         If BookPlotter.gvars.extentOption = ExtentOption.PagePerItem Then
-            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127437), CStr(CopiesBox.Value))
+            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127437), CStr(BackgroundColourBox.Value))
         End If
     End Sub
 
-    Private Sub SaveRadioSelection(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LandscapeOption.CheckedChanged, PortraitOption.CheckedChanged, SizeOption.CheckedChanged
-        Dim compOperator As String = ResourceStrings.GetString(-268127457)
-        ' If both options are checked, portrait wins because it is tested last.
-        If LandscapeOption.Checked Then
-            compOperator = ResourceStrings.GetString(-268127446)
+    Private Sub SavePpiDisplayOption(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PpiFilterItemOption.CheckedChanged, PpiBackgroundOption.CheckedChanged, PpiShowAllOption.CheckedChanged
+        Dim ppiDisplay As String = ResourceStrings.GetString(-268127457)
+        ' If both options are checked, the background option wins because it is tested last.
+        If PpiFilterItemOption.Checked Then
+            ppiDisplay = ResourceStrings.GetString(-268127446)
         End If
-        If PortraitOption.Checked Then
-            compOperator = ResourceStrings.GetString(-268127432)
+        If PpiBackgroundOption.Checked Then
+            ppiDisplay = ResourceStrings.GetString(-268127432)
         End If
-        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127362), compOperator)
+        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127362), ppiDisplay)
     End Sub
 
     Private Sub ToggleDependentControl(sender As Object, e As EventArgs) Handles PaperRadio.CheckedChanged

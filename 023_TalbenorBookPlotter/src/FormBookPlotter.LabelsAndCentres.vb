@@ -227,13 +227,13 @@ Partial Public Class FormBookPlotter
 #End Region
 
 #Region "Event Handlers"
-    Private Sub RestrictUserGridCheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles FrameCheck.CheckedChanged
-        If FrameCheck.Checked Then
+    Private Sub RestrictUserGridCheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles RestrictUserGridCheck.CheckedChanged
+        If RestrictUserGridCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127075), ResourceStrings.GetString(-268127101))
         Else
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127075), ResourceStrings.GetString(-268127094))
         End If
-        gvars.RestrictUserGrid = FrameCheck.Checked
+        gvars.RestrictUserGrid = RestrictUserGridCheck.Checked
     End Sub
 
     ''' <summary>
@@ -549,13 +549,13 @@ Partial Public Class FormBookPlotter
         Return photoWidthHeight
     End Function
 
-    Private Sub PpiVariableThresholdCheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ColourCheck.CheckedChanged
-        If ColourCheck.Checked Then
+    Private Sub PpiVariableThresholdCheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PpiVariableThresholdCheck.CheckedChanged
+        If PpiVariableThresholdCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127023), ResourceStrings.GetString(-268127101))
         Else
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127023), ResourceStrings.GetString(-268127094))
         End If
-        gvars.PpiVariableThreshold = ColourCheck.Checked
+        gvars.PpiVariableThreshold = PpiVariableThresholdCheck.Checked
     End Sub
 
     Private Sub PpiSchemaColumnTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PrinterCombo.SelectedIndexChanged

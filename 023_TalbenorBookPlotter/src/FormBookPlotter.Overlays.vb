@@ -30,7 +30,7 @@ Partial Public Class FormBookPlotter
   'Initialise worksheet controls
   Private Sub OnFormLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
     If _gisDesktop.GetNumSel() = 0 Then
-      A2Option.Enabled = False
+      SelectedItemsOption.Enabled = False
     End If
     'Read last used grid file
     Dim gridFileUsed As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127224), String.Empty)
@@ -44,15 +44,15 @@ Partial Public Class FormBookPlotter
     Dim extentOptionUsed As Integer = CInt(_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127188), 0))
     Select Case extentOptionUsed
       Case ExtentOption.None
-        WizardPageSelectData.AllowNext = False
+        ExtentPage.AllowNext = False
       Case ExtentOption.CurrentViewExtent
-        RadioButtonPrintAsWMF.Checked = True
+        ViewExtentOption.Checked = True
       Case ExtentOption.SelectedItems
-        A2Option.Checked = True
+        SelectedItemsOption.Checked = True
       Case ExtentOption.UserDefinedGrid
-        A3Option.Checked = True
+        UserGridOption.Checked = True
       Case ExtentOption.PagePerItem
-        A4Option.Checked = True
+        PagePerItemOption.Checked = True
       Case Else
         ' An unknown stored option stops loading here. The colour, frame, display extent, title,
         ' numbering, alignment, name style and copies settings below are then not read.
@@ -61,18 +61,18 @@ Partial Public Class FormBookPlotter
     End Select
     'Get Display Ppi Variable Threshold Option
     If (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127023), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101)) Then
-      ColourCheck.Checked = True
+      PpiVariableThresholdCheck.Checked = True
     Else
-      ColourCheck.Checked = False
+      PpiVariableThresholdCheck.Checked = False
     End If
-    gvars.PpiVariableThreshold = ColourCheck.Checked
+    gvars.PpiVariableThreshold = PpiVariableThresholdCheck.Checked
     'Get Use those extents ?
     If (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127075), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101)) Then
-      FrameCheck.Checked = True
+      RestrictUserGridCheck.Checked = True
     Else
-      FrameCheck.Checked = False
+      RestrictUserGridCheck.Checked = False
     End If
-    gvars.RestrictUserGrid = FrameCheck.Checked
+    gvars.RestrictUserGrid = RestrictUserGridCheck.Checked
 
     'Store display bounds
     gvars.axesAreSpherical = (_gisDesktop.GetAxesType = 1)
@@ -94,71 +94,71 @@ Partial Public Class FormBookPlotter
 
     gvars.keyMapName = String.Empty
     ' The stored value is upper-cased before matching. Any value that matches neither case falls
-    ' back to SizeOption.
-    Dim nameStyle As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127362), ResourceStrings.GetString(-268127457)).ToUpper
-    Select Case nameStyle
+    ' back to PpiShowAllOption.
+    Dim ppiDisplay As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127362), ResourceStrings.GetString(-268127457)).ToUpper
+    Select Case ppiDisplay
       Case ResourceStrings.GetString(-268127446)
-        LandscapeOption.Checked = True
+        PpiFilterItemOption.Checked = True
       Case ResourceStrings.GetString(-268127432)
-        PortraitOption.Checked = True
+        PpiBackgroundOption.Checked = True
       Case Else
-        SizeOption.Checked = True
+        PpiShowAllOption.Checked = True
     End Select
-    Dim overwriteValue As Integer
+    Dim backgroundColour As Integer
     ' A failed parse leaves 0, which passes the range check and sets copies to 0. Values outside 0
     ' to 255 leave the box unchanged.
-    Int32.TryParse(_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127437), ResourceStrings.GetString(-268127251)), overwriteValue)
-    If ((overwriteValue >= 0) And (overwriteValue <= 255)) Then
-      CopiesBox.Value = overwriteValue
+    Int32.TryParse(_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127437), ResourceStrings.GetString(-268127251)), backgroundColour)
+    If ((backgroundColour >= 0) And (backgroundColour <= 255)) Then
+      BackgroundColourBox.Value = backgroundColour
     End If
 
   End Sub
 
   'Store current selection
-  Private Sub OnExtentOptionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonPrintAsWMF.CheckedChanged, A2Option.CheckedChanged, A3Option.CheckedChanged, A4Option.CheckedChanged
+  Private Sub OnExtentOptionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewExtentOption.CheckedChanged, SelectedItemsOption.CheckedChanged, UserGridOption.CheckedChanged, PagePerItemOption.CheckedChanged
     ' The blocks run in order, so when more than one box is ticked the later one wins: A4, then
     ' A3, then A2, then Centre. Only -1 means nothing usable is selected.
     Dim selOption As Integer = ExtentOption.None
-    If RadioButtonPrintAsWMF.Checked = True Then
+    If ViewExtentOption.Checked = True Then
       selOption = ExtentOption.CurrentViewExtent
-      WizardPageSelectData.NextPage = PreviewPage
+      ExtentPage.NextPage = PreviewPage
     End If
-    If A2Option.Checked = True Then
+    If SelectedItemsOption.Checked = True Then
       ' Extent from selection needs a selected item. If the selection has gone, the option is
       ' unticked and disabled, and selOption keeps any value set above.
       If _gisDesktop.GetNumSel() > 0 Then
         selOption = ExtentOption.SelectedItems
-        WizardPageSelectData.NextPage = PreviewPage
+        ExtentPage.NextPage = PreviewPage
       Else
-        A2Option.Enabled = False
-        A2Option.Checked = False
+        SelectedItemsOption.Enabled = False
+        SelectedItemsOption.Checked = False
       End If
     End If
-    If A3Option.Checked = True Then
+    If UserGridOption.Checked = True Then
       selOption = ExtentOption.UserDefinedGrid
-      WizardPageSelectData.NextPage = PreviewPage
+      ExtentPage.NextPage = PreviewPage
       BrowseButton.Enabled = True
-      FrameCheck.Enabled = True
-      If PathBox.Text = String.Empty Then WizardPageSelectData.AllowNext = False
+      RestrictUserGridCheck.Enabled = True
+      If PathBox.Text = String.Empty Then ExtentPage.AllowNext = False
     Else
       BrowseButton.Enabled = False
-      FrameCheck.Enabled = False
+      RestrictUserGridCheck.Enabled = False
     End If
-    If A4Option.Checked = True Then
+    If PagePerItemOption.Checked = True Then
       selOption = ExtentOption.PagePerItem
-      WizardPageSelectData.NextPage = PrintPage
+      ExtentPage.NextPage = PrintPage
       GroupBoxBackground.Enabled = True
     Else
       GroupBoxBackground.Enabled = False
     End If
     If selOption = ExtentOption.None Then
-      WizardPageSelectData.AllowNext = False
+      ExtentPage.AllowNext = False
     Else
-      WizardPageSelectData.AllowNext = True
+      ExtentPage.AllowNext = True
     End If
     ' A3 also needs a grid file. That file is set at load only when the stored path still exists,
     ' and otherwise only by browsing.
-    If selOption = ExtentOption.UserDefinedGrid And gvars.gridFile = String.Empty Then WizardPageSelectData.AllowNext = False
+    If selOption = ExtentOption.UserDefinedGrid And gvars.gridFile = String.Empty Then ExtentPage.AllowNext = False
     gvars.extentOption = selOption
     ' This is stored on every change, including -1, which blocks Next on the next load.
     _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127188), selOption.ToString)
@@ -180,12 +180,12 @@ Partial Public Class FormBookPlotter
       PathBox.Text = gridDialog.FileName
       _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127224), gridDialog.FileName)
       gvars.gridFile = gridDialog.FileName()
-      WizardPageSelectData.AllowNext = True
+      ExtentPage.AllowNext = True
     Else
       PathBox.Text = String.Empty
       _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127224), String.Empty)
       gvars.gridFile = String.Empty
-      WizardPageSelectData.AllowNext = False
+      ExtentPage.AllowNext = False
     End If
   End Sub
 

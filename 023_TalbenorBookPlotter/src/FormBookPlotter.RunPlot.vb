@@ -177,13 +177,13 @@ Partial Public Class FormBookPlotter
                End If
             End If
 
-            If LandscapeOption().Checked = True Then
+            If PpiFilterItemOption().Checked = True Then
 
                If centre.ppiItemListName <> String.Empty Then
                   _gisDesktop.SetOverlayFilter(centre.ppiOverlayNo, ResourceStrings.GetString(-268137128))
                End If
 
-            ElseIf PortraitOption().Checked = True Then
+            ElseIf PpiBackgroundOption().Checked = True Then
 
                If centre.ppiItemListName <> String.Empty Then
                   Dim newOverlay As Integer = _gisDesktop.GetInt(4, 0, ResourceStrings.GetString(-268129033))
@@ -197,8 +197,8 @@ Partial Public Class FormBookPlotter
                      _gisDesktop.CreateRectangle(centre.centreX - 1000000, centre.centreY - 1000000, centre.centreX + 1000000, centre.centreY + 1000000)
                   End If
                   _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129384), ResourceStrings.GetString(-268131274))
-                  Dim overlayName As String = String.Format(ResourceStrings.GetString(-268137160), CopiesBox().Value)
-                  _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129348), overlayName)
+                  Dim backgroundBrush As String = String.Format(ResourceStrings.GetString(-268137160), BackgroundColourBox().Value)
+                  _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129348), backgroundBrush)
                   _gisDesktop.UpdateItem()
                   ' The locus is one unit larger than the page on every side.
                   _gisDesktop.CreateRectLocus(ResourceStrings.GetString(-268137054), centre.centreX - (centre.xSize / 2) - 1, centre.centreY - (centre.ySize / 2) - 1, centre.centreX + (centre.xSize / 2) + 1, centre.centreY + (centre.ySize / 2) + 1)
@@ -458,9 +458,9 @@ TIDY_UP:
 PAGE_DONE:
          rowIndex = rowIndex + 1
 
-         ' Per-page cleanup applies only to option 3 with an orientation chosen and a PPI list
+         ' Per-page cleanup applies only to option 3 with an item display chosen and a PPI list
          ' named. These are the pages that added filters or overlays.
-         If BookPlotter.gvars.extentOption = ExtentOption.PagePerItem And (PortraitOption().Checked = True Or LandscapeOption().Checked = True) Then
+         If BookPlotter.gvars.extentOption = ExtentOption.PagePerItem And (PpiBackgroundOption().Checked = True Or PpiFilterItemOption().Checked = True) Then
 
             If centre.ppiItemListName <> String.Empty Then
 

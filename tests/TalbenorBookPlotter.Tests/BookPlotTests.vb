@@ -46,7 +46,7 @@ Public Class BookPlotTests
             Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
 
             ' Extent: one page per item.
-            Field(Of RadioButton)(form, "A4Option").Checked = True
+            Field(Of RadioButton)(form, "PagePerItemOption").Checked = True
             PressNext(wizard)
             ' Items: the selected ones, on the checked layer.
             Assert.Same(Field(Of Object)(form, "PrintPage"), wizard.SelectedPage)
@@ -95,13 +95,13 @@ Public Class BookPlotTests
     End Sub
 
     <Fact>
-    Public Sub PortraitPagesRemoveOnlyTheOverlaysTheyAdded()
+    Public Sub BackgroundPagesRemoveOnlyTheOverlaysTheyAdded()
         Dim host As Host = Start(Map("{'overlays':[{'name':'Parcels','items':[" &
             "{'type':'point','points':[[100,200]]},{'type':'point','points':[[500,200]]}]}]}"))
 
         Assert.Empty(PlotPagePerItem(host,
             Sub(form)
-                Field(Of RadioButton)(form, "PortraitOption").Checked = True
+                Field(Of RadioButton)(form, "PpiBackgroundOption").Checked = True
                 ' What SIS keeps and the stand-in does not: the overlay count under its hidden
                 ' name, and the name the wizard gave its map window, which each page's cleanup
                 ' looks for.
@@ -136,7 +136,7 @@ Public Class BookPlotTests
             form.Show()
             Application.DoEvents()
             Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
-            Field(Of RadioButton)(form, "A4Option").Checked = True
+            Field(Of RadioButton)(form, "PagePerItemOption").Checked = True
             PressNext(wizard)
             Field(Of ListView)(form, "ListViewLayouts").Items(0).Checked = True
             Field(Of RadioButton)(form, "ScaleRadio").Checked = True
