@@ -320,8 +320,7 @@ Partial Public Class FormAero
 
             ' get the last used password etc
             Dim ec As New Encryption
-            Dim tp As String = ec.DecryptFromBase64String(My.Settings.OraclePassword, _cryptoKey)
-            TextBoxOraclePassword.Text = tp
+            TextBoxOraclePassword.Text = ec.DecryptFromBase64String(My.Settings.OraclePassword, _cryptoKey)
 
 
             TextBoxOracleServer.Text = My.Settings.OracleServer
@@ -424,8 +423,7 @@ Partial Public Class FormAero
             ' The stored password is only decrypted when saving is turned on and a value exists.
             If My.Settings.SqlServerSavePassword And My.Settings.SqlServerPassword <> "" Then
                 Dim ec As New Encryption
-                Dim tp As String = ec.DecryptFromBase64String(My.Settings.SqlServerPassword, _cryptoKey)
-                TextBoxSqlUserPassword.Text = tp
+                TextBoxSqlUserPassword.Text = ec.DecryptFromBase64String(My.Settings.SqlServerPassword, _cryptoKey)
             End If
             ' and set check boxes
             If My.Settings.SqlServerSavePassword Then

@@ -72,8 +72,7 @@ Partial Public Class FormAero
 
                 My.Settings.SqlServerUser = TextBoxSqlUsername.Text
                 If CheckBoxSqlSavePassword.Checked Then
-                    Dim SqlDatabasePasswordEncrypted As String = enc.EncryptToBase64String(TextBoxSqlUserPassword.Text, _cryptoKey)
-                    My.Settings.SqlServerPassword = SqlDatabasePasswordEncrypted
+                    My.Settings.SqlServerPassword = enc.EncryptToBase64String(TextBoxSqlUserPassword.Text, _cryptoKey)
                     My.Settings.SqlServerSavePassword = True
 
                 Else
@@ -175,8 +174,7 @@ Partial Public Class FormAero
             _sqlConnection.Open()
         End If
 
-        Dim SqlServerListTables, listColsSql As String
-        SqlServerListTables = ""
+        Dim listColsSql As String
         listColsSql = "select C.TABLE_NAME from INFORMATION_SCHEMA.COLUMNS C " &
         "JOIN INFORMATION_SCHEMA.TABLES T ON " &
         " C.TABLE_CATALOG=T.TABLE_CATALOG AND C.TABLE_SCHEMA=T.TABLE_SCHEMA " &
@@ -193,8 +191,7 @@ Partial Public Class FormAero
         Try
             Using reader As System.Data.SqlClient.SqlDataReader = sqlCommandListTables.ExecuteReader()
             While reader.Read()
-                SqlServerListTables = reader.GetString(0)
-                tableList.Add(SqlServerListTables)
+                tableList.Add(reader.GetString(0))
             End While
             End Using
         Catch exception As Exception
@@ -400,8 +397,7 @@ Partial Public Class FormAero
             My.Settings.OracleUser = TextBoxOracleUser.Text
 
             If CheckBoxOracleSavePassword.Checked Then
-                Dim OraclePasswordEncrypted As String = enc.EncryptToBase64String(TextBoxOraclePassword.Text, _cryptoKey)
-                My.Settings.OraclePassword = OraclePasswordEncrypted
+                My.Settings.OraclePassword = enc.EncryptToBase64String(TextBoxOraclePassword.Text, _cryptoKey)
                 My.Settings.OracleSavePassword = True
 
             Else

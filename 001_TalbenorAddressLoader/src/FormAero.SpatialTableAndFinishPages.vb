@@ -73,8 +73,7 @@ Partial Public Class FormAero
         ' previously stored password.
         If CheckBoxPostgisSavePassword.Checked Then
             My.Settings.PostgisSavePassword = True
-            Dim encPgPwd = l_CryptoHelper.EncryptToBase64String(TextBoxPostgisPassword.Text, _cryptoKey)
-            My.Settings.PostgisPassword = encPgPwd
+            My.Settings.PostgisPassword = l_CryptoHelper.EncryptToBase64String(TextBoxPostgisPassword.Text, _cryptoKey)
         Else
             My.Settings.PostgisSavePassword = False
             My.Settings.PostgisPassword = ""
