@@ -25,21 +25,21 @@ Public Class FormIsochrones
         RoutingHelpers.InitialiseRoutingPanel(sisDesktop, RoutingCommand.Isochrone, Me)
 
         'if there are points in the dialogue then keep them
-        IntervalsTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochronePoints, String.Empty)
+        IntervalsTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochroneValues, String.Empty)
 
         'restore values
         DistanceTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistance, gsDefaultIsochroneDistance)
         StepTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistanceStep, gsDefaultIsochroneStep)
-        BufferTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingRetries, "0")
+        BufferTextBox.Text = sisDesktop.GetProfileStr(gdProfileEntry.RoutingBuffer, "0")
 
         'restore booleans
         DisplayAsRnetCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDisplayAsRnet, gsYes) = gsYes, True, False)
 
         'restore the state of the various controls linked to the dissolve options checkbox
         DissolveBoundariesCheckBox.Enabled = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDissolveBoundaries, gsNo) = gsYes, True, False)
-        DissolveAreasCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingArcClosePath, gsNo) = gsYes, True, False)
+        DissolveAreasCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingDissolveAreas, gsNo) = gsYes, True, False)
 
-        ClosePolygonsCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingCheckboxGenerateObstacles, gsNo) = gsYes, True, False)
+        ClosePolygonsCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingClosePolygons, gsNo) = gsYes, True, False)
 
         'initialise commands
         sisDesktop.CreateListFromSelection(gslTab)
@@ -615,7 +615,7 @@ Public Class FormIsochrones
 
     Private Sub RestoreMode()
 
-        Dim profile As String = sisDesktop.GetProfileStr(gdProfileEntry.RoutingMeasurementSystem, gsModeDistance)
+        Dim profile As String = sisDesktop.GetProfileStr(gdProfileEntry.RoutingMode, gsModeDistance)
         ' These cases must follow the item order of ModeComboBox and
         ' ModeComboBox_SelectedIndexChanged. Unknown values fall back to distance.
         Select Case profile
@@ -677,7 +677,7 @@ Public Class FormIsochrones
         Next
 
         ' A saved unit missing from the list gives index -1, which leaves nothing selected.
-        Dim savedUnit As String = sisDesktop.GetProfileStr(gdProfileEntry.RoutingMeasurementUnit, gslNoIndex)
+        Dim savedUnit As String = sisDesktop.GetProfileStr(gdProfileEntry.RoutingImpedance, gslNoIndex)
         If String.IsNullOrEmpty(savedUnit) Then savedUnit = gslNoIndex
         the_combo.SelectedIndex = the_combo.FindStringExact(savedUnit)
 
@@ -730,7 +730,7 @@ Public Class FormIsochrones
 
         End If
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochronePoints, IntervalsTextBox.Text)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneValues, IntervalsTextBox.Text)
 
     End Sub
 
@@ -738,9 +738,9 @@ Public Class FormIsochrones
     Private Sub BufferTextBox_Leave(ByVal sender As Object, ByVal e As EventArgs) Handles BufferTextBox.Leave
 
         If RoutingHelpers.TryParseNonNegativeDouble(BufferTextBox.Text, True, bufferDistance) Then
-            sisDesktop.SetProfileStr(gdProfileEntry.RoutingRetries, BufferTextBox.Text)
+            sisDesktop.SetProfileStr(gdProfileEntry.RoutingBuffer, BufferTextBox.Text)
         Else
-            sisDesktop.ShowUI(gsErrorTitle, gsErrorInvalidRoutingMaximumRetries)
+            sisDesktop.ShowUI(gsErrorTitle, gsErrorInvalidBuffer)
         End If
     End Sub
 
@@ -832,7 +832,7 @@ Public Class FormIsochrones
 
         ElseIf Not RoutingHelpers.TryParseNonNegativeDouble(BufferTextBox.Text, True, bufferDistance) Then
             If showMessage Then
-                sisDesktop.ShowUI(gsErrorTitle, gsErrorInvalidRoutingMaximumRetries)
+                sisDesktop.ShowUI(gsErrorTitle, gsErrorInvalidBuffer)
             End If
             Return False
 
@@ -1429,22 +1429,22 @@ Public Class FormIsochrones
             layerName = SpatialFilterComboBox.SelectedItem.ToString()
         End If
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingCostPointOverlay, layerName)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingSpatialFilter, layerName)
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingRetries, BufferTextBox.Text)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingBuffer, BufferTextBox.Text)
 
         If (NegateCheckBox.Checked) Then
 
-            sisDesktop.SetProfileStr(gdProfileEntry.RoutingMinimisePoints, gdMINIMISE)
+            sisDesktop.SetProfileStr(gdProfileEntry.RoutingObstacle, gdMINIMISE)
 
         Else
 
-            sisDesktop.SetProfileStr(gdProfileEntry.RoutingMinimisePoints, gdDoNotMinimise)
+            sisDesktop.SetProfileStr(gdProfileEntry.RoutingObstacle, gdDoNotMinimise)
 
         End If
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingExpressionLayer, expressionLayer)
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingExpressionField, expressionField)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingEngine, expressionLayer)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingExpressionName, expressionField)
 
         Dim unitName As String = String.Empty
         If (ImpedanceComboBox.SelectedIndex() > 0) Then
@@ -1452,7 +1452,7 @@ Public Class FormIsochrones
             unitName = ImpedanceComboBox.SelectedItem.ToString()
         End If
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingMeasurementUnit, unitName)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingImpedance, unitName)
 
         Dim profile_value As String = gsNo
         If DissolveBoundariesCheckBox.Checked Then
@@ -1470,7 +1470,7 @@ Public Class FormIsochrones
 
         End If
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingArcClosePath, profile_value)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingDissolveAreas, profile_value)
 
         profile_value = gsNo
         If Me.ClosePolygonsCheckBox.Checked Then
@@ -1479,7 +1479,7 @@ Public Class FormIsochrones
 
         End If
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingCheckboxGenerateObstacles, profile_value)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingClosePolygons, profile_value)
 
         profile_value = gsNo
         If Me.DisplayAsRnetCheckBox.Checked Then
@@ -1506,7 +1506,7 @@ Public Class FormIsochrones
                 mode = gsModeProfile
         End Select
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingMeasurementSystem, mode)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingMode, mode)
 
     End Sub
 

@@ -144,7 +144,7 @@ Module RoutingConstants
     Public Const gsErrorNoRoutingPoint As String = "Select a routing expression."
     Public Const gsErrorInvalidIsochroneMaximum As String = "The maximum must be a number of 0 or more."
     Public Const gsErrorInvalidIsochroneIncrements As String = "The step must be a number of 0 or more."
-    Public Const gsErrorInvalidRoutingMaximumRetries As String = "The buffer must be a number of 0 or more."
+    Public Const gsErrorInvalidBuffer As String = "The buffer must be a number of 0 or more."
     Public Const gsErrorNoPosConstraintFound As String = "Enter one or more isochrone values."
     Public Const gsInvalidPositiveConstraint As String = "Isochrone values must be greater than 0 (a number or h:mm)."
     Public Const gsErrorNoIsochrones As String = "No isochrone could be made for this origin:"
@@ -154,21 +154,21 @@ Module RoutingConstants
 
     ''' <summary>The profile keys of the isochrone dialog.</summary>
     Public NotInheritable Class gdProfileEntry
-        Public Const RoutingIsochronePoints As String = "RoutingTools::Isochrones::Values$"
+        Public Const RoutingIsochroneValues As String = "RoutingTools::Isochrones::Values$"
         Public Const RoutingIsochroneIntervalDistance As String = "RoutingTools::Isochrones::Maximum$"
         Public Const RoutingIsochroneIntervalDistanceStep As String = "RoutingTools::Isochrones::Step$"
         Public Const RoutingDisplayAsRnet As String = "RoutingTools::Isochrones::Theme$"
         Public Const RoutingDissolveBoundaries As String = "RoutingTools::Isochrones::Dissolve$"
-        Public Const RoutingArcClosePath As String = "RoutingTools::Isochrones::Merge$"
-        Public Const RoutingCheckboxGenerateObstacles As String = "RoutingTools::Isochrones::Close$"
+        Public Const RoutingDissolveAreas As String = "RoutingTools::Isochrones::Merge$"
+        Public Const RoutingClosePolygons As String = "RoutingTools::Isochrones::Close$"
         Public Const RoutingCostPointDataset As String = "RoutingTools::Isochrones::CostPointDataset$"
-        Public Const RoutingCostPointOverlay As String = "RoutingTools::Isochrones::SpatialFilter$"
-        Public Const RoutingRetries As String = "RoutingTools::Isochrones::Buffer$"
-        Public Const RoutingMinimisePoints As String = "RoutingTools::Isochrones::Obstacle$"
-        Public Const RoutingExpressionLayer As String = "RoutingTools::Isochrones::Engine$"
-        Public Const RoutingExpressionField As String = "RoutingTools::Isochrones::Expression$"
-        Public Const RoutingMeasurementUnit As String = "RoutingTools::Isochrones::Attribute$"
-        Public Const RoutingMeasurementSystem As String = "RoutingTools::Isochrones::Mode$"
+        Public Const RoutingSpatialFilter As String = "RoutingTools::Isochrones::SpatialFilter$"
+        Public Const RoutingBuffer As String = "RoutingTools::Isochrones::Buffer$"
+        Public Const RoutingObstacle As String = "RoutingTools::Isochrones::Obstacle$"
+        Public Const RoutingEngine As String = "RoutingTools::Isochrones::Engine$"
+        Public Const RoutingExpressionName As String = "RoutingTools::Isochrones::Expression$"
+        Public Const RoutingImpedance As String = "RoutingTools::Isochrones::Attribute$"
+        Public Const RoutingMode As String = "RoutingTools::Isochrones::Mode$"
     End Class
 
     ''' <summary>Engines as GetSelectedRoutingExpression names them.</summary>

@@ -127,7 +127,7 @@ Public Class RoutingToolsTests
         Dim school As Item = host.Document.Overlays(0).Items(0)
         host.Document.Selection.Add(school)
         ' The dialog opens on the values kept from its last use.
-        host.Document.Profile(gdProfileEntry.RoutingIsochronePoints) = "500 1:30"
+        host.Document.Profile(gdProfileEntry.RoutingIsochroneValues) = "500 1:30"
         host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistance) = "0"
         host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistanceStep) = "0"
         Using w As New Windows(Sub(f)
@@ -144,8 +144,8 @@ Public Class RoutingToolsTests
         Assert.True(Called(host, "Execute GisCreateIsoRoute(100, 50, 0, 0, 1.5, ""_length#/1.4"", ""Isochrones"", """")"))
         Assert.Equal(1.5, school.Props("IsochroneDistance#"))
         Assert.Equal("1:30", school.Props("IsochroneValue$"))
-        Assert.Equal("500 1:30", host.Document.Profile(gdProfileEntry.RoutingIsochronePoints))
-        Assert.Equal("Shrtname\RoutingTools\Walking", host.Document.Profile(gdProfileEntry.RoutingExpressionField))
+        Assert.Equal("500 1:30", host.Document.Profile(gdProfileEntry.RoutingIsochroneValues))
+        Assert.Equal("Shrtname\RoutingTools\Walking", host.Document.Profile(gdProfileEntry.RoutingExpressionName))
         ' The isochrone overlay received no items from the stand-in, so it is removed again.
         Assert.Equal(2, host.Document.Overlays.Count)
     End Sub
@@ -154,7 +154,7 @@ Public Class RoutingToolsTests
     Public Sub MakeIsochronesRejectsANegativeInterval()
         Dim host As Host = Start()
         host.Document.Selection.Add(host.Document.Overlays(0).Items(0))
-        host.Document.Profile(gdProfileEntry.RoutingIsochronePoints) = "500 -2"
+        host.Document.Profile(gdProfileEntry.RoutingIsochroneValues) = "500 -2"
         Dim enabled As Boolean = True
         Using w As New Windows(Sub(f)
                                    If TypeOf f IsNot FormIsochrones Then Return
@@ -174,11 +174,11 @@ Public Class RoutingToolsTests
         Dim host As Host = Start()
         Dim school As Item = host.Document.Overlays(0).Items(0)
         host.Document.Selection.Add(school)
-        host.Document.Profile(gdProfileEntry.RoutingIsochronePoints) = "500"
+        host.Document.Profile(gdProfileEntry.RoutingIsochroneValues) = "500"
         host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistance) = "0"
         host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistanceStep) = "0"
         ' A run with the none entry chosen stores the attribute as an empty string.
-        host.Document.Profile(gdProfileEntry.RoutingMeasurementUnit) = ""
+        host.Document.Profile(gdProfileEntry.RoutingImpedance) = ""
         Using w As New Windows(Sub(f)
                                    If TypeOf f IsNot FormIsochrones Then Return
                                    SelectExpression(f, "Walking")
@@ -197,10 +197,10 @@ Public Class RoutingToolsTests
     Public Sub MakeIsochronesBuffersByMetresOfLongitudeOnGreatCircleAxes()
         Dim host As Host = Start()
         host.Document.Selection.Add(host.Document.Overlays(0).Items(0))
-        host.Document.Profile(gdProfileEntry.RoutingIsochronePoints) = "500"
+        host.Document.Profile(gdProfileEntry.RoutingIsochroneValues) = "500"
         host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistance) = "0"
         host.Document.Profile(gdProfileEntry.RoutingIsochroneIntervalDistanceStep) = "0"
-        host.Document.Profile(gdProfileEntry.RoutingRetries) = "1000"
+        host.Document.Profile(gdProfileEntry.RoutingBuffer) = "1000"
         host.Answers("GisGetAxesType%") = Function(a) 1
         host.Answers("GisGetDisplayExtent$") = Function(a) "-1,59,0,1,61,0"
         Try
