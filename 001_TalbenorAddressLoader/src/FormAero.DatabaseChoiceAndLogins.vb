@@ -319,8 +319,8 @@ Partial Public Class FormAero
         Else
 
             ' get the last used password etc
-            Dim ec As New Encryption
-            TextBoxOraclePassword.Text = ec.DecryptFromBase64String(My.Settings.OraclePassword, _cryptoKey)
+            Dim enc As New Encryption
+            TextBoxOraclePassword.Text = enc.DecryptFromBase64String(My.Settings.OraclePassword, _cryptoKey)
 
 
             TextBoxOracleServer.Text = My.Settings.OracleServer
@@ -422,8 +422,8 @@ Partial Public Class FormAero
             TextBoxSqlUsername.Text = My.Settings.SqlServerUser
             ' The stored password is only decrypted when saving is turned on and a value exists.
             If My.Settings.SqlServerSavePassword And My.Settings.SqlServerPassword <> "" Then
-                Dim ec As New Encryption
-                TextBoxSqlUserPassword.Text = ec.DecryptFromBase64String(My.Settings.SqlServerPassword, _cryptoKey)
+                Dim enc As New Encryption
+                TextBoxSqlUserPassword.Text = enc.DecryptFromBase64String(My.Settings.SqlServerPassword, _cryptoKey)
             End If
             ' and set check boxes
             If My.Settings.SqlServerSavePassword Then

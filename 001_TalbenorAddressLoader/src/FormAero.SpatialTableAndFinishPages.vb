@@ -64,7 +64,7 @@ Partial Public Class FormAero
         End If
 
         ' get connection
-        Dim l_CryptoHelper As New Encryption
+        Dim enc As New Encryption
         My.Settings.PostgisDatabase = TextBoxPostgisDatabase.Text
         My.Settings.PostgisHost = TextBoxPostgisHost.Text
         My.Settings.PostgisPort = TextBoxPostgisPort.Text
@@ -73,7 +73,7 @@ Partial Public Class FormAero
         ' previously stored password.
         If CheckBoxPostgisSavePassword.Checked Then
             My.Settings.PostgisSavePassword = True
-            My.Settings.PostgisPassword = l_CryptoHelper.EncryptToBase64String(TextBoxPostgisPassword.Text, _cryptoKey)
+            My.Settings.PostgisPassword = enc.EncryptToBase64String(TextBoxPostgisPassword.Text, _cryptoKey)
         Else
             My.Settings.PostgisSavePassword = False
             My.Settings.PostgisPassword = ""
