@@ -221,7 +221,7 @@ Public Class Loader
         End If
         SIS.RegisterGroupType("SIS|GL|NEW_AREA")
         SIS.CreateGroup(String.Empty)
-        SIS.CreatePoint((0), (0), (0), ("SIS|GL|NEW_AREA"), (0), (1))
+        SIS.CreatePoint(0, 0, 0, "SIS|GL|NEW_AREA", 0, 1)
         SIS.UpdateItem()
         SIS.Dispose()
         SIS = Nothing
