@@ -30,21 +30,21 @@ Partial Public Class FormBookPlotter
     Friend WithEvents UserGridOption As System.Windows.Forms.RadioButton
     Friend WithEvents SelectedItemsOption As System.Windows.Forms.RadioButton
     Friend WithEvents CustomOption As System.Windows.Forms.RadioButton
-    Friend WithEvents PrintPage As AeroWizard.WizardPage
+    Friend WithEvents PpiLayersPage As AeroWizard.WizardPage
     Friend WithEvents PreviewPage As AeroWizard.WizardPage
     Friend WithEvents SetupPage As AeroWizard.WizardPage
     Friend WithEvents ReviewPage As AeroWizard.WizardPage
     Friend WithEvents FinishPage As AeroWizard.WizardPage
-    Friend WithEvents PaperRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents ScaleRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents OptionsGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents LayerItemsRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents SelectedItemsRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents ItemFilterGroup As System.Windows.Forms.GroupBox
     ''' <summary>
-    ''' ScaleBox is a free-text box, so its Text may be empty or not a number; any code reading it
-    ''' must parse it and handle failure.
+    ''' ItemFilterBox is a free-text box, so its Text may be empty or not a valid expression; any
+    ''' code reading it must evaluate it and handle failure.
     ''' </summary>
-    Friend WithEvents ScaleBox As System.Windows.Forms.TextBox
-    Friend WithEvents MarginGroup As System.Windows.Forms.GroupBox
-    Friend WithEvents PrinterCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents ItemFilterBox As System.Windows.Forms.TextBox
+    Friend WithEvents PpiSchemaColumnGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents PpiSchemaColumnCombo As System.Windows.Forms.ComboBox
     Friend WithEvents LayerList As System.Windows.Forms.ListView
     Friend WithEvents LayerNameColumn As System.Windows.Forms.ColumnHeader
     Friend WithEvents LayerLabel As System.Windows.Forms.Label
@@ -101,7 +101,7 @@ Partial Public Class FormBookPlotter
     Friend WithEvents GetSphericalCheck As System.Windows.Forms.CheckBox
     Friend WithEvents GetTitleLabel As System.Windows.Forms.Label
     Friend WithEvents GroupBoxBackground As System.Windows.Forms.GroupBox
-    Friend WithEvents ListViewLayouts As System.Windows.Forms.ListView
+    Friend WithEvents PpiLayerList As System.Windows.Forms.ListView
     Friend WithEvents RadioButtonByRanges As System.Windows.Forms.RadioButton
     Friend WithEvents ViewExtentOption As System.Windows.Forms.RadioButton
     Friend WithEvents SetValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn

@@ -25,14 +25,14 @@ Partial Public Class FormBookPlotter
         Me.UserGridOption = New System.Windows.Forms.RadioButton()
         Me.SelectedItemsOption = New System.Windows.Forms.RadioButton()
         Me.ViewExtentOption = New System.Windows.Forms.RadioButton()
-        Me.PrintPage = New AeroWizard.WizardPage()
-        Me.PaperRadio = New System.Windows.Forms.RadioButton()
-        Me.ScaleRadio = New System.Windows.Forms.RadioButton()
-        Me.OptionsGroup = New System.Windows.Forms.GroupBox()
-        Me.ScaleBox = New System.Windows.Forms.TextBox()
-        Me.MarginGroup = New System.Windows.Forms.GroupBox()
-        Me.PrinterCombo = New System.Windows.Forms.ComboBox()
-        Me.ListViewLayouts = New System.Windows.Forms.ListView()
+        Me.PpiLayersPage = New AeroWizard.WizardPage()
+        Me.LayerItemsRadio = New System.Windows.Forms.RadioButton()
+        Me.SelectedItemsRadio = New System.Windows.Forms.RadioButton()
+        Me.ItemFilterGroup = New System.Windows.Forms.GroupBox()
+        Me.ItemFilterBox = New System.Windows.Forms.TextBox()
+        Me.PpiSchemaColumnGroup = New System.Windows.Forms.GroupBox()
+        Me.PpiSchemaColumnCombo = New System.Windows.Forms.ComboBox()
+        Me.PpiLayerList = New System.Windows.Forms.ListView()
         Me.LayerNameColumn = CType(New System.Windows.Forms.ColumnHeader(),System.Windows.Forms.ColumnHeader)
         Me.PreviewPage = New AeroWizard.WizardPage()
         Me.LayerLabel = New System.Windows.Forms.Label()
@@ -91,9 +91,9 @@ Partial Public Class FormBookPlotter
         Me.ExtentPage.SuspendLayout()
         Me.GroupBoxBackground.SuspendLayout()
         CType(Me.BackgroundColourBox, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.PrintPage.SuspendLayout()
-        Me.OptionsGroup.SuspendLayout()
-        Me.MarginGroup.SuspendLayout()
+        Me.PpiLayersPage.SuspendLayout()
+        Me.ItemFilterGroup.SuspendLayout()
+        Me.PpiSchemaColumnGroup.SuspendLayout()
         Me.PreviewPage.SuspendLayout()
         Me.SetupPage.SuspendLayout()
         Me.ReviewPage.SuspendLayout()
@@ -104,7 +104,7 @@ Partial Public Class FormBookPlotter
         Me.WizardControl1.Location = New System.Drawing.Point(0, 0)
         Me.WizardControl1.Name = "WizardControl1"
         Me.WizardControl1.Pages.Add(Me.ExtentPage)
-        Me.WizardControl1.Pages.Add(Me.PrintPage)
+        Me.WizardControl1.Pages.Add(Me.PpiLayersPage)
         Me.WizardControl1.Pages.Add(Me.PreviewPage)
         Me.WizardControl1.Pages.Add(Me.SetupPage)
         Me.WizardControl1.Pages.Add(Me.ReviewPage)
@@ -244,75 +244,75 @@ Partial Public Class FormBookPlotter
         Me.ViewExtentOption.TabStop = True
         Me.ViewExtentOption.Text = "Print as WMF Format"
         Me.ViewExtentOption.UseVisualStyleBackColor = True
-        'PrintPage
-        Me.PrintPage.Controls.Add(Me.PaperRadio)
-        Me.PrintPage.Controls.Add(Me.ScaleRadio)
-        Me.PrintPage.Controls.Add(Me.OptionsGroup)
-        Me.PrintPage.Controls.Add(Me.MarginGroup)
-        Me.PrintPage.Controls.Add(Me.ListViewLayouts)
-        Me.PrintPage.Name = "PrintPage"
-        Me.PrintPage.NextPage = Me.SetupPage
-        Me.PrintPage.Size = New System.Drawing.Size(397, 337)
-        Me.PrintPage.TabIndex = 1
-        Me.PrintPage.Text = "Select Layouts"
-        'PaperRadio
-        Me.PaperRadio.AutoSize = True
-        Me.PaperRadio.Location = New System.Drawing.Point(22, 29)
-        Me.PaperRadio.Name = "PaperRadio"
-        Me.PaperRadio.Size = New System.Drawing.Size(305, 19)
-        Me.PaperRadio.TabIndex = 13
-        Me.PaperRadio.TabStop = True
-        Me.PaperRadio.Text = "Iterate All Layouts in Group on the Publisher's Layout"
-        Me.PaperRadio.UseVisualStyleBackColor = True
-        'ScaleRadio
-        Me.ScaleRadio.AutoSize = True
-        Me.ScaleRadio.Location = New System.Drawing.Point(22, 5)
-        Me.ScaleRadio.Name = "ScaleRadio"
-        Me.ScaleRadio.Size = New System.Drawing.Size(190, 19)
-        Me.ScaleRadio.TabIndex = 12
-        Me.ScaleRadio.TabStop = True
-        Me.ScaleRadio.Text = "Select Layout(s) From List"
-        Me.ScaleRadio.UseVisualStyleBackColor = True
-        'OptionsGroup
-        Me.OptionsGroup.Controls.Add(Me.ScaleBox)
-        Me.OptionsGroup.Location = New System.Drawing.Point(5, 223)
-        Me.OptionsGroup.Name = "OptionsGroup"
-        Me.OptionsGroup.Size = New System.Drawing.Size(363, 48)
-        Me.OptionsGroup.TabIndex = 11
-        Me.OptionsGroup.TabStop = False
-        Me.OptionsGroup.Text = "Connector Filter"
-        'ScaleBox
-        Me.ScaleBox.Location = New System.Drawing.Point(28, 19)
-        Me.ScaleBox.Name = "ScaleBox"
-        Me.ScaleBox.Size = New System.Drawing.Size(315, 23)
-        Me.ScaleBox.TabIndex = 0
-        'MarginGroup
-        Me.MarginGroup.Controls.Add(Me.PrinterCombo)
-        Me.MarginGroup.Location = New System.Drawing.Point(5, 274)
-        Me.MarginGroup.Name = "MarginGroup"
-        Me.MarginGroup.Size = New System.Drawing.Size(363, 48)
-        Me.MarginGroup.TabIndex = 10
-        Me.MarginGroup.TabStop = False
-        Me.MarginGroup.Text = "Layout filter"
-        'PrinterCombo
-        Me.PrinterCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.PrinterCombo.FormattingEnabled = True
-        Me.PrinterCombo.Location = New System.Drawing.Point(28, 19)
-        Me.PrinterCombo.Name = "PrinterCombo"
-        Me.PrinterCombo.Size = New System.Drawing.Size(315, 23)
-        Me.PrinterCombo.Sorted = True
-        Me.PrinterCombo.TabIndex = 4
-        'ListViewLayouts
-        Me.ListViewLayouts.CheckBoxes = True
-        Me.ListViewLayouts.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.LayerNameColumn})
-        Me.ListViewLayouts.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
-        Me.ListViewLayouts.HideSelection = False
-        Me.ListViewLayouts.Location = New System.Drawing.Point(33, 52)
-        Me.ListViewLayouts.Name = "ListViewLayouts"
-        Me.ListViewLayouts.Size = New System.Drawing.Size(335, 165)
-        Me.ListViewLayouts.TabIndex = 9
-        Me.ListViewLayouts.UseCompatibleStateImageBehavior = False
-        Me.ListViewLayouts.View = System.Windows.Forms.View.Details
+        'PpiLayersPage
+        Me.PpiLayersPage.Controls.Add(Me.LayerItemsRadio)
+        Me.PpiLayersPage.Controls.Add(Me.SelectedItemsRadio)
+        Me.PpiLayersPage.Controls.Add(Me.ItemFilterGroup)
+        Me.PpiLayersPage.Controls.Add(Me.PpiSchemaColumnGroup)
+        Me.PpiLayersPage.Controls.Add(Me.PpiLayerList)
+        Me.PpiLayersPage.Name = "PrintPage"
+        Me.PpiLayersPage.NextPage = Me.SetupPage
+        Me.PpiLayersPage.Size = New System.Drawing.Size(397, 337)
+        Me.PpiLayersPage.TabIndex = 1
+        Me.PpiLayersPage.Text = "Select Layouts"
+        'LayerItemsRadio
+        Me.LayerItemsRadio.AutoSize = True
+        Me.LayerItemsRadio.Location = New System.Drawing.Point(22, 29)
+        Me.LayerItemsRadio.Name = "PaperRadio"
+        Me.LayerItemsRadio.Size = New System.Drawing.Size(305, 19)
+        Me.LayerItemsRadio.TabIndex = 13
+        Me.LayerItemsRadio.TabStop = True
+        Me.LayerItemsRadio.Text = "Iterate All Layouts in Group on the Publisher's Layout"
+        Me.LayerItemsRadio.UseVisualStyleBackColor = True
+        'SelectedItemsRadio
+        Me.SelectedItemsRadio.AutoSize = True
+        Me.SelectedItemsRadio.Location = New System.Drawing.Point(22, 5)
+        Me.SelectedItemsRadio.Name = "ScaleRadio"
+        Me.SelectedItemsRadio.Size = New System.Drawing.Size(190, 19)
+        Me.SelectedItemsRadio.TabIndex = 12
+        Me.SelectedItemsRadio.TabStop = True
+        Me.SelectedItemsRadio.Text = "Select Layout(s) From List"
+        Me.SelectedItemsRadio.UseVisualStyleBackColor = True
+        'ItemFilterGroup
+        Me.ItemFilterGroup.Controls.Add(Me.ItemFilterBox)
+        Me.ItemFilterGroup.Location = New System.Drawing.Point(5, 223)
+        Me.ItemFilterGroup.Name = "OptionsGroup"
+        Me.ItemFilterGroup.Size = New System.Drawing.Size(363, 48)
+        Me.ItemFilterGroup.TabIndex = 11
+        Me.ItemFilterGroup.TabStop = False
+        Me.ItemFilterGroup.Text = "Connector Filter"
+        'ItemFilterBox
+        Me.ItemFilterBox.Location = New System.Drawing.Point(28, 19)
+        Me.ItemFilterBox.Name = "ScaleBox"
+        Me.ItemFilterBox.Size = New System.Drawing.Size(315, 23)
+        Me.ItemFilterBox.TabIndex = 0
+        'PpiSchemaColumnGroup
+        Me.PpiSchemaColumnGroup.Controls.Add(Me.PpiSchemaColumnCombo)
+        Me.PpiSchemaColumnGroup.Location = New System.Drawing.Point(5, 274)
+        Me.PpiSchemaColumnGroup.Name = "MarginGroup"
+        Me.PpiSchemaColumnGroup.Size = New System.Drawing.Size(363, 48)
+        Me.PpiSchemaColumnGroup.TabIndex = 10
+        Me.PpiSchemaColumnGroup.TabStop = False
+        Me.PpiSchemaColumnGroup.Text = "Layout filter"
+        'PpiSchemaColumnCombo
+        Me.PpiSchemaColumnCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.PpiSchemaColumnCombo.FormattingEnabled = True
+        Me.PpiSchemaColumnCombo.Location = New System.Drawing.Point(28, 19)
+        Me.PpiSchemaColumnCombo.Name = "PrinterCombo"
+        Me.PpiSchemaColumnCombo.Size = New System.Drawing.Size(315, 23)
+        Me.PpiSchemaColumnCombo.Sorted = True
+        Me.PpiSchemaColumnCombo.TabIndex = 4
+        'PpiLayerList
+        Me.PpiLayerList.CheckBoxes = True
+        Me.PpiLayerList.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.LayerNameColumn})
+        Me.PpiLayerList.HeaderStyle = System.Windows.Forms.ColumnHeaderStyle.None
+        Me.PpiLayerList.HideSelection = False
+        Me.PpiLayerList.Location = New System.Drawing.Point(33, 52)
+        Me.PpiLayerList.Name = "ListViewLayouts"
+        Me.PpiLayerList.Size = New System.Drawing.Size(335, 165)
+        Me.PpiLayerList.TabIndex = 9
+        Me.PpiLayerList.UseCompatibleStateImageBehavior = False
+        Me.PpiLayerList.View = System.Windows.Forms.View.Details
         'LayerNameColumn
         Me.LayerNameColumn.Width = 300
         'PreviewPage
@@ -782,11 +782,11 @@ Partial Public Class FormBookPlotter
         Me.GroupBoxBackground.ResumeLayout(False)
         Me.GroupBoxBackground.PerformLayout()
         CType(Me.BackgroundColourBox, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.PrintPage.ResumeLayout(False)
-        Me.PrintPage.PerformLayout()
-        Me.OptionsGroup.ResumeLayout(False)
-        Me.OptionsGroup.PerformLayout()
-        Me.MarginGroup.ResumeLayout(False)
+        Me.PpiLayersPage.ResumeLayout(False)
+        Me.PpiLayersPage.PerformLayout()
+        Me.ItemFilterGroup.ResumeLayout(False)
+        Me.ItemFilterGroup.PerformLayout()
+        Me.PpiSchemaColumnGroup.ResumeLayout(False)
         Me.PreviewPage.ResumeLayout(False)
         Me.PreviewPage.PerformLayout()
         Me.SetupPage.ResumeLayout(False)

@@ -637,8 +637,8 @@ Partial Public Class FormBookPlotter
         _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127362), ppiDisplay)
     End Sub
 
-    Private Sub ToggleDependentControl(sender As Object, e As EventArgs) Handles PaperRadio.CheckedChanged
-        OptionsGroup.Enabled = PaperRadio.Checked
+    Private Sub ToggleDependentControl(sender As Object, e As EventArgs) Handles LayerItemsRadio.CheckedChanged
+        ItemFilterGroup.Enabled = LayerItemsRadio.Checked
     End Sub
 
     ''' <summary>

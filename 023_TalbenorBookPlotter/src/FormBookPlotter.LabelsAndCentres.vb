@@ -241,11 +241,11 @@ Partial Public Class FormBookPlotter
     ''' name containing a tab would come back as two. No checked items saves an empty string. The
     ''' result of ApplyPropertyFilter is not checked here.
     ''' </summary>
-    Private Sub SaveCheckedOverlayList(ByVal sender As Object, ByVal e As AeroWizard.WizardPageConfirmEventArgs) Handles PrintPage.Commit
+    Private Sub SaveCheckedOverlayList(ByVal sender As Object, ByVal e As AeroWizard.WizardPageConfirmEventArgs) Handles PpiLayersPage.Commit
         'Move the lines to the result
         Dim sb As New StringBuilder
 
-        For Each lvi As ListViewItem In ListViewLayouts.CheckedItems
+        For Each lvi As ListViewItem In PpiLayerList.CheckedItems
             If sb.Length > 0 Then sb.Append(vbTab)
             sb.Append(lvi.Text)
         Next
@@ -253,8 +253,8 @@ Partial Public Class FormBookPlotter
         'Save Values to profile
         _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127680), sb.ToString())
         ApplyPropertyFilter()
-        ' Any state other than ScaleRadio checked is saved as the second value.
-        If ScaleRadio.Checked Then
+        ' Any state other than SelectedItemsRadio checked is saved as the second value.
+        If SelectedItemsRadio.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127737), ResourceStrings.GetString(-268127695))
         Else
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127737), ResourceStrings.GetString(-268139129))
@@ -272,11 +272,11 @@ Partial Public Class FormBookPlotter
     ''' </summary>
     Private Function ApplyPropertyFilter() As Boolean
         ' An empty box clears the stored filter and counts as success.
-        If ScaleBox.Text <> String.Empty Then
+        If ItemFilterBox.Text <> String.Empty Then
             Dim layerNo As Integer = -1
 
             ' Only the first checked layer that exists in the map is used to test the expression.
-            For Each lvi As ListViewItem In ListViewLayouts.CheckedItems
+            For Each lvi As ListViewItem In PpiLayerList.CheckedItems
                 layerNo = DesktopExtensions.FindLayerIndexByName(_gisDesktop, lvi.Text, False)
                 If layerNo <> -1 Then
                     Exit For
@@ -292,9 +292,9 @@ Partial Public Class FormBookPlotter
                     Try
                         ' Evaluating against the first item makes a bad expression throw here,
                         ' before the filter or profile is changed. That path returns False.
-                        _gisDesktop.Evaluate(0, 0, ScaleBox.Text)
-                        _gisDesktop.CreatePropertyFilter(ResourceStrings.GetString(-268139451), ScaleBox.Text)
-                        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127648), ScaleBox.Text)
+                        _gisDesktop.Evaluate(0, 0, ItemFilterBox.Text)
+                        _gisDesktop.CreatePropertyFilter(ResourceStrings.GetString(-268139451), ItemFilterBox.Text)
+                        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127648), ItemFilterBox.Text)
                     Catch
                         Return False
                     End Try
@@ -334,7 +334,7 @@ Partial Public Class FormBookPlotter
         ' centre added with it.
         Dim tilePageRef As Integer = 0
         Dim i As Integer
-        If PaperRadio.Checked Then  'Variable Mode
+        If LayerItemsRadio.Checked Then  'Variable Mode
 
 
             'Get untility lines
@@ -365,7 +365,7 @@ Partial Public Class FormBookPlotter
             End If
 
 
-        ElseIf ScaleRadio.Checked Then  'Regular Mode
+        ElseIf SelectedItemsRadio.Checked Then  'Regular Mode
             ' Regular mode makes one page per selected item, mapping the item's dataset id to its
             ' layer.
             For i = 0 To _gisDesktop.GetNumSelEx() - 1
@@ -558,16 +558,16 @@ Partial Public Class FormBookPlotter
         gvars.PpiVariableThreshold = PpiVariableThresholdCheck.Checked
     End Sub
 
-    Private Sub PpiSchemaColumnTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PrinterCombo.SelectedIndexChanged
+    Private Sub PpiSchemaColumnTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PpiSchemaColumnCombo.SelectedIndexChanged
 
-        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127585), PrinterCombo.Text)  'save it to the profile
+        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127585), PpiSchemaColumnCombo.Text)  'save it to the profile
 
         ' The text is saved even when it equals the default. Only gvars is cleared, which turns
         ' off page references in AddCentrePoint.
-        If PrinterCombo.Text = _defaultSchemaText Then 'check if value hasn't changed from default and clear
+        If PpiSchemaColumnCombo.Text = _defaultSchemaText Then 'check if value hasn't changed from default and clear
             gvars.PpiSchemaColumn = String.Empty
         Else
-            gvars.PpiSchemaColumn = PrinterCombo.Text
+            gvars.PpiSchemaColumn = PpiSchemaColumnCombo.Text
         End If
 
 

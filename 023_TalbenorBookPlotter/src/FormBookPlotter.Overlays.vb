@@ -146,7 +146,7 @@ Partial Public Class FormBookPlotter
     End If
     If PagePerItemOption.Checked = True Then
       selOption = ExtentOption.PagePerItem
-      ExtentPage.NextPage = PrintPage
+      ExtentPage.NextPage = PpiLayersPage
       GroupBoxBackground.Enabled = True
     Else
       GroupBoxBackground.Enabled = False
@@ -282,11 +282,11 @@ Partial Public Class FormBookPlotter
     ApplyGridAlignmentLabel()
   End Sub
 
-#Region "KeyMapOverlays"
+#Region "PpiLayers"
 
 
-  Private Sub OnOverlayPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs) Handles PrintPage.Initialize
-    DesktopExtensions.FillListView(_gisDesktop, ListViewLayouts)
+  Private Sub OnOverlayPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs) Handles PpiLayersPage.Initialize
+    DesktopExtensions.FillListView(_gisDesktop, PpiLayerList)
     gvars.selectedOverlays.Clear()
     Dim saveOverlay As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127680), String.Empty)
     If saveOverlay <> String.Empty Then
@@ -294,7 +294,7 @@ Partial Public Class FormBookPlotter
       Dim index As Integer
       For index = 0 To tokens.Length - 1 Step 1
         Dim string_to_compare As String = tokens(index)
-        For Each itm As ListViewItem In ListViewLayouts.Items
+        For Each itm As ListViewItem In PpiLayerList.Items
           If itm.Text() = string_to_compare Then
             itm.Checked = True
           End If
@@ -302,31 +302,31 @@ Partial Public Class FormBookPlotter
       Next
     End If
     ' Next on this page needs at least one key-map layer checked.
-    PrintPage.AllowNext = (ListViewLayouts.CheckedItems.Count > 0)
+    PpiLayersPage.AllowNext = (PpiLayerList.CheckedItems.Count > 0)
 
-    ScaleBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127648), String.Empty)
+    ItemFilterBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127648), String.Empty)
 
     Dim savePage As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127737), ResourceStrings.GetString(-268127709)).ToUpper
 
     If _gisDesktop.GetNumSel() = 0 Then
-      ScaleRadio.Enabled = False
+      SelectedItemsRadio.Enabled = False
     End If
     ' The scale option is restored only when a selection exists. Otherwise paper is used, even if
     ' scale was saved.
-    If ScaleRadio.Enabled = True And savePage = ResourceStrings.GetString(-268127695) Then
-      ScaleRadio.Checked = True
+    If SelectedItemsRadio.Enabled = True And savePage = ResourceStrings.GetString(-268127695) Then
+      SelectedItemsRadio.Checked = True
     Else
-      PaperRadio.Checked = True
+      LayerItemsRadio.Checked = True
     End If
   End Sub
 
-  Private Sub OnOverlayItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles ListViewLayouts.ItemChecked
+  Private Sub OnOverlayItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles PpiLayerList.ItemChecked
     gvars.selectedOverlays.Clear()
-    If ListViewLayouts.CheckedItems.Count = 0 Then
-      PrintPage.AllowNext = False
+    If PpiLayerList.CheckedItems.Count = 0 Then
+      PpiLayersPage.AllowNext = False
     Else
-      PrintPage.AllowNext = True
-      For Each index As Integer In ListViewLayouts.CheckedIndices()
+      PpiLayersPage.AllowNext = True
+      For Each index As Integer In PpiLayerList.CheckedIndices()
         gvars.selectedOverlays.Add(index)
       Next
     End If
@@ -334,14 +334,14 @@ Partial Public Class FormBookPlotter
   End Sub
 
   Private Sub RefreshOverlaySchemaList()
-    PrinterCombo.Items.Clear()
+    PpiSchemaColumnCombo.Items.Clear()
     Dim columnName As String
     Dim columnCounts As New Hashtable(100)
     Dim index As Integer
     Dim count As Integer
     Dim savedColumn As String
     Dim found As Boolean
-    For Each item As ListViewItem In ListViewLayouts.CheckedItems
+    For Each item As ListViewItem In PpiLayerList.CheckedItems
       Dim overlayName As String = item.Text
       Dim overlayIndex As Integer = DesktopExtensions.FindLayerIndexByName(_gisDesktop, overlayName, False)
       ' The layer's schema must be fetched and loaded before the column loop, because GetInt and
@@ -370,31 +370,31 @@ Partial Public Class FormBookPlotter
       found = False
       ' The default entry is always the first item. Choosing it means no naming column, which is
       ' stored as an empty PpiSchemaColumn.
-      PrinterCombo.Items.Add(_defaultSchemaText)
+      PpiSchemaColumnCombo.Items.Add(_defaultSchemaText)
       For Each entry As DictionaryEntry In columnCounts
         ' A column is offered only when its count equals the number of checked key-map layers,
         ' meaning it exists in every one. For example, with 3 layers checked, a column found in
         ' all 3 reaches 3 and is listed, while one found in 2 is left out.
-        If entry.Value = ListViewLayouts.CheckedItems.Count Then
-          PrinterCombo.Items.Add(entry.Key)
+        If entry.Value = PpiLayerList.CheckedItems.Count Then
+          PpiSchemaColumnCombo.Items.Add(entry.Key)
           If entry.Key = savedColumn Then
             found = True
           End If
         End If
       Next
       If found Then
-        PrinterCombo.Text = savedColumn
+        PpiSchemaColumnCombo.Text = savedColumn
       Else
-        PrinterCombo.Text = _defaultSchemaText
+        PpiSchemaColumnCombo.Text = _defaultSchemaText
       End If
       ' This overwrites the saved column with whatever is now shown. If the saved column is
       ' missing from the current layers, the default text is stored and the earlier choice is
       ' lost.
-      _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127585), PrinterCombo.Text)
-      If PrinterCombo.Text = _defaultSchemaText Then
+      _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127585), PpiSchemaColumnCombo.Text)
+      If PpiSchemaColumnCombo.Text = _defaultSchemaText Then
         gvars.PpiSchemaColumn = String.Empty
       Else
-        gvars.PpiSchemaColumn = PrinterCombo.Text
+        gvars.PpiSchemaColumn = PpiSchemaColumnCombo.Text
       End If
     Else
       gvars.PpiSchemaColumn = String.Empty

@@ -49,9 +49,9 @@ Public Class BookPlotTests
             Field(Of RadioButton)(form, "PagePerItemOption").Checked = True
             PressNext(wizard)
             ' Items: the selected ones, on the checked layer.
-            Assert.Same(Field(Of Object)(form, "PrintPage"), wizard.SelectedPage)
-            Field(Of ListView)(form, "ListViewLayouts").Items(0).Checked = True
-            Field(Of RadioButton)(form, "ScaleRadio").Checked = True
+            Assert.Same(Field(Of Object)(form, "PpiLayersPage"), wizard.SelectedPage)
+            Field(Of ListView)(form, "PpiLayerList").Items(0).Checked = True
+            Field(Of RadioButton)(form, "SelectedItemsRadio").Checked = True
             PressNext(wizard)
             ' Template, scale and overlap.
             Field(Of ComboBox)(form, "QualityCombo").SelectedIndex = 0
@@ -138,8 +138,8 @@ Public Class BookPlotTests
             Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
             Field(Of RadioButton)(form, "PagePerItemOption").Checked = True
             PressNext(wizard)
-            Field(Of ListView)(form, "ListViewLayouts").Items(0).Checked = True
-            Field(Of RadioButton)(form, "ScaleRadio").Checked = True
+            Field(Of ListView)(form, "PpiLayerList").Items(0).Checked = True
+            Field(Of RadioButton)(form, "SelectedItemsRadio").Checked = True
             PressNext(wizard)
             Field(Of ComboBox)(form, "QualityCombo").SelectedIndex = 0
             Field(Of ComboBox)(form, "PaperSizeCombo").Text = "1250"
