@@ -256,22 +256,22 @@ Partial Public Class FormAero
         WizardPage2.AllowNext = False
         _addressdata = Enums.addressBase.None
         'we now may have several zip files - tile or COU based
-        Dim allCsvFilesPaths As New List(Of String)
+        Dim dataFilePaths As New List(Of String)
         ' Zip files are listed first and plain csv files are appended after them. So when any zip
         ' exists, the first entry, which decides the chunk type and data model, is a zip.
-        BuildListOfFiles(zipfilename, False, "zip", allCsvFilesPaths)
-        Dim allZipFilesPaths As New List(Of String)
-        BuildListOfFiles(zipfilename, False, "csv", allZipFilesPaths)
-        If allZipFilesPaths.Count > 0 Then
-            For Each fp In allZipFilesPaths
-                allCsvFilesPaths.Add(fp)
+        BuildListOfFiles(zipfilename, False, "zip", dataFilePaths)
+        Dim csvFilePaths As New List(Of String)
+        BuildListOfFiles(zipfilename, False, "csv", csvFilePaths)
+        If csvFilePaths.Count > 0 Then
+            For Each fp In csvFilePaths
+                dataFilePaths.Add(fp)
             Next
         End If
-        Dim addedOnce As Integer = 0
-        For Each csvFilepath In allCsvFilesPaths
+        Dim filesAdded As Integer = 0
+        For Each csvFilepath In dataFilePaths
             Dim csvFileName As String = GetFileNameFromFullPath(csvFilepath)
             'dont assume file names will be consistent in format - so if any were geographically chunked then assume all are
-            If addedOnce = 0 Then
+            If filesAdded = 0 Then
                 If GetTileNameFromFileName(csvFileName) <> "" Then
                     _geoChunked = True
                     Me.LabelChunkType.Text = "Geographic chunks (Tiles)"
@@ -287,11 +287,11 @@ Partial Public Class FormAero
                     End If
                 End If
             End If
-            addedOnce += 1
+            filesAdded += 1
             ' A file comes back checked if it was selected earlier, matched case-insensitively.
             CheckedListBoxCsvFiles.Items.Add(csvFileName, IsInStringList(_selectedCsvFiles, csvFileName))
             'get the format of the first file only
-            If addedOnce = 1 Then
+            If filesAdded = 1 Then
                 Dim firstRecord As String = ""
                 If csvFilepath.ToUpper.EndsWith(".ZIP") Then
                     Using zip As ZipFile = ZipFile.Read(csvFilepath)
@@ -303,16 +303,16 @@ Partial Public Class FormAero
                                 Try
                                     ' The whole first entry is decompressed into memory, but only
                                     ' the start of it is kept for reading the first line.
-                                    Dim codePageStream As New IO.MemoryStream()
-                                    zip.Entries(0).Extract(codePageStream)
+                                    Dim firstEntryStream As New IO.MemoryStream()
+                                    zip.Entries(0).Extract(firstEntryStream)
                                     ' A VB array bound is the upper index, so this buffer holds
                                     ' 4097 bytes. The first line must end with a carriage return
                                     ' or line feed within those bytes.
                                     Dim bytesOfTheDocument(4096) As Byte
-                                    codePageStream.Seek(0, SeekOrigin.Begin)
-                                    codePageStream.Read(bytesOfTheDocument, 0, bytesOfTheDocument.Length)
-                                    codePageStream.Close()
-                                    codePageStream.Dispose()
+                                    firstEntryStream.Seek(0, SeekOrigin.Begin)
+                                    firstEntryStream.Read(bytesOfTheDocument, 0, bytesOfTheDocument.Length)
+                                    firstEntryStream.Close()
+                                    firstEntryStream.Dispose()
                                     Dim encoding As New Text.UTF8Encoding
                                     Dim endOfFirstLine As Integer = 0
                                     For i = 0 To bytesOfTheDocument.Length - 1
