@@ -13,14 +13,14 @@ Public Class FormDispersePoints
     ''' <summary>
     ''' Overlay indexes; -1 means none has been found or chosen.
     ''' </summary>
-    Private _targetSchemaField As Integer = -1
-    Private _sourceSchemaMapReference As Integer = -1
+    Private _pointOverlayIndex As Integer = -1
+    Private _locusOverlayIndex As Integer = -1
 
     ''' <summary>
     ''' Index of the existing overlay found by getOverlayToCreate, used when UseOverlayRadio is
     ''' chosen.
     ''' </summary>
-    Private _distanceSchemaField As Integer = -1
+    Private _dispersedOverlayIndex As Integer = -1
 
     Private Enum DisperseMode
         scatterPoints = 0
@@ -133,8 +133,8 @@ Public Class FormDispersePoints
 
                 If locusFound = True Then
                     str = _sisApp.GetProfileStr(SisHousingToolkitFolder, String.Empty)
-                    _targetSchemaField = OverlayTools.FindOverlayIndex(_sisApp, str, 2)
-                    If _targetSchemaField <> -1 Then
+                    _pointOverlayIndex = OverlayTools.FindOverlayIndex(_sisApp, str, 2)
+                    If _pointOverlayIndex <> -1 Then
                         OverlayPathBox.Text = str
                     End If
 
@@ -160,8 +160,8 @@ Public Class FormDispersePoints
                         ' Scatter mode takes the target overlay from the first selected item's
                         ' dataset; -1 leaves the path box empty.
                         Dim str2 As String = String.Empty
-                        _targetSchemaField = getField(str2)
-                        If _targetSchemaField <> -1 Then
+                        _pointOverlayIndex = getField(str2)
+                        If _pointOverlayIndex <> -1 Then
                             OverlayPathBox.Text = str2
                         End If
                         Wizard.NextPage(SpacingPage, False)
@@ -178,29 +178,29 @@ Public Class FormDispersePoints
             End If
         Else
             Dim str2 As String = _sisApp.GetProfileStr(SisHousingToolkitDISPERSEALLPOINTSIN, String.Empty)
-            _sourceSchemaMapReference = OverlayTools.FindOverlayIndex(_sisApp, str2, 2)
-            If _sourceSchemaMapReference <> -1 Then
+            _locusOverlayIndex = OverlayTools.FindOverlayIndex(_sisApp, str2, 2)
+            If _locusOverlayIndex <> -1 Then
                 SelectionPathBox.Text = str2
             End If
             str2 = _sisApp.GetProfileStr(SisHousingToolkitFolder, String.Empty)
-            _targetSchemaField = OverlayTools.FindOverlayIndex(_sisApp, str2, 2)
-            If _targetSchemaField <> -1 Then
+            _pointOverlayIndex = OverlayTools.FindOverlayIndex(_sisApp, str2, 2)
+            If _pointOverlayIndex <> -1 Then
                 OverlayPathBox.Text = str2
             End If
 
             Wizard.Title = "Disperse all points in Overlay"
             ' Next stays disabled on each page until its overlay is found, either here from the
             ' profile or through the browse buttons.
-            SelectionPage.AllowNext = _sourceSchemaMapReference > -1
-            OverlayPage.AllowNext = _targetSchemaField > -1
+            SelectionPage.AllowNext = _locusOverlayIndex > -1
+            OverlayPage.AllowNext = _pointOverlayIndex > -1
             _pointSelectionSource = DisperseMode.allPointsInOverlay
 
         End If
 
         ' Each info panel shows only for an overlay whose type matches one of the names tested in
         ' getDistanceSchemaFields.
-        OverlayPanel.Visible = getDistanceSchemaFields(_targetSchemaField)
-        SelectionPanel.Visible = getDistanceSchemaFields(_sourceSchemaMapReference)
+        OverlayPanel.Visible = getDistanceSchemaFields(_pointOverlayIndex)
+        SelectionPanel.Visible = getDistanceSchemaFields(_locusOverlayIndex)
 
     End Sub
 
@@ -235,27 +235,27 @@ Public Class FormDispersePoints
     Private Sub btnSetOverlay(sender As Object, e As EventArgs) Handles OverlayBrowseButton.Click
 
         Dim profileString As String = String.Empty
-        If OverlayTools.TryPickOverlay(_sisApp, "Point schema map", OverlayPathBox.Text, 2, _targetSchemaField, profileString) = True Then
+        If OverlayTools.TryPickOverlay(_sisApp, "Point schema map", OverlayPathBox.Text, 2, _pointOverlayIndex, profileString) = True Then
             OverlayPathBox.Text = profileString
             _sisApp.SetProfileStr(SisHousingToolkitFolder, profileString)
         End If
 
-        OverlayPanel.Visible = getDistanceSchemaFields(_targetSchemaField)
+        OverlayPanel.Visible = getDistanceSchemaFields(_pointOverlayIndex)
 
-        OverlayPage.AllowNext = _targetSchemaField > -1
+        OverlayPage.AllowNext = _pointOverlayIndex > -1
 
     End Sub
 
     Private Sub btnSetOverlay2(sender As Object, e As EventArgs) Handles SelectionBrowseButton.Click
         Dim profileString As String = String.Empty
-        If OverlayTools.TryPickOverlay(_sisApp, "Point schema map", SelectionPathBox.Text, 2, _sourceSchemaMapReference, profileString) = True Then
+        If OverlayTools.TryPickOverlay(_sisApp, "Point schema map", SelectionPathBox.Text, 2, _locusOverlayIndex, profileString) = True Then
             SelectionPathBox.Text = profileString
             _sisApp.SetProfileStr(SisHousingToolkitDISPERSEALLPOINTSIN, profileString)
         End If
 
-        SelectionPanel.Visible = getDistanceSchemaFields(_sourceSchemaMapReference)
+        SelectionPanel.Visible = getDistanceSchemaFields(_locusOverlayIndex)
 
-        SelectionPage.AllowNext = _sourceSchemaMapReference > -1
+        SelectionPage.AllowNext = _locusOverlayIndex > -1
 
     End Sub
 
@@ -380,8 +380,8 @@ Public Class FormDispersePoints
     ''' </summary>
     Private Sub PopulateComboBoxes(ByVal sender As Object, ByVal e As AeroWizard.WizardPageInitEventArgs) Handles FinishPage.Initialize
 
-        _distanceSchemaField = getOverlayToCreate()
-        If _distanceSchemaField > -1 Then
+        _dispersedOverlayIndex = getOverlayToCreate()
+        If _dispersedOverlayIndex > -1 Then
             UseOverlayRadio.Enabled = True
             UseOverlayRadio.Checked = True
         Else
@@ -389,8 +389,8 @@ Public Class FormDispersePoints
             If UseOverlayRadio.Checked Then CreateNewRadio.Checked = True
         End If
 
-        OverlayTools.FillOverlayCombo(_sisApp, XFieldBox, _targetSchemaField, _sisApp.GetProfileStr(SisHousingToolkitSampleLayerEnable, String.Empty))
-        OverlayTools.FillOverlayCombo(_sisApp, YFieldBox, _targetSchemaField, _sisApp.GetProfileStr(SisHousingToolkitSampleFeatureEnable, String.Empty))
+        OverlayTools.FillOverlayCombo(_sisApp, XFieldBox, _pointOverlayIndex, _sisApp.GetProfileStr(SisHousingToolkitSampleLayerEnable, String.Empty))
+        OverlayTools.FillOverlayCombo(_sisApp, YFieldBox, _pointOverlayIndex, _sisApp.GetProfileStr(SisHousingToolkitSampleFeatureEnable, String.Empty))
 
     End Sub
 
@@ -436,15 +436,15 @@ Public Class FormDispersePoints
             targetOverlayIndex = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
             _sisApp.CreateInternalOverlay(SisHousingToolkitEnable, targetOverlayIndex)
             _sisApp.SetFlt(5, targetOverlayIndex, "alpha", -0.5)
-            _sisApp.GetOverlaySchema(_targetSchemaField, "Title")
+            _sisApp.GetOverlaySchema(_pointOverlayIndex, "Title")
             _sisApp.SetOverlaySchema(targetOverlayIndex, "Title")
         ElseIf UseOverlayRadio.Checked = True Then
-            targetOverlayIndex = _distanceSchemaField
+            targetOverlayIndex = _dispersedOverlayIndex
 
         Else
             ' The remaining choice updates the scanned items in place, so the target is the point
             ' overlay itself.
-            targetOverlayIndex = _targetSchemaField
+            targetOverlayIndex = _pointOverlayIndex
             useMyWrapper = True
 
         End If
@@ -473,7 +473,7 @@ Public Class FormDispersePoints
                 End If
 
             Case DisperseMode.scatterPoints
-                Dim selectionSource As Integer = _sisApp.GetInt(5, _targetSchemaField, Library.Desktop.constMPINFO_DATASET)
+                Dim selectionSource As Integer = _sisApp.GetInt(5, _pointOverlayIndex, Library.Desktop.constMPINFO_DATASET)
                 ' Only selected items from the target overlay's dataset are dispersed; other
                 ' selected items are ignored.
                 For i As Integer = 0 To _sisApp.GetNumSelEx - 1
@@ -504,7 +504,7 @@ Public Class FormDispersePoints
                 _sisApp.CreateClassTreeFilter(MapScatterPointsFilter, myWorkScanFilter)
                 ' In all-points mode every item of the source overlay that passes the filter is
                 ' handled as a locus.
-                If _sisApp.ScanOverlay(MapLocus, _sourceSchemaMapReference, MapScatterPointsFilter, String.Empty) > 0 Then
+                If _sisApp.ScanOverlay(MapLocus, _locusOverlayIndex, MapScatterPointsFilter, String.Empty) > 0 Then
 
                     DisperseLinesPointsForLocii(MapLocus, useMyWrapper)
                     _sisApp.EmptyList(MapLocus)
@@ -579,7 +579,7 @@ Public Class FormDispersePoints
 
             _sisApp.CreateLocusFromItem("HousingToolkitLocus", 2, 2)
 
-            If _sisApp.ScanOverlay(MapScatterPoints, _targetSchemaField, "HousingToolkitFilter", "HousingToolkitLocus") > 0 Then
+            If _sisApp.ScanOverlay(MapScatterPoints, _pointOverlayIndex, "HousingToolkitFilter", "HousingToolkitLocus") > 0 Then
 
                 If KeepSpacingRadio.Checked Then
                     DisperseLinesPointsForPoints(MapScatterPoints, useMyWrapper, dispersionCode, dispersionCodePosn)
