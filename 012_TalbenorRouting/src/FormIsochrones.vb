@@ -129,15 +129,15 @@ Public Class FormIsochrones
 
     Private Sub OkButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OkButton.Click
 
-        Dim layerName As String = String.Empty
-        Dim field As String = String.Empty
+        Dim engine As String = String.Empty
+        Dim expressionName As String = String.Empty
         Dim expression As String = String.Empty
-        Dim description As String = String.Empty
-        Dim costPointData As String = String.Empty
+        Dim units As String = String.Empty
+        Dim spatialFilter As String = String.Empty
 
-        If RoutingExpressions.GetSelectedRoutingExpression(OptionsTabs, layerName, field, expression, description) Then
+        If RoutingExpressions.GetSelectedRoutingExpression(OptionsTabs, engine, expressionName, expression, units) Then
 
-            If layerName = RoutingExpressionSource.Points AndAlso Not RoutingHelpers.ValidateSpatialFilter(sisDesktop, SpatialFilterComboBox, costPointData) Then
+            If engine = RoutingExpressionSource.Points AndAlso Not RoutingHelpers.ValidateSpatialFilter(sisDesktop, SpatialFilterComboBox, spatialFilter) Then
                 Return
             End If
 
@@ -151,7 +151,7 @@ Public Class FormIsochrones
         If CheckDialogue(True) Then
 
             ' update profile entries using the current values in the dialogue
-            UpdateProfileNames(layerName, field)
+            UpdateProfileNames(engine, expressionName)
 
             Dim routes As List(Of String) = New List(Of String)()
             Dim num_sel As Integer = sisDesktop.GetNumSel()
@@ -169,16 +169,16 @@ Public Class FormIsochrones
 
             ' Obstacle mode reaches CreateIsoRoute as a negative impedance, and only for point
             ' sources.
-            If Me.NegateCheckBox.Checked And layerName = RoutingExpressionSource.Points Then
+            If Me.NegateCheckBox.Checked And engine = RoutingExpressionSource.Points Then
                 impedance = -impedance
             End If
 
             ' Save the current draw-list group here and restore it after the run, because the
             ' CreateInternalOverlay calls below redirect it.
-            Dim nAttempts As Integer = sisDesktop.GetInt(4, 0, gslDrawListGroup)
+            Dim savedDrawListGroup As Integer = sisDesktop.GetInt(4, 0, gslDrawListGroup)
             RoutingHelpers.SetDisplayFlag(sisDesktop, False)
 
-            Dim ucnt As Integer = 0
+            Dim stepCount As Integer = 0
 
             Dim progress As FormProgress = New FormProgress()
             progress.StartPosition = FormStartPosition.Manual
@@ -190,13 +190,13 @@ Public Class FormIsochrones
             ' Progress has one step per origin per interval. Merging adds the cleanup pass below,
             ' at one step per interval. Example: 3 origins and 4 intervals give 12, or 16 with
             ' merging.
-            ucnt = num_sel * isochroneValues.Count
+            stepCount = num_sel * isochroneValues.Count
             If Me.ClosePolygonsCheckBox.Checked Then
-                ucnt = (num_sel + 1) * isochroneValues.Count
+                stepCount = (num_sel + 1) * isochroneValues.Count
             End If
 
             progress.ProgressBar.Minimum = 0
-            progress.ProgressBar.Maximum = ucnt
+            progress.ProgressBar.Maximum = stepCount
             progress.ProgressBar.Value = 0
             progress.MessageTextBox.Text = "Finding Isochrones..."
 
@@ -282,7 +282,7 @@ Public Class FormIsochrones
 
                     Try
 
-                        sisDesktop.CreateIsoRoute(x0, y0, angle, impedance, x, expression, gsIsochrones, costPointData)
+                        sisDesktop.CreateIsoRoute(x0, y0, angle, impedance, x, expression, gsIsochrones, spatialFilter)
 
                     Catch ex As Exception
 
@@ -297,7 +297,7 @@ Public Class FormIsochrones
                         End If
 
                         RoutingHelpers.DeleteSafely(sisDesktop, gsBuffer)
-                        sisDesktop.SetInt(4, 0, gslDrawListGroup, nAttempts)
+                        sisDesktop.SetInt(4, 0, gslDrawListGroup, savedDrawListGroup)
                         progress.Close()
                         sisDesktop.ShowUI(gsErrorTitle, String.Format(gsErrorMessage, gsIsochrone, ex.Message.Replace(csCrLf, csSpace)))
                         Return
@@ -305,14 +305,14 @@ Public Class FormIsochrones
                     End Try
 
                     ' The attribute written depends on the source. A plain number goes in for
-                    ' overlays or when there is no field, cost for routing coordinates, and
+                    ' overlays or when there is no expression name, cost for routing coordinates, and
                     ' distance otherwise. SetAttributeValue reports its own errors, so the loop
                     ' carries on.
                     If skipBuffer Then
 
                         SetAttributeValue(pattern, baseTftName)
 
-                        If field = gslEmptyString Or layerName = RoutingExpressionSource.Overlays Then
+                        If expressionName = gslEmptyString Or engine = RoutingExpressionSource.Overlays Then
 
                             SetAttributeValue(gsIsochronesNumber, x_str)
 
@@ -347,7 +347,7 @@ Public Class FormIsochrones
                             sisDesktop.CreateBufferFromItems(gsList, RoutingHelpers.ConvertToGroundDistance(sisDesktop, maxDistance), RoutingHelpers.ConvertToGroundDistance(sisDesktop, distanceStep))
 
                             SetAttributeValue(pattern, baseTftName)
-                            If field = gslEmptyString Or layerName = RoutingExpressionSource.Overlays Then
+                            If expressionName = gslEmptyString Or engine = RoutingExpressionSource.Overlays Then
 
                                 SetAttributeValue(gsIsochronesNumber, x_str)
 
@@ -552,7 +552,7 @@ Public Class FormIsochrones
 
             If DisplayAsRnetCheckBox.Checked = True Then
 
-                ImportArcsAndSetTheme(index, isochroneValues, field, layerName, expression)
+                ImportArcsAndSetTheme(index, isochroneValues, expressionName, engine, expression)
 
             End If
 
@@ -572,7 +572,7 @@ Public Class FormIsochrones
 
             End If
 
-            sisDesktop.SetInt(4, 0, gslDrawListGroup, nAttempts)
+            sisDesktop.SetInt(4, 0, gslDrawListGroup, savedDrawListGroup)
 
             sisDesktop.DeselectAll()
             sisDesktop.SelectList(gslTab)
@@ -639,26 +639,26 @@ Public Class FormIsochrones
 
     End Sub
 
-    Private Sub FillImpedanceCombo(ByVal the_combo As ComboBox)
+    Private Sub FillImpedanceCombo(ByVal combo As ComboBox)
 
-        the_combo.Items.Clear()
+        combo.Items.Clear()
 
         Dim impedances As List(Of String) = New List(Of String)()
-        Dim list_counte, i As Integer
+        Dim listIndex, i As Integer
         Dim temp As String
 
-        Dim flist_params() As String
+        Dim fieldNames() As String
 
         ' Collect the distinct space-separated names across every selected item.
-        For list_counte = 0 To sisDesktop.GetListSize(gslTab) - 1
+        For listIndex = 0 To sisDesktop.GetListSize(gslTab) - 1
 
-            sisDesktop.OpenList(gslTab, list_counte)
+            sisDesktop.OpenList(gslTab, listIndex)
 
-            flist_params = sisDesktop.GetStr(0, 0, gslImpedanceList).Split(" "c)
+            fieldNames = sisDesktop.GetStr(0, 0, gslImpedanceList).Split(" "c)
 
-            For i = 0 To flist_params.Length - 1
+            For i = 0 To fieldNames.Length - 1
 
-                temp = flist_params(i)
+                temp = fieldNames(i)
 
                 If Not String.IsNullOrWhiteSpace(temp) AndAlso impedances.Contains(temp) = False Then
 
@@ -671,15 +671,15 @@ Public Class FormIsochrones
         impedances.Sort()
         ' The none entry is always at index 0, and UpdateProfileNames stores index 0 as an empty
         ' string.
-        the_combo.Items.Add(gslNoIndex)
+        combo.Items.Add(gslNoIndex)
         For Each x As String In impedances
-            the_combo.Items.Add(x)
+            combo.Items.Add(x)
         Next
 
         ' A saved unit missing from the list gives index -1, which leaves nothing selected.
         Dim savedUnit As String = sisDesktop.GetProfileStr(gdProfileEntry.RoutingImpedance, gslNoIndex)
         If String.IsNullOrEmpty(savedUnit) Then savedUnit = gslNoIndex
-        the_combo.SelectedIndex = the_combo.FindStringExact(savedUnit)
+        combo.SelectedIndex = combo.FindStringExact(savedUnit)
 
     End Sub
 
@@ -759,23 +759,23 @@ Public Class FormIsochrones
         If Me.DissolveAreasCheckBox.Checked Then
 
             Try
-                Dim isoint As Double = CDbl(Me.DistanceTextBox.Text)
-                Dim limitDist As Double = CDbl(Me.StepTextBox.Text)
+                Dim maximum As Double = CDbl(Me.DistanceTextBox.Text)
+                Dim stepDist As Double = CDbl(Me.StepTextBox.Text)
 
                 ' Below 50 the step equals the maximum. From 50 up the step is at least 50.
                 ' Example: a maximum of 30 gives 30, and a maximum of 500 with a step of 20 gives
                 ' 50.
-                If isoint < 50 Then
-                    limitDist = isoint
+                If maximum < 50 Then
+                    stepDist = maximum
                 End If
 
-                If (isoint >= 50 And limitDist < 50) Then
-                    limitDist = 50
+                If (maximum >= 50 And stepDist < 50) Then
+                    stepDist = 50
                 End If
 
-                Me.StepTextBox.Text = String.Format(gsDistanceFormat, limitDist)
-                sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistanceStep, CStr(limitDist))
-                sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistance, CStr(isoint))
+                Me.StepTextBox.Text = String.Format(gsDistanceFormat, stepDist)
+                sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistanceStep, CStr(stepDist))
+                sisDesktop.SetProfileStr(gdProfileEntry.RoutingIsochroneIntervalDistance, CStr(maximum))
 
             Catch
 
@@ -843,19 +843,19 @@ Public Class FormIsochrones
     End Function
 
     ''' <summary>
-    ''' Returns the accepted entries as typed, in order, with duplicates kept. v is set when any
+    ''' Returns the accepted entries as typed, in order, with duplicates kept. invalid is set when any
     ''' entry is zero, negative or unreadable. Those entries are dropped and the rest are still
     ''' returned.
     ''' </summary>
-    Private Function ParseIsochrones(ByVal isointstr As String, ByRef v As Boolean) As List(Of String)
+    Private Function ParseIsochrones(ByVal text As String, ByRef invalid As Boolean) As List(Of String)
 
         Dim intervals As List(Of String) = New List(Of String)()
         Dim constraints() As String
         Dim is_match As Match
 
-        v = False
+        invalid = False
 
-        If String.IsNullOrWhiteSpace(isointstr) Then
+        If String.IsNullOrWhiteSpace(text) Then
 
             Return intervals
 
@@ -863,7 +863,7 @@ Public Class FormIsochrones
 
         ' Split on single spaces, so two spaces in a row produce an empty entry, which goes to the
         ' pattern test.
-        constraints = isointstr.Split(" "c)
+        constraints = text.Split(" "c)
 
         For Each i As String In constraints
 
@@ -876,7 +876,7 @@ Public Class FormIsochrones
 
                 Else
 
-                    v = True
+                    invalid = True
 
                 End If
 
@@ -891,12 +891,12 @@ Public Class FormIsochrones
                     If val1 > 0 Then
                         intervals.Add(i)
                     Else
-                        v = True
+                        invalid = True
                     End If
 
                 Else
 
-                    v = True
+                    invalid = True
 
                 End If
 
@@ -978,9 +978,9 @@ Public Class FormIsochrones
         ' in.
         Dim index As Integer = sisDesktop.GetInt(4, 0, gslDrawListGroup)
 
-        Dim path_with_filename As String = Loader.AppDataLocalFolder
+        Dim folder As String = Loader.AppDataLocalFolder
         ' The interval index of the current item, carried over onto the overlap items.
-        Dim str_num_patts As Integer = sisDesktop.GetInt(0, 0, gslIndex)
+        Dim intervalIndex As Integer = sisDesktop.GetInt(0, 0, gslIndex)
 
         sisDesktop.AddToList(gsLayerList)
         sisDesktop.AddToList(gsGroupList)
@@ -993,7 +993,7 @@ Public Class FormIsochrones
         sisDesktop.CopyListItems(gsLayerList)
 
         ' save as file
-        Dim filename As String = path_with_filename + gslFilename
+        Dim filename As String = folder + gslFilename
 
         ' Round trip through a file in the local app data folder. The file is rewritten before it
         ' is imported again.
@@ -1019,7 +1019,7 @@ Public Class FormIsochrones
 
                 sisDesktop.SetListStr(gslOverlap, gslOverlapThematicAttributeValue, String.Empty)
 
-                sisDesktop.SetListInt(gslOverlap, gslIndex, str_num_patts)
+                sisDesktop.SetListInt(gslOverlap, gslIndex, intervalIndex)
                 sisDesktop.SetInt(4, 0, gslDrawListGroup, index)
                 sisDesktop.CopyListItems(gslOverlap)
                 sisDesktop.OpenList(gslOverlap, 0)
@@ -1159,11 +1159,11 @@ Public Class FormIsochrones
     ''' </summary>
     ''' <param name="index"></param>
     ''' <param name="items"></param>
-    ''' <param name="field"></param>
-    ''' <param name="layerName"></param>
+    ''' <param name="expressionName"></param>
+    ''' <param name="engine"></param>
     ''' <param name="expression"></param>
     ''' <remarks></remarks>
-    Private Sub ImportArcsAndSetTheme(index As Integer, ByVal items As List(Of String), ByVal field As String, ByVal layerName As String, ByVal expression As String)
+    Private Sub ImportArcsAndSetTheme(index As Integer, ByVal items As List(Of String), ByVal expressionName As String, ByVal engine As String, ByVal expression As String)
 
         Dim list_size As Integer = items.Count
         If list_size > 0 Then
@@ -1174,7 +1174,7 @@ Public Class FormIsochrones
 
             ' One of these branches always sets inner_name. Only the distance branch leaves
             ' overlay_name empty.
-            If (field = gslEmptyString Or layerName = RoutingExpressionSource.Overlays) Then
+            If (expressionName = gslEmptyString Or engine = RoutingExpressionSource.Overlays) Then
 
                 inner_name = gsIsochronesNumber
                 overlay_name = gslDBImpdrawlist
@@ -1420,16 +1420,16 @@ Public Class FormIsochrones
         End If
     End Sub
 
-    Private Sub UpdateProfileNames(expressionLayer As String, expressionField As String)
+    Private Sub UpdateProfileNames(engine As String, expressionName As String)
 
-        Dim layerName As String = String.Empty
+        Dim spatialFilter As String = String.Empty
 
         If (SpatialFilterComboBox.SelectedIndex() > 0) Then
 
-            layerName = SpatialFilterComboBox.SelectedItem.ToString()
+            spatialFilter = SpatialFilterComboBox.SelectedItem.ToString()
         End If
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingSpatialFilter, layerName)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingSpatialFilter, spatialFilter)
 
         sisDesktop.SetProfileStr(gdProfileEntry.RoutingBuffer, BufferTextBox.Text)
 
@@ -1443,8 +1443,8 @@ Public Class FormIsochrones
 
         End If
 
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingEngine, expressionLayer)
-        sisDesktop.SetProfileStr(gdProfileEntry.RoutingExpressionName, expressionField)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingEngine, engine)
+        sisDesktop.SetProfileStr(gdProfileEntry.RoutingExpressionName, expressionName)
 
         Dim unitName As String = String.Empty
         If (ImpedanceComboBox.SelectedIndex() > 0) Then
