@@ -31,7 +31,7 @@ Partial Public Class FormBookPlotter
     Friend WithEvents SelectedItemsOption As System.Windows.Forms.RadioButton
     Friend WithEvents CustomOption As System.Windows.Forms.RadioButton
     Friend WithEvents PpiLayersPage As AeroWizard.WizardPage
-    Friend WithEvents PreviewPage As AeroWizard.WizardPage
+    Friend WithEvents DataLayersPage As AeroWizard.WizardPage
     Friend WithEvents SetupPage As AeroWizard.WizardPage
     Friend WithEvents ReviewPage As AeroWizard.WizardPage
     Friend WithEvents FinishPage As AeroWizard.WizardPage
@@ -49,7 +49,7 @@ Partial Public Class FormBookPlotter
     Friend WithEvents LayerNameColumn As System.Windows.Forms.ColumnHeader
     Friend WithEvents LayerLabel As System.Windows.Forms.Label
     Friend WithEvents AllLayersOption As System.Windows.Forms.RadioButton
-    Friend WithEvents VisibleLayersOption As System.Windows.Forms.RadioButton
+    Friend WithEvents AllPagesOption As System.Windows.Forms.RadioButton
     Friend WithEvents SelectedLayerList As System.Windows.Forms.ListView
     Friend WithEvents SelectedNameColumn As System.Windows.Forms.ColumnHeader
     Friend WithEvents SelectedLabel As System.Windows.Forms.Label
@@ -102,7 +102,7 @@ Partial Public Class FormBookPlotter
     Friend WithEvents GetTitleLabel As System.Windows.Forms.Label
     Friend WithEvents GroupBoxBackground As System.Windows.Forms.GroupBox
     Friend WithEvents PpiLayerList As System.Windows.Forms.ListView
-    Friend WithEvents RadioButtonByRanges As System.Windows.Forms.RadioButton
+    Friend WithEvents PagesWithDataOption As System.Windows.Forms.RadioButton
     Friend WithEvents ViewExtentOption As System.Windows.Forms.RadioButton
     Friend WithEvents SetValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents WizardControl1 As AeroWizard.WizardControl

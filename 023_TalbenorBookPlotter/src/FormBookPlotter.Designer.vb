@@ -34,10 +34,10 @@ Partial Public Class FormBookPlotter
         Me.PpiSchemaColumnCombo = New System.Windows.Forms.ComboBox()
         Me.PpiLayerList = New System.Windows.Forms.ListView()
         Me.LayerNameColumn = CType(New System.Windows.Forms.ColumnHeader(),System.Windows.Forms.ColumnHeader)
-        Me.PreviewPage = New AeroWizard.WizardPage()
+        Me.DataLayersPage = New AeroWizard.WizardPage()
         Me.LayerLabel = New System.Windows.Forms.Label()
-        Me.RadioButtonByRanges = New System.Windows.Forms.RadioButton()
-        Me.VisibleLayersOption = New System.Windows.Forms.RadioButton()
+        Me.PagesWithDataOption = New System.Windows.Forms.RadioButton()
+        Me.AllPagesOption = New System.Windows.Forms.RadioButton()
         Me.SelectedLayerList = New System.Windows.Forms.ListView()
         Me.SelectedNameColumn = CType(New System.Windows.Forms.ColumnHeader(),System.Windows.Forms.ColumnHeader)
         Me.SetupPage = New AeroWizard.WizardPage()
@@ -94,7 +94,7 @@ Partial Public Class FormBookPlotter
         Me.PpiLayersPage.SuspendLayout()
         Me.ItemFilterGroup.SuspendLayout()
         Me.PpiSchemaColumnGroup.SuspendLayout()
-        Me.PreviewPage.SuspendLayout()
+        Me.DataLayersPage.SuspendLayout()
         Me.SetupPage.SuspendLayout()
         Me.ReviewPage.SuspendLayout()
         Me.FinishPage.SuspendLayout()
@@ -105,7 +105,7 @@ Partial Public Class FormBookPlotter
         Me.WizardControl1.Name = "WizardControl1"
         Me.WizardControl1.Pages.Add(Me.ExtentPage)
         Me.WizardControl1.Pages.Add(Me.PpiLayersPage)
-        Me.WizardControl1.Pages.Add(Me.PreviewPage)
+        Me.WizardControl1.Pages.Add(Me.DataLayersPage)
         Me.WizardControl1.Pages.Add(Me.SetupPage)
         Me.WizardControl1.Pages.Add(Me.ReviewPage)
         Me.WizardControl1.Pages.Add(Me.FinishPage)
@@ -315,16 +315,16 @@ Partial Public Class FormBookPlotter
         Me.PpiLayerList.View = System.Windows.Forms.View.Details
         'LayerNameColumn
         Me.LayerNameColumn.Width = 300
-        'PreviewPage
-        Me.PreviewPage.Controls.Add(Me.LayerLabel)
-        Me.PreviewPage.Controls.Add(Me.RadioButtonByRanges)
-        Me.PreviewPage.Controls.Add(Me.VisibleLayersOption)
-        Me.PreviewPage.Controls.Add(Me.SelectedLayerList)
-        Me.PreviewPage.HelpText = ""
-        Me.PreviewPage.Name = "PreviewPage"
-        Me.PreviewPage.Size = New System.Drawing.Size(397, 337)
-        Me.PreviewPage.TabIndex = 2
-        Me.PreviewPage.Text = "Select Pages"
+        'DataLayersPage
+        Me.DataLayersPage.Controls.Add(Me.LayerLabel)
+        Me.DataLayersPage.Controls.Add(Me.PagesWithDataOption)
+        Me.DataLayersPage.Controls.Add(Me.AllPagesOption)
+        Me.DataLayersPage.Controls.Add(Me.SelectedLayerList)
+        Me.DataLayersPage.HelpText = ""
+        Me.DataLayersPage.Name = "PreviewPage"
+        Me.DataLayersPage.Size = New System.Drawing.Size(397, 337)
+        Me.DataLayersPage.TabIndex = 2
+        Me.DataLayersPage.Text = "Select Pages"
         'LayerLabel
         Me.LayerLabel.AutoSize = True
         Me.LayerLabel.Location = New System.Drawing.Point(25, 5)
@@ -334,24 +334,24 @@ Partial Public Class FormBookPlotter
         Me.LayerLabel.Text = "A feature may represent one sheet or be subdivided by premade graticules. Use the" &
     " options below to select the appropriate method, then choose which pages to print" &
     "."
-        'RadioButtonByRanges
-        Me.RadioButtonByRanges.AutoSize = True
-        Me.RadioButtonByRanges.Location = New System.Drawing.Point(5, 84)
-        Me.RadioButtonByRanges.Name = "RadioButtonByRanges"
-        Me.RadioButtonByRanges.Size = New System.Drawing.Size(387, 19)
-        Me.RadioButtonByRanges.TabIndex = 5
-        Me.RadioButtonByRanges.TabStop = True
-        Me.RadioButtonByRanges.Text = "Feature represents a sheet and we need to generate any pages needed"
-        Me.RadioButtonByRanges.UseVisualStyleBackColor = True
-        'VisibleLayersOption
-        Me.VisibleLayersOption.AutoSize = True
-        Me.VisibleLayersOption.Location = New System.Drawing.Point(5, 52)
-        Me.VisibleLayersOption.Name = "VisibleLayersOption"
-        Me.VisibleLayersOption.Size = New System.Drawing.Size(268, 19)
-        Me.VisibleLayersOption.TabIndex = 4
-        Me.VisibleLayersOption.TabStop = True
-        Me.VisibleLayersOption.Text = "Feature will generate one page at a time"
-        Me.VisibleLayersOption.UseVisualStyleBackColor = True
+        'PagesWithDataOption
+        Me.PagesWithDataOption.AutoSize = True
+        Me.PagesWithDataOption.Location = New System.Drawing.Point(5, 84)
+        Me.PagesWithDataOption.Name = "RadioButtonByRanges"
+        Me.PagesWithDataOption.Size = New System.Drawing.Size(387, 19)
+        Me.PagesWithDataOption.TabIndex = 5
+        Me.PagesWithDataOption.TabStop = True
+        Me.PagesWithDataOption.Text = "Feature represents a sheet and we need to generate any pages needed"
+        Me.PagesWithDataOption.UseVisualStyleBackColor = True
+        'AllPagesOption
+        Me.AllPagesOption.AutoSize = True
+        Me.AllPagesOption.Location = New System.Drawing.Point(5, 52)
+        Me.AllPagesOption.Name = "VisibleLayersOption"
+        Me.AllPagesOption.Size = New System.Drawing.Size(268, 19)
+        Me.AllPagesOption.TabIndex = 4
+        Me.AllPagesOption.TabStop = True
+        Me.AllPagesOption.Text = "Feature will generate one page at a time"
+        Me.AllPagesOption.UseVisualStyleBackColor = True
         'SelectedLayerList
         Me.SelectedLayerList.CheckBoxes = True
         Me.SelectedLayerList.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.SelectedNameColumn})
@@ -787,8 +787,8 @@ Partial Public Class FormBookPlotter
         Me.ItemFilterGroup.ResumeLayout(False)
         Me.ItemFilterGroup.PerformLayout()
         Me.PpiSchemaColumnGroup.ResumeLayout(False)
-        Me.PreviewPage.ResumeLayout(False)
-        Me.PreviewPage.PerformLayout()
+        Me.DataLayersPage.ResumeLayout(False)
+        Me.DataLayersPage.PerformLayout()
         Me.SetupPage.ResumeLayout(False)
         Me.SetupPage.PerformLayout()
         Me.ReviewPage.ResumeLayout(False)

@@ -33,7 +33,7 @@ Partial Public Class FormBookPlotter
 
                     ' If there are datalayers selected then make the people aware that the total number of maps curently selected
                     ' only equals 1 - as we have only selected one location within which the maps have already been defined
-                    If gvars.selectedDataOverlays.Count > 0 And RadioButtonByRanges.Checked Then
+                    If gvars.selectedDataOverlays.Count > 0 And PagesWithDataOption.Checked Then
                         str.Append(ResourceStrings.GetString(-268138430))
                     End If
 
@@ -92,7 +92,7 @@ Partial Public Class FormBookPlotter
 
                     ' If there are datalayers selected then make the people aware that the total number of maps curently selected
                     ' only equals 1 - as we have only selected one location within which the maps have already been defined
-                    If gvars.selectedDataOverlays.Count > 0 And RadioButtonByRanges.Checked Then
+                    If gvars.selectedDataOverlays.Count > 0 And PagesWithDataOption.Checked Then
                         str.Append(ResourceStrings.GetString(-268138430))
                     End If
 

@@ -328,7 +328,7 @@ Partial Public Class FormBookPlotter
         _gisDesktop.SetStr(1, 0, ResourceStrings.GetString(-268129348), String.Empty)
     End Sub
 
-    Private Sub SaveCheckedItemsToProfile(ByVal sender As Object, ByVal e As WizardPageConfirmEventArgs) Handles PreviewPage.Commit
+    Private Sub SaveCheckedItemsToProfile(ByVal sender As Object, ByVal e As WizardPageConfirmEventArgs) Handles DataLayersPage.Commit
         Dim sbAttributeNames As StringBuilder = New StringBuilder
         ' Names are joined by tabs with no trailing tab. If nothing is checked, an empty string is
         ' stored.

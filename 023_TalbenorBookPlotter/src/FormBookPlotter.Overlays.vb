@@ -121,14 +121,14 @@ Partial Public Class FormBookPlotter
     Dim selOption As Integer = ExtentOption.None
     If ViewExtentOption.Checked = True Then
       selOption = ExtentOption.CurrentViewExtent
-      ExtentPage.NextPage = PreviewPage
+      ExtentPage.NextPage = DataLayersPage
     End If
     If SelectedItemsOption.Checked = True Then
       ' Extent from selection needs a selected item. If the selection has gone, the option is
       ' unticked and disabled, and selOption keeps any value set above.
       If _gisDesktop.GetNumSel() > 0 Then
         selOption = ExtentOption.SelectedItems
-        ExtentPage.NextPage = PreviewPage
+        ExtentPage.NextPage = DataLayersPage
       Else
         SelectedItemsOption.Enabled = False
         SelectedItemsOption.Checked = False
@@ -136,7 +136,7 @@ Partial Public Class FormBookPlotter
     End If
     If UserGridOption.Checked = True Then
       selOption = ExtentOption.UserDefinedGrid
-      ExtentPage.NextPage = PreviewPage
+      ExtentPage.NextPage = DataLayersPage
       BrowseButton.Enabled = True
       RestrictUserGridCheck.Enabled = True
       If PathBox.Text = String.Empty Then ExtentPage.AllowNext = False
@@ -193,16 +193,16 @@ Partial Public Class FormBookPlotter
 #Region "DataOverlays"
 
   'Page enter - set overlay
-  Private Sub OnGridPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs) Handles PreviewPage.Initialize
+  Private Sub OnDataLayersPageInit(ByVal sender As Object, ByVal wp As WizardPageInitEventArgs) Handles DataLayersPage.Initialize
     DesktopExtensions.FillListView(_gisDesktop, SelectedLayerList)
     gvars.selectedDataOverlays.Clear()
     Dim saveDisplays As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127257), ResourceStrings.GetString(-268127356))
-    ' Any stored value other than the visible-layers value, including an unknown one, selects the
-    ' selected-layers mode.
+    ' Any stored value other than the all-pages value, including an unknown one, selects the
+    ' pages-with-data mode.
     If saveDisplays = ResourceStrings.GetString(-268127356) Then
-      VisibleLayersOption.Checked = True
+      AllPagesOption.Checked = True
     Else
-      RadioButtonByRanges.Checked = True
+      PagesWithDataOption.Checked = True
     End If
     Dim saveOverlay As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127329), String.Empty)
     If saveOverlay <> String.Empty Then
@@ -219,32 +219,32 @@ Partial Public Class FormBookPlotter
         Next
       Next
     End If
-    If VisibleLayersOption.Checked = True Then
-      PreviewPage.AllowNext = True
+    If AllPagesOption.Checked = True Then
+      DataLayersPage.AllowNext = True
     Else
       If SelectedLayerList.CheckedItems.Count > 0 Then
-        If RadioButtonByRanges.Checked = True Then
-          PreviewPage.AllowNext = True
+        If PagesWithDataOption.Checked = True Then
+          DataLayersPage.AllowNext = True
         Else
-          PreviewPage.AllowNext = False
+          DataLayersPage.AllowNext = False
         End If
       Else
-        PreviewPage.AllowNext = False
+        DataLayersPage.AllowNext = False
       End If
     End If
 
   End Sub
 
   'Overlay is being clicked
-  Private Sub OnGridItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles SelectedLayerList.ItemChecked
+  Private Sub OnDataLayerItemChecked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ItemCheckedEventArgs) Handles SelectedLayerList.ItemChecked
     gvars.selectedDataOverlays.Clear()
     If SelectedLayerList.CheckedItems.Count = 0 Then
-      If RadioButtonByRanges.Checked = True Then
-        PreviewPage.AllowNext = False
+      If PagesWithDataOption.Checked = True Then
+        DataLayersPage.AllowNext = False
       End If
     Else
-      If RadioButtonByRanges.Checked = True Then
-        PreviewPage.AllowNext = True
+      If PagesWithDataOption.Checked = True Then
+        DataLayersPage.AllowNext = True
       End If
       ' These are positions in the list as filled by FillListView, not layer names, so they hold
       ' only while the list keeps that order.
@@ -255,17 +255,17 @@ Partial Public Class FormBookPlotter
   End Sub
 
   'Overlay radiobox state changes
-  Private Sub OnOverlayModeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonByRanges.CheckedChanged
-    If RadioButtonByRanges.Checked = True Then
+  Private Sub OnOverlayModeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PagesWithDataOption.CheckedChanged
+    If PagesWithDataOption.Checked = True Then
       SelectedLayerList.Enabled = True
       If gvars.selectedDataOverlays.Count > 0 Then
-        PreviewPage.AllowNext = True
+        DataLayersPage.AllowNext = True
       Else
-        PreviewPage.AllowNext = False
+        DataLayersPage.AllowNext = False
       End If
       _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127257), ResourceStrings.GetString(-268127308))
     Else
-      PreviewPage.AllowNext = True
+      DataLayersPage.AllowNext = True
       SelectedLayerList.Enabled = False
       _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127257), ResourceStrings.GetString(-268127356))
     End If

@@ -29,7 +29,7 @@ Partial Public Class FormBookPlotter
 
       ' Pages whose area ScanOverlays rejects are marked to skip here. The main loop still walks
       ' them, so rowIndex counts every centre while pageNumber counts only printed pages.
-      If RadioButtonByRanges().Checked = True And BookPlotter.gvars.extentOption <> ExtentOption.PagePerItem Then
+      If PagesWithDataOption().Checked = True And BookPlotter.gvars.extentOption <> ExtentOption.PagePerItem Then
 
          Dim minX As Double, minY As Double, maxX As Double, maxY As Double
 
