@@ -102,12 +102,12 @@ Partial Public Class FormAero
         End If
     End Sub
 
-    Private Sub loadData(ByVal zipfilename As String, ByVal limitToSelection As Boolean, ByVal selectedFiles As List(Of String))
+    Private Sub loadData(ByVal dataFolder As String, ByVal limitToSelection As Boolean, ByVal selectedFiles As List(Of String))
         Dim totalfiles As Integer
         Dim filename As String
         Dim fileNo As Integer
-        Dim sw1 As Stopwatch
-        Dim estimatedMinutesRemaining As Double
+        Dim fileStopwatch As Stopwatch
+        Dim elapsedMinutes As Double
 
         If _databaseType = Enums.databaseType.Postgis Or
          _databaseType = Enums.databaseType.Oracle Or
@@ -202,7 +202,7 @@ Partial Public Class FormAero
         End If
 
         fileNo = 0
-        estimatedMinutesRemaining = 0
+        elapsedMinutes = 0
         ' The loop walks every listed item in list order, so the file numbers follow the list even
         ' when some items are skipped.
         For Each filename In Me.CheckedListBoxCsvFiles.Items
@@ -217,8 +217,8 @@ Partial Public Class FormAero
                 fileNo = fileNo + 1
                 Me.LabelFileNo.Text = "File " & fileNo & " of " & totalfiles
                 Me.LabelFileNo.Visible = True
-                sw1 = New Stopwatch
-                sw1.Start()
+                fileStopwatch = New Stopwatch
+                fileStopwatch.Start()
 
                 Dim abspath As String = ""
                 Dim isZip As Boolean
@@ -232,7 +232,7 @@ Partial Public Class FormAero
                     _log.WriteWithTime("Extracting:" & filename)
                     Try
 
-                        Using zip = ZipFile.Read(zipfilename & "\" & filename) 'Perform the extraction and record filename
+                        Using zip = ZipFile.Read(dataFolder & "\" & filename) 'Perform the extraction and record filename
                             ' Only the first entry of each archive is extracted and loaded; any
                             ' other entries are ignored. An existing file of the same name in the
                             ' workspace is overwritten.
@@ -249,7 +249,7 @@ Partial Public Class FormAero
                     End Try
 
                 Else
-                    abspath = (zipfilename & "\" & filename)
+                    abspath = (dataFolder & "\" & filename)
                 End If
 
                 Me.LabelProgress.Text = "Loading addresses from " & filename
@@ -276,7 +276,7 @@ Partial Public Class FormAero
 
 
                 Me.LabelProgress.Text = ""
-                sw1.Stop()
+                fileStopwatch.Stop()
 
                 If isZip Then
 
@@ -289,21 +289,20 @@ Partial Public Class FormAero
                     End Try
                 End If
 
-                ' Despite its name, this holds the total elapsed minutes of all files loaded so
-                ' far, including extraction time.
-                estimatedMinutesRemaining = estimatedMinutesRemaining + sw1.Elapsed.TotalMinutes
+                ' The total elapsed minutes of all files loaded so far, including extraction time.
+                elapsedMinutes = elapsedMinutes + fileStopwatch.Elapsed.TotalMinutes
 
                 ' update the estimated completion date time
                 If totalfiles > 1 Then
-                    Dim dblEstimatedMinutesRemaining As Double
+                    Dim minutesRemaining As Double
                     Dim estimatedCompletionTime As DateTime
                     ' The remaining time is the average minutes per file so far times the files
                     ' left. For example, 12 minutes after 3 of 10 files gives (12 / 3) * 7 = 28
                     ' minutes.
-                    dblEstimatedMinutesRemaining = (estimatedMinutesRemaining / fileNo) * (totalfiles - fileNo)
+                    minutesRemaining = (elapsedMinutes / fileNo) * (totalfiles - fileNo)
                     ' OLE Automation dates count in days, so minutes are divided by 1440. For
                     ' example, 28 minutes adds 28 / 1440 ≈ 0.0194 days to the current time.
-                    estimatedCompletionTime = DateTime.FromOADate(Now.ToOADate + (dblEstimatedMinutesRemaining / 1440))
+                    estimatedCompletionTime = DateTime.FromOADate(Now.ToOADate + (minutesRemaining / 1440))
                     Me.LabelFinishPageHelp.Text = "Estimated completion: " & FormatDateTime(estimatedCompletionTime, DateFormat.LongDate) &
                     " - " & FormatDateTime(estimatedCompletionTime, DateFormat.LongTime)
                     Application.DoEvents()

@@ -251,7 +251,7 @@ Partial Public Class FormAero
     ''' Returns False only when the first file cannot be read or extracted. An unrecognised format
     ''' still returns True but leaves Next disabled.
     ''' </summary>
-    Private Function populateCheckListBox(zipfilename As String) As Boolean
+    Private Function populateCheckListBox(dataFolder As String) As Boolean
         CheckedListBoxCsvFiles.Items.Clear()
         WizardPage2.AllowNext = False
         _addressdata = Enums.addressBase.None
@@ -259,9 +259,9 @@ Partial Public Class FormAero
         Dim dataFilePaths As New List(Of String)
         ' Zip files are listed first and plain csv files are appended after them. So when any zip
         ' exists, the first entry, which decides the chunk type and data model, is a zip.
-        BuildListOfFiles(zipfilename, False, "zip", dataFilePaths)
+        BuildListOfFiles(dataFolder, False, "zip", dataFilePaths)
         Dim csvFilePaths As New List(Of String)
-        BuildListOfFiles(zipfilename, False, "csv", csvFilePaths)
+        BuildListOfFiles(dataFolder, False, "csv", csvFilePaths)
         If csvFilePaths.Count > 0 Then
             For Each fp In csvFilePaths
                 dataFilePaths.Add(fp)
