@@ -17,7 +17,7 @@ Public Class FormDispersePoints
     Private _locusOverlayIndex As Integer = -1
 
     ''' <summary>
-    ''' Index of the existing overlay found by getOverlayToCreate, used when UseOverlayRadio is
+    ''' Index of the existing overlay found by findDispersedOverlay, used when UseOverlayRadio is
     ''' chosen.
     ''' </summary>
     Private _dispersedOverlayIndex As Integer = -1
@@ -160,7 +160,7 @@ Public Class FormDispersePoints
                         ' Scatter mode takes the target overlay from the first selected item's
                         ' dataset; -1 leaves the path box empty.
                         Dim str2 As String = String.Empty
-                        _pointOverlayIndex = getField(str2)
+                        _pointOverlayIndex = findSelectionOverlay(str2)
                         If _pointOverlayIndex <> -1 Then
                             OverlayPathBox.Text = str2
                         End If
@@ -198,18 +198,18 @@ Public Class FormDispersePoints
         End If
 
         ' Each info panel shows only for an overlay whose type matches one of the names tested in
-        ' getDistanceSchemaFields.
-        OverlayPanel.Visible = getDistanceSchemaFields(_pointOverlayIndex)
-        SelectionPanel.Visible = getDistanceSchemaFields(_locusOverlayIndex)
+        ' hasListedDatasetType.
+        OverlayPanel.Visible = hasListedDatasetType(_pointOverlayIndex)
+        SelectionPanel.Visible = hasListedDatasetType(_locusOverlayIndex)
 
     End Sub
 
     ''' <summary>
     ''' Returns the index of the first overlay whose dataset matches the first selected item and
-    ''' puts its layer name in schemaItem. Overlays that throw on lookup are skipped. With no match
-    ''' the result is -1 and schemaItem keeps its value.
+    ''' puts its layer name in overlayName. Overlays that throw on lookup are skipped. With no match
+    ''' the result is -1 and overlayName keeps its value.
     ''' </summary>
-    Private Function getField(ByRef schemaItem As String) As Integer
+    Private Function findSelectionOverlay(ByRef overlayName As String) As Integer
         Dim result As Integer = -1
 
         _sisApp.OpenSel(0)
@@ -218,7 +218,7 @@ Public Class FormDispersePoints
         For i As Integer = 0 To _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES) - 1
             Try
                 If _sisApp.GetInt(5, i, Library.Desktop.constMPINFO_DATASET) = datasetId Then
-                    schemaItem = _sisApp.GetStr(5, i, Library.Desktop.constMPINFO_TEVES)
+                    overlayName = _sisApp.GetStr(5, i, Library.Desktop.constMPINFO_TEVES)
                     result = i
                     Exit For
                 End If
@@ -240,7 +240,7 @@ Public Class FormDispersePoints
             _sisApp.SetProfileStr(SisHousingToolkitFolder, profileString)
         End If
 
-        OverlayPanel.Visible = getDistanceSchemaFields(_pointOverlayIndex)
+        OverlayPanel.Visible = hasListedDatasetType(_pointOverlayIndex)
 
         OverlayPage.AllowNext = _pointOverlayIndex > -1
 
@@ -253,7 +253,7 @@ Public Class FormDispersePoints
             _sisApp.SetProfileStr(SisHousingToolkitDISPERSEALLPOINTSIN, profileString)
         End If
 
-        SelectionPanel.Visible = getDistanceSchemaFields(_locusOverlayIndex)
+        SelectionPanel.Visible = hasListedDatasetType(_locusOverlayIndex)
 
         SelectionPage.AllowNext = _locusOverlayIndex > -1
 
@@ -263,16 +263,16 @@ Public Class FormDispersePoints
     ''' True only for a non-negative index whose overlay type contains one of the listed names; any
     ''' failure reading the overlay also gives False.
     ''' </summary>
-    Private Function getDistanceSchemaFields(ByVal fieldNumber As Integer) As Boolean
+    Private Function hasListedDatasetType(ByVal overlayIndex As Integer) As Boolean
         Dim result As Boolean = False
-        If fieldNumber >= 0 Then
+        If overlayIndex >= 0 Then
             Try
-                Dim myTag As Integer = _sisApp.GetInt(5, fieldNumber, Library.Desktop.constMPINFO_DATASET)
-                Dim str3 As String = _sisApp.GetStr(6, myTag, "Type").ToUpper
-                If str3.Contains("NG") Or
-                    str3.Contains("EABNG") Or
-                    str3.Contains("SEASKETCHES") Or
-                    str3.Contains("FLAT") Then
+                Dim datasetIndex As Integer = _sisApp.GetInt(5, overlayIndex, Library.Desktop.constMPINFO_DATASET)
+                Dim datasetType As String = _sisApp.GetStr(6, datasetIndex, "Type").ToUpper
+                If datasetType.Contains("NG") Or
+                    datasetType.Contains("EABNG") Or
+                    datasetType.Contains("SEASKETCHES") Or
+                    datasetType.Contains("FLAT") Then
                     result = True
                 End If
 
@@ -380,7 +380,7 @@ Public Class FormDispersePoints
     ''' </summary>
     Private Sub PopulateComboBoxes(ByVal sender As Object, ByVal e As AeroWizard.WizardPageInitEventArgs) Handles FinishPage.Initialize
 
-        _dispersedOverlayIndex = getOverlayToCreate()
+        _dispersedOverlayIndex = findDispersedOverlay()
         If _dispersedOverlayIndex > -1 Then
             UseOverlayRadio.Enabled = True
             UseOverlayRadio.Checked = True
@@ -398,10 +398,10 @@ Public Class FormDispersePoints
     ''' Searches from the last overlay down, so the highest matching index wins. Returns -1 when no
     ''' overlay has type 3 and the SisHousingToolkitEnable name.
     ''' </summary>
-    Private Function getOverlayToCreate() As Integer
+    Private Function findDispersedOverlay() As Integer
         Dim result As Integer = -1
-        Dim fieldCount As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
-        For i As Integer = fieldCount - 1 To 0 Step -1
+        Dim overlayCount As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
+        For i As Integer = overlayCount - 1 To 0 Step -1
             Dim name As String = _sisApp.GetStr(5, i, Library.Desktop.constMPINFO_TEVES)
             If name <> hrupdateofFirstMoveJobNumbersCONNECTIONLIST And name <> hrupdateofFirstMoveJobNumbersPOLYGONLIST AndAlso
                 (_sisApp.GetInt(5, i, "type") = 3 And name = SisHousingToolkitEnable) Then
@@ -432,7 +432,7 @@ Public Class FormDispersePoints
         Dim useMyWrapper As Boolean = False
         If CreateNewRadio.Checked = True Then
             ' The new overlay is created at the overlay count, the same bound
-            ' getOverlayToCreate loops up to, and takes the schema of the target overlay.
+            ' findDispersedOverlay loops up to, and takes the schema of the target overlay.
             targetOverlayIndex = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
             _sisApp.CreateInternalOverlay(SisHousingToolkitEnable, targetOverlayIndex)
             _sisApp.SetFlt(5, targetOverlayIndex, "alpha", -0.5)
