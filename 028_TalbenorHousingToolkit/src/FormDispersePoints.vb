@@ -560,21 +560,21 @@ Public Class FormDispersePoints
 
             _sisApp.OpenList(sisList, itemId)
 
-            Dim dispersionCode As Double = 0
-            Dim dispersionCodePosn As Double = 0
+            Dim originX As Double = 0
+            Dim originY As Double = 0
 
             ' The origin comes from the dispersion fields when the item has them, otherwise from
             ' the item's X and Y.
             Try
-                dispersionCode = _sisApp.GetFlt(0, 0, sisListDispersionDistance)
+                originX = _sisApp.GetFlt(0, 0, sisListDispersionDistance)
             Catch
-                dispersionCode = _sisApp.GetFlt(0, 0, "X")
+                originX = _sisApp.GetFlt(0, 0, "X")
             End Try
 
             Try
-                dispersionCodePosn = _sisApp.GetFlt(0, 0, sisListDispersionDistancePosn)
+                originY = _sisApp.GetFlt(0, 0, sisListDispersionDistancePosn)
             Catch
-                dispersionCodePosn = _sisApp.GetFlt(0, 0, "Y")
+                originY = _sisApp.GetFlt(0, 0, "Y")
             End Try
 
             _sisApp.CreateLocusFromItem("HousingToolkitLocus", 2, 2)
@@ -582,16 +582,16 @@ Public Class FormDispersePoints
             If _sisApp.ScanOverlay(MapScatterPoints, _pointOverlayIndex, "HousingToolkitFilter", "HousingToolkitLocus") > 0 Then
 
                 If KeepSpacingRadio.Checked Then
-                    DisperseLinesPointsForPoints(MapScatterPoints, useMyWrapper, dispersionCode, dispersionCodePosn)
+                    DisperseLinesPointsForPoints(MapScatterPoints, useMyWrapper, originX, originY)
                 Else
-                    Dim distance1 As Integer = DisperseOnGrid(MapScatterPoints, useMyWrapper, dispersionCode, dispersionCodePosn)
+                    Dim gridResult As Integer = DisperseOnGrid(MapScatterPoints, useMyWrapper, originX, originY)
 
-                    If distance1 <> 0 Then
+                    If gridResult <> 0 Then
                         Dim errmsg As String = Nothing
-                        If distance1 = -1 Then
+                        If gridResult = -1 Then
                             errmsg = "Not enough space to disperse locus points"
                         End If
-                        If distance1 = -2 Then
+                        If gridResult = -2 Then
                             errmsg = "Not enough grid points within boundary"
                         End If
                         Dim returnValue As DialogResult = DialogResult.None
@@ -624,28 +624,28 @@ Public Class FormDispersePoints
         progress.Close()
     End Sub
 
-    Private Sub DisperseLinesPointsForPoints(ByVal sisList As String, ByVal useMyWrapper As Boolean, ByVal originalItemX1 As Double, ByVal originalItemY1 As Double)
+    Private Sub DisperseLinesPointsForPoints(ByVal sisList As String, ByVal useMyWrapper As Boolean, ByVal originX As Double, ByVal originY As Double)
 
         Const labelType As String = "Map Label Point"
 
-        Dim gridSpacing As Double = Double.Parse(SpacingMaximumBox.Value)
+        Dim ringSpacing As Double = Double.Parse(SpacingMaximumBox.Value)
 
         Dim numSel As Integer = _sisApp.GetListSize(sisList)
 
-        Dim localListAddress As Integer = 1
+        Dim ring As Integer = 1
         Dim cntr As Integer = 0
 
         ' SpacingMaximumBox has a minimum of 1 and no decimal places, so each ring holds at least
         ' one item and numSel falls on every pass until the loop ends.
         Do While numSel > 0
-            Dim distance As Double = 0
+            Dim angle As Double = 0
 
-            Dim newdispersionCode As Double = gridSpacing * localListAddress
-            ' Ring n has radius gridSpacing * n and holds CInt((CInt(gridSpacing) * n) ^ 1.5)
+            Dim radius As Double = ringSpacing * ring
+            ' Ring n has radius ringSpacing * n and holds CInt((CInt(ringSpacing) * n) ^ 1.5)
             ' items. With a spacing of 3 the rings hold 5, 15 and 27 items at radii 3, 6 and 9, so
             ' 12 items fill the first ring and put 7 on the second.
-            Dim j As Integer = CInt(Math.Pow(CInt(gridSpacing) * localListAddress, 1.5))
-            localListAddress += 1
+            Dim j As Integer = CInt(Math.Pow(CInt(ringSpacing) * ring, 1.5))
+            ring += 1
 
             Dim setNumberOfItemsToDisperseTo As Integer = IIf(numSel > j, j, numSel)
             numSel = numSel - setNumberOfItemsToDisperseTo
@@ -660,11 +660,11 @@ Public Class FormDispersePoints
                     ' A ring that receives a single item puts it on the centre rather than on the
                     ' circle.
                     If setNumberOfItemsToDisperseTo = 1 And i = 0 Then
-                        x2 = originalItemX1
-                        y2 = originalItemY1
+                        x2 = originX
+                        y2 = originY
                     Else
-                        x2 = originalItemX1 + newdispersionCode * Math.Cos(distance)
-                        y2 = originalItemY1 + newdispersionCode * Math.Sin(distance)
+                        x2 = originX + radius * Math.Cos(angle)
+                        y2 = originY + radius * Math.Sin(angle)
 
                     End If
                     ' With useMyWrapper the source item is moved by writing the new coordinates
@@ -684,7 +684,7 @@ Public Class FormDispersePoints
 
                         _sisApp.EmptyList(dispersedPoints)
                     End If
-                    distance += angleStep
+                    angle += angleStep
                     cntr += 1
 
                 Catch ex As Exception
