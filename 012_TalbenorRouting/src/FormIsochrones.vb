@@ -137,7 +137,7 @@ Public Class FormIsochrones
 
         If RoutingExpressions.GetSelectedRoutingExpression(OptionsTabs, engine, expressionName, expression, units) Then
 
-            If engine = RoutingExpressionSource.Points AndAlso Not RoutingHelpers.ValidateSpatialFilter(sisDesktop, SpatialFilterComboBox, spatialFilter) Then
+            If engine = RoutingExpressionSource.Sis AndAlso Not RoutingHelpers.ValidateSpatialFilter(sisDesktop, SpatialFilterComboBox, spatialFilter) Then
                 Return
             End If
 
@@ -169,7 +169,7 @@ Public Class FormIsochrones
 
             ' Obstacle mode reaches CreateIsoRoute as a negative impedance, and only for point
             ' sources.
-            If Me.NegateCheckBox.Checked And engine = RoutingExpressionSource.Points Then
+            If Me.NegateCheckBox.Checked And engine = RoutingExpressionSource.Sis Then
                 impedance = -impedance
             End If
 
@@ -312,7 +312,7 @@ Public Class FormIsochrones
 
                         SetAttributeValue(pattern, baseTftName)
 
-                        If expressionName = gslEmptyString Or engine = RoutingExpressionSource.Overlays Then
+                        If expressionName = gslEmptyString Or engine = RoutingExpressionSource.Osrm Then
 
                             SetAttributeValue(gsIsochronesNumber, x_str)
 
@@ -347,7 +347,7 @@ Public Class FormIsochrones
                             sisDesktop.CreateBufferFromItems(gsList, RoutingHelpers.ConvertToGroundDistance(sisDesktop, maxDistance), RoutingHelpers.ConvertToGroundDistance(sisDesktop, distanceStep))
 
                             SetAttributeValue(pattern, baseTftName)
-                            If expressionName = gslEmptyString Or engine = RoutingExpressionSource.Overlays Then
+                            If expressionName = gslEmptyString Or engine = RoutingExpressionSource.Osrm Then
 
                                 SetAttributeValue(gsIsochronesNumber, x_str)
 
@@ -1174,7 +1174,7 @@ Public Class FormIsochrones
 
             ' One of these branches always sets inner_name. Only the distance branch leaves
             ' overlay_name empty.
-            If (expressionName = gslEmptyString Or engine = RoutingExpressionSource.Overlays) Then
+            If (expressionName = gslEmptyString Or engine = RoutingExpressionSource.Osrm) Then
 
                 inner_name = gsIsochronesNumber
                 overlay_name = gslDBImpdrawlist

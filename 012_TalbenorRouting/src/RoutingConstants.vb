@@ -173,8 +173,8 @@ Module RoutingConstants
 
     ''' <summary>Engines as GetSelectedRoutingExpression names them.</summary>
     Public NotInheritable Class RoutingExpressionSource
-        Public Const Points As String = "SIS"
-        Public Const Overlays As String = "OSRM"
+        Public Const Sis As String = "SIS"
+        Public Const Osrm As String = "OSRM"
     End Class
 #End Region
 
