@@ -32,7 +32,7 @@ Partial Public Class FormBookPlotter
     Friend WithEvents CustomOption As System.Windows.Forms.RadioButton
     Friend WithEvents PpiLayersPage As AeroWizard.WizardPage
     Friend WithEvents DataLayersPage As AeroWizard.WizardPage
-    Friend WithEvents SetupPage As AeroWizard.WizardPage
+    Friend WithEvents PlotSettingsPage As AeroWizard.WizardPage
     Friend WithEvents ReviewPage As AeroWizard.WizardPage
     Friend WithEvents FinishPage As AeroWizard.WizardPage
     Friend WithEvents LayerItemsRadio As System.Windows.Forms.RadioButton
@@ -56,16 +56,16 @@ Partial Public Class FormBookPlotter
     Friend WithEvents HeaderLabel As System.Windows.Forms.Label
     Friend WithEvents FooterLabel As System.Windows.Forms.Label
     Friend WithEvents TitleLabel As System.Windows.Forms.Label
-    Friend WithEvents ShowTitleCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents ShowLegendCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents LegendLabel As System.Windows.Forms.Label
-    Friend WithEvents PaperSizeCombo As System.Windows.Forms.ComboBox
-    Friend WithEvents PaperSizeLabel As System.Windows.Forms.Label
-    Friend WithEvents OrientationCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents IndexGridCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents OverlapShadingCheck As System.Windows.Forms.CheckBox
     Friend WithEvents ScaleLabel As System.Windows.Forms.Label
-    Friend WithEvents QualityCombo As System.Windows.Forms.ComboBox
-    Friend WithEvents QualityLabel As System.Windows.Forms.Label
-    Friend WithEvents PreviewButton As System.Windows.Forms.Button
+    Friend WithEvents PrintScaleCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents OverlapLabel As System.Windows.Forms.Label
+    Friend WithEvents PrintOverlapCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents TemplateLabel As System.Windows.Forms.Label
+    Friend WithEvents PrintTemplateCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents GridAlignmentLabel As System.Windows.Forms.Label
+    Friend WithEvents GridAlignmentButton As System.Windows.Forms.Button
     Friend WithEvents MonochromeCheck As System.Windows.Forms.CheckBox
     Friend WithEvents NoteLabel As System.Windows.Forms.Label
     Friend WithEvents CaptionLabel As System.Windows.Forms.Label

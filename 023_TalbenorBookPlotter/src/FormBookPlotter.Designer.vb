@@ -40,21 +40,21 @@ Partial Public Class FormBookPlotter
         Me.AllPagesOption = New System.Windows.Forms.RadioButton()
         Me.SelectedLayerList = New System.Windows.Forms.ListView()
         Me.SelectedNameColumn = CType(New System.Windows.Forms.ColumnHeader(),System.Windows.Forms.ColumnHeader)
-        Me.SetupPage = New AeroWizard.WizardPage()
+        Me.PlotSettingsPage = New AeroWizard.WizardPage()
         Me.SelectedLabel = New System.Windows.Forms.Label()
         Me.HeaderLabel = New System.Windows.Forms.Label()
         Me.FooterLabel = New System.Windows.Forms.Label()
         Me.TitleLabel = New System.Windows.Forms.Label()
-        Me.ShowTitleCheck = New System.Windows.Forms.CheckBox()
-        Me.ShowLegendCheck = New System.Windows.Forms.CheckBox()
-        Me.LegendLabel = New System.Windows.Forms.Label()
-        Me.PaperSizeCombo = New System.Windows.Forms.ComboBox()
-        Me.PaperSizeLabel = New System.Windows.Forms.Label()
-        Me.OrientationCombo = New System.Windows.Forms.ComboBox()
+        Me.IndexGridCheck = New System.Windows.Forms.CheckBox()
+        Me.OverlapShadingCheck = New System.Windows.Forms.CheckBox()
         Me.ScaleLabel = New System.Windows.Forms.Label()
-        Me.QualityCombo = New System.Windows.Forms.ComboBox()
-        Me.QualityLabel = New System.Windows.Forms.Label()
-        Me.PreviewButton = New System.Windows.Forms.Button()
+        Me.PrintScaleCombo = New System.Windows.Forms.ComboBox()
+        Me.OverlapLabel = New System.Windows.Forms.Label()
+        Me.PrintOverlapCombo = New System.Windows.Forms.ComboBox()
+        Me.TemplateLabel = New System.Windows.Forms.Label()
+        Me.PrintTemplateCombo = New System.Windows.Forms.ComboBox()
+        Me.GridAlignmentLabel = New System.Windows.Forms.Label()
+        Me.GridAlignmentButton = New System.Windows.Forms.Button()
         Me.ReviewPage = New AeroWizard.WizardPage()
         Me.MonochromeCheck = New System.Windows.Forms.CheckBox()
         Me.NoteLabel = New System.Windows.Forms.Label()
@@ -95,7 +95,7 @@ Partial Public Class FormBookPlotter
         Me.ItemFilterGroup.SuspendLayout()
         Me.PpiSchemaColumnGroup.SuspendLayout()
         Me.DataLayersPage.SuspendLayout()
-        Me.SetupPage.SuspendLayout()
+        Me.PlotSettingsPage.SuspendLayout()
         Me.ReviewPage.SuspendLayout()
         Me.FinishPage.SuspendLayout()
         CType(Me.GetOverlayGrid, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -106,7 +106,7 @@ Partial Public Class FormBookPlotter
         Me.WizardControl1.Pages.Add(Me.ExtentPage)
         Me.WizardControl1.Pages.Add(Me.PpiLayersPage)
         Me.WizardControl1.Pages.Add(Me.DataLayersPage)
-        Me.WizardControl1.Pages.Add(Me.SetupPage)
+        Me.WizardControl1.Pages.Add(Me.PlotSettingsPage)
         Me.WizardControl1.Pages.Add(Me.ReviewPage)
         Me.WizardControl1.Pages.Add(Me.FinishPage)
         Me.WizardControl1.Size = New System.Drawing.Size(444, 491)
@@ -251,7 +251,7 @@ Partial Public Class FormBookPlotter
         Me.PpiLayersPage.Controls.Add(Me.PpiSchemaColumnGroup)
         Me.PpiLayersPage.Controls.Add(Me.PpiLayerList)
         Me.PpiLayersPage.Name = "PrintPage"
-        Me.PpiLayersPage.NextPage = Me.SetupPage
+        Me.PpiLayersPage.NextPage = Me.PlotSettingsPage
         Me.PpiLayersPage.Size = New System.Drawing.Size(397, 337)
         Me.PpiLayersPage.TabIndex = 1
         Me.PpiLayersPage.Text = "Select Layouts"
@@ -365,25 +365,25 @@ Partial Public Class FormBookPlotter
         Me.SelectedLayerList.View = System.Windows.Forms.View.Details
         'SelectedNameColumn
         Me.SelectedNameColumn.Width = 300
-        'SetupPage
-        Me.SetupPage.Controls.Add(Me.SelectedLabel)
-        Me.SetupPage.Controls.Add(Me.HeaderLabel)
-        Me.SetupPage.Controls.Add(Me.FooterLabel)
-        Me.SetupPage.Controls.Add(Me.TitleLabel)
-        Me.SetupPage.Controls.Add(Me.ShowTitleCheck)
-        Me.SetupPage.Controls.Add(Me.ShowLegendCheck)
-        Me.SetupPage.Controls.Add(Me.LegendLabel)
-        Me.SetupPage.Controls.Add(Me.PaperSizeCombo)
-        Me.SetupPage.Controls.Add(Me.PaperSizeLabel)
-        Me.SetupPage.Controls.Add(Me.OrientationCombo)
-        Me.SetupPage.Controls.Add(Me.ScaleLabel)
-        Me.SetupPage.Controls.Add(Me.QualityCombo)
-        Me.SetupPage.Controls.Add(Me.QualityLabel)
-        Me.SetupPage.Controls.Add(Me.PreviewButton)
-        Me.SetupPage.Name = "SetupPage"
-        Me.SetupPage.Size = New System.Drawing.Size(397, 337)
-        Me.SetupPage.TabIndex = 3
-        Me.SetupPage.Text = "Publish"
+        'PlotSettingsPage
+        Me.PlotSettingsPage.Controls.Add(Me.SelectedLabel)
+        Me.PlotSettingsPage.Controls.Add(Me.HeaderLabel)
+        Me.PlotSettingsPage.Controls.Add(Me.FooterLabel)
+        Me.PlotSettingsPage.Controls.Add(Me.TitleLabel)
+        Me.PlotSettingsPage.Controls.Add(Me.IndexGridCheck)
+        Me.PlotSettingsPage.Controls.Add(Me.OverlapShadingCheck)
+        Me.PlotSettingsPage.Controls.Add(Me.ScaleLabel)
+        Me.PlotSettingsPage.Controls.Add(Me.PrintScaleCombo)
+        Me.PlotSettingsPage.Controls.Add(Me.OverlapLabel)
+        Me.PlotSettingsPage.Controls.Add(Me.PrintOverlapCombo)
+        Me.PlotSettingsPage.Controls.Add(Me.TemplateLabel)
+        Me.PlotSettingsPage.Controls.Add(Me.PrintTemplateCombo)
+        Me.PlotSettingsPage.Controls.Add(Me.GridAlignmentLabel)
+        Me.PlotSettingsPage.Controls.Add(Me.GridAlignmentButton)
+        Me.PlotSettingsPage.Name = "SetupPage"
+        Me.PlotSettingsPage.Size = New System.Drawing.Size(397, 337)
+        Me.PlotSettingsPage.TabIndex = 3
+        Me.PlotSettingsPage.Text = "Publish"
         'SelectedLabel
         Me.SelectedLabel.AutoSize = True
         Me.SelectedLabel.Location = New System.Drawing.Point(97, 125)
@@ -416,77 +416,77 @@ Partial Public Class FormBookPlotter
         Me.TitleLabel.TabIndex = 34
         Me.TitleLabel.Text = ""
         Me.TitleLabel.Visible = False
-        'ShowTitleCheck
-        Me.ShowTitleCheck.AutoSize = True
-        Me.ShowTitleCheck.Location = New System.Drawing.Point(100, 211)
-        Me.ShowTitleCheck.Name = "ShowTitleCheck"
-        Me.ShowTitleCheck.Size = New System.Drawing.Size(104, 19)
-        Me.ShowTitleCheck.TabIndex = 33
-        Me.ShowTitleCheck.Text = "Output for Web"
-        Me.ShowTitleCheck.UseVisualStyleBackColor = True
-        'ShowLegendCheck
-        Me.ShowLegendCheck.AutoSize = True
-        Me.ShowLegendCheck.Location = New System.Drawing.Point(100, 164)
-        Me.ShowLegendCheck.Name = "ShowLegendCheck"
-        Me.ShowLegendCheck.Size = New System.Drawing.Size(107, 19)
-        Me.ShowLegendCheck.TabIndex = 32
-        Me.ShowLegendCheck.Text = "Create World file"
-        Me.ShowLegendCheck.UseVisualStyleBackColor = True
-        'LegendLabel
-        Me.LegendLabel.AutoSize = True
-        Me.LegendLabel.Location = New System.Drawing.Point(10, 85)
-        Me.LegendLabel.Name = "LegendLabel"
-        Me.LegendLabel.Size = New System.Drawing.Size(34, 15)
-        Me.LegendLabel.TabIndex = 31
-        Me.LegendLabel.Text = "Print"
-        'PaperSizeCombo
-        Me.PaperSizeCombo.FormattingEnabled = True
-        Me.PaperSizeCombo.Location = New System.Drawing.Point(100, 82)
-        Me.PaperSizeCombo.Name = "PaperSizeCombo"
-        Me.PaperSizeCombo.Size = New System.Drawing.Size(93, 23)
-        Me.PaperSizeCombo.TabIndex = 30
-        'PaperSizeLabel
-        Me.PaperSizeLabel.AutoSize = True
-        Me.PaperSizeLabel.Location = New System.Drawing.Point(10, 125)
-        Me.PaperSizeLabel.Name = "PaperSizeLabel"
-        Me.PaperSizeLabel.Size = New System.Drawing.Size(61, 15)
-        Me.PaperSizeLabel.TabIndex = 29
-        Me.PaperSizeLabel.Text = "Format as"
-        'OrientationCombo
-        Me.OrientationCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.OrientationCombo.FormattingEnabled = True
-        Me.OrientationCombo.Location = New System.Drawing.Point(100, 122)
-        Me.OrientationCombo.Name = "OrientationCombo"
-        Me.OrientationCombo.Size = New System.Drawing.Size(93, 23)
-        Me.OrientationCombo.TabIndex = 28
+        'IndexGridCheck
+        Me.IndexGridCheck.AutoSize = True
+        Me.IndexGridCheck.Location = New System.Drawing.Point(100, 211)
+        Me.IndexGridCheck.Name = "ShowTitleCheck"
+        Me.IndexGridCheck.Size = New System.Drawing.Size(104, 19)
+        Me.IndexGridCheck.TabIndex = 33
+        Me.IndexGridCheck.Text = "Output for Web"
+        Me.IndexGridCheck.UseVisualStyleBackColor = True
+        'OverlapShadingCheck
+        Me.OverlapShadingCheck.AutoSize = True
+        Me.OverlapShadingCheck.Location = New System.Drawing.Point(100, 164)
+        Me.OverlapShadingCheck.Name = "ShowLegendCheck"
+        Me.OverlapShadingCheck.Size = New System.Drawing.Size(107, 19)
+        Me.OverlapShadingCheck.TabIndex = 32
+        Me.OverlapShadingCheck.Text = "Create World file"
+        Me.OverlapShadingCheck.UseVisualStyleBackColor = True
         'ScaleLabel
         Me.ScaleLabel.AutoSize = True
-        Me.ScaleLabel.Location = New System.Drawing.Point(10, 46)
-        Me.ScaleLabel.Name = "ScaleLabel"
-        Me.ScaleLabel.Size = New System.Drawing.Size(83, 15)
-        Me.ScaleLabel.TabIndex = 27
-        Me.ScaleLabel.Text = "Output Folder:"
-        'QualityCombo
-        Me.QualityCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.QualityCombo.FormattingEnabled = True
-        Me.QualityCombo.Location = New System.Drawing.Point(100, 43)
-        Me.QualityCombo.Name = "QualityCombo"
-        Me.QualityCombo.Size = New System.Drawing.Size(280, 23)
-        Me.QualityCombo.TabIndex = 26
-        'QualityLabel
-        Me.QualityLabel.AutoSize = True
-        Me.QualityLabel.Location = New System.Drawing.Point(213, 265)
-        Me.QualityLabel.Name = "QualityLabel"
-        Me.QualityLabel.Size = New System.Drawing.Size(131, 15)
-        Me.QualityLabel.TabIndex = 25
-        Me.QualityLabel.Text = "Prevent Other Workspaces"
-        'PreviewButton
-        Me.PreviewButton.Location = New System.Drawing.Point(100, 260)
-        Me.PreviewButton.Name = "PreviewButton"
-        Me.PreviewButton.Size = New System.Drawing.Size(107, 23)
-        Me.PreviewButton.TabIndex = 24
-        Me.PreviewButton.Text = "Export Raster"
-        Me.PreviewButton.UseVisualStyleBackColor = True
+        Me.ScaleLabel.Location = New System.Drawing.Point(10, 85)
+        Me.ScaleLabel.Name = "LegendLabel"
+        Me.ScaleLabel.Size = New System.Drawing.Size(34, 15)
+        Me.ScaleLabel.TabIndex = 31
+        Me.ScaleLabel.Text = "Print"
+        'PrintScaleCombo
+        Me.PrintScaleCombo.FormattingEnabled = True
+        Me.PrintScaleCombo.Location = New System.Drawing.Point(100, 82)
+        Me.PrintScaleCombo.Name = "PaperSizeCombo"
+        Me.PrintScaleCombo.Size = New System.Drawing.Size(93, 23)
+        Me.PrintScaleCombo.TabIndex = 30
+        'OverlapLabel
+        Me.OverlapLabel.AutoSize = True
+        Me.OverlapLabel.Location = New System.Drawing.Point(10, 125)
+        Me.OverlapLabel.Name = "PaperSizeLabel"
+        Me.OverlapLabel.Size = New System.Drawing.Size(61, 15)
+        Me.OverlapLabel.TabIndex = 29
+        Me.OverlapLabel.Text = "Format as"
+        'PrintOverlapCombo
+        Me.PrintOverlapCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.PrintOverlapCombo.FormattingEnabled = True
+        Me.PrintOverlapCombo.Location = New System.Drawing.Point(100, 122)
+        Me.PrintOverlapCombo.Name = "OrientationCombo"
+        Me.PrintOverlapCombo.Size = New System.Drawing.Size(93, 23)
+        Me.PrintOverlapCombo.TabIndex = 28
+        'TemplateLabel
+        Me.TemplateLabel.AutoSize = True
+        Me.TemplateLabel.Location = New System.Drawing.Point(10, 46)
+        Me.TemplateLabel.Name = "ScaleLabel"
+        Me.TemplateLabel.Size = New System.Drawing.Size(83, 15)
+        Me.TemplateLabel.TabIndex = 27
+        Me.TemplateLabel.Text = "Output Folder:"
+        'PrintTemplateCombo
+        Me.PrintTemplateCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.PrintTemplateCombo.FormattingEnabled = True
+        Me.PrintTemplateCombo.Location = New System.Drawing.Point(100, 43)
+        Me.PrintTemplateCombo.Name = "QualityCombo"
+        Me.PrintTemplateCombo.Size = New System.Drawing.Size(280, 23)
+        Me.PrintTemplateCombo.TabIndex = 26
+        'GridAlignmentLabel
+        Me.GridAlignmentLabel.AutoSize = True
+        Me.GridAlignmentLabel.Location = New System.Drawing.Point(213, 265)
+        Me.GridAlignmentLabel.Name = "QualityLabel"
+        Me.GridAlignmentLabel.Size = New System.Drawing.Size(131, 15)
+        Me.GridAlignmentLabel.TabIndex = 25
+        Me.GridAlignmentLabel.Text = "Prevent Other Workspaces"
+        'GridAlignmentButton
+        Me.GridAlignmentButton.Location = New System.Drawing.Point(100, 260)
+        Me.GridAlignmentButton.Name = "PreviewButton"
+        Me.GridAlignmentButton.Size = New System.Drawing.Size(107, 23)
+        Me.GridAlignmentButton.TabIndex = 24
+        Me.GridAlignmentButton.Text = "Export Raster"
+        Me.GridAlignmentButton.UseVisualStyleBackColor = True
         'ReviewPage
         Me.ReviewPage.Controls.Add(Me.MonochromeCheck)
         Me.ReviewPage.Controls.Add(Me.NoteLabel)
@@ -789,8 +789,8 @@ Partial Public Class FormBookPlotter
         Me.PpiSchemaColumnGroup.ResumeLayout(False)
         Me.DataLayersPage.ResumeLayout(False)
         Me.DataLayersPage.PerformLayout()
-        Me.SetupPage.ResumeLayout(False)
-        Me.SetupPage.PerformLayout()
+        Me.PlotSettingsPage.ResumeLayout(False)
+        Me.PlotSettingsPage.PerformLayout()
         Me.ReviewPage.ResumeLayout(False)
         Me.ReviewPage.PerformLayout()
         Me.FinishPage.ResumeLayout(False)

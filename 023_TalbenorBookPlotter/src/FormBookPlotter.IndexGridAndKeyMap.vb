@@ -140,8 +140,8 @@ Partial Public Class FormBookPlotter
 
 #End Region
 
-    Private Sub SaveFirstOptionToProfile(sender As Object, e As EventArgs) Handles ShowTitleCheck.CheckedChanged
-        If ShowTitleCheck.Checked Then
+    Private Sub SaveIndexGridToProfile(sender As Object, e As EventArgs) Handles IndexGridCheck.CheckedChanged
+        If IndexGridCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127042), ResourceStrings.GetString(-268127101))
         Else
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127042), ResourceStrings.GetString(-268127094))
@@ -177,8 +177,8 @@ Partial Public Class FormBookPlotter
         Return pageLabel
     End Function
 
-    Private Sub SaveSecondOptionToProfile(sender As Object, e As EventArgs) Handles ShowLegendCheck.CheckedChanged
-        If ShowLegendCheck.Checked Then
+    Private Sub SaveOverlapShadingToProfile(sender As Object, e As EventArgs) Handles OverlapShadingCheck.CheckedChanged
+        If OverlapShadingCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127396), ResourceStrings.GetString(-268127101))
         Else
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127396), ResourceStrings.GetString(-268127094))
@@ -414,14 +414,14 @@ Partial Public Class FormBookPlotter
 
         End Select
 
-        QualityLabel.Text = opttext
+        GridAlignmentLabel.Text = opttext
         _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268140061), opttext)
     End Sub
 
     Private Sub ResetGridAlignment()
         BookPlotter.gvars.horizontalGridAlignment = 0
         BookPlotter.gvars.verticalGridAlignment = 0
-        QualityLabel.Text = ResourceStrings.GetString(-268140155)
+        GridAlignmentLabel.Text = ResourceStrings.GetString(-268140155)
         _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268140061), ResourceStrings.GetString(-268140155))
     End Sub
 
@@ -496,17 +496,17 @@ Partial Public Class FormBookPlotter
 
     ''' <summary>
     ''' Overlap text that is not numeric, or that starts with the rejected prefix, is cleared. Next
-    ''' is allowed only when quality, width and overlap are all filled in.
+    ''' is allowed only when template, scale and overlap are all filled in.
     ''' </summary>
     Private Sub ValidateInputFields(sender As Object, e As EventArgs)
-        If OrientationCombo.Text <> String.Empty Then
-            If Not IsNumeric(OrientationCombo.Text) Then
-                OrientationCombo.Text = String.Empty
-            ElseIf OrientationCombo.Text.StartsWith(ResourceStrings.GetString(-268140362)) Then
-                OrientationCombo.Text = String.Empty
+        If PrintOverlapCombo.Text <> String.Empty Then
+            If Not IsNumeric(PrintOverlapCombo.Text) Then
+                PrintOverlapCombo.Text = String.Empty
+            ElseIf PrintOverlapCombo.Text.StartsWith(ResourceStrings.GetString(-268140362)) Then
+                PrintOverlapCombo.Text = String.Empty
             End If
         End If
-        SetupPage.AllowNext = QualityCombo.Text <> String.Empty And PaperSizeCombo.Text <> String.Empty And OrientationCombo.Text <> String.Empty
+        PlotSettingsPage.AllowNext = PrintTemplateCombo.Text <> String.Empty And PrintScaleCombo.Text <> String.Empty And PrintOverlapCombo.Text <> String.Empty
     End Sub
 
     ''' <summary>

@@ -80,15 +80,15 @@ Partial Public Class FormBookPlotter
     DesktopExtensions.TrySplitExtent(_gisDesktop, gvars.displayX1, gvars.displayY1, 0, gvars.displayX2, gvars.displayY2, 0, displayExtentString)
 
     If _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127042), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101) Then
-      ShowTitleCheck.Checked = True
+      IndexGridCheck.Checked = True
     Else
-      ShowTitleCheck.Checked = False
+      IndexGridCheck.Checked = False
     End If
 
     If _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127396), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101) Then
-      ShowLegendCheck.Checked = True
+      OverlapShadingCheck.Checked = True
     Else
-      ShowLegendCheck.Checked = False
+      OverlapShadingCheck.Checked = False
     End If
     LoadGridAlignment()
 
@@ -273,7 +273,7 @@ Partial Public Class FormBookPlotter
 
 #End Region
 
-  Private Sub OnAlignButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles PreviewButton.Click
+  Private Sub OnGridAlignmentButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridAlignmentButton.Click
     Dim alignForm As New FormGridAlignment With {.StartPosition = FormStartPosition.CenterParent}
     alignForm.ShowDialog(Me)
     ' A form shown with ShowDialog is not disposed on close, so it is released here before the

@@ -7,36 +7,36 @@ Partial Public Class FormBookPlotter
 
 #Region " Book Plot Tab "
 
-    Private Sub OnPlotSettingsPageInit(ByVal sender As Object, ByVal e As EventArgs) Handles SetupPage.Initialize
+    Private Sub OnPlotSettingsPageInit(ByVal sender As Object, ByVal e As EventArgs) Handles PlotSettingsPage.Initialize
         ' Next stays off until every visible required selection has a value.
-        Me.SetupPage.AllowNext = False
-        DesktopExtensions.FillComboBoxFromCatalog(_gisDesktop, Me.QualityCombo)
+        Me.PlotSettingsPage.AllowNext = False
+        DesktopExtensions.FillComboBoxFromCatalog(_gisDesktop, Me.PrintTemplateCombo)
         Dim protemp As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127565), "")
         If protemp <> "" Then
             ' A saved template is applied only if the catalog still offers it. Otherwise the
             ' combo stays empty and Next stays disabled.
-            If DesktopExtensions.ComboBoxContains(Me.QualityCombo, protemp) Then
-                Me.QualityCombo.Text = protemp
+            If DesktopExtensions.ComboBoxContains(Me.PrintTemplateCombo, protemp) Then
+                Me.PrintTemplateCombo.Text = protemp
                 BookPlotter.gvars.printTemplate = protemp
             End If
         End If
 
-        DesktopExtensions.FillComboBoxWithInts(Me.PaperSizeCombo, BookPlotter.gvars.scaleValues)
+        DesktopExtensions.FillComboBoxWithInts(Me.PrintScaleCombo, BookPlotter.gvars.scaleValues)
         Dim proScale As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127915), "")
         If proScale <> "" Then
             ' Unlike template and overlap, the saved scale is not checked against the list of
             ' offered values.
-            Me.PaperSizeCombo.Text = proScale
+            Me.PrintScaleCombo.Text = proScale
             BookPlotter.gvars.printScale = proScale
         End If
 
-        DesktopExtensions.FillComboBoxWithInts(Me.OrientationCombo, BookPlotter.gvars.overlapValues)
+        DesktopExtensions.FillComboBoxWithInts(Me.PrintOverlapCombo, BookPlotter.gvars.overlapValues)
         ' Overlap has a non-empty default, so this branch runs even with no saved entry. The
         ' default is still applied only if the list contains it.
         Dim proOverlap As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127873), ResourceStrings.GetString(-268130905))
         If proOverlap <> "" Then
-            If DesktopExtensions.ComboBoxContains(Me.OrientationCombo, proOverlap) Then
-                Me.OrientationCombo.Text = proOverlap
+            If DesktopExtensions.ComboBoxContains(Me.PrintOverlapCombo, proOverlap) Then
+                Me.PrintOverlapCombo.Text = proOverlap
                 BookPlotter.gvars.printOverlap = proOverlap
             End If
         End If
@@ -44,46 +44,46 @@ Partial Public Class FormBookPlotter
         ' In extent option 2 scale is hidden and not required, so Next depends only on
         ' template and overlap.
         If BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid Then
-            Me.PaperSizeCombo.Visible = False
+            Me.PrintScaleCombo.Visible = False
             Me.TitleLabel.Visible = True
 
             ' Here template and overlap are shown read-only, but their hidden combos' text
             ' still gates Next below.
             If _hasMatrixSuffix Then
-                Me.QualityCombo.Visible = False
+                Me.PrintTemplateCombo.Visible = False
                 Me.HeaderLabel.Visible = True
 
-                Me.OrientationCombo.Visible = False
+                Me.PrintOverlapCombo.Visible = False
 
-                Me.PaperSizeLabel.Visible = False
+                Me.OverlapLabel.Visible = False
                 Me.SelectedLabel.Visible = True
             Else
-                Me.QualityCombo.Visible = True
+                Me.PrintTemplateCombo.Visible = True
                 Me.HeaderLabel.Visible = False
 
-                Me.OrientationCombo.Visible = True
+                Me.PrintOverlapCombo.Visible = True
 
-                Me.PaperSizeLabel.Visible = True
+                Me.OverlapLabel.Visible = True
                 Me.SelectedLabel.Visible = False
             End If
 
-            If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" Then
-                Me.SetupPage.AllowNext = True
+            If Me.PrintTemplateCombo.Text <> "" And Me.PrintOverlapCombo.Text <> "" Then
+                Me.PlotSettingsPage.AllowNext = True
             End If
         Else
-            Me.PaperSizeCombo.Visible = True
+            Me.PrintScaleCombo.Visible = True
             Me.TitleLabel.Visible = False
 
-            Me.QualityCombo.Visible = True
+            Me.PrintTemplateCombo.Visible = True
             Me.HeaderLabel.Visible = False
 
-            Me.OrientationCombo.Visible = True
+            Me.PrintOverlapCombo.Visible = True
 
-            Me.PaperSizeLabel.Visible = True
+            Me.OverlapLabel.Visible = True
             Me.SelectedLabel.Visible = False
 
-            If Me.QualityCombo.Text <> "" And Me.PaperSizeCombo.Text <> "" And Me.OrientationCombo.Text <> "" Then
-                Me.SetupPage.AllowNext = True
+            If Me.PrintTemplateCombo.Text <> "" And Me.PrintScaleCombo.Text <> "" And Me.PrintOverlapCombo.Text <> "" Then
+                Me.PlotSettingsPage.AllowNext = True
             End If
         End If
 
@@ -97,55 +97,55 @@ Partial Public Class FormBookPlotter
     ''' <summary>
     ''' An empty selection is neither saved nor acted on, and AllowNext keeps its current value.
     ''' </summary>
-    Private Sub OnTemplateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles QualityCombo.SelectedIndexChanged
-        If Me.QualityCombo.Text <> "" Then
-            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127565), Me.QualityCombo.Text)
-            BookPlotter.gvars.printTemplate = Me.QualityCombo.Text
+    Private Sub OnTemplateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PrintTemplateCombo.SelectedIndexChanged
+        If Me.PrintTemplateCombo.Text <> "" Then
+            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127565), Me.PrintTemplateCombo.Text)
+            BookPlotter.gvars.printTemplate = Me.PrintTemplateCombo.Text
 
             ' Scale visibility marks the extent mode: when it is hidden, scale is not part of
             ' the requirement.
-            If Me.PaperSizeCombo.Visible Then
-                If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" And Me.PaperSizeCombo.Text <> "" Then
-                    Me.SetupPage.AllowNext = True
+            If Me.PrintScaleCombo.Visible Then
+                If Me.PrintTemplateCombo.Text <> "" And Me.PrintOverlapCombo.Text <> "" And Me.PrintScaleCombo.Text <> "" Then
+                    Me.PlotSettingsPage.AllowNext = True
                 End If
             Else
-                If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" Then
-                    Me.SetupPage.AllowNext = True
+                If Me.PrintTemplateCombo.Text <> "" And Me.PrintOverlapCombo.Text <> "" Then
+                    Me.PlotSettingsPage.AllowNext = True
                 End If
             End If
         End If
     End Sub
 
-    Private Sub OnOverlapChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OrientationCombo.SelectedIndexChanged
-        If Me.OrientationCombo.Text <> "" Then
-            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127873), Me.OrientationCombo.Text)
-            BookPlotter.gvars.printOverlap = Me.OrientationCombo.Text
+    Private Sub OnOverlapChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PrintOverlapCombo.SelectedIndexChanged
+        If Me.PrintOverlapCombo.Text <> "" Then
+            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127873), Me.PrintOverlapCombo.Text)
+            BookPlotter.gvars.printOverlap = Me.PrintOverlapCombo.Text
 
-            If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" And Me.PaperSizeCombo.Text <> "" Then
-                Me.SetupPage.AllowNext = True
+            If Me.PrintTemplateCombo.Text <> "" And Me.PrintOverlapCombo.Text <> "" And Me.PrintScaleCombo.Text <> "" Then
+                Me.PlotSettingsPage.AllowNext = True
             End If
         End If
     End Sub
 
-    Private Sub OnScaleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PaperSizeCombo.TextChanged
-        If PaperSizeCombo.Text <> "" Then
+    Private Sub OnScaleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PrintScaleCombo.TextChanged
+        If PrintScaleCombo.Text <> "" Then
             Try
                 ' CInt rounds before the test, so "0.4" becomes 0 and is rejected, while
                 ' "1500.7" becomes 1501 and passes but is saved as typed. Non-numeric or
                 ' out-of-range text throws, and the Catch only warns: nothing is saved and
                 ' AllowNext keeps its value.
-                If CInt(PaperSizeCombo.Text) <= 0 Then Throw New ArgumentException
-                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127915), Me.PaperSizeCombo.Text)
-                BookPlotter.gvars.printScale = Me.PaperSizeCombo.Text
-                If Me.QualityCombo.Text <> "" And Me.OrientationCombo.Text <> "" And Me.PaperSizeCombo.Text <> "" Then
-                    Me.SetupPage.AllowNext = True
+                If CInt(PrintScaleCombo.Text) <= 0 Then Throw New ArgumentException
+                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127915), Me.PrintScaleCombo.Text)
+                BookPlotter.gvars.printScale = Me.PrintScaleCombo.Text
+                If Me.PrintTemplateCombo.Text <> "" And Me.PrintOverlapCombo.Text <> "" And Me.PrintScaleCombo.Text <> "" Then
+                    Me.PlotSettingsPage.AllowNext = True
                 End If
             Catch
                 MsgBox(ResourceStrings.GetString(-268127973), MsgBoxStyle.Exclamation, BookPlotter.gvars.appTitle)
             End Try
         Else
             ' Clearing the scale always disables Next.
-            Me.SetupPage.AllowNext = False
+            Me.PlotSettingsPage.AllowNext = False
         End If
     End Sub
 

@@ -64,7 +64,7 @@ Partial Public Class FormBookPlotter
       ' those options are ticked.
       GetProgressBar().Maximum = BookPlotter.gvars.numPagesCalculated()
 
-      If ShowTitleCheck().Checked = True Then
+      If IndexGridCheck().Checked = True Then
 
          GetProgressBar().Maximum = GetProgressBar().Maximum + 1
 
@@ -79,7 +79,7 @@ Partial Public Class FormBookPlotter
       GetProgressBar().Value = 0
 
 
-      If ShowTitleCheck().Checked = True Then
+      If IndexGridCheck().Checked = True Then
 
          GetDataLabel().Text = ResourceStrings.GetString(-268136862)
          Application.DoEvents()
@@ -311,7 +311,7 @@ TIDY_UP:
 
             UpdateLabelsFromGrid()
 
-            If ShowTitleCheck().Checked = True Then
+            If IndexGridCheck().Checked = True Then
 
                CreateKeymap(String.Empty)
 
@@ -321,7 +321,7 @@ TIDY_UP:
 
             ' Shading is skipped in option 3 and when printOverlap equals the given resource
             ' value.
-            If ShowLegendCheck().Checked = True And BookPlotter.gvars.printOverlap <> ResourceStrings.GetString(-268130905) And BookPlotter.gvars.extentOption <> ExtentOption.PagePerItem Then
+            If OverlapShadingCheck().Checked = True And BookPlotter.gvars.printOverlap <> ResourceStrings.GetString(-268130905) And BookPlotter.gvars.extentOption <> ExtentOption.PagePerItem Then
 
                _gisDesktop.OpenList(ResourceStrings.GetString(-268137458), 0)
 
@@ -580,7 +580,7 @@ PAGE_DONE:
 
       If IsDocumentOpen(String.Empty) = True Then _gisDesktop.RemoveProperty(4, 0, ResourceStrings.GetString(-268131717))
 
-      If ShowTitleCheck().Checked = True Then
+      If IndexGridCheck().Checked = True Then
 
          _gisDesktop.SetInt(5, indexOverlay, ResourceStrings.GetString(-268137559), 3)
 

@@ -54,9 +54,9 @@ Public Class BookPlotTests
             Field(Of RadioButton)(form, "SelectedItemsRadio").Checked = True
             PressNext(wizard)
             ' Template, scale and overlap.
-            Field(Of ComboBox)(form, "QualityCombo").SelectedIndex = 0
-            Field(Of ComboBox)(form, "PaperSizeCombo").Text = "1250"
-            Field(Of ComboBox)(form, "OrientationCombo").SelectedIndex = 0
+            Field(Of ComboBox)(form, "PrintTemplateCombo").SelectedIndex = 0
+            Field(Of ComboBox)(form, "PrintScaleCombo").Text = "1250"
+            Field(Of ComboBox)(form, "PrintOverlapCombo").SelectedIndex = 0
             PressNext(wizard)
             ' Output: PDF pages into the folder, merged into one.
             Field(Of TextBox)(form, "GetKeyMapTextBox").Text = outDir
@@ -141,9 +141,9 @@ Public Class BookPlotTests
             Field(Of ListView)(form, "PpiLayerList").Items(0).Checked = True
             Field(Of RadioButton)(form, "SelectedItemsRadio").Checked = True
             PressNext(wizard)
-            Field(Of ComboBox)(form, "QualityCombo").SelectedIndex = 0
-            Field(Of ComboBox)(form, "PaperSizeCombo").Text = "1250"
-            Field(Of ComboBox)(form, "OrientationCombo").SelectedIndex = 0
+            Field(Of ComboBox)(form, "PrintTemplateCombo").SelectedIndex = 0
+            Field(Of ComboBox)(form, "PrintScaleCombo").Text = "1250"
+            Field(Of ComboBox)(form, "PrintOverlapCombo").SelectedIndex = 0
             PressNext(wizard)
             Field(Of TextBox)(form, "GetKeyMapTextBox").Text = Path.GetTempPath()
             Field(Of CheckBox)(form, "GetOverlayAllCheck").Checked = True
