@@ -474,7 +474,7 @@ Partial Public Class FormAero
         ' Stays True only if every non-empty table copied. One failure sets it to False, but the
         ' remaining tables are still attempted.
         bulkCopy = True
-        Dim _oldmessage As String = LabelProgress.Text
+        Dim oldMessage As String = LabelProgress.Text
         LabelProgress.Text = "Bulk copying into database"
         ' DoEvents lets the label repaint before the blocking copy starts.
         Application.DoEvents()
@@ -529,7 +529,7 @@ Partial Public Class FormAero
             End If
 
         Next
-        LabelProgress.Text = _oldmessage
+        LabelProgress.Text = oldMessage
         Application.DoEvents()
     End Function
 

@@ -39,15 +39,15 @@ Partial Public Class FormAero
                             ' here on every pass through the loop.
                             If Not _postgisConnection.State = ConnectionState.Open Then _postgisConnection.Open()
 
-                            Dim _postgisCommand As New NpgsqlCommand
-                            _postgisCommand.Connection = _postgisConnection 'assign connection to command object
-                            _postgisCommand.CommandTimeout = 0
+                            Dim postgisCommand As New NpgsqlCommand
+                            postgisCommand.Connection = _postgisConnection 'assign connection to command object
+                            postgisCommand.CommandTimeout = 0
 
-                            _postgisCommand.CommandText = gistString
-                            _postgisCommand.ExecuteNonQuery()
+                            postgisCommand.CommandText = gistString
+                            postgisCommand.ExecuteNonQuery()
                             AddToLog("Spatial index created for " & dbFormatObjectName(addressBaseTable.name))
 
-                            _postgisCommand.Dispose()
+                            postgisCommand.Dispose()
 
                             _postgisConnection.Close()
 
@@ -83,15 +83,15 @@ Partial Public Class FormAero
                         Try
                             If Not _sqlConnection.State = ConnectionState.Open Then _sqlConnection.Open()
 
-                            Dim _sqlCommand As New SqlCommand
-                            _sqlCommand.Connection = _sqlConnection 'assign connection to command object
-                            _sqlCommand.CommandTimeout = 0
+                            Dim sqlCommand As New SqlCommand
+                            sqlCommand.Connection = _sqlConnection 'assign connection to command object
+                            sqlCommand.CommandTimeout = 0
 
-                            _sqlCommand.CommandText = gistString
-                            _sqlCommand.ExecuteNonQuery()
+                            sqlCommand.CommandText = gistString
+                            sqlCommand.ExecuteNonQuery()
                             AddToLog("Spatial index created for " & dbFormatObjectName(addressBaseTable.name))
 
-                            _sqlCommand.Dispose()
+                            sqlCommand.Dispose()
 
                             _sqlConnection.Close()
 
@@ -116,16 +116,16 @@ Partial Public Class FormAero
                         Try
                             If Not _oracleConnection.State = ConnectionState.Open Then _oracleConnection.Open()
 
-                            Dim _oracleCommand As New OracleCommand
-                            _oracleCommand.Connection = _oracleConnection 'assign connection to command object
-                            _oracleCommand.CommandTimeout = 0
+                            Dim oracleCommand As New OracleCommand
+                            oracleCommand.Connection = _oracleConnection 'assign connection to command object
+                            oracleCommand.CommandTimeout = 0
                             'notes: http://download.oracle.com/docs/cd/B19306_01/server.102/b14200/state.htm#i34924
 
-                            _oracleCommand.CommandText = createIndex
-                            _oracleCommand.ExecuteNonQuery()
+                            oracleCommand.CommandText = createIndex
+                            oracleCommand.ExecuteNonQuery()
                             AddToLog("Spatial index created for " & dbFormatObjectName(addressBaseTable.name))
 
-                            _oracleCommand.Dispose()
+                            oracleCommand.Dispose()
 
                             _oracleConnection.Close()
 
@@ -200,7 +200,7 @@ Partial Public Class FormAero
                         Case databaseType.Access
 
                             Try
-                                Dim _oledbCommand As New OleDbCommand
+                                Dim oledbCommand As New OleDbCommand
 
                                 ' Access opens the connection without a state check, so the
                                 ' connection must be closed when this point is reached. An open
@@ -208,14 +208,14 @@ Partial Public Class FormAero
                                 ' below.
                                 _oledbConnection.Open()
 
-                                _oledbCommand.Connection = _oledbConnection 'assign connection to command object
-                                _oledbCommand.CommandText = indexString.ToString
-                                _oledbCommand.ExecuteNonQuery()
+                                oledbCommand.Connection = _oledbConnection 'assign connection to command object
+                                oledbCommand.CommandText = indexString.ToString
+                                oledbCommand.ExecuteNonQuery()
                                 AddToLog("Index created on " & dbFormatObjectName(addressBaseTable.name) & "(" & dbFormatObjectName(column.Name) & ")")
 
                                 _log.WriteWithTime(indexName & " index created")
 
-                                _oledbCommand.Dispose()
+                                oledbCommand.Dispose()
 
                                 _oledbConnection.Close()
                             Catch ex As Exception
@@ -230,18 +230,18 @@ Partial Public Class FormAero
                             ' box.
                             If Not _postgisConnection.State = ConnectionState.Open Then _postgisConnection.Open()
 
-                            Dim _postgisCommand As New NpgsqlCommand
-                            _postgisCommand.Connection = _postgisConnection 'assign connection to command object
-                            _postgisCommand.CommandTimeout = 0
+                            Dim postgisCommand As New NpgsqlCommand
+                            postgisCommand.Connection = _postgisConnection 'assign connection to command object
+                            postgisCommand.CommandTimeout = 0
 
                             Try
-                                _postgisCommand.CommandText = indexString.ToString
-                                _postgisCommand.ExecuteNonQuery()
+                                postgisCommand.CommandText = indexString.ToString
+                                postgisCommand.ExecuteNonQuery()
                                 AddToLog("Index created on " & dbFormatObjectName(addressBaseTable.name) & "(" & dbFormatObjectName(column.Name) & ")")
 
                                 _log.WriteWithTime(indexName & " index created")
 
-                                _postgisCommand.Dispose()
+                                postgisCommand.Dispose()
 
                                 _postgisConnection.Close()
                             Catch ex As Exception
@@ -252,18 +252,18 @@ Partial Public Class FormAero
                         Case databaseType.SqlServer, databaseType.SqlServer2005
                             If Not _sqlConnection.State = ConnectionState.Open Then _sqlConnection.Open()
 
-                            Dim _sqlCommand As New SqlCommand
-                            _sqlCommand.Connection = _sqlConnection 'assign connection to command object
-                            _sqlCommand.CommandTimeout = 0
+                            Dim sqlCommand As New SqlCommand
+                            sqlCommand.Connection = _sqlConnection 'assign connection to command object
+                            sqlCommand.CommandTimeout = 0
 
                             Try
-                                _sqlCommand.CommandText = indexString.ToString
-                                _sqlCommand.ExecuteNonQuery()
+                                sqlCommand.CommandText = indexString.ToString
+                                sqlCommand.ExecuteNonQuery()
                                 AddToLog("Index created on " & dbFormatObjectName(addressBaseTable.name) & "(" & dbFormatObjectName(column.Name) & ")")
 
                                 _log.WriteWithTime(indexName & " index created")
 
-                                _sqlCommand.Dispose()
+                                sqlCommand.Dispose()
 
                                 _sqlConnection.Close()
                             Catch ex As Exception
@@ -274,18 +274,18 @@ Partial Public Class FormAero
                         Case databaseType.Oracle
                             If Not _oracleConnection.State = ConnectionState.Open Then _oracleConnection.Open()
 
-                            Dim _oracleCommand As New OracleCommand
-                            _oracleCommand.Connection = _oracleConnection 'assign connection to command object
-                            _oracleCommand.CommandTimeout = 0
+                            Dim oracleCommand As New OracleCommand
+                            oracleCommand.Connection = _oracleConnection 'assign connection to command object
+                            oracleCommand.CommandTimeout = 0
 
                             Try
-                                _oracleCommand.CommandText = indexString.ToString
-                                _oracleCommand.ExecuteNonQuery()
+                                oracleCommand.CommandText = indexString.ToString
+                                oracleCommand.ExecuteNonQuery()
                                 AddToLog("Index created on " & dbFormatObjectName(addressBaseTable.name) & "(" & dbFormatObjectName(column.Name) & ")")
 
                                 _log.WriteWithTime(indexName & " index created")
 
-                                _oracleCommand.Dispose()
+                                oracleCommand.Dispose()
 
                                 _oracleConnection.Close()
                             Catch ex As Exception

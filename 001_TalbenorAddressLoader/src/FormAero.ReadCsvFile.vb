@@ -63,7 +63,7 @@ Partial Public Class FormAero
 
         Dim progressCounter As Integer = 0
         Dim processedRecordCount As Long = 0
-        Dim NpgsqlCommand As NpgsqlCommand = Nothing
+        Dim postgisCommand As NpgsqlCommand = Nothing
         Dim oledbCommand As OleDbCommand = Nothing
         Dim sqlCommand As SqlCommand = Nothing
         Dim oracleCommand As OracleCommand = Nothing
@@ -85,10 +85,10 @@ Partial Public Class FormAero
                 ' A transaction size of 0 means each statement commits on its own; any other value
                 ' wraps statements in a transaction.
                 If Me._transactionSize <> 0 Then postgisTransaction = Me._postgisConnection.BeginTransaction(Data.IsolationLevel.Serializable)
-                NpgsqlCommand = New NpgsqlCommand
-                NpgsqlCommand.Connection = Me._postgisConnection
-                If Me._transactionSize <> 0 Then NpgsqlCommand.Transaction = postgisTransaction
-                NpgsqlCommand.CommandTimeout = 0    'disable the command timeout (just in case)
+                postgisCommand = New NpgsqlCommand
+                postgisCommand.Connection = Me._postgisConnection
+                If Me._transactionSize <> 0 Then postgisCommand.Transaction = postgisTransaction
+                postgisCommand.CommandTimeout = 0    'disable the command timeout (just in case)
             Case Enums.databaseType.SqlServer, Enums.databaseType.SqlServer2005
                 ' Bulk copy needs a transaction size other than zero. In that mode no SqlCommand
                 ' or SqlTransaction is created; rows are buffered by addRowToDataTable and written
@@ -230,8 +230,8 @@ Partial Public Class FormAero
                                         oledbCommand.ExecuteNonQuery()
                                         updatedRecordCount = True
                                     Case Enums.databaseType.Postgis
-                                        NpgsqlCommand.CommandText = sql
-                                        NpgsqlCommand.ExecuteNonQuery()
+                                        postgisCommand.CommandText = sql
+                                        postgisCommand.ExecuteNonQuery()
                                         updatedRecordCount = True
                                     Case Enums.databaseType.SqlServer, Enums.databaseType.SqlServer2005
                                         sqlCommand.CommandText = sql
@@ -440,7 +440,7 @@ Partial Public Class FormAero
                         transactionError = True
                     End Try
                 End If
-                NpgsqlCommand.Dispose()
+                postgisCommand.Dispose()
                 _postgisConnection.Close()
             Case Enums.databaseType.SqlServer, Enums.databaseType.SqlServer2005
                 If (_databaseType = Enums.databaseType.SqlServer Or _databaseType = Enums.databaseType.SqlServer2005) And bulkCopyInsert Then

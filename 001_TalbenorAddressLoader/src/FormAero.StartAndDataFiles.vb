@@ -59,12 +59,12 @@ Partial Public Class FormAero
             ' there. A bad name ends the run with exit code 2.
             Dim argIndex As Integer = _cla.FindMatchSupplied("workfolder")
             If argIndex > -1 Then
-                Dim _gvWorkspaceFolder As String = _cla.Arguments(argIndex).SuppliedValue
-                If String.IsNullOrWhiteSpace(_gvWorkspaceFolder) Or Not Directory.Exists(_gvWorkspaceFolder) Then
+                Dim workFolder As String = _cla.Arguments(argIndex).SuppliedValue
+                If String.IsNullOrWhiteSpace(workFolder) Or Not Directory.Exists(workFolder) Then
                     MsgBox("-workFolder's nominated folder does not exist", vbExclamation)
                     Environment.Exit(_exitCode)
                 End If
-                _log.LogfileFolder = _gvWorkspaceFolder
+                _log.LogfileFolder = workFolder
             End If
             ' In command-line mode the form stays hidden and the wizard pages advance themselves.
             Me.ShowInTaskbar = False
@@ -139,17 +139,17 @@ Partial Public Class FormAero
         ' In command-line mode this page validates both folders and then moves on. The data folder
         ' is mandatory and has no default.
         If _gvRunFromCommandLine Then
-            Dim _gvWorkspaceFolder As String = Nothing
-            Dim _gvArgumentIndex As Integer = -1
+            Dim suppliedFolder As String = Nothing
+            Dim argIndex As Integer = -1
             'workfolder
-            _gvArgumentIndex = _cla.FindMatchSupplied("workfolder")
-            If _gvArgumentIndex > -1 Then
-                _gvWorkspaceFolder = _cla.Arguments(_gvArgumentIndex).SuppliedValue
-                If String.IsNullOrWhiteSpace(_gvWorkspaceFolder) Or Not Directory.Exists(_gvWorkspaceFolder) Then
+            argIndex = _cla.FindMatchSupplied("workfolder")
+            If argIndex > -1 Then
+                suppliedFolder = _cla.Arguments(argIndex).SuppliedValue
+                If String.IsNullOrWhiteSpace(suppliedFolder) Or Not Directory.Exists(suppliedFolder) Then
                     MyMsgBox("-workFolder's nominated folder does not exist", vbExclamation, "")
                     Environment.Exit(_exitCode)
                 End If
-                Me.TextBoxWorkspaceFolder.Text = _cla.Arguments(_gvArgumentIndex).SuppliedValue
+                Me.TextBoxWorkspaceFolder.Text = _cla.Arguments(argIndex).SuppliedValue
                 _workspaceFolder = TextBoxWorkspaceFolder.Text
                 _log.LogfileFolder = TextBoxWorkspaceFolder.Text
                 Me.RadioButtonWorkspaceOther.Checked = True
@@ -165,14 +165,14 @@ Partial Public Class FormAero
                 Me.RadioButtonWorkspaceAppData.Checked = True
             End If
             'data folder - must be specified
-            _gvArgumentIndex = _cla.FindMatchSupplied("datafolder")
-            If _gvArgumentIndex > -1 Then
-                _gvWorkspaceFolder = _cla.Arguments(_gvArgumentIndex).SuppliedValue
-                If String.IsNullOrWhiteSpace(_gvWorkspaceFolder) Or Not Directory.Exists(_gvWorkspaceFolder) Then
+            argIndex = _cla.FindMatchSupplied("datafolder")
+            If argIndex > -1 Then
+                suppliedFolder = _cla.Arguments(argIndex).SuppliedValue
+                If String.IsNullOrWhiteSpace(suppliedFolder) Or Not Directory.Exists(suppliedFolder) Then
                     MyMsgBox("-dataFolder has not been specified or the nominated folder does not exist", vbExclamation, "")
                     Environment.Exit(_exitCode)
                 End If
-                Me.TextBoxZipFile.Text = _gvWorkspaceFolder
+                Me.TextBoxZipFile.Text = suppliedFolder
             Else
                 MyMsgBox("-dataFolder has not been specified", vbExclamation, "")
                 Environment.Exit(_exitCode)
