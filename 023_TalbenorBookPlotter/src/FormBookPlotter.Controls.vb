@@ -33,7 +33,7 @@ Partial Public Class FormBookPlotter
     Friend WithEvents PpiLayersPage As AeroWizard.WizardPage
     Friend WithEvents DataLayersPage As AeroWizard.WizardPage
     Friend WithEvents PlotSettingsPage As AeroWizard.WizardPage
-    Friend WithEvents ReviewPage As AeroWizard.WizardPage
+    Friend WithEvents OutputsPage As AeroWizard.WizardPage
     Friend WithEvents FinishPage As AeroWizard.WizardPage
     Friend WithEvents LayerItemsRadio As System.Windows.Forms.RadioButton
     Friend WithEvents SelectedItemsRadio As System.Windows.Forms.RadioButton
@@ -67,38 +67,38 @@ Partial Public Class FormBookPlotter
     Friend WithEvents GridAlignmentLabel As System.Windows.Forms.Label
     Friend WithEvents GridAlignmentButton As System.Windows.Forms.Button
     Friend WithEvents MonochromeCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents NoteLabel As System.Windows.Forms.Label
-    Friend WithEvents CaptionLabel As System.Windows.Forms.Label
+    Friend WithEvents JpegHeightLabel As System.Windows.Forms.Label
+    Friend WithEvents JpegWidthLabel As System.Windows.Forms.Label
     ''' <summary>
-    ''' The margin boxes are also free text, with the same need to parse and reject empty or
-    ''' non-numeric input.
+    ''' The JPEG width and height boxes are also free text, with the same need to parse and reject
+    ''' empty or non-numeric input.
     ''' </summary>
-    Friend WithEvents LeftMarginBox As System.Windows.Forms.TextBox
-    Friend WithEvents RightMarginBox As System.Windows.Forms.TextBox
-    Friend WithEvents CentreCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents FitToPageCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents JpegHeightBox As System.Windows.Forms.TextBox
+    Friend WithEvents JpegWidthBox As System.Windows.Forms.TextBox
+    Friend WithEvents PdfPageLabelCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents PdfMergeCheck As System.Windows.Forms.CheckBox
     ' The designer's other controls.
-    Friend WithEvents GetAlignButton As System.Windows.Forms.Button
-    Friend WithEvents GetBrowseButton As System.Windows.Forms.Button
+    Friend WithEvents SwdBrowseButton As System.Windows.Forms.Button
+    Friend WithEvents JpegBrowseButton As System.Windows.Forms.Button
     Friend WithEvents GetDataLabel As System.Windows.Forms.Label
-    Friend WithEvents GetExtentLabel As System.Windows.Forms.Label
+    Friend WithEvents PdfFolderLabel As System.Windows.Forms.Label
     Friend WithEvents GetFooterLabel As System.Windows.Forms.Label
-    Friend WithEvents GetGridFileLabel As System.Windows.Forms.Label
-    Friend WithEvents GetGridFileTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents GetKeyMapLabel As System.Windows.Forms.Label
-    Friend WithEvents GetKeyMapTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents PdfDpiLabel As System.Windows.Forms.Label
+    Friend WithEvents JpegFolderBox As System.Windows.Forms.TextBox
+    Friend WithEvents SwdFolderLabel As System.Windows.Forms.Label
+    Friend WithEvents PdfFolderBox As System.Windows.Forms.TextBox
     Friend WithEvents GetNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents GetOverlayAllCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents PdfCheck As System.Windows.Forms.CheckBox
     Friend WithEvents GetOverlayButton As System.Windows.Forms.Button
     Friend WithEvents GetOverlayGrid As System.Windows.Forms.DataGridView
     Friend WithEvents GetOverlayLabel As System.Windows.Forms.Label
-    Friend WithEvents GetOverlaySelectedCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents GetOverlaysButton As System.Windows.Forms.Button
-    Friend WithEvents GetPrecisionTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents SwdCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents PdfBrowseButton As System.Windows.Forms.Button
+    Friend WithEvents SwdFolderBox As System.Windows.Forms.TextBox
     Friend WithEvents GetProgressBar As System.Windows.Forms.ProgressBar
-    Friend WithEvents GetSchemaCombo As System.Windows.Forms.ComboBox
-    Friend WithEvents GetSchemaLabel As System.Windows.Forms.Label
-    Friend WithEvents GetSphericalCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents PdfDpiCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents JpegFolderLabel As System.Windows.Forms.Label
+    Friend WithEvents JpegCheck As System.Windows.Forms.CheckBox
     Friend WithEvents GetTitleLabel As System.Windows.Forms.Label
     Friend WithEvents GroupBoxBackground As System.Windows.Forms.GroupBox
     Friend WithEvents PpiLayerList As System.Windows.Forms.ListView

@@ -55,28 +55,28 @@ Partial Public Class FormBookPlotter
         Me.PrintTemplateCombo = New System.Windows.Forms.ComboBox()
         Me.GridAlignmentLabel = New System.Windows.Forms.Label()
         Me.GridAlignmentButton = New System.Windows.Forms.Button()
-        Me.ReviewPage = New AeroWizard.WizardPage()
+        Me.OutputsPage = New AeroWizard.WizardPage()
         Me.MonochromeCheck = New System.Windows.Forms.CheckBox()
-        Me.NoteLabel = New System.Windows.Forms.Label()
-        Me.CaptionLabel = New System.Windows.Forms.Label()
-        Me.LeftMarginBox = New System.Windows.Forms.TextBox()
-        Me.RightMarginBox = New System.Windows.Forms.TextBox()
-        Me.CentreCheck = New System.Windows.Forms.CheckBox()
-        Me.FitToPageCheck = New System.Windows.Forms.CheckBox()
-        Me.GetGridFileLabel = New System.Windows.Forms.Label()
-        Me.GetSchemaCombo = New System.Windows.Forms.ComboBox()
-        Me.GetSchemaLabel = New System.Windows.Forms.Label()
-        Me.GetBrowseButton = New System.Windows.Forms.Button()
-        Me.GetGridFileTextBox = New System.Windows.Forms.TextBox()
-        Me.GetExtentLabel = New System.Windows.Forms.Label()
-        Me.GetOverlaysButton = New System.Windows.Forms.Button()
-        Me.GetKeyMapTextBox = New System.Windows.Forms.TextBox()
-        Me.GetKeyMapLabel = New System.Windows.Forms.Label()
-        Me.GetAlignButton = New System.Windows.Forms.Button()
-        Me.GetPrecisionTextBox = New System.Windows.Forms.TextBox()
-        Me.GetSphericalCheck = New System.Windows.Forms.CheckBox()
-        Me.GetOverlayAllCheck = New System.Windows.Forms.CheckBox()
-        Me.GetOverlaySelectedCheck = New System.Windows.Forms.CheckBox()
+        Me.JpegHeightLabel = New System.Windows.Forms.Label()
+        Me.JpegWidthLabel = New System.Windows.Forms.Label()
+        Me.JpegHeightBox = New System.Windows.Forms.TextBox()
+        Me.JpegWidthBox = New System.Windows.Forms.TextBox()
+        Me.PdfPageLabelCheck = New System.Windows.Forms.CheckBox()
+        Me.PdfMergeCheck = New System.Windows.Forms.CheckBox()
+        Me.PdfDpiLabel = New System.Windows.Forms.Label()
+        Me.PdfDpiCombo = New System.Windows.Forms.ComboBox()
+        Me.JpegFolderLabel = New System.Windows.Forms.Label()
+        Me.JpegBrowseButton = New System.Windows.Forms.Button()
+        Me.JpegFolderBox = New System.Windows.Forms.TextBox()
+        Me.PdfFolderLabel = New System.Windows.Forms.Label()
+        Me.PdfBrowseButton = New System.Windows.Forms.Button()
+        Me.PdfFolderBox = New System.Windows.Forms.TextBox()
+        Me.SwdFolderLabel = New System.Windows.Forms.Label()
+        Me.SwdBrowseButton = New System.Windows.Forms.Button()
+        Me.SwdFolderBox = New System.Windows.Forms.TextBox()
+        Me.JpegCheck = New System.Windows.Forms.CheckBox()
+        Me.PdfCheck = New System.Windows.Forms.CheckBox()
+        Me.SwdCheck = New System.Windows.Forms.CheckBox()
         Me.FinishPage = New AeroWizard.WizardPage()
         Me.GetOverlayButton = New System.Windows.Forms.Button()
         Me.GetOverlayLabel = New System.Windows.Forms.Label()
@@ -96,7 +96,7 @@ Partial Public Class FormBookPlotter
         Me.PpiSchemaColumnGroup.SuspendLayout()
         Me.DataLayersPage.SuspendLayout()
         Me.PlotSettingsPage.SuspendLayout()
-        Me.ReviewPage.SuspendLayout()
+        Me.OutputsPage.SuspendLayout()
         Me.FinishPage.SuspendLayout()
         CType(Me.GetOverlayGrid, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -107,7 +107,7 @@ Partial Public Class FormBookPlotter
         Me.WizardControl1.Pages.Add(Me.PpiLayersPage)
         Me.WizardControl1.Pages.Add(Me.DataLayersPage)
         Me.WizardControl1.Pages.Add(Me.PlotSettingsPage)
-        Me.WizardControl1.Pages.Add(Me.ReviewPage)
+        Me.WizardControl1.Pages.Add(Me.OutputsPage)
         Me.WizardControl1.Pages.Add(Me.FinishPage)
         Me.WizardControl1.Size = New System.Drawing.Size(444, 491)
         Me.WizardControl1.TabIndex = 0
@@ -487,32 +487,32 @@ Partial Public Class FormBookPlotter
         Me.GridAlignmentButton.TabIndex = 24
         Me.GridAlignmentButton.Text = "Export Raster"
         Me.GridAlignmentButton.UseVisualStyleBackColor = True
-        'ReviewPage
-        Me.ReviewPage.Controls.Add(Me.MonochromeCheck)
-        Me.ReviewPage.Controls.Add(Me.NoteLabel)
-        Me.ReviewPage.Controls.Add(Me.CaptionLabel)
-        Me.ReviewPage.Controls.Add(Me.LeftMarginBox)
-        Me.ReviewPage.Controls.Add(Me.RightMarginBox)
-        Me.ReviewPage.Controls.Add(Me.CentreCheck)
-        Me.ReviewPage.Controls.Add(Me.FitToPageCheck)
-        Me.ReviewPage.Controls.Add(Me.GetGridFileLabel)
-        Me.ReviewPage.Controls.Add(Me.GetSchemaCombo)
-        Me.ReviewPage.Controls.Add(Me.GetSchemaLabel)
-        Me.ReviewPage.Controls.Add(Me.GetBrowseButton)
-        Me.ReviewPage.Controls.Add(Me.GetGridFileTextBox)
-        Me.ReviewPage.Controls.Add(Me.GetExtentLabel)
-        Me.ReviewPage.Controls.Add(Me.GetOverlaysButton)
-        Me.ReviewPage.Controls.Add(Me.GetKeyMapTextBox)
-        Me.ReviewPage.Controls.Add(Me.GetKeyMapLabel)
-        Me.ReviewPage.Controls.Add(Me.GetAlignButton)
-        Me.ReviewPage.Controls.Add(Me.GetPrecisionTextBox)
-        Me.ReviewPage.Controls.Add(Me.GetSphericalCheck)
-        Me.ReviewPage.Controls.Add(Me.GetOverlayAllCheck)
-        Me.ReviewPage.Controls.Add(Me.GetOverlaySelectedCheck)
-        Me.ReviewPage.Name = "ReviewPage"
-        Me.ReviewPage.Size = New System.Drawing.Size(397, 337)
-        Me.ReviewPage.TabIndex = 4
-        Me.ReviewPage.Text = "Select Scale and Margins"
+        'OutputsPage
+        Me.OutputsPage.Controls.Add(Me.MonochromeCheck)
+        Me.OutputsPage.Controls.Add(Me.JpegHeightLabel)
+        Me.OutputsPage.Controls.Add(Me.JpegWidthLabel)
+        Me.OutputsPage.Controls.Add(Me.JpegHeightBox)
+        Me.OutputsPage.Controls.Add(Me.JpegWidthBox)
+        Me.OutputsPage.Controls.Add(Me.PdfPageLabelCheck)
+        Me.OutputsPage.Controls.Add(Me.PdfMergeCheck)
+        Me.OutputsPage.Controls.Add(Me.PdfDpiLabel)
+        Me.OutputsPage.Controls.Add(Me.PdfDpiCombo)
+        Me.OutputsPage.Controls.Add(Me.JpegFolderLabel)
+        Me.OutputsPage.Controls.Add(Me.JpegBrowseButton)
+        Me.OutputsPage.Controls.Add(Me.JpegFolderBox)
+        Me.OutputsPage.Controls.Add(Me.PdfFolderLabel)
+        Me.OutputsPage.Controls.Add(Me.PdfBrowseButton)
+        Me.OutputsPage.Controls.Add(Me.PdfFolderBox)
+        Me.OutputsPage.Controls.Add(Me.SwdFolderLabel)
+        Me.OutputsPage.Controls.Add(Me.SwdBrowseButton)
+        Me.OutputsPage.Controls.Add(Me.SwdFolderBox)
+        Me.OutputsPage.Controls.Add(Me.JpegCheck)
+        Me.OutputsPage.Controls.Add(Me.PdfCheck)
+        Me.OutputsPage.Controls.Add(Me.SwdCheck)
+        Me.OutputsPage.Name = "ReviewPage"
+        Me.OutputsPage.Size = New System.Drawing.Size(397, 337)
+        Me.OutputsPage.TabIndex = 4
+        Me.OutputsPage.Text = "Select Scale and Margins"
         'MonochromeCheck
         Me.MonochromeCheck.AutoSize = True
         Me.MonochromeCheck.Location = New System.Drawing.Point(88, 195)
@@ -522,161 +522,161 @@ Partial Public Class FormBookPlotter
         Me.MonochromeCheck.Text = "Manual Specify "
         Me.MonochromeCheck.UseVisualStyleBackColor = True
         Me.MonochromeCheck.Visible = False
-        'NoteLabel
-        Me.NoteLabel.AutoSize = True
-        Me.NoteLabel.Location = New System.Drawing.Point(85, 310)
-        Me.NoteLabel.Name = "NoteLabel"
-        Me.NoteLabel.Size = New System.Drawing.Size(89, 15)
-        Me.NoteLabel.TabIndex = 43
-        Me.NoteLabel.Text = "Manual Height:"
-        Me.NoteLabel.Visible = False
-        'CaptionLabel
-        Me.CaptionLabel.AutoSize = True
-        Me.CaptionLabel.Location = New System.Drawing.Point(85, 282)
-        Me.CaptionLabel.Name = "CaptionLabel"
-        Me.CaptionLabel.Size = New System.Drawing.Size(85, 15)
-        Me.CaptionLabel.TabIndex = 42
-        Me.CaptionLabel.Text = "Manual Width:"
-        Me.CaptionLabel.Visible = False
-        'LeftMarginBox
-        Me.LeftMarginBox.Location = New System.Drawing.Point(179, 307)
-        Me.LeftMarginBox.Name = "LeftMarginBox"
-        Me.LeftMarginBox.Size = New System.Drawing.Size(41, 23)
-        Me.LeftMarginBox.TabIndex = 41
-        Me.LeftMarginBox.Visible = False
-        'RightMarginBox
-        Me.RightMarginBox.Location = New System.Drawing.Point(179, 279)
-        Me.RightMarginBox.Name = "RightMarginBox"
-        Me.RightMarginBox.Size = New System.Drawing.Size(41, 23)
-        Me.RightMarginBox.TabIndex = 40
-        Me.RightMarginBox.Visible = False
-        'CentreCheck
-        Me.CentreCheck.AutoSize = True
-        Me.CentreCheck.Location = New System.Drawing.Point(88, 172)
-        Me.CentreCheck.Name = "CentreCheck"
-        Me.CentreCheck.Size = New System.Drawing.Size(232, 19)
-        Me.CentreCheck.TabIndex = 39
-        Me.CentreCheck.Text = "Remove Margins from Output Extent"
-        Me.CentreCheck.UseVisualStyleBackColor = True
-        Me.CentreCheck.Visible = False
-        'FitToPageCheck
-        Me.FitToPageCheck.AutoSize = True
-        Me.FitToPageCheck.Location = New System.Drawing.Point(88, 149)
-        Me.FitToPageCheck.Name = "FitToPageCheck"
-        Me.FitToPageCheck.Size = New System.Drawing.Size(180, 19)
-        Me.FitToPageCheck.TabIndex = 38
-        Me.FitToPageCheck.Text = "Override Layout Scale Bar"
-        Me.FitToPageCheck.UseVisualStyleBackColor = True
-        Me.FitToPageCheck.Visible = False
-        'GetGridFileLabel
-        Me.GetGridFileLabel.AutoSize = True
-        Me.GetGridFileLabel.Location = New System.Drawing.Point(43, 125)
-        Me.GetGridFileLabel.Name = "GetGridFileLabel"
-        Me.GetGridFileLabel.Size = New System.Drawing.Size(28, 15)
-        Me.GetGridFileLabel.TabIndex = 37
-        Me.GetGridFileLabel.Text = "→"
-        Me.GetGridFileLabel.Visible = False
-        'GetSchemaCombo
-        Me.GetSchemaCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.GetSchemaCombo.FormattingEnabled = True
-        Me.GetSchemaCombo.Location = New System.Drawing.Point(88, 122)
-        Me.GetSchemaCombo.Name = "GetSchemaCombo"
-        Me.GetSchemaCombo.Size = New System.Drawing.Size(77, 23)
-        Me.GetSchemaCombo.TabIndex = 36
-        Me.GetSchemaCombo.Visible = False
-        'GetSchemaLabel
-        Me.GetSchemaLabel.AutoSize = True
-        Me.GetSchemaLabel.Location = New System.Drawing.Point(43, 255)
-        Me.GetSchemaLabel.Name = "GetSchemaLabel"
-        Me.GetSchemaLabel.Size = New System.Drawing.Size(43, 15)
-        Me.GetSchemaLabel.TabIndex = 35
-        Me.GetSchemaLabel.Text = "Value"
-        Me.GetSchemaLabel.Visible = False
-        'GetBrowseButton
-        Me.GetBrowseButton.Location = New System.Drawing.Point(344, 250)
-        Me.GetBrowseButton.Name = "GetBrowseButton"
-        Me.GetBrowseButton.Size = New System.Drawing.Size(30, 22)
-        Me.GetBrowseButton.TabIndex = 34
-        Me.GetBrowseButton.Text = "..."
-        Me.GetBrowseButton.UseVisualStyleBackColor = True
-        Me.GetBrowseButton.Visible = False
-        'GetGridFileTextBox
-        Me.GetGridFileTextBox.Location = New System.Drawing.Point(88, 252)
-        Me.GetGridFileTextBox.Name = "GetGridFileTextBox"
-        Me.GetGridFileTextBox.ReadOnly = True
-        Me.GetGridFileTextBox.Size = New System.Drawing.Size(250, 23)
-        Me.GetGridFileTextBox.TabIndex = 33
-        Me.GetGridFileTextBox.Visible = False
-        'GetExtentLabel
-        Me.GetExtentLabel.AutoSize = True
-        Me.GetExtentLabel.Location = New System.Drawing.Point(43, 99)
-        Me.GetExtentLabel.Name = "GetExtentLabel"
-        Me.GetExtentLabel.Size = New System.Drawing.Size(43, 15)
-        Me.GetExtentLabel.TabIndex = 32
-        Me.GetExtentLabel.Text = "Value"
-        Me.GetExtentLabel.Visible = False
-        'GetOverlaysButton
-        Me.GetOverlaysButton.Location = New System.Drawing.Point(344, 94)
-        Me.GetOverlaysButton.Name = "GetOverlaysButton"
-        Me.GetOverlaysButton.Size = New System.Drawing.Size(30, 22)
-        Me.GetOverlaysButton.TabIndex = 31
-        Me.GetOverlaysButton.Text = "..."
-        Me.GetOverlaysButton.UseVisualStyleBackColor = True
-        Me.GetOverlaysButton.Visible = False
-        'GetKeyMapTextBox
-        Me.GetKeyMapTextBox.Location = New System.Drawing.Point(88, 96)
-        Me.GetKeyMapTextBox.Name = "GetKeyMapTextBox"
-        Me.GetKeyMapTextBox.ReadOnly = True
-        Me.GetKeyMapTextBox.Size = New System.Drawing.Size(250, 23)
-        Me.GetKeyMapTextBox.TabIndex = 30
-        Me.GetKeyMapTextBox.Visible = False
-        'GetKeyMapLabel
-        Me.GetKeyMapLabel.AutoSize = True
-        Me.GetKeyMapLabel.Location = New System.Drawing.Point(43, 30)
-        Me.GetKeyMapLabel.Name = "GetKeyMapLabel"
-        Me.GetKeyMapLabel.Size = New System.Drawing.Size(43, 15)
-        Me.GetKeyMapLabel.TabIndex = 29
-        Me.GetKeyMapLabel.Text = "Value"
-        Me.GetKeyMapLabel.Visible = False
-        'GetAlignButton
-        Me.GetAlignButton.Location = New System.Drawing.Point(344, 25)
-        Me.GetAlignButton.Name = "GetAlignButton"
-        Me.GetAlignButton.Size = New System.Drawing.Size(30, 22)
-        Me.GetAlignButton.TabIndex = 28
-        Me.GetAlignButton.Text = "..."
-        Me.GetAlignButton.UseVisualStyleBackColor = True
-        Me.GetAlignButton.Visible = False
-        'GetPrecisionTextBox
-        Me.GetPrecisionTextBox.Location = New System.Drawing.Point(88, 27)
-        Me.GetPrecisionTextBox.Name = "GetPrecisionTextBox"
-        Me.GetPrecisionTextBox.ReadOnly = True
-        Me.GetPrecisionTextBox.Size = New System.Drawing.Size(250, 23)
-        Me.GetPrecisionTextBox.TabIndex = 27
-        Me.GetPrecisionTextBox.Visible = False
-        'GetSphericalCheck
-        Me.GetSphericalCheck.AutoSize = True
-        Me.GetSphericalCheck.Location = New System.Drawing.Point(23, 229)
-        Me.GetSphericalCheck.Name = "GetSphericalCheck"
-        Me.GetSphericalCheck.Size = New System.Drawing.Size(92, 19)
-        Me.GetSphericalCheck.TabIndex = 26
-        Me.GetSphericalCheck.Text = "Edit Margins"
-        Me.GetSphericalCheck.UseVisualStyleBackColor = True
-        'GetOverlayAllCheck
-        Me.GetOverlayAllCheck.AutoSize = True
-        Me.GetOverlayAllCheck.Location = New System.Drawing.Point(23, 73)
-        Me.GetOverlayAllCheck.Name = "GetOverlayAllCheck"
-        Me.GetOverlayAllCheck.Size = New System.Drawing.Size(88, 19)
-        Me.GetOverlayAllCheck.TabIndex = 25
-        Me.GetOverlayAllCheck.Text = ""
-        Me.GetOverlayAllCheck.UseVisualStyleBackColor = True
-        'GetOverlaySelectedCheck
-        Me.GetOverlaySelectedCheck.AutoSize = True
-        Me.GetOverlaySelectedCheck.Location = New System.Drawing.Point(23, 4)
-        Me.GetOverlaySelectedCheck.Name = "GetOverlaySelectedCheck"
-        Me.GetOverlaySelectedCheck.Size = New System.Drawing.Size(97, 19)
-        Me.GetOverlaySelectedCheck.TabIndex = 24
-        Me.GetOverlaySelectedCheck.Text = ""
-        Me.GetOverlaySelectedCheck.UseVisualStyleBackColor = True
+        'JpegHeightLabel
+        Me.JpegHeightLabel.AutoSize = True
+        Me.JpegHeightLabel.Location = New System.Drawing.Point(85, 310)
+        Me.JpegHeightLabel.Name = "NoteLabel"
+        Me.JpegHeightLabel.Size = New System.Drawing.Size(89, 15)
+        Me.JpegHeightLabel.TabIndex = 43
+        Me.JpegHeightLabel.Text = "Manual Height:"
+        Me.JpegHeightLabel.Visible = False
+        'JpegWidthLabel
+        Me.JpegWidthLabel.AutoSize = True
+        Me.JpegWidthLabel.Location = New System.Drawing.Point(85, 282)
+        Me.JpegWidthLabel.Name = "CaptionLabel"
+        Me.JpegWidthLabel.Size = New System.Drawing.Size(85, 15)
+        Me.JpegWidthLabel.TabIndex = 42
+        Me.JpegWidthLabel.Text = "Manual Width:"
+        Me.JpegWidthLabel.Visible = False
+        'JpegHeightBox
+        Me.JpegHeightBox.Location = New System.Drawing.Point(179, 307)
+        Me.JpegHeightBox.Name = "LeftMarginBox"
+        Me.JpegHeightBox.Size = New System.Drawing.Size(41, 23)
+        Me.JpegHeightBox.TabIndex = 41
+        Me.JpegHeightBox.Visible = False
+        'JpegWidthBox
+        Me.JpegWidthBox.Location = New System.Drawing.Point(179, 279)
+        Me.JpegWidthBox.Name = "RightMarginBox"
+        Me.JpegWidthBox.Size = New System.Drawing.Size(41, 23)
+        Me.JpegWidthBox.TabIndex = 40
+        Me.JpegWidthBox.Visible = False
+        'PdfPageLabelCheck
+        Me.PdfPageLabelCheck.AutoSize = True
+        Me.PdfPageLabelCheck.Location = New System.Drawing.Point(88, 172)
+        Me.PdfPageLabelCheck.Name = "CentreCheck"
+        Me.PdfPageLabelCheck.Size = New System.Drawing.Size(232, 19)
+        Me.PdfPageLabelCheck.TabIndex = 39
+        Me.PdfPageLabelCheck.Text = "Remove Margins from Output Extent"
+        Me.PdfPageLabelCheck.UseVisualStyleBackColor = True
+        Me.PdfPageLabelCheck.Visible = False
+        'PdfMergeCheck
+        Me.PdfMergeCheck.AutoSize = True
+        Me.PdfMergeCheck.Location = New System.Drawing.Point(88, 149)
+        Me.PdfMergeCheck.Name = "FitToPageCheck"
+        Me.PdfMergeCheck.Size = New System.Drawing.Size(180, 19)
+        Me.PdfMergeCheck.TabIndex = 38
+        Me.PdfMergeCheck.Text = "Override Layout Scale Bar"
+        Me.PdfMergeCheck.UseVisualStyleBackColor = True
+        Me.PdfMergeCheck.Visible = False
+        'PdfDpiLabel
+        Me.PdfDpiLabel.AutoSize = True
+        Me.PdfDpiLabel.Location = New System.Drawing.Point(43, 125)
+        Me.PdfDpiLabel.Name = "GetGridFileLabel"
+        Me.PdfDpiLabel.Size = New System.Drawing.Size(28, 15)
+        Me.PdfDpiLabel.TabIndex = 37
+        Me.PdfDpiLabel.Text = "→"
+        Me.PdfDpiLabel.Visible = False
+        'PdfDpiCombo
+        Me.PdfDpiCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.PdfDpiCombo.FormattingEnabled = True
+        Me.PdfDpiCombo.Location = New System.Drawing.Point(88, 122)
+        Me.PdfDpiCombo.Name = "GetSchemaCombo"
+        Me.PdfDpiCombo.Size = New System.Drawing.Size(77, 23)
+        Me.PdfDpiCombo.TabIndex = 36
+        Me.PdfDpiCombo.Visible = False
+        'JpegFolderLabel
+        Me.JpegFolderLabel.AutoSize = True
+        Me.JpegFolderLabel.Location = New System.Drawing.Point(43, 255)
+        Me.JpegFolderLabel.Name = "GetSchemaLabel"
+        Me.JpegFolderLabel.Size = New System.Drawing.Size(43, 15)
+        Me.JpegFolderLabel.TabIndex = 35
+        Me.JpegFolderLabel.Text = "Value"
+        Me.JpegFolderLabel.Visible = False
+        'JpegBrowseButton
+        Me.JpegBrowseButton.Location = New System.Drawing.Point(344, 250)
+        Me.JpegBrowseButton.Name = "GetBrowseButton"
+        Me.JpegBrowseButton.Size = New System.Drawing.Size(30, 22)
+        Me.JpegBrowseButton.TabIndex = 34
+        Me.JpegBrowseButton.Text = "..."
+        Me.JpegBrowseButton.UseVisualStyleBackColor = True
+        Me.JpegBrowseButton.Visible = False
+        'JpegFolderBox
+        Me.JpegFolderBox.Location = New System.Drawing.Point(88, 252)
+        Me.JpegFolderBox.Name = "GetGridFileTextBox"
+        Me.JpegFolderBox.ReadOnly = True
+        Me.JpegFolderBox.Size = New System.Drawing.Size(250, 23)
+        Me.JpegFolderBox.TabIndex = 33
+        Me.JpegFolderBox.Visible = False
+        'PdfFolderLabel
+        Me.PdfFolderLabel.AutoSize = True
+        Me.PdfFolderLabel.Location = New System.Drawing.Point(43, 99)
+        Me.PdfFolderLabel.Name = "GetExtentLabel"
+        Me.PdfFolderLabel.Size = New System.Drawing.Size(43, 15)
+        Me.PdfFolderLabel.TabIndex = 32
+        Me.PdfFolderLabel.Text = "Value"
+        Me.PdfFolderLabel.Visible = False
+        'PdfBrowseButton
+        Me.PdfBrowseButton.Location = New System.Drawing.Point(344, 94)
+        Me.PdfBrowseButton.Name = "GetOverlaysButton"
+        Me.PdfBrowseButton.Size = New System.Drawing.Size(30, 22)
+        Me.PdfBrowseButton.TabIndex = 31
+        Me.PdfBrowseButton.Text = "..."
+        Me.PdfBrowseButton.UseVisualStyleBackColor = True
+        Me.PdfBrowseButton.Visible = False
+        'PdfFolderBox
+        Me.PdfFolderBox.Location = New System.Drawing.Point(88, 96)
+        Me.PdfFolderBox.Name = "GetKeyMapTextBox"
+        Me.PdfFolderBox.ReadOnly = True
+        Me.PdfFolderBox.Size = New System.Drawing.Size(250, 23)
+        Me.PdfFolderBox.TabIndex = 30
+        Me.PdfFolderBox.Visible = False
+        'SwdFolderLabel
+        Me.SwdFolderLabel.AutoSize = True
+        Me.SwdFolderLabel.Location = New System.Drawing.Point(43, 30)
+        Me.SwdFolderLabel.Name = "GetKeyMapLabel"
+        Me.SwdFolderLabel.Size = New System.Drawing.Size(43, 15)
+        Me.SwdFolderLabel.TabIndex = 29
+        Me.SwdFolderLabel.Text = "Value"
+        Me.SwdFolderLabel.Visible = False
+        'SwdBrowseButton
+        Me.SwdBrowseButton.Location = New System.Drawing.Point(344, 25)
+        Me.SwdBrowseButton.Name = "GetAlignButton"
+        Me.SwdBrowseButton.Size = New System.Drawing.Size(30, 22)
+        Me.SwdBrowseButton.TabIndex = 28
+        Me.SwdBrowseButton.Text = "..."
+        Me.SwdBrowseButton.UseVisualStyleBackColor = True
+        Me.SwdBrowseButton.Visible = False
+        'SwdFolderBox
+        Me.SwdFolderBox.Location = New System.Drawing.Point(88, 27)
+        Me.SwdFolderBox.Name = "GetPrecisionTextBox"
+        Me.SwdFolderBox.ReadOnly = True
+        Me.SwdFolderBox.Size = New System.Drawing.Size(250, 23)
+        Me.SwdFolderBox.TabIndex = 27
+        Me.SwdFolderBox.Visible = False
+        'JpegCheck
+        Me.JpegCheck.AutoSize = True
+        Me.JpegCheck.Location = New System.Drawing.Point(23, 229)
+        Me.JpegCheck.Name = "GetSphericalCheck"
+        Me.JpegCheck.Size = New System.Drawing.Size(92, 19)
+        Me.JpegCheck.TabIndex = 26
+        Me.JpegCheck.Text = "Edit Margins"
+        Me.JpegCheck.UseVisualStyleBackColor = True
+        'PdfCheck
+        Me.PdfCheck.AutoSize = True
+        Me.PdfCheck.Location = New System.Drawing.Point(23, 73)
+        Me.PdfCheck.Name = "GetOverlayAllCheck"
+        Me.PdfCheck.Size = New System.Drawing.Size(88, 19)
+        Me.PdfCheck.TabIndex = 25
+        Me.PdfCheck.Text = ""
+        Me.PdfCheck.UseVisualStyleBackColor = True
+        'SwdCheck
+        Me.SwdCheck.AutoSize = True
+        Me.SwdCheck.Location = New System.Drawing.Point(23, 4)
+        Me.SwdCheck.Name = "GetOverlaySelectedCheck"
+        Me.SwdCheck.Size = New System.Drawing.Size(97, 19)
+        Me.SwdCheck.TabIndex = 24
+        Me.SwdCheck.Text = ""
+        Me.SwdCheck.UseVisualStyleBackColor = True
         'FinishPage
         Me.FinishPage.AllowNext = False
         Me.FinishPage.Controls.Add(Me.GetOverlayButton)
@@ -791,8 +791,8 @@ Partial Public Class FormBookPlotter
         Me.DataLayersPage.PerformLayout()
         Me.PlotSettingsPage.ResumeLayout(False)
         Me.PlotSettingsPage.PerformLayout()
-        Me.ReviewPage.ResumeLayout(False)
-        Me.ReviewPage.PerformLayout()
+        Me.OutputsPage.ResumeLayout(False)
+        Me.OutputsPage.PerformLayout()
         Me.FinishPage.ResumeLayout(False)
         Me.FinishPage.PerformLayout()
         CType(Me.GetOverlayGrid, System.ComponentModel.ISupportInitialize).EndInit()

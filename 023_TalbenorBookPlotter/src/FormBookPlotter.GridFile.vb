@@ -164,18 +164,18 @@ Partial Public Class FormBookPlotter
 
     End Sub
 
-    Private Sub SaveLabelToProfile(ByVal sender As Object, ByVal e As System.EventArgs) Handles GetSchemaCombo.SelectedIndexChanged
-        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127814), GetSchemaCombo.Text)
+    Private Sub SavePdfDpiToProfile(ByVal sender As Object, ByVal e As System.EventArgs) Handles PdfDpiCombo.SelectedIndexChanged
+        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127814), PdfDpiCombo.Text)
     End Sub
 
-    Private Sub HandleOptionOneChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CentreCheck.CheckedChanged
+    Private Sub OnPdfPageLabelCheckChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PdfPageLabelCheck.CheckedChanged
 
-        ' The two options are exclusive. Checking this box clears FitToPageCheck, and the profile
+        ' The two options are exclusive. Checking this box clears PdfMergeCheck, and the profile
         ' stores one of two fixed values for this option.
-        If CentreCheck.Checked Then
+        If PdfPageLabelCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128175), ResourceStrings.GetString(-268127101))
-            If FitToPageCheck.Checked Then
-                FitToPageCheck.Checked = False
+            If PdfMergeCheck.Checked Then
+                PdfMergeCheck.Checked = False
             End If
         Else
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128175), ResourceStrings.GetString(-268127094))
@@ -183,13 +183,13 @@ Partial Public Class FormBookPlotter
 
     End Sub
 
-    Private Sub HandleOptionTwoChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles FitToPageCheck.CheckedChanged
+    Private Sub OnPdfMergeCheckChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PdfMergeCheck.CheckedChanged
 
-        ' Mirror of HandleOptionOneChanged. Checking this box clears CentreCheck.
-        If FitToPageCheck.Checked Then
+        ' Mirror of OnPdfPageLabelCheckChanged. Checking this box clears PdfPageLabelCheck.
+        If PdfMergeCheck.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128142), ResourceStrings.GetString(-268127101))
-            If CentreCheck.Checked Then
-                CentreCheck.Checked = False
+            If PdfPageLabelCheck.Checked Then
+                PdfPageLabelCheck.Checked = False
             End If
         Else
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128142), ResourceStrings.GetString(-268127094))

@@ -58,17 +58,17 @@ Partial Public Class FormBookPlotter
                     _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268139710), CStr(iAtlasRef))
                 End If
 
-                If GetOverlaySelectedCheck.Checked Then
-                    _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268139695), GetPrecisionTextBox.Text)
-                    _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268139677), BuildPageLabel(centre, iAtlasRef, GetPrecisionTextBox.Text, _
+                If SwdCheck.Checked Then
+                    _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268139695), SwdFolderBox.Text)
+                    _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268139677), BuildPageLabel(centre, iAtlasRef, SwdFolderBox.Text, _
                                                                                       ResourceStrings.GetString(-268137442)))
                 End If
-                If GetOverlayAllCheck.Checked Then
-                    _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268139649), GetKeyMapTextBox.Text)
+                If PdfCheck.Checked Then
+                    _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268139649), PdfFolderBox.Text)
                 End If
 
-                If GetSphericalCheck.Checked Then
-                    _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268139775), GetGridFileTextBox.Text)
+                If JpegCheck.Checked Then
+                    _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268139775), JpegFolderBox.Text)
                 End If
 
                 _gisDesktop.UpdateItem()
@@ -356,7 +356,7 @@ Partial Public Class FormBookPlotter
         Return False
     End Function
 
-    Private Sub OnScanPagesClick(sender As Object, e As EventArgs) Handles GetSphericalCheck.CheckedChanged
+    Private Sub OnJpegCheckChanged(sender As Object, e As EventArgs) Handles JpegCheck.CheckedChanged
         UpdateOutputSelection(ResourceStrings.GetString(-268136639))
     End Sub
 
@@ -555,15 +555,15 @@ Partial Public Class FormBookPlotter
         Return d
     End Function
 
-    Private Sub OnScanLabelsClick(sender As Object, e As EventArgs) Handles LeftMarginBox.TextChanged, RightMarginBox.TextChanged
+    Private Sub OnJpegSizeChanged(sender As Object, e As EventArgs) Handles JpegHeightBox.TextChanged, JpegWidthBox.TextChanged
         UpdateOutputSelection(ResourceStrings.GetString(-268136639))
     End Sub
 
-    Private Sub OnScanGridClick(sender As Object, e As EventArgs) Handles GetOverlayAllCheck.CheckedChanged
+    Private Sub OnPdfCheckChanged(sender As Object, e As EventArgs) Handles PdfCheck.CheckedChanged
         UpdateOutputSelection(ResourceStrings.GetString(-268128054))
     End Sub
 
-    Private Sub OnScanOverlaysClick(sender As Object, e As EventArgs) Handles GetOverlaySelectedCheck.CheckedChanged
+    Private Sub OnSwdCheckChanged(sender As Object, e As EventArgs) Handles SwdCheck.CheckedChanged
         UpdateOutputSelection(ResourceStrings.GetString(-268127774))
     End Sub
 

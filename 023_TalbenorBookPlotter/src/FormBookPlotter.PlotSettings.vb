@@ -149,188 +149,188 @@ Partial Public Class FormBookPlotter
         End If
     End Sub
 
-    Private Sub OnPdfSettingsLoad(ByVal sender As Object, ByVal e As EventArgs) Handles ReviewPage.Initialize
-        Me.ReviewPage.AllowNext = False
-        DesktopExtensions.FillComboBoxWithInts(Me.GetSchemaCombo, BookPlotter.gvars.pdfDpiValues)
-        Me.GetPrecisionTextBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127964), "")
+    Private Sub OnOutputsPageInit(ByVal sender As Object, ByVal e As EventArgs) Handles OutputsPage.Initialize
+        Me.OutputsPage.AllowNext = False
+        DesktopExtensions.FillComboBoxWithInts(Me.PdfDpiCombo, BookPlotter.gvars.pdfDpiValues)
+        Me.SwdFolderBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127964), "")
         ' The box is ticked only when the stored text equals the value UpdateOutputSelection
         ' writes for a ticked box. A missing entry falls back to the unticked value.
-        Me.GetOverlaySelectedCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127804), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
+        Me.SwdCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127804), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
         ' This call runs before the other sections are loaded. Only the final call at the end
         ' of this method leaves the visibility and AllowNext state.
         UpdateOutputSelection(ResourceStrings.GetString(-268127774))
-        Me.GetKeyMapTextBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127748), "")
-        Me.GetOverlayAllCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127844), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
-        Me.GetSchemaCombo.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127814), ResourceStrings.GetString(-268128185))
-        Me.CentreCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128175), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
-        Me.FitToPageCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128142), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
+        Me.PdfFolderBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127748), "")
+        Me.PdfCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127844), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
+        Me.PdfDpiCombo.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127814), ResourceStrings.GetString(-268128185))
+        Me.PdfPageLabelCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128175), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
+        Me.PdfMergeCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128142), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
         Me.MonochromeCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128234), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
 
         UpdateOutputSelection(ResourceStrings.GetString(-268128054))
-        Me.GetGridFileTextBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128060), "")
-        Me.GetSphericalCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128028), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
-        Me.LeftMarginBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128126), "")
-        Me.RightMarginBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128094), "")
+        Me.JpegFolderBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128060), "")
+        Me.JpegCheck.Checked = (_gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128028), ResourceStrings.GetString(-268127094)) = ResourceStrings.GetString(-268127101))
+        Me.JpegHeightBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128126), "")
+        Me.JpegWidthBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268128094), "")
 
         UpdateOutputSelection(ResourceStrings.GetString(-268136639))
     End Sub
 
     ''' <summary>
-    ''' sender only chooses which section's profile entries are saved. Visibility and folder
+    ''' section only chooses which section's profile entries are saved. Visibility and folder
     ''' checks are recomputed for all three sections on every call.
     ''' </summary>
-    Private Sub UpdateOutputSelection(ByVal sender As String)
-        Dim dirExists As Boolean = False
-        Dim dirExists2 As Boolean = False
-        Dim dirExists3 As Boolean = False
+    Private Sub UpdateOutputSelection(ByVal section As String)
+        Dim swdFolderExists As Boolean = False
+        Dim pdfFolderExists As Boolean = False
+        Dim jpegReady As Boolean = False
 
-        If Me.GetOverlaySelectedCheck.Checked Then
-            Me.GetKeyMapLabel.Visible = True
-            Me.GetPrecisionTextBox.Visible = True
-            Me.GetAlignButton.Visible = True
-            If Me.GetPrecisionTextBox.Text <> "" Then
+        If Me.SwdCheck.Checked Then
+            Me.SwdFolderLabel.Visible = True
+            Me.SwdFolderBox.Visible = True
+            Me.SwdBrowseButton.Visible = True
+            If Me.SwdFolderBox.Text <> "" Then
                 Try
                     ' Any exception from the path check leaves the flag False, so that output
                     ' blocks Next.
-                    If Directory.Exists(Me.GetPrecisionTextBox.Text) Then
-                        dirExists = True
+                    If Directory.Exists(Me.SwdFolderBox.Text) Then
+                        swdFolderExists = True
                     End If
                 Catch
                 End Try
             End If
         Else
-            Me.GetKeyMapLabel.Visible = False
-            Me.GetPrecisionTextBox.Visible = False
-            Me.GetAlignButton.Visible = False
+            Me.SwdFolderLabel.Visible = False
+            Me.SwdFolderBox.Visible = False
+            Me.SwdBrowseButton.Visible = False
         End If
 
-        If Me.GetOverlayAllCheck.Checked Then
-            Me.GetExtentLabel.Visible = True
-            Me.GetKeyMapTextBox.Visible = True
-            Me.GetOverlaysButton.Visible = True
-            If Me.GetKeyMapTextBox.Text <> "" Then
+        If Me.PdfCheck.Checked Then
+            Me.PdfFolderLabel.Visible = True
+            Me.PdfFolderBox.Visible = True
+            Me.PdfBrowseButton.Visible = True
+            If Me.PdfFolderBox.Text <> "" Then
                 Try
-                    If Directory.Exists(Me.GetKeyMapTextBox.Text) Then
-                        dirExists2 = True
+                    If Directory.Exists(Me.PdfFolderBox.Text) Then
+                        pdfFolderExists = True
                     End If
                 Catch
                 End Try
             End If
-            Me.GetGridFileLabel.Visible = True
-            Me.GetSchemaCombo.Visible = True
-            Me.CentreCheck.Visible = True
-            Me.FitToPageCheck.Visible = True
+            Me.PdfDpiLabel.Visible = True
+            Me.PdfDpiCombo.Visible = True
+            Me.PdfPageLabelCheck.Visible = True
+            Me.PdfMergeCheck.Visible = True
             Me.MonochromeCheck.Visible = True
         Else
-            Me.GetExtentLabel.Visible = False
-            Me.GetKeyMapTextBox.Visible = False
-            Me.GetOverlaysButton.Visible = False
-            Me.GetGridFileLabel.Visible = False
-            Me.GetSchemaCombo.Visible = False
-            Me.CentreCheck.Visible = False
-            Me.FitToPageCheck.Visible = False
+            Me.PdfFolderLabel.Visible = False
+            Me.PdfFolderBox.Visible = False
+            Me.PdfBrowseButton.Visible = False
+            Me.PdfDpiLabel.Visible = False
+            Me.PdfDpiCombo.Visible = False
+            Me.PdfPageLabelCheck.Visible = False
+            Me.PdfMergeCheck.Visible = False
             Me.MonochromeCheck.Visible = False
         End If
 
-        If Me.GetSphericalCheck.Checked Then
-            Me.GetSchemaLabel.Visible = True
-            Me.GetGridFileTextBox.Visible = True
-            Me.GetBrowseButton.Visible = True
-            Me.NoteLabel.Visible = True
-            Me.CaptionLabel.Visible = True
-            Me.LeftMarginBox.Visible = True
-            Me.RightMarginBox.Visible = True
-            If Me.GetGridFileTextBox.Text <> "" Then
+        If Me.JpegCheck.Checked Then
+            Me.JpegFolderLabel.Visible = True
+            Me.JpegFolderBox.Visible = True
+            Me.JpegBrowseButton.Visible = True
+            Me.JpegHeightLabel.Visible = True
+            Me.JpegWidthLabel.Visible = True
+            Me.JpegHeightBox.Visible = True
+            Me.JpegWidthBox.Visible = True
+            If Me.JpegFolderBox.Text <> "" Then
                 Try
-                    ' Both margins must parse as positive integers. An empty or non-numeric
-                    ' margin makes CInt throw, so dirExists3 stays False. With "10" and "0"
-                    ' the test fails and neither margin is saved.
-                    If Directory.Exists(Me.GetGridFileTextBox.Text) AndAlso (CInt(Me.LeftMarginBox.Text) > 0 And CInt(Me.RightMarginBox.Text) > 0) Then
-                        dirExists3 = True
-                        ' Margins are written to the profile only here, so values that fail
-                        ' the test never replace the stored ones.
-                        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128126), Me.LeftMarginBox.Text)
-                        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128094), Me.RightMarginBox.Text)
+                    ' Width and height must parse as positive integers. An empty or
+                    ' non-numeric value makes CInt throw, so jpegReady stays False. With "10"
+                    ' and "0" the test fails and neither value is saved.
+                    If Directory.Exists(Me.JpegFolderBox.Text) AndAlso (CInt(Me.JpegHeightBox.Text) > 0 And CInt(Me.JpegWidthBox.Text) > 0) Then
+                        jpegReady = True
+                        ' Width and height are written to the profile only here, so values that
+                        ' fail the test never replace the stored ones.
+                        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128126), Me.JpegHeightBox.Text)
+                        _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128094), Me.JpegWidthBox.Text)
                     End If
                 Catch
                 End Try
             End If
         Else
-            Me.GetSchemaLabel.Visible = False
-            Me.GetGridFileTextBox.Visible = False
-            Me.GetBrowseButton.Visible = False
-            Me.NoteLabel.Visible = False
-            Me.CaptionLabel.Visible = False
-            Me.LeftMarginBox.Visible = False
-            Me.RightMarginBox.Visible = False
+            Me.JpegFolderLabel.Visible = False
+            Me.JpegFolderBox.Visible = False
+            Me.JpegBrowseButton.Visible = False
+            Me.JpegHeightLabel.Visible = False
+            Me.JpegWidthLabel.Visible = False
+            Me.JpegHeightBox.Visible = False
+            Me.JpegWidthBox.Visible = False
         End If
 
         ' The key is upper-cased before matching, so a Case only matches if its resource text
         ' is already upper case.
-        Select Case sender.ToUpper
+        Select Case section.ToUpper
             Case ResourceStrings.GetString(-268127774)
-                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127964), Me.GetPrecisionTextBox.Text)
-                If Me.GetOverlaySelectedCheck.Checked Then
+                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127964), Me.SwdFolderBox.Text)
+                If Me.SwdCheck.Checked Then
                     _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127804), ResourceStrings.GetString(-268127101))
                 Else
                     _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127804), ResourceStrings.GetString(-268127094))
                 End If
             Case ResourceStrings.GetString(-268128054)
-                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127748), Me.GetKeyMapTextBox.Text)
-                If Me.GetOverlayAllCheck.Checked Then
+                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127748), Me.PdfFolderBox.Text)
+                If Me.PdfCheck.Checked Then
                     _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127844), ResourceStrings.GetString(-268127101))
                 Else
                     _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127844), ResourceStrings.GetString(-268127094))
                 End If
             Case ResourceStrings.GetString(-268136639)
-                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128060), Me.GetGridFileTextBox.Text)
-                If Me.GetSphericalCheck.Checked Then
+                _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128060), Me.JpegFolderBox.Text)
+                If Me.JpegCheck.Checked Then
                     _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128028), ResourceStrings.GetString(-268127101))
                 Else
                     _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268128028), ResourceStrings.GetString(-268127094))
                 End If
             Case Else
                 ' Exit Sub skips the AllowNext update below, so an unknown key leaves the
-                ' review page's Next button as it was.
-                MsgBox(ResourceStrings.GetString(-268136613) & sender, MsgBoxStyle.Critical, BookPlotter.gvars.appTitle)
+                ' outputs page's Next button as it was.
+                MsgBox(ResourceStrings.GetString(-268136613) & section, MsgBoxStyle.Critical, BookPlotter.gvars.appTitle)
                 Exit Sub
         End Select
 
-        ' Next on the review page needs at least one output ticked, and every ticked output
-        ' needs an existing folder. The third output also needs valid margins.
+        ' Next on the outputs page needs at least one output ticked, and every ticked output
+        ' needs an existing folder. The JPEG output also needs a valid width and height.
         Dim bAllow As Boolean = True
 
-        If Me.GetOverlaySelectedCheck.Checked And Not dirExists Then
+        If Me.SwdCheck.Checked And Not swdFolderExists Then
             bAllow = False
         End If
 
-        If Me.GetOverlayAllCheck.Checked And Not dirExists2 Then
+        If Me.PdfCheck.Checked And Not pdfFolderExists Then
             bAllow = False
         End If
 
-        If Me.GetSphericalCheck.Checked And Not dirExists3 Then
+        If Me.JpegCheck.Checked And Not jpegReady Then
             bAllow = False
         End If
 
-        If Not Me.GetOverlaySelectedCheck.Checked And Not Me.GetOverlayAllCheck.Checked And Not Me.GetSphericalCheck.Checked Then
+        If Not Me.SwdCheck.Checked And Not Me.PdfCheck.Checked And Not Me.JpegCheck.Checked Then
             bAllow = False
         End If
 
-        ReviewPage.AllowNext = bAllow
+        OutputsPage.AllowNext = bAllow
 
     End Sub
 
-    Private Sub OnBrowsePrimaryClick(ByVal sender As Object, ByVal e As EventArgs) Handles GetAlignButton.Click
+    Private Sub OnSwdBrowseClick(ByVal sender As Object, ByVal e As EventArgs) Handles SwdBrowseButton.Click
         Dim fdlg As New FolderBrowserDialog
         fdlg.Description = ResourceStrings.GetString(-268136698)
         fdlg.ShowNewFolderButton = True
         ' Browsing starts at the current folder only when the box holds non-blank text.
-        If String.IsNullOrWhiteSpace(GetPrecisionTextBox.Text) = False Then
-            fdlg.SelectedPath = GetPrecisionTextBox.Text
+        If String.IsNullOrWhiteSpace(SwdFolderBox.Text) = False Then
+            fdlg.SelectedPath = SwdFolderBox.Text
         End If
 
         If fdlg.ShowDialog = DialogResult.OK Then
-            GetPrecisionTextBox.Text = fdlg.SelectedPath
+            SwdFolderBox.Text = fdlg.SelectedPath
         End If
 
         ' This runs even when the dialog is cancelled, so validation and the profile follow
@@ -338,31 +338,31 @@ Partial Public Class FormBookPlotter
         UpdateOutputSelection(ResourceStrings.GetString(-268127774))
     End Sub
 
-    Private Sub OnBrowseSecondaryClick(ByVal sender As Object, ByVal e As EventArgs) Handles GetOverlaysButton.Click
+    Private Sub OnPdfBrowseClick(ByVal sender As Object, ByVal e As EventArgs) Handles PdfBrowseButton.Click
         Dim fdlg As New FolderBrowserDialog
         fdlg.Description = ResourceStrings.GetString(-268136512)
         fdlg.ShowNewFolderButton = True
-        If String.IsNullOrWhiteSpace(GetKeyMapTextBox.Text) = False Then
-            fdlg.SelectedPath = GetKeyMapTextBox.Text
+        If String.IsNullOrWhiteSpace(PdfFolderBox.Text) = False Then
+            fdlg.SelectedPath = PdfFolderBox.Text
         End If
 
         If fdlg.ShowDialog = DialogResult.OK Then
-            GetKeyMapTextBox.Text = fdlg.SelectedPath
+            PdfFolderBox.Text = fdlg.SelectedPath
         End If
 
         UpdateOutputSelection(ResourceStrings.GetString(-268128054))
     End Sub
 
-    Private Sub OnBrowseTertiaryClick(ByVal sender As Object, ByVal e As EventArgs) Handles GetBrowseButton.Click
+    Private Sub OnJpegBrowseClick(ByVal sender As Object, ByVal e As EventArgs) Handles JpegBrowseButton.Click
         Dim fdlg As New FolderBrowserDialog
         fdlg.Description = ResourceStrings.GetString(-268136566)
         fdlg.ShowNewFolderButton = True
-        If String.IsNullOrWhiteSpace(GetGridFileTextBox.Text) = False Then
-            fdlg.SelectedPath = GetGridFileTextBox.Text
+        If String.IsNullOrWhiteSpace(JpegFolderBox.Text) = False Then
+            fdlg.SelectedPath = JpegFolderBox.Text
         End If
 
         If fdlg.ShowDialog = DialogResult.OK Then
-            GetGridFileTextBox.Text = fdlg.SelectedPath
+            JpegFolderBox.Text = fdlg.SelectedPath
         End If
 
         UpdateOutputSelection(ResourceStrings.GetString(-268136639))

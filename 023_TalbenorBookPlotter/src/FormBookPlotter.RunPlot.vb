@@ -70,7 +70,7 @@ Partial Public Class FormBookPlotter
 
       End If
 
-      If FitToPageCheck().Checked = True Then
+      If PdfMergeCheck().Checked = True Then
 
          GetProgressBar().Maximum = GetProgressBar().Maximum + 1
 
@@ -331,19 +331,19 @@ TIDY_UP:
 
             _gisDesktop.OpenList(ResourceStrings.GetString(-268137458), 0)
 
-            If GetOverlaySelectedCheck().Checked = True Then
+            If SwdCheck().Checked = True Then
 
-               _gisDesktop.SwdSaveAs(BuildPageLabel(centre, pageNumber, GetPrecisionTextBox().Text, ResourceStrings.GetString(-268137442)))
+               _gisDesktop.SwdSaveAs(BuildPageLabel(centre, pageNumber, SwdFolderBox().Text, ResourceStrings.GetString(-268137442)))
 
             End If
 
-            If GetOverlayAllCheck().Checked = True Then
+            If PdfCheck().Checked = True Then
 
                Dim pdfFileName As String
 
-               pdfFileName = BuildPageLabel(centre, pageNumber, GetKeyMapTextBox().Text, ResourceStrings.GetString(-268137431))
+               pdfFileName = BuildPageLabel(centre, pageNumber, PdfFolderBox().Text, ResourceStrings.GetString(-268137431))
 
-               Dim pdfOptions As String = (BookPlotter.gvars.printTemplatePaperSize & ResourceStrings.GetString(-268137436) & GetSchemaCombo().Text)
+               Dim pdfOptions As String = (BookPlotter.gvars.printTemplatePaperSize & ResourceStrings.GetString(-268137436) & PdfDpiCombo().Text)
 
                Dim pdfParameters As New Text.StringBuilder(ResourceStrings.GetString(-268137412))
 
@@ -362,7 +362,7 @@ TIDY_UP:
 
                End If
 
-               If CentreCheck().Checked = True Then
+               If PdfPageLabelCheck().Checked = True Then
 
                   pdfParameters.Append(ResourceStrings.GetString(-268137303))
 
@@ -425,15 +425,15 @@ TIDY_UP:
             End If
 
 
-            If GetSphericalCheck().Checked = True Then
+            If JpegCheck().Checked = True Then
 
                Dim jpegFileName As String
 
-               jpegFileName = BuildPageLabel(centre, pageNumber, GetGridFileTextBox().Text, ResourceStrings.GetString(-268137627))
+               jpegFileName = BuildPageLabel(centre, pageNumber, JpegFolderBox().Text, ResourceStrings.GetString(-268137627))
 
                Try
 
-                  _gisDesktop.ExportJpeg(jpegFileName, CInt(RightMarginBox().Text), CInt(LeftMarginBox().Text))
+                  _gisDesktop.ExportJpeg(jpegFileName, CInt(JpegWidthBox().Text), CInt(JpegHeightBox().Text))
 
                Catch Ex As Exception
 
@@ -511,12 +511,12 @@ PAGE_DONE:
 
       Next
 
-      If FitToPageCheck().Checked = True Then
+      If PdfMergeCheck().Checked = True Then
 
          If pdfFiles.Count > 0 Then
 
             GetDataLabel().Text = ResourceStrings.GetString(-268137507)
-            Dim mergedFileName As String = GetKeyMapTextBox().Text & ResourceStrings.GetString(-268137499)
+            Dim mergedFileName As String = PdfFolderBox().Text & ResourceStrings.GetString(-268137499)
             Dim mergedDocument As New PdfDocument
 
             For Each pdfFile As String In pdfFiles

@@ -59,9 +59,9 @@ Public Class BookPlotTests
             Field(Of ComboBox)(form, "PrintOverlapCombo").SelectedIndex = 0
             PressNext(wizard)
             ' Output: PDF pages into the folder, merged into one.
-            Field(Of TextBox)(form, "GetKeyMapTextBox").Text = outDir
-            Field(Of CheckBox)(form, "GetOverlayAllCheck").Checked = True
-            Field(Of CheckBox)(form, "FitToPageCheck").Checked = True
+            Field(Of TextBox)(form, "PdfFolderBox").Text = outDir
+            Field(Of CheckBox)(form, "PdfCheck").Checked = True
+            Field(Of CheckBox)(form, "PdfMergeCheck").Checked = True
             PressNext(wizard)
             Assert.Same(Field(Of Object)(form, "FinishPage"), wizard.SelectedPage)
             Assert.Equal("2" & Id(-268138463), Field(Of Label)(form, "GetTitleLabel").Text)
@@ -145,8 +145,8 @@ Public Class BookPlotTests
             Field(Of ComboBox)(form, "PrintScaleCombo").Text = "1250"
             Field(Of ComboBox)(form, "PrintOverlapCombo").SelectedIndex = 0
             PressNext(wizard)
-            Field(Of TextBox)(form, "GetKeyMapTextBox").Text = Path.GetTempPath()
-            Field(Of CheckBox)(form, "GetOverlayAllCheck").Checked = True
+            Field(Of TextBox)(form, "PdfFolderBox").Text = Path.GetTempPath()
+            Field(Of CheckBox)(form, "PdfCheck").Checked = True
             PressNext(wizard)
             If beforeFinish IsNot Nothing Then beforeFinish(form)
             PressNext(wizard)
