@@ -23,65 +23,65 @@ Partial Class FormMatchPoints
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormMatchPoints))
-        Me.TreeView1 = New System.Windows.Forms.TreeView()
+        Me.ExpressionTree = New System.Windows.Forms.TreeView()
         Me.OptionTabs = New System.Windows.Forms.TabControl()
         Me.TabPageExpression = New System.Windows.Forms.TabPage()
         Me.NoGoBox = New System.Windows.Forms.TextBox()
         Me.NoGoBrowseButton = New System.Windows.Forms.Button()
         Me.NoGoLabel = New System.Windows.Forms.Label()
-        Me.EngineLabel = New System.Windows.Forms.Label()
-        Me.EngineBox = New System.Windows.Forms.ComboBox()
-        Me.PointsPage = New System.Windows.Forms.TabPage()
-        Me.PointList = New System.Windows.Forms.ListBox()
-        Me.AttributesPage = New System.Windows.Forms.TabPage()
-        Me.RouteList = New System.Windows.Forms.ListBox()
+        Me.SpatialFilterLabel = New System.Windows.Forms.Label()
+        Me.SpatialFilterBox = New System.Windows.Forms.ComboBox()
+        Me.OsrmPage = New System.Windows.Forms.TabPage()
+        Me.OsrmList = New System.Windows.Forms.ListBox()
+        Me.ValhallaPage = New System.Windows.Forms.TabPage()
+        Me.ValhallaList = New System.Windows.Forms.ListBox()
         Me.Button_OK = New System.Windows.Forms.Button()
         Me.RunButton = New System.Windows.Forms.Button()
         Me.SummaryLabel = New System.Windows.Forms.Label()
         Me.AttributesButton = New System.Windows.Forms.Button()
-        Me.OverlayGroup = New System.Windows.Forms.GroupBox()
-        Me.ExpressionChoiceBox = New System.Windows.Forms.ComboBox()
-        Me.ExpressionChoiceLabel = New System.Windows.Forms.Label()
-        Me.OverlayBox = New System.Windows.Forms.TextBox()
-        Me.OverlayBrowseButton = New System.Windows.Forms.Button()
-        Me.OverlayLabel = New System.Windows.Forms.Label()
-        Me.SourceGroup = New System.Windows.Forms.GroupBox()
-        Me.DestFieldBox = New System.Windows.Forms.ComboBox()
-        Me.DestFieldLabel = New System.Windows.Forms.Label()
-        Me.SourceFieldBox = New System.Windows.Forms.TextBox()
-        Me.SourceBrowseButton = New System.Windows.Forms.Button()
-        Me.SourceFieldLabel = New System.Windows.Forms.Label()
+        Me.ToGroup = New System.Windows.Forms.GroupBox()
+        Me.ToFieldBox = New System.Windows.Forms.ComboBox()
+        Me.ToFieldLabel = New System.Windows.Forms.Label()
+        Me.ToLayerBox = New System.Windows.Forms.TextBox()
+        Me.ToLayerBrowseButton = New System.Windows.Forms.Button()
+        Me.ToLayerLabel = New System.Windows.Forms.Label()
+        Me.FromGroup = New System.Windows.Forms.GroupBox()
+        Me.FromFieldBox = New System.Windows.Forms.ComboBox()
+        Me.FromFieldLabel = New System.Windows.Forms.Label()
+        Me.FromLayerBox = New System.Windows.Forms.TextBox()
+        Me.FromLayerBrowseButton = New System.Windows.Forms.Button()
+        Me.FromLayerLabel = New System.Windows.Forms.Label()
         Me.SelectionCheck = New System.Windows.Forms.CheckBox()
         Me.DistanceLabel = New System.Windows.Forms.Label()
         Me.DistanceBox = New System.Windows.Forms.TextBox()
         Me.MaxLimitCheck = New System.Windows.Forms.CheckBox()
         Me.OptionTabs.SuspendLayout()
         Me.TabPageExpression.SuspendLayout()
-        Me.PointsPage.SuspendLayout()
-        Me.AttributesPage.SuspendLayout()
-        Me.OverlayGroup.SuspendLayout()
-        Me.SourceGroup.SuspendLayout()
+        Me.OsrmPage.SuspendLayout()
+        Me.ValhallaPage.SuspendLayout()
+        Me.ToGroup.SuspendLayout()
+        Me.FromGroup.SuspendLayout()
         Me.SuspendLayout()
         '
-        'TreeView1
+        'ExpressionTree
         '
-        Me.TreeView1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.ExpressionTree.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.TreeView1.DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawAll
-        Me.TreeView1.HideSelection = False
-        Me.TreeView1.Location = New System.Drawing.Point(6, 6)
-        Me.TreeView1.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.TreeView1.Name = "TreeView1"
-        Me.TreeView1.Size = New System.Drawing.Size(312, 227)
-        Me.TreeView1.TabIndex = 0
+        Me.ExpressionTree.DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawAll
+        Me.ExpressionTree.HideSelection = False
+        Me.ExpressionTree.Location = New System.Drawing.Point(6, 6)
+        Me.ExpressionTree.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ExpressionTree.Name = "ExpressionTree"
+        Me.ExpressionTree.Size = New System.Drawing.Size(312, 227)
+        Me.ExpressionTree.TabIndex = 0
         '
         'OptionTabs
         '
         Me.OptionTabs.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.OptionTabs.Controls.Add(Me.TabPageExpression)
-        Me.OptionTabs.Controls.Add(Me.PointsPage)
-        Me.OptionTabs.Controls.Add(Me.AttributesPage)
+        Me.OptionTabs.Controls.Add(Me.OsrmPage)
+        Me.OptionTabs.Controls.Add(Me.ValhallaPage)
         Me.OptionTabs.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
         Me.OptionTabs.Location = New System.Drawing.Point(12, 12)
         Me.OptionTabs.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
@@ -95,9 +95,9 @@ Partial Class FormMatchPoints
         Me.TabPageExpression.Controls.Add(Me.NoGoBox)
         Me.TabPageExpression.Controls.Add(Me.NoGoBrowseButton)
         Me.TabPageExpression.Controls.Add(Me.NoGoLabel)
-        Me.TabPageExpression.Controls.Add(Me.EngineLabel)
-        Me.TabPageExpression.Controls.Add(Me.EngineBox)
-        Me.TabPageExpression.Controls.Add(Me.TreeView1)
+        Me.TabPageExpression.Controls.Add(Me.SpatialFilterLabel)
+        Me.TabPageExpression.Controls.Add(Me.SpatialFilterBox)
+        Me.TabPageExpression.Controls.Add(Me.ExpressionTree)
         Me.TabPageExpression.Location = New System.Drawing.Point(4, 24)
         Me.TabPageExpression.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.TabPageExpression.Name = "TabPageExpression"
@@ -138,78 +138,78 @@ Partial Class FormMatchPoints
         Me.NoGoLabel.TabIndex = 48
         Me.NoGoLabel.Text = "MatchEx"
         '
-        'EngineLabel
+        'SpatialFilterLabel
         '
-        Me.EngineLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.EngineLabel.AutoSize = True
-        Me.EngineLabel.Location = New System.Drawing.Point(6, 243)
-        Me.EngineLabel.Name = "Label_Expression"
-        Me.EngineLabel.Size = New System.Drawing.Size(67, 15)
-        Me.EngineLabel.TabIndex = 2
-        Me.EngineLabel.Text = "Expression"
+        Me.SpatialFilterLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.SpatialFilterLabel.AutoSize = True
+        Me.SpatialFilterLabel.Location = New System.Drawing.Point(6, 243)
+        Me.SpatialFilterLabel.Name = "Label_Expression"
+        Me.SpatialFilterLabel.Size = New System.Drawing.Size(67, 15)
+        Me.SpatialFilterLabel.TabIndex = 2
+        Me.SpatialFilterLabel.Text = "Expression"
         '
-        'EngineBox
+        'SpatialFilterBox
         '
-        Me.EngineBox.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.EngineBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.EngineBox.FormattingEnabled = True
-        Me.EngineBox.Location = New System.Drawing.Point(79, 241)
-        Me.EngineBox.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.EngineBox.Name = "ComboBox_Expression"
-        Me.EngineBox.Size = New System.Drawing.Size(206, 23)
-        Me.EngineBox.TabIndex = 1
+        Me.SpatialFilterBox.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.SpatialFilterBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.SpatialFilterBox.FormattingEnabled = True
+        Me.SpatialFilterBox.Location = New System.Drawing.Point(79, 241)
+        Me.SpatialFilterBox.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.SpatialFilterBox.Name = "ComboBox_Expression"
+        Me.SpatialFilterBox.Size = New System.Drawing.Size(206, 23)
+        Me.SpatialFilterBox.TabIndex = 1
         '
-        'PointsPage
+        'OsrmPage
         '
-        Me.PointsPage.Controls.Add(Me.PointList)
-        Me.PointsPage.Location = New System.Drawing.Point(4, 24)
-        Me.PointsPage.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.PointsPage.Name = "TabPageFromLayer"
-        Me.PointsPage.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.PointsPage.Size = New System.Drawing.Size(326, 303)
-        Me.PointsPage.TabIndex = 1
-        Me.PointsPage.Tag = "OSRM"
-        Me.PointsPage.Text = "TabLayers"
-        Me.PointsPage.UseVisualStyleBackColor = True
+        Me.OsrmPage.Controls.Add(Me.OsrmList)
+        Me.OsrmPage.Location = New System.Drawing.Point(4, 24)
+        Me.OsrmPage.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.OsrmPage.Name = "TabPageFromLayer"
+        Me.OsrmPage.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.OsrmPage.Size = New System.Drawing.Size(326, 303)
+        Me.OsrmPage.TabIndex = 1
+        Me.OsrmPage.Tag = "OSRM"
+        Me.OsrmPage.Text = "TabLayers"
+        Me.OsrmPage.UseVisualStyleBackColor = True
         '
-        'PointList
+        'OsrmList
         '
-        Me.PointList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.OsrmList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PointList.FormattingEnabled = True
-        Me.PointList.ItemHeight = 15
-        Me.PointList.Location = New System.Drawing.Point(6, 11)
-        Me.PointList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.PointList.Name = "lbOsrmExpression"
-        Me.PointList.Size = New System.Drawing.Size(314, 274)
-        Me.PointList.TabIndex = 0
+        Me.OsrmList.FormattingEnabled = True
+        Me.OsrmList.ItemHeight = 15
+        Me.OsrmList.Location = New System.Drawing.Point(6, 11)
+        Me.OsrmList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.OsrmList.Name = "lbOsrmExpression"
+        Me.OsrmList.Size = New System.Drawing.Size(314, 274)
+        Me.OsrmList.TabIndex = 0
         '
-        'AttributesPage
+        'ValhallaPage
         '
-        Me.AttributesPage.Controls.Add(Me.RouteList)
-        Me.AttributesPage.Location = New System.Drawing.Point(4, 24)
-        Me.AttributesPage.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.AttributesPage.Name = "TabPageToLayer"
-        Me.AttributesPage.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.AttributesPage.Size = New System.Drawing.Size(326, 303)
-        Me.AttributesPage.TabIndex = 2
-        Me.AttributesPage.Tag = "VALHALLA"
-        Me.AttributesPage.Text = "TabLayers"
-        Me.AttributesPage.UseVisualStyleBackColor = True
+        Me.ValhallaPage.Controls.Add(Me.ValhallaList)
+        Me.ValhallaPage.Location = New System.Drawing.Point(4, 24)
+        Me.ValhallaPage.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ValhallaPage.Name = "TabPageToLayer"
+        Me.ValhallaPage.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ValhallaPage.Size = New System.Drawing.Size(326, 303)
+        Me.ValhallaPage.TabIndex = 2
+        Me.ValhallaPage.Tag = "VALHALLA"
+        Me.ValhallaPage.Text = "TabLayers"
+        Me.ValhallaPage.UseVisualStyleBackColor = True
         '
-        'RouteList
+        'ValhallaList
         '
-        Me.RouteList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.ValhallaList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.RouteList.FormattingEnabled = True
-        Me.RouteList.ItemHeight = 15
-        Me.RouteList.Location = New System.Drawing.Point(6, 11)
-        Me.RouteList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.RouteList.Name = "lbValhallaExpression"
-        Me.RouteList.Size = New System.Drawing.Size(314, 274)
-        Me.RouteList.TabIndex = 0
+        Me.ValhallaList.FormattingEnabled = True
+        Me.ValhallaList.ItemHeight = 15
+        Me.ValhallaList.Location = New System.Drawing.Point(6, 11)
+        Me.ValhallaList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ValhallaList.Name = "lbValhallaExpression"
+        Me.ValhallaList.Size = New System.Drawing.Size(314, 274)
+        Me.ValhallaList.TabIndex = 0
         '
         'Button_OK
         '
@@ -255,144 +255,144 @@ Partial Class FormMatchPoints
         Me.AttributesButton.Text = "Filter"
         Me.AttributesButton.UseVisualStyleBackColor = True
         '
-        'OverlayGroup
+        'ToGroup
         '
-        Me.OverlayGroup.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.ToGroup.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.OverlayGroup.Controls.Add(Me.ExpressionChoiceBox)
-        Me.OverlayGroup.Controls.Add(Me.ExpressionChoiceLabel)
-        Me.OverlayGroup.Controls.Add(Me.OverlayBox)
-        Me.OverlayGroup.Controls.Add(Me.OverlayBrowseButton)
-        Me.OverlayGroup.Controls.Add(Me.OverlayLabel)
-        Me.OverlayGroup.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.OverlayGroup.Location = New System.Drawing.Point(11, 458)
-        Me.OverlayGroup.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.OverlayGroup.Name = "GroupBox_RoutingEngine"
-        Me.OverlayGroup.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.OverlayGroup.Size = New System.Drawing.Size(331, 76)
-        Me.OverlayGroup.TabIndex = 28
-        Me.OverlayGroup.TabStop = False
-        Me.OverlayGroup.Text = "Routing Engine"
+        Me.ToGroup.Controls.Add(Me.ToFieldBox)
+        Me.ToGroup.Controls.Add(Me.ToFieldLabel)
+        Me.ToGroup.Controls.Add(Me.ToLayerBox)
+        Me.ToGroup.Controls.Add(Me.ToLayerBrowseButton)
+        Me.ToGroup.Controls.Add(Me.ToLayerLabel)
+        Me.ToGroup.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ToGroup.Location = New System.Drawing.Point(11, 458)
+        Me.ToGroup.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ToGroup.Name = "GroupBox_RoutingEngine"
+        Me.ToGroup.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ToGroup.Size = New System.Drawing.Size(331, 76)
+        Me.ToGroup.TabIndex = 28
+        Me.ToGroup.TabStop = False
+        Me.ToGroup.Text = "Routing Engine"
         '
-        'ExpressionChoiceBox
+        'ToFieldBox
         '
-        Me.ExpressionChoiceBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ExpressionChoiceBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.ExpressionChoiceBox.FormattingEnabled = True
-        Me.ExpressionChoiceBox.Location = New System.Drawing.Point(84, 45)
-        Me.ExpressionChoiceBox.Name = "ComboBox_RoutingEngine"
-        Me.ExpressionChoiceBox.Size = New System.Drawing.Size(206, 21)
-        Me.ExpressionChoiceBox.TabIndex = 55
+        Me.ToFieldBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ToFieldBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ToFieldBox.FormattingEnabled = True
+        Me.ToFieldBox.Location = New System.Drawing.Point(84, 45)
+        Me.ToFieldBox.Name = "ComboBox_RoutingEngine"
+        Me.ToFieldBox.Size = New System.Drawing.Size(206, 21)
+        Me.ToFieldBox.TabIndex = 55
         '
-        'ExpressionChoiceLabel
+        'ToFieldLabel
         '
-        Me.ExpressionChoiceLabel.AutoSize = True
-        Me.ExpressionChoiceLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.ExpressionChoiceLabel.Location = New System.Drawing.Point(32, 48)
-        Me.ExpressionChoiceLabel.Name = "Label_EngineRouting"
-        Me.ExpressionChoiceLabel.Size = New System.Drawing.Size(49, 13)
-        Me.ExpressionChoiceLabel.TabIndex = 54
-        Me.ExpressionChoiceLabel.Text = "Routing:"
+        Me.ToFieldLabel.AutoSize = True
+        Me.ToFieldLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ToFieldLabel.Location = New System.Drawing.Point(32, 48)
+        Me.ToFieldLabel.Name = "Label_EngineRouting"
+        Me.ToFieldLabel.Size = New System.Drawing.Size(49, 13)
+        Me.ToFieldLabel.TabIndex = 54
+        Me.ToFieldLabel.Text = "Routing:"
         '
-        'OverlayBox
+        'ToLayerBox
         '
-        Me.OverlayBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.OverlayBox.Location = New System.Drawing.Point(85, 18)
-        Me.OverlayBox.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.OverlayBox.Name = "TextBox_Engine"
-        Me.OverlayBox.Size = New System.Drawing.Size(206, 20)
-        Me.OverlayBox.TabIndex = 53
+        Me.ToLayerBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ToLayerBox.Location = New System.Drawing.Point(85, 18)
+        Me.ToLayerBox.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ToLayerBox.Name = "TextBox_Engine"
+        Me.ToLayerBox.Size = New System.Drawing.Size(206, 20)
+        Me.ToLayerBox.TabIndex = 53
         '
-        'OverlayBrowseButton
+        'ToLayerBrowseButton
         '
-        Me.OverlayBrowseButton.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.OverlayBrowseButton.Location = New System.Drawing.Point(297, 15)
-        Me.OverlayBrowseButton.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.OverlayBrowseButton.Name = "Button_EditEngine"
-        Me.OverlayBrowseButton.Size = New System.Drawing.Size(27, 24)
-        Me.OverlayBrowseButton.TabIndex = 52
-        Me.OverlayBrowseButton.Text = "..."
-        Me.OverlayBrowseButton.UseVisualStyleBackColor = True
+        Me.ToLayerBrowseButton.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ToLayerBrowseButton.Location = New System.Drawing.Point(297, 15)
+        Me.ToLayerBrowseButton.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ToLayerBrowseButton.Name = "Button_EditEngine"
+        Me.ToLayerBrowseButton.Size = New System.Drawing.Size(27, 24)
+        Me.ToLayerBrowseButton.TabIndex = 52
+        Me.ToLayerBrowseButton.Text = "..."
+        Me.ToLayerBrowseButton.UseVisualStyleBackColor = True
         '
-        'OverlayLabel
+        'ToLayerLabel
         '
-        Me.OverlayLabel.AutoSize = True
-        Me.OverlayLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.OverlayLabel.Location = New System.Drawing.Point(33, 21)
-        Me.OverlayLabel.Name = "Label_EngineSelection"
-        Me.OverlayLabel.Size = New System.Drawing.Size(43, 13)
-        Me.OverlayLabel.TabIndex = 2
-        Me.OverlayLabel.Text = "Engine:"
+        Me.ToLayerLabel.AutoSize = True
+        Me.ToLayerLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ToLayerLabel.Location = New System.Drawing.Point(33, 21)
+        Me.ToLayerLabel.Name = "Label_EngineSelection"
+        Me.ToLayerLabel.Size = New System.Drawing.Size(43, 13)
+        Me.ToLayerLabel.TabIndex = 2
+        Me.ToLayerLabel.Text = "Engine:"
         '
-        'SourceGroup
+        'FromGroup
         '
-        Me.SourceGroup.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.FromGroup.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.SourceGroup.Controls.Add(Me.DestFieldBox)
-        Me.SourceGroup.Controls.Add(Me.DestFieldLabel)
-        Me.SourceGroup.Controls.Add(Me.SourceFieldBox)
-        Me.SourceGroup.Controls.Add(Me.SourceBrowseButton)
-        Me.SourceGroup.Controls.Add(Me.SourceFieldLabel)
-        Me.SourceGroup.Controls.Add(Me.SelectionCheck)
-        Me.SourceGroup.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.SourceGroup.Location = New System.Drawing.Point(12, 351)
-        Me.SourceGroup.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.SourceGroup.Name = "GroupBox_RouteAttributes"
-        Me.SourceGroup.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.SourceGroup.Size = New System.Drawing.Size(330, 99)
-        Me.SourceGroup.TabIndex = 27
-        Me.SourceGroup.TabStop = False
-        Me.SourceGroup.Text = "Route Attributes"
+        Me.FromGroup.Controls.Add(Me.FromFieldBox)
+        Me.FromGroup.Controls.Add(Me.FromFieldLabel)
+        Me.FromGroup.Controls.Add(Me.FromLayerBox)
+        Me.FromGroup.Controls.Add(Me.FromLayerBrowseButton)
+        Me.FromGroup.Controls.Add(Me.FromLayerLabel)
+        Me.FromGroup.Controls.Add(Me.SelectionCheck)
+        Me.FromGroup.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FromGroup.Location = New System.Drawing.Point(12, 351)
+        Me.FromGroup.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.FromGroup.Name = "GroupBox_RouteAttributes"
+        Me.FromGroup.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.FromGroup.Size = New System.Drawing.Size(330, 99)
+        Me.FromGroup.TabIndex = 27
+        Me.FromGroup.TabStop = False
+        Me.FromGroup.Text = "Route Attributes"
         '
-        'DestFieldBox
+        'FromFieldBox
         '
-        Me.DestFieldBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.DestFieldBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.DestFieldBox.FormattingEnabled = True
-        Me.DestFieldBox.Location = New System.Drawing.Point(83, 67)
-        Me.DestFieldBox.Name = "ComboBox_RouteUnits"
-        Me.DestFieldBox.Size = New System.Drawing.Size(206, 21)
-        Me.DestFieldBox.TabIndex = 53
+        Me.FromFieldBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.FromFieldBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FromFieldBox.FormattingEnabled = True
+        Me.FromFieldBox.Location = New System.Drawing.Point(83, 67)
+        Me.FromFieldBox.Name = "ComboBox_RouteUnits"
+        Me.FromFieldBox.Size = New System.Drawing.Size(206, 21)
+        Me.FromFieldBox.TabIndex = 53
         '
-        'DestFieldLabel
+        'FromFieldLabel
         '
-        Me.DestFieldLabel.AutoSize = True
-        Me.DestFieldLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.DestFieldLabel.Location = New System.Drawing.Point(31, 70)
-        Me.DestFieldLabel.Name = "Label1"
-        Me.DestFieldLabel.Size = New System.Drawing.Size(49, 13)
-        Me.DestFieldLabel.TabIndex = 52
-        Me.DestFieldLabel.Text = "Routing:"
+        Me.FromFieldLabel.AutoSize = True
+        Me.FromFieldLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FromFieldLabel.Location = New System.Drawing.Point(31, 70)
+        Me.FromFieldLabel.Name = "Label1"
+        Me.FromFieldLabel.Size = New System.Drawing.Size(49, 13)
+        Me.FromFieldLabel.TabIndex = 52
+        Me.FromFieldLabel.Text = "Routing:"
         '
-        'SourceFieldBox
+        'FromLayerBox
         '
-        Me.SourceFieldBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.SourceFieldBox.Location = New System.Drawing.Point(83, 36)
-        Me.SourceFieldBox.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.SourceFieldBox.Name = "TextBox_FromEntity"
-        Me.SourceFieldBox.Size = New System.Drawing.Size(206, 20)
-        Me.SourceFieldBox.TabIndex = 51
+        Me.FromLayerBox.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FromLayerBox.Location = New System.Drawing.Point(83, 36)
+        Me.FromLayerBox.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.FromLayerBox.Name = "TextBox_FromEntity"
+        Me.FromLayerBox.Size = New System.Drawing.Size(206, 20)
+        Me.FromLayerBox.TabIndex = 51
         '
-        'SourceBrowseButton
+        'FromLayerBrowseButton
         '
-        Me.SourceBrowseButton.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.SourceBrowseButton.Location = New System.Drawing.Point(295, 33)
-        Me.SourceBrowseButton.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.SourceBrowseButton.Name = "Button_FromEntity"
-        Me.SourceBrowseButton.Size = New System.Drawing.Size(27, 24)
-        Me.SourceBrowseButton.TabIndex = 50
-        Me.SourceBrowseButton.Text = "..."
-        Me.SourceBrowseButton.UseVisualStyleBackColor = True
+        Me.FromLayerBrowseButton.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FromLayerBrowseButton.Location = New System.Drawing.Point(295, 33)
+        Me.FromLayerBrowseButton.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.FromLayerBrowseButton.Name = "Button_FromEntity"
+        Me.FromLayerBrowseButton.Size = New System.Drawing.Size(27, 24)
+        Me.FromLayerBrowseButton.TabIndex = 50
+        Me.FromLayerBrowseButton.Text = "..."
+        Me.FromLayerBrowseButton.UseVisualStyleBackColor = True
         '
-        'SourceFieldLabel
+        'FromLayerLabel
         '
-        Me.SourceFieldLabel.AutoSize = True
-        Me.SourceFieldLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.SourceFieldLabel.Location = New System.Drawing.Point(31, 39)
-        Me.SourceFieldLabel.Name = "Label_FromEntity"
-        Me.SourceFieldLabel.Size = New System.Drawing.Size(46, 13)
-        Me.SourceFieldLabel.TabIndex = 2
-        Me.SourceFieldLabel.Text = "Layer:"
+        Me.FromLayerLabel.AutoSize = True
+        Me.FromLayerLabel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FromLayerLabel.Location = New System.Drawing.Point(31, 39)
+        Me.FromLayerLabel.Name = "Label_FromEntity"
+        Me.FromLayerLabel.Size = New System.Drawing.Size(46, 13)
+        Me.FromLayerLabel.TabIndex = 2
+        Me.FromLayerLabel.Text = "Layer:"
         '
         'SelectionCheck
         '
@@ -443,8 +443,8 @@ Partial Class FormMatchPoints
         Me.Controls.Add(Me.MaxLimitCheck)
         Me.Controls.Add(Me.SummaryLabel)
         Me.Controls.Add(Me.AttributesButton)
-        Me.Controls.Add(Me.OverlayGroup)
-        Me.Controls.Add(Me.SourceGroup)
+        Me.Controls.Add(Me.ToGroup)
+        Me.Controls.Add(Me.FromGroup)
         Me.Controls.Add(Me.Button_OK)
         Me.Controls.Add(Me.RunButton)
         Me.Controls.Add(Me.OptionTabs)
@@ -455,44 +455,44 @@ Partial Class FormMatchPoints
         Me.OptionTabs.ResumeLayout(False)
         Me.TabPageExpression.ResumeLayout(False)
         Me.TabPageExpression.PerformLayout()
-        Me.PointsPage.ResumeLayout(False)
-        Me.AttributesPage.ResumeLayout(False)
-        Me.OverlayGroup.ResumeLayout(False)
-        Me.OverlayGroup.PerformLayout()
-        Me.SourceGroup.ResumeLayout(False)
-        Me.SourceGroup.PerformLayout()
+        Me.OsrmPage.ResumeLayout(False)
+        Me.ValhallaPage.ResumeLayout(False)
+        Me.ToGroup.ResumeLayout(False)
+        Me.ToGroup.PerformLayout()
+        Me.FromGroup.ResumeLayout(False)
+        Me.FromGroup.PerformLayout()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents TreeView1 As TreeView
+    Friend WithEvents ExpressionTree As TreeView
     Friend WithEvents OptionTabs As TabControl
     Friend WithEvents TabPageExpression As TabPage
-    Friend WithEvents PointsPage As TabPage
-    Friend WithEvents AttributesPage As TabPage
+    Friend WithEvents OsrmPage As TabPage
+    Friend WithEvents ValhallaPage As TabPage
     Friend WithEvents Button_OK As Button
     Friend WithEvents RunButton As Button
-    Friend WithEvents EngineLabel As Label
-    Friend WithEvents EngineBox As ComboBox
-    Friend WithEvents PointList As ListBox
-    Friend WithEvents RouteList As ListBox
+    Friend WithEvents SpatialFilterLabel As Label
+    Friend WithEvents SpatialFilterBox As ComboBox
+    Friend WithEvents OsrmList As ListBox
+    Friend WithEvents ValhallaList As ListBox
     Friend WithEvents NoGoBox As TextBox
     Friend WithEvents NoGoBrowseButton As Button
     Friend WithEvents NoGoLabel As Label
     Friend WithEvents SummaryLabel As Label
     Friend WithEvents AttributesButton As Button
-    Friend WithEvents OverlayGroup As GroupBox
-    Friend WithEvents OverlayBox As TextBox
-    Friend WithEvents OverlayBrowseButton As Button
-    Friend WithEvents OverlayLabel As Label
-    Friend WithEvents SourceGroup As GroupBox
-    Friend WithEvents SourceFieldBox As TextBox
-    Friend WithEvents SourceBrowseButton As Button
-    Friend WithEvents SourceFieldLabel As Label
-    Friend WithEvents DestFieldLabel As Label
-    Friend WithEvents ExpressionChoiceBox As ComboBox
-    Friend WithEvents ExpressionChoiceLabel As Label
-    Friend WithEvents DestFieldBox As ComboBox
+    Friend WithEvents ToGroup As GroupBox
+    Friend WithEvents ToLayerBox As TextBox
+    Friend WithEvents ToLayerBrowseButton As Button
+    Friend WithEvents ToLayerLabel As Label
+    Friend WithEvents FromGroup As GroupBox
+    Friend WithEvents FromLayerBox As TextBox
+    Friend WithEvents FromLayerBrowseButton As Button
+    Friend WithEvents FromLayerLabel As Label
+    Friend WithEvents FromFieldLabel As Label
+    Friend WithEvents ToFieldBox As ComboBox
+    Friend WithEvents ToFieldLabel As Label
+    Friend WithEvents FromFieldBox As ComboBox
     Friend WithEvents DistanceLabel As Label
     Friend WithEvents DistanceBox As TextBox
     Friend WithEvents MaxLimitCheck As CheckBox

@@ -51,17 +51,17 @@ Public Class FormMatchPoints
         ' left unfilled and Run stays disabled.
         AttributeTypeIndexFrom = RoutingHelpers.FindListIndexByName(Sis, CurrentlayerFrom)
         If AttributeTypeIndexFrom <> -1 Then
-            SourceFieldBox.Text = CurrentlayerFrom
+            FromLayerBox.Text = CurrentlayerFrom
             'Read profile
-            RoutingHelpers.SelectSchemaField(Sis, DestFieldBox, AttributeTypeIndexFrom, Sis.GetProfileStr("routeMatchAttributeTypeFrom", String.Empty))
+            RoutingHelpers.SelectSchemaField(Sis, FromFieldBox, AttributeTypeIndexFrom, Sis.GetProfileStr("routeMatchAttributeTypeFrom", String.Empty))
         End If
 
         Dim Currentlayerto As String = Sis.GetProfileStr("routeMatchLayerTo", String.Empty)
         AttributeTypeIndexTo = RoutingHelpers.FindListIndexByName(Sis, Currentlayerto)
         If AttributeTypeIndexTo <> -1 Then
-            OverlayBox.Text = Currentlayerto
+            ToLayerBox.Text = Currentlayerto
             'Read profile
-            RoutingHelpers.SelectSchemaField(Sis, ExpressionChoiceBox, AttributeTypeIndexTo, Sis.GetProfileStr("routeMatchAttributeTypeTo", String.Empty))
+            RoutingHelpers.SelectSchemaField(Sis, ToFieldBox, AttributeTypeIndexTo, Sis.GetProfileStr("routeMatchAttributeTypeTo", String.Empty))
         End If
 
         ' Both layers and both field combos must be set before Run is enabled.
@@ -69,7 +69,7 @@ Public Class FormMatchPoints
     End Sub
 
     Private Sub FormMatchPoints_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        TreeView1.Focus()
+        ExpressionTree.Focus()
     End Sub
 
     Private Sub ButtonOK_Click(sender As Object, e As EventArgs) Handles Button_OK.Click
@@ -78,8 +78,8 @@ Public Class FormMatchPoints
 
     Private Sub RunButton_Click(sender As Object, e As EventArgs) Handles RunButton.Click
 
-        AttributeTypeIndexFrom = RoutingHelpers.FindListIndexByName(Sis, SourceFieldBox.Text)
-        AttributeTypeIndexTo = RoutingHelpers.FindListIndexByName(Sis, OverlayBox.Text)
+        AttributeTypeIndexFrom = RoutingHelpers.FindListIndexByName(Sis, FromLayerBox.Text)
+        AttributeTypeIndexTo = RoutingHelpers.FindListIndexByName(Sis, ToLayerBox.Text)
 
         If AttributeTypeIndexFrom = -1 Or AttributeTypeIndexTo = -1 Then
             Sis.ShowUI("Error", "Check match layers have been selected correctly.")
@@ -96,7 +96,7 @@ Public Class FormMatchPoints
         ' failed check leaves the dialog usable.
         If RoutingExpressions.GetSelectedRoutingExpression(OptionTabs, EngineName, CurrentExpression, CurrentFilter, CurrentUnits) = True Then
 
-            If RoutingHelpers.ValidateSpatialFilter(Sis, EngineBox, CurrentNoGoArea) = False Then
+            If RoutingHelpers.ValidateSpatialFilter(Sis, SpatialFilterBox, CurrentNoGoArea) = False Then
                 Exit Sub
             End If
 
@@ -114,8 +114,8 @@ Public Class FormMatchPoints
 
         ' These map the displayed field names to real schema names; an unknown name gives an empty
         ' string, not an error.
-        Dim FromSchemaField As String = ReadOverlaySchema(Sis, AttributeTypeIndexFrom, DestFieldBox.Text)
-        Dim ToSchemaField As String = ReadOverlaySchema(Sis, AttributeTypeIndexTo, ExpressionChoiceBox.Text)
+        Dim FromSchemaField As String = ReadOverlaySchema(Sis, AttributeTypeIndexFrom, FromFieldBox.Text)
+        Dim ToSchemaField As String = ReadOverlaySchema(Sis, AttributeTypeIndexTo, ToFieldBox.Text)
 
         Button_OK.Enabled = False
         RunButton.Enabled = False
@@ -237,10 +237,10 @@ Public Class FormMatchPoints
         Me.Cursor = Cursors.Default
 
         'Store profile information
-        Sis.SetProfileStr("routeMatchLayerFrom", SourceFieldBox.Text)
-        Sis.SetProfileStr("routeMatchAttributeTypeFrom", DestFieldBox.Text)
-        Sis.SetProfileStr("routeMatchLayerTo", OverlayBox.Text)
-        Sis.SetProfileStr("routeMatchAttributeTypeTo", ExpressionChoiceBox.Text)
+        Sis.SetProfileStr("routeMatchLayerFrom", FromLayerBox.Text)
+        Sis.SetProfileStr("routeMatchAttributeTypeFrom", FromFieldBox.Text)
+        Sis.SetProfileStr("routeMatchLayerTo", ToLayerBox.Text)
+        Sis.SetProfileStr("routeMatchAttributeTypeTo", ToFieldBox.Text)
 
         ' Reached only when the database opened and its tables were created; the earlier exits
         ' leave the stored profile unchanged.
@@ -253,22 +253,22 @@ Public Class FormMatchPoints
 
     Private Sub OptionTabs_SelectedIndexChanged(sender As Object, e As EventArgs) Handles OptionTabs.SelectedIndexChanged
         If OptionTabs.SelectedTab.Tag = "SIS" Then
-            TreeView1.Focus()
+            ExpressionTree.Focus()
         End If
     End Sub
 
-    Private Sub EngineBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles EngineBox.SelectedIndexChanged
+    Private Sub SpatialFilterBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles SpatialFilterBox.SelectedIndexChanged
         Dim EngineName As String = String.Empty
         ' The first entry is stored as an empty engine name.
-        If EngineBox.SelectedIndex > 0 Then
-            EngineName = EngineBox.SelectedItem.ToString
+        If SpatialFilterBox.SelectedIndex > 0 Then
+            EngineName = SpatialFilterBox.SelectedItem.ToString
         End If
         Sis.SetProfileStr(CurrentEnginProfile, EngineName)
 
     End Sub
 
-    Private Sub TreeView1_DrawNode(sender As Object, e As DrawTreeNodeEventArgs) Handles TreeView1.DrawNode
-        If ((e.State And TreeNodeStates.Selected) <> 0) And TreeView1.Focused = False Then
+    Private Sub ExpressionTree_DrawNode(sender As Object, e As DrawTreeNodeEventArgs) Handles ExpressionTree.DrawNode
+        If ((e.State And TreeNodeStates.Selected) <> 0) And ExpressionTree.Focused = False Then
             ' Mono repaints a node on every ForeColor set, so it is set only when it changes.
             If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
             e.DrawDefault = True
@@ -281,9 +281,9 @@ Public Class FormMatchPoints
     ''' Only one node carries the blue colour at a time: the outgoing selection is reset to black
     ''' before the new node is coloured.
     ''' </summary>
-    Private Sub TreeView1_BeforeSelect(sender As Object, e As TreeViewCancelEventArgs) Handles TreeView1.BeforeSelect
-        If IsNothing(TreeView1.SelectedNode) = False Then
-            TreeView1.SelectedNode.ForeColor = Color.Black
+    Private Sub ExpressionTree_BeforeSelect(sender As Object, e As TreeViewCancelEventArgs) Handles ExpressionTree.BeforeSelect
+        If IsNothing(ExpressionTree.SelectedNode) = False Then
+            ExpressionTree.SelectedNode.ForeColor = Color.Black
         End If
         e.Node.ForeColor = Color.Blue
     End Sub
@@ -303,17 +303,17 @@ Public Class FormMatchPoints
 
     End Sub
 
-    Private Sub SourceBrowseButton_Click(sender As Object, e As EventArgs) Handles SourceBrowseButton.Click
+    Private Sub FromLayerBrowseButton_Click(sender As Object, e As EventArgs) Handles FromLayerBrowseButton.Click
         Dim StringLayerName As String = String.Empty
 
         'Launch dialog box, if a feature was chosen
-        If RoutingHelpers.TryGetPickedOverlay(Sis, "Return value", SourceFieldBox.Text, 2, AttributeTypeIndexFrom, StringLayerName) = True Then
+        If RoutingHelpers.TryGetPickedOverlay(Sis, "Return value", FromLayerBox.Text, 2, AttributeTypeIndexFrom, StringLayerName) = True Then
             'update text box
-            SourceFieldBox.Text = StringLayerName
+            FromLayerBox.Text = StringLayerName
             'profile
             Sis.SetProfileStr("routeMatchLayerFrom", StringLayerName)
             'check current profile
-            RoutingHelpers.SelectSchemaField(Sis, DestFieldBox, AttributeTypeIndexFrom, Sis.GetProfileStr("routeMatchAttributeTypeFrom", String.Empty))
+            RoutingHelpers.SelectSchemaField(Sis, FromFieldBox, AttributeTypeIndexFrom, Sis.GetProfileStr("routeMatchAttributeTypeFrom", String.Empty))
         End If
 
         SetOKButtonState()
@@ -322,22 +322,22 @@ Public Class FormMatchPoints
     Private Sub SetOKButtonState()
         Dim OKButNew As Boolean = True
         If AttributeTypeIndexFrom = -1 Or AttributeTypeIndexTo = -1 _
-      Or DestFieldBox.SelectedIndex = -1 Or DestFieldBox.SelectedIndex = -1 _
-      Or ExpressionChoiceBox.SelectedIndex = -1 Or ExpressionChoiceBox.SelectedIndex = -1 Then
+      Or FromFieldBox.SelectedIndex = -1 Or FromFieldBox.SelectedIndex = -1 _
+      Or ToFieldBox.SelectedIndex = -1 Or ToFieldBox.SelectedIndex = -1 Then
             OKButNew = False
         End If
         RunButton.Enabled = OKButNew
     End Sub
 
-    Private Sub OverlayBrowseButton_Click(sender As Object, e As EventArgs) Handles OverlayBrowseButton.Click
+    Private Sub ToLayerBrowseButton_Click(sender As Object, e As EventArgs) Handles ToLayerBrowseButton.Click
         Dim StringLayerName As String = String.Empty
 
-        If RoutingHelpers.TryGetPickedOverlay(Sis, "Optional route filter", OverlayBox.Text, 2, AttributeTypeIndexTo, StringLayerName) = True Then
+        If RoutingHelpers.TryGetPickedOverlay(Sis, "Optional route filter", ToLayerBox.Text, 2, AttributeTypeIndexTo, StringLayerName) = True Then
             'update text box
-            OverlayBox.Text = StringLayerName
+            ToLayerBox.Text = StringLayerName
             'profile
             Sis.SetProfileStr("routeMatchLayerTo", StringLayerName)
-            RoutingHelpers.SelectSchemaField(Sis, ExpressionChoiceBox, AttributeTypeIndexTo, Sis.GetProfileStr("routeMatchAttributeTypeTo", String.Empty))
+            RoutingHelpers.SelectSchemaField(Sis, ToFieldBox, AttributeTypeIndexTo, Sis.GetProfileStr("routeMatchAttributeTypeTo", String.Empty))
         End If
 
         SetOKButtonState()
@@ -360,9 +360,9 @@ Public Class FormMatchPoints
             ' emptied.
             For ItemIndex As Integer = 0 To Sis.GetInt(4, 0, "") - 1
                 If Sis.GetInt(5, ItemIndex, "") <> 14 AndAlso Sis.GetInt(5, ItemIndex, "") >= 2 AndAlso Sis.GetInt(5, ItemIndex, "") = NumObjects Then
-                    SourceBrowseButton.Enabled = False
+                    FromLayerBrowseButton.Enabled = False
                     SelectionValue = Sis.GetStr(5, ItemIndex, "")
-                    SourceFieldBox.Text = SelectionValue
+                    FromLayerBox.Text = SelectionValue
                     Exit For
                 End If
             Next
@@ -370,8 +370,8 @@ Public Class FormMatchPoints
 
         Else
             ' Unchecking clears the layer name, so the user has to pick the source layer again.
-            SourceBrowseButton.Enabled = True
-            SourceFieldBox.Text = String.Empty
+            FromLayerBrowseButton.Enabled = True
+            FromLayerBox.Text = String.Empty
         End If
         SetOKButtonState()
     End Sub
@@ -670,8 +670,8 @@ Public Class FormMatchPoints
     End Sub
 
     Private Sub AttributesButton_Click(sender As Object, e As EventArgs) Handles AttributesButton.Click
-        Dim CurentFrom As Integer = RoutingHelpers.FindListIndexByName(Sis, SourceFieldBox.Text)
-        Dim CurentTo As Integer = RoutingHelpers.FindListIndexByName(Sis, OverlayBox.Text)
+        Dim CurentFrom As Integer = RoutingHelpers.FindListIndexByName(Sis, FromLayerBox.Text)
+        Dim CurentTo As Integer = RoutingHelpers.FindListIndexByName(Sis, ToLayerBox.Text)
 
         If CurentFrom = -1 Or CurentTo = -1 Then
             Sis.ShowUI("Error", "Check match layers have been selected correctly.")
@@ -688,18 +688,18 @@ Public Class FormMatchPoints
 
     End Sub
 
-    Private Sub DestFieldBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles DestFieldBox.SelectedIndexChanged
+    Private Sub FromFieldBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles FromFieldBox.SelectedIndexChanged
         ' A cleared combo (-1) does not overwrite the stored field name.
-        If DestFieldBox.SelectedIndex <> -1 Then
-            Sis.SetProfileStr("routeMatchAttributeTypeFrom", DestFieldBox.SelectedItem.ToString)
+        If FromFieldBox.SelectedIndex <> -1 Then
+            Sis.SetProfileStr("routeMatchAttributeTypeFrom", FromFieldBox.SelectedItem.ToString)
             SetOKButtonState()
         End If
 
     End Sub
 
-    Private Sub ExpressionChoiceBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ExpressionChoiceBox.SelectedIndexChanged
-        If ExpressionChoiceBox.SelectedIndex <> -1 Then
-            Sis.SetProfileStr("routeMatchAttributeTypeTo", ExpressionChoiceBox.SelectedItem.ToString)
+    Private Sub ToFieldBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ToFieldBox.SelectedIndexChanged
+        If ToFieldBox.SelectedIndex <> -1 Then
+            Sis.SetProfileStr("routeMatchAttributeTypeTo", ToFieldBox.SelectedItem.ToString)
             SetOKButtonState()
         End If
     End Sub
