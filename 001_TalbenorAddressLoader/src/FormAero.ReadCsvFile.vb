@@ -132,12 +132,12 @@ Partial Public Class FormAero
             ' body is skipped and Loop Until ends the loop. Blank lines are skipped too but still
             ' counted, so processedRecordCount stays the file line number used in log messages.
             If line <> "" Then
-                Dim qaRecord As Boolean = False
+                Dim headerRecord As Boolean = False
                 line = removeSpuriousQuotes(processedRecordCount, line)
-                Dim objMatch() As String = ParseFields(line, ",")
+                Dim fields() As String = ParseFields(line, ",")
                 If firstRecord Then
                     'maxIndex is zero-based so subtract 1 from the normal max index
-                    Dim valuesMaxIndex As Integer = objMatch.GetUpperBound(0)
+                    Dim valuesMaxIndex As Integer = fields.GetUpperBound(0)
                     Select Case _addressdata
                         Case Enums.addressBase.standard
                             If valuesMaxIndex <> 24 Then
@@ -150,7 +150,7 @@ Partial Public Class FormAero
                         Case Enums.addressBase.premium
                             ' Premium files are checked by the first field of the first record
                             ' being "10" rather than by column count.
-                            If objMatch(0) <> "10" Then
+                            If fields(0) <> "10" Then
                                 isValidDataFile = False
                             End If
                         Case Enums.addressBase.standard_v2
@@ -162,7 +162,7 @@ Partial Public Class FormAero
                                 isValidDataFile = False
                             End If
                         Case Enums.addressBase.premium_v2
-                            If objMatch(0) <> "10" Then
+                            If fields(0) <> "10" Then
                                 isValidDataFile = False
                             End If
                         Case Else
@@ -176,27 +176,27 @@ Partial Public Class FormAero
                     End If
                     ' A first record whose first field is UPRN is a header row and is not loaded;
                     ' this test runs on the first record only.
-                    If objMatch(0).ToUpper = "UPRN" Then
-                        qaRecord = True
+                    If fields(0).ToUpper = "UPRN" Then
+                        headerRecord = True
                     End If
                 End If
-                If isValidDataFile And Not qaRecord Then
+                If isValidDataFile And Not headerRecord Then
 
                     Dim sql As String = ""
                     Dim bulkCopyInsertOK As Boolean = False
                     If _addressdata = Enums.addressBase.premium Or _addressdata = Enums.addressBase.premium_v2 Then
                         If (_databaseType = Enums.databaseType.SqlServer Or _databaseType = Enums.databaseType.SqlServer2005) And bulkCopyInsert Then
-                            bulkCopyInsertOK = addRowToDataTable(objMatch)
+                            bulkCopyInsertOK = addRowToDataTable(fields)
                         Else
-                            sql = makeHandlePremiumRecordSql(objMatch)
+                            sql = makeHandlePremiumRecordSql(fields)
                         End If
                     Else
                         If (_databaseType = Enums.databaseType.SqlServer Or _databaseType = Enums.databaseType.SqlServer2005) And bulkCopyInsert Then
-                            bulkCopyInsertOK = addRowToDataTable(objMatch)
+                            bulkCopyInsertOK = addRowToDataTable(fields)
                         Else
                             ' Non-premium records always go to the first entry of
                             ' _addressBaseTables, so that list must hold at least one table.
-                            sql = makeHandlePointSql(objMatch, _addressBaseTables(0).name, _addressBaseTables(0).fcColumnIndex, _addressBaseTables(0).databaseFeatureCodeColumn)
+                            sql = makeHandlePointSql(fields, _addressBaseTables(0).name, _addressBaseTables(0).fcColumnIndex, _addressBaseTables(0).databaseFeatureCodeColumn)
                         End If
                     End If
                     If (_databaseType = Enums.databaseType.SqlServer Or _databaseType = Enums.databaseType.SqlServer2005) And bulkCopyInsert Then
@@ -222,25 +222,25 @@ Partial Public Class FormAero
                     Else
                         If sql <> "" Then
 
-                            Dim updatedRecordCount As Boolean = False
+                            Dim statementExecuted As Boolean = False
                             Try
                                 Select Case _databaseType
                                     Case Enums.databaseType.Access
                                         oledbCommand.CommandText = sql
                                         oledbCommand.ExecuteNonQuery()
-                                        updatedRecordCount = True
+                                        statementExecuted = True
                                     Case Enums.databaseType.Postgis
                                         postgisCommand.CommandText = sql
                                         postgisCommand.ExecuteNonQuery()
-                                        updatedRecordCount = True
+                                        statementExecuted = True
                                     Case Enums.databaseType.SqlServer, Enums.databaseType.SqlServer2005
                                         sqlCommand.CommandText = sql
                                         sqlCommand.ExecuteNonQuery()
-                                        updatedRecordCount = True
+                                        statementExecuted = True
                                     Case Enums.databaseType.Oracle
                                         oracleCommand.CommandText = sql
                                         oracleCommand.ExecuteNonQuery()
-                                        updatedRecordCount = True
+                                        statementExecuted = True
                                     Case Else
                                         Call MyMsgBox("Database support not implemented in readCsvFile()", MsgBoxStyle.Critical, _appName)
                                         Return False
@@ -250,14 +250,14 @@ Partial Public Class FormAero
                                 ' and stops the file. Without one, duplicate-key failures are only
                                 ' counted, and every other failure is logged while the load
                                 ' continues.
-                                Dim dupeCodeOp As Boolean = False
+                                Dim isDuplicate As Boolean = False
                                 Select Case _databaseType
                                     Case Enums.databaseType.Access
                                         ' Duplicates are recognised by message text, so any other
                                         ' wording is treated as an ordinary error and logged.
                                         If ex.Message.StartsWith("The changes you requested to the table were not successful because they would create duplicate values in the index") Then
                                             errorCount += 1
-                                            dupeCodeOp = True
+                                            isDuplicate = True
                                         ElseIf ex.Message.Contains("the file may be corrupt") Then
                                             Dim dbErr As New StringBuilder
                                             dbErr.Append("The database has reached its maximum size or is corrupt")
@@ -295,7 +295,7 @@ Partial Public Class FormAero
                                             ' message with it, older Npgsql with "ERROR: " before it.
                                             If ex.Message.StartsWith("ERROR: 23505:") Or ex.Message.StartsWith("23505:") Then
                                                 errorCount += 1
-                                                dupeCodeOp = True
+                                                isDuplicate = True
                                             End If
                                         End If
                                     Case Enums.databaseType.SqlServer, Enums.databaseType.SqlServer2005
@@ -320,7 +320,7 @@ Partial Public Class FormAero
                                             ' text.
                                             If ex.Message.StartsWith("Violation of PRIMARY KEY constraint") Or ex.Message.StartsWith("Violation of UNIQUE KEY constraint") Then
                                                 errorCount += 1
-                                                dupeCodeOp = True
+                                                isDuplicate = True
                                             End If
                                         End If
                                     Case Enums.databaseType.Oracle
@@ -343,11 +343,11 @@ Partial Public Class FormAero
                                             ' ORA-00001 is the Oracle unique-constraint violation.
                                             If ex.Message.StartsWith("ORA-00001:") Then
                                                 errorCount += 1
-                                                dupeCodeOp = True
+                                                isDuplicate = True
                                             End If
                                         End If
                                 End Select
-                                If Not dupeCodeOp Then
+                                If Not isDuplicate Then
                                     _log.Write(ex.Message & " on line " & processedRecordCount)
                                     _log.Write(vbTab & line)
                                     _exitCode = 1
@@ -356,9 +356,9 @@ Partial Public Class FormAero
                             ' Set only when ExecuteNonQuery did not throw. The affected row count
                             ' is not checked, so an update or delete that matched no row is still
                             ' counted.
-                            If updatedRecordCount Then
+                            If statementExecuted Then
                                 ' Change types other than I, U and D are not counted in any total.
-                                Select Case objMatch(_colIndexChangeType)
+                                Select Case fields(_colIndexChangeType)
                                     Case "I"
                                         insertCount += 1
                                     Case "U"
