@@ -484,12 +484,12 @@ Public Class FormDispersePoints
                 Next
                 Dim xMin As Double
                 Dim yMin As Double
-                Dim xExtent As Double
+                Dim zMin As Double
                 Dim xMax As Double
                 Dim yMax As Double
-                Dim yExtent As Double
+                Dim zMax As Double
 
-                Loader.sisSplitExtent(_sisApp, xMin, yMin, xExtent, xMax, yMax, yExtent, _sisApp.GetListExtent(MapScatterPoints))
+                Loader.sisSplitExtent(_sisApp, xMin, yMin, zMin, xMax, yMax, zMax, _sisApp.GetListExtent(MapScatterPoints))
 
                 ' Rings centre on the middle of the selection's bounding box: an extent from x 100
                 ' to 140 centres at 120.
@@ -798,24 +798,24 @@ Public Class FormDispersePoints
 
         Dim xMin As Double
         Dim yMin As Double
-        Dim xExtent As Double
+        Dim zMin As Double
         Dim xMax As Double
         Dim yMax As Double
-        Dim yExtent As Double
+        Dim zMax As Double
 
         Dim gridSpacing As Double = Double.Parse(SpacingMinimumBox.Value)
         Dim grainMaximum As Double = Double.Parse(SpacingStepBox.Value)
 
-        Dim pointOverlay1 As Integer = -1
+        Dim gridOverlayIndex As Integer = -1
 
         Dim numSel As Integer = _sisApp.GetListSize(overlayWithTheseCoordinates)
 
         Dim pass As Boolean = True
 
-        Dim ocl As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVSET_CURRENT)
+        Dim currentActiveOverlayIndex As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVSET_CURRENT)
 
-        Dim gpm As New List(Of gridPoint)
-        Dim gpo As New List(Of gridPoint)
+        Dim insidePoints As New List(Of gridPoint)
+        Dim outsidePoints As New List(Of gridPoint)
 
         If numSel > 1 Then
 
@@ -826,7 +826,7 @@ Public Class FormDispersePoints
 
                 _sisApp.AddToList("HousingToolkitExtent")
 
-                Loader.sisSplitExtent(_sisApp, xMin, yMin, xExtent, xMax, yMax, yExtent, _sisApp.GetListExtent("HousingToolkitExtent"))
+                Loader.sisSplitExtent(_sisApp, xMin, yMin, zMin, xMax, yMax, zMax, _sisApp.GetListExtent("HousingToolkitExtent"))
 
                 pass = pointsInArea(MapSeasideABITABFilter, grainMaximum, 7, 2)
                 _sisApp.EmptyList("HousingToolkitExtent")
@@ -844,36 +844,36 @@ Public Class FormDispersePoints
                 Return -1
             End Try
 
-            Dim stepCount As Double = 1
-            Dim lastStepCount As Double = 1
+            Dim spacingScale As Double = 1
+            Dim lastSpacingScale As Double = 1
             Dim keepGoing As Boolean = True
 
-            Dim j As Integer
-            Dim gp As Integer
+            Dim gridColumns As Integer
+            Dim gridRows As Integer
 
             Do While keepGoing
 
-                gpm.Clear()
-                gpo.Clear()
+                insidePoints.Clear()
+                outsidePoints.Clear()
 
                 ' gridSpacing keeps the value from the previous pass, so each pass scales it by
-                ' the product of every stepCount so far. Take a spacing of 3 and 20 items with 5
-                ' grid points inside on the first pass: stepCount becomes sqrt(5/20) = 0.5 and the
-                ' next spacing is 1.5. If 15 are then inside, stepCount becomes 0.5 * sqrt(15/20)
+                ' the product of every spacingScale so far. Take a spacing of 3 and 20 items with 5
+                ' grid points inside on the first pass: spacingScale becomes sqrt(5/20) = 0.5 and the
+                ' next spacing is 1.5. If 15 are then inside, spacingScale becomes 0.5 * sqrt(15/20)
                 ' ≈ 0.433 and the spacing drops to about 0.65.
-                gridSpacing *= stepCount
-                j = CInt((xMax - xMin) / gridSpacing)
+                gridSpacing *= spacingScale
+                gridColumns = CInt((xMax - xMin) / gridSpacing)
 
-                gp = CInt((yMax - yMin) / gridSpacing)
+                gridRows = CInt((yMax - yMin) / gridSpacing)
 
                 'Compare grid point values with number of items
-                Do While (j * gp) < numSel
-                    j += 1
-                    gp += 1
+                Do While (gridColumns * gridRows) < numSel
+                    gridColumns += 1
+                    gridRows += 1
                 Loop
 
-                If (j Mod 2) <> 0 Then j += 1
-                If (gp Mod 2) <> 0 Then gp += 1
+                If (gridColumns Mod 2) <> 0 Then gridColumns += 1
+                If (gridRows Mod 2) <> 0 Then gridRows += 1
 
                 Dim deltaX As Double = (xMin - originX) - Int((xMin - originX) / gridSpacing) * gridSpacing
                 Dim deltaY As Double = (yMin - originY) - Int((yMin - originY) / gridSpacing) * gridSpacing
@@ -882,11 +882,11 @@ Public Class FormDispersePoints
                 Dim py As Double = yMin - deltaY
 
                 Try
-                    pointOverlay1 = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
+                    gridOverlayIndex = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
 
-                    _sisApp.CreateInternalOverlay(pointsCaptureOverlay, pointOverlay1)
+                    _sisApp.CreateInternalOverlay(pointsCaptureOverlay, gridOverlayIndex)
 
-                    _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, pointOverlay1)
+                    _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, gridOverlayIndex)
 
                     Dim xOnNextLine As Double = px
                     Dim yPointOnNextLine As Double = py
@@ -906,7 +906,7 @@ Public Class FormDispersePoints
                         xOnNextLine += gridSpacing
                     Loop
 
-                    _sisApp.CreateListFromOverlay(pointOverlay1, pointsCaptureList)
+                    _sisApp.CreateListFromOverlay(gridOverlayIndex, pointsCaptureList)
 
                     ' Without the threshold option the count checked here is every grid point in
                     ' the bounding box, not only those inside the boundary.
@@ -931,7 +931,7 @@ Public Class FormDispersePoints
                         dispersedPoint.y = _sisApp.GetFlt(0, 0, "Y")
                         dispersedPoint.distance = Distance(originX, originY, dispersedPoint.x, dispersedPoint.y)
                         dispersedPoint.contained = True
-                        gpm.Add(dispersedPoint)
+                        insidePoints.Add(dispersedPoint)
 
                     Next
 
@@ -947,7 +947,7 @@ Public Class FormDispersePoints
                         dispersedPoint.y = _sisApp.GetFlt(0, 0, "Y")
                         dispersedPoint.distance = Distance(originX, originY, dispersedPoint.x, dispersedPoint.y)
                         dispersedPoint.contained = False
-                        gpo.Add(dispersedPoint)
+                        outsidePoints.Add(dispersedPoint)
 
                     Next
 
@@ -969,12 +969,12 @@ Public Class FormDispersePoints
                     ' The temporary grid overlay is removed and the previous active overlay
                     ' restored even on the early return of -2 above, since that return runs this
                     ' Finally.
-                    If pointOverlay1 <> -1 Then
-                        _sisApp.RemoveOverlay(pointOverlay1)
+                    If gridOverlayIndex <> -1 Then
+                        _sisApp.RemoveOverlay(gridOverlayIndex)
                     End If
 
-                    If ocl <> -1 Then
-                        _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, ocl)
+                    If currentActiveOverlayIndex <> -1 Then
+                        _sisApp.SetInt(4, 0, Library.Desktop.constOVSET_CURRENT, currentActiveOverlayIndex)
                     End If
 
                 End Try
@@ -989,7 +989,7 @@ Public Class FormDispersePoints
                 ' shortfall is taken from the points marked as not contained.
                 If SpacingOptionCheck.Checked Then
 
-                    If gpm.Count >= numSel Then
+                    If insidePoints.Count >= numSel Then
                         keepGoing = False
                     Else
 
@@ -997,28 +997,28 @@ Public Class FormDispersePoints
 
                         ' With no grid point inside the boundary there is no ratio to scale by, so
                         ' the spacing is cut by a fixed 10 percent instead.
-                        If gpm.Count = 0 Then
+                        If insidePoints.Count = 0 Then
 
-                            stepCount *= 0.9
+                            spacingScale *= 0.9
 
-                            lastStepCount = stepCount
+                            lastSpacingScale = spacingScale
 
                         Else
 
                             ' The spacing is scaled by the square root of the fill ratio because
                             ' the number of grid points in an area grows with the inverse square
                             ' of the spacing.
-                            difference = Math.Sqrt(gpm.Count / numSel)
+                            difference = Math.Sqrt(insidePoints.Count / numSel)
 
-                            stepCount *= difference
+                            spacingScale *= difference
 
                             ' When the factor barely changes between passes, an extra 0.9 shrink
                             ' is applied so the search keeps moving.
-                            If Math.Abs(lastStepCount - stepCount) < 0.00001 Then
-                                stepCount *= 0.9
+                            If Math.Abs(lastSpacingScale - spacingScale) < 0.00001 Then
+                                spacingScale *= 0.9
                             End If
 
-                            lastStepCount = stepCount
+                            lastSpacingScale = spacingScale
 
                         End If
 
@@ -1032,14 +1032,14 @@ Public Class FormDispersePoints
             ' Both lists are ordered by distance to the origin, so items take the nearest free
             ' grid points first. List.Sort is not stable, so points at equal distance may come in
             ' any order.
-            gpm.Sort(AddressOf sortGridPoints)
-            gpo.Sort(AddressOf sortGridPoints)
+            insidePoints.Sort(AddressOf sortGridPoints)
+            outsidePoints.Sort(AddressOf sortGridPoints)
 
         End If
 
         Dim count As Integer = 0
-        Dim pointCount As Integer = 0
-        Dim coordinatesCount As Integer = 0
+        Dim insideUsed As Integer = 0
+        Dim outsideUsed As Integer = 0
         For m As Integer = 0 To numSel - 1
 
             Dim x2 As Double
@@ -1049,17 +1049,17 @@ Public Class FormDispersePoints
                 x2 = originX
                 y2 = originY
             Else
-                If pointCount >= gpm.Count Then
-                    x2 = gpo.Item(coordinatesCount).x
-                    y2 = gpo.Item(coordinatesCount).y
+                If insideUsed >= insidePoints.Count Then
+                    x2 = outsidePoints.Item(outsideUsed).x
+                    y2 = outsidePoints.Item(outsideUsed).y
 
-                    coordinatesCount += 1
+                    outsideUsed += 1
 
                 Else
-                    x2 = gpm.Item(pointCount).x
-                    y2 = gpm.Item(pointCount).y
+                    x2 = insidePoints.Item(insideUsed).x
+                    y2 = insidePoints.Item(insideUsed).y
 
-                    pointCount += 1
+                    insideUsed += 1
 
                 End If
             End If
