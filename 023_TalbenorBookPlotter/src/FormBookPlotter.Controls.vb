@@ -80,31 +80,31 @@ Partial Public Class FormBookPlotter
     ' The designer's other controls.
     Friend WithEvents SwdBrowseButton As System.Windows.Forms.Button
     Friend WithEvents JpegBrowseButton As System.Windows.Forms.Button
-    Friend WithEvents GetDataLabel As System.Windows.Forms.Label
+    Friend WithEvents ProgressStepLabel As System.Windows.Forms.Label
     Friend WithEvents PdfFolderLabel As System.Windows.Forms.Label
-    Friend WithEvents GetFooterLabel As System.Windows.Forms.Label
+    Friend WithEvents BookLabelGridLabel As System.Windows.Forms.Label
     Friend WithEvents PdfDpiLabel As System.Windows.Forms.Label
     Friend WithEvents JpegFolderBox As System.Windows.Forms.TextBox
     Friend WithEvents SwdFolderLabel As System.Windows.Forms.Label
     Friend WithEvents PdfFolderBox As System.Windows.Forms.TextBox
-    Friend WithEvents GetNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents BookLabelNameColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents PdfCheck As System.Windows.Forms.CheckBox
     Friend WithEvents GetOverlayButton As System.Windows.Forms.Button
-    Friend WithEvents GetOverlayGrid As System.Windows.Forms.DataGridView
-    Friend WithEvents GetOverlayLabel As System.Windows.Forms.Label
+    Friend WithEvents BookLabelGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents PageProgressLabel As System.Windows.Forms.Label
     Friend WithEvents SwdCheck As System.Windows.Forms.CheckBox
     Friend WithEvents PdfBrowseButton As System.Windows.Forms.Button
     Friend WithEvents SwdFolderBox As System.Windows.Forms.TextBox
-    Friend WithEvents GetProgressBar As System.Windows.Forms.ProgressBar
+    Friend WithEvents PlotProgressBar As System.Windows.Forms.ProgressBar
     Friend WithEvents PdfDpiCombo As System.Windows.Forms.ComboBox
     Friend WithEvents JpegFolderLabel As System.Windows.Forms.Label
     Friend WithEvents JpegCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents GetTitleLabel As System.Windows.Forms.Label
+    Friend WithEvents PageCountLabel As System.Windows.Forms.Label
     Friend WithEvents GroupBoxBackground As System.Windows.Forms.GroupBox
     Friend WithEvents PpiLayerList As System.Windows.Forms.ListView
     Friend WithEvents PagesWithDataOption As System.Windows.Forms.RadioButton
     Friend WithEvents ViewExtentOption As System.Windows.Forms.RadioButton
-    Friend WithEvents SetValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents BookLabelValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents WizardControl1 As AeroWizard.WizardControl
     Friend WithEvents ExtentPage As AeroWizard.WizardPage
 End Class

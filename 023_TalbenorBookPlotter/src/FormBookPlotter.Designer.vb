@@ -79,14 +79,14 @@ Partial Public Class FormBookPlotter
         Me.SwdCheck = New System.Windows.Forms.CheckBox()
         Me.FinishPage = New AeroWizard.WizardPage()
         Me.GetOverlayButton = New System.Windows.Forms.Button()
-        Me.GetOverlayLabel = New System.Windows.Forms.Label()
-        Me.GetDataLabel = New System.Windows.Forms.Label()
-        Me.GetProgressBar = New System.Windows.Forms.ProgressBar()
-        Me.GetOverlayGrid = New System.Windows.Forms.DataGridView()
-        Me.GetNameColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.SetValueColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.GetTitleLabel = New System.Windows.Forms.Label()
-        Me.GetFooterLabel = New System.Windows.Forms.Label()
+        Me.PageProgressLabel = New System.Windows.Forms.Label()
+        Me.ProgressStepLabel = New System.Windows.Forms.Label()
+        Me.PlotProgressBar = New System.Windows.Forms.ProgressBar()
+        Me.BookLabelGrid = New System.Windows.Forms.DataGridView()
+        Me.BookLabelNameColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.BookLabelValueColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.PageCountLabel = New System.Windows.Forms.Label()
+        Me.BookLabelGridLabel = New System.Windows.Forms.Label()
         CType(Me.WizardControl1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.ExtentPage.SuspendLayout()
         Me.GroupBoxBackground.SuspendLayout()
@@ -98,7 +98,7 @@ Partial Public Class FormBookPlotter
         Me.PlotSettingsPage.SuspendLayout()
         Me.OutputsPage.SuspendLayout()
         Me.FinishPage.SuspendLayout()
-        CType(Me.GetOverlayGrid, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.BookLabelGrid, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         'WizardControl1
         Me.WizardControl1.Location = New System.Drawing.Point(0, 0)
@@ -680,12 +680,12 @@ Partial Public Class FormBookPlotter
         'FinishPage
         Me.FinishPage.AllowNext = False
         Me.FinishPage.Controls.Add(Me.GetOverlayButton)
-        Me.FinishPage.Controls.Add(Me.GetOverlayLabel)
-        Me.FinishPage.Controls.Add(Me.GetDataLabel)
-        Me.FinishPage.Controls.Add(Me.GetProgressBar)
-        Me.FinishPage.Controls.Add(Me.GetOverlayGrid)
-        Me.FinishPage.Controls.Add(Me.GetTitleLabel)
-        Me.FinishPage.Controls.Add(Me.GetFooterLabel)
+        Me.FinishPage.Controls.Add(Me.PageProgressLabel)
+        Me.FinishPage.Controls.Add(Me.ProgressStepLabel)
+        Me.FinishPage.Controls.Add(Me.PlotProgressBar)
+        Me.FinishPage.Controls.Add(Me.BookLabelGrid)
+        Me.FinishPage.Controls.Add(Me.PageCountLabel)
+        Me.FinishPage.Controls.Add(Me.BookLabelGridLabel)
         Me.FinishPage.IsFinishPage = True
         Me.FinishPage.Name = "FinishPage"
         Me.FinishPage.Size = New System.Drawing.Size(397, 337)
@@ -701,73 +701,73 @@ Partial Public Class FormBookPlotter
         Me.GetOverlayButton.Text = "Validate"
         Me.GetOverlayButton.UseVisualStyleBackColor = True
         Me.GetOverlayButton.Visible = False
-        'GetOverlayLabel
-        Me.GetOverlayLabel.AutoSize = True
-        Me.GetOverlayLabel.Location = New System.Drawing.Point(23, 274)
-        Me.GetOverlayLabel.Name = "GetOverlayLabel"
-        Me.GetOverlayLabel.Size = New System.Drawing.Size(66, 15)
-        Me.GetOverlayLabel.TabIndex = 1021
-        Me.GetOverlayLabel.Text = "Validation:"
-        Me.GetOverlayLabel.Visible = False
-        'GetDataLabel
-        Me.GetDataLabel.AutoSize = True
-        Me.GetDataLabel.Location = New System.Drawing.Point(23, 232)
-        Me.GetDataLabel.Name = "GetDataLabel"
-        Me.GetDataLabel.Size = New System.Drawing.Size(75, 15)
-        Me.GetDataLabel.TabIndex = 1020
-        Me.GetDataLabel.Text = "GetDataLabel"
-        Me.GetDataLabel.Visible = False
-        'GetProgressBar
-        Me.GetProgressBar.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
+        'PageProgressLabel
+        Me.PageProgressLabel.AutoSize = True
+        Me.PageProgressLabel.Location = New System.Drawing.Point(23, 274)
+        Me.PageProgressLabel.Name = "GetOverlayLabel"
+        Me.PageProgressLabel.Size = New System.Drawing.Size(66, 15)
+        Me.PageProgressLabel.TabIndex = 1021
+        Me.PageProgressLabel.Text = "Validation:"
+        Me.PageProgressLabel.Visible = False
+        'ProgressStepLabel
+        Me.ProgressStepLabel.AutoSize = True
+        Me.ProgressStepLabel.Location = New System.Drawing.Point(23, 232)
+        Me.ProgressStepLabel.Name = "GetDataLabel"
+        Me.ProgressStepLabel.Size = New System.Drawing.Size(75, 15)
+        Me.ProgressStepLabel.TabIndex = 1020
+        Me.ProgressStepLabel.Text = "GetDataLabel"
+        Me.ProgressStepLabel.Visible = False
+        'PlotProgressBar
+        Me.PlotProgressBar.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right),System.Windows.Forms.AnchorStyles)
-        Me.GetProgressBar.Location = New System.Drawing.Point(27, 258)
-        Me.GetProgressBar.Name = "GetProgressBar"
-        Me.GetProgressBar.Size = New System.Drawing.Size(320, 13)
-        Me.GetProgressBar.TabIndex = 1019
-        Me.GetProgressBar.Visible = False
-        'GetOverlayGrid
-        Me.GetOverlayGrid.AllowUserToAddRows = False
-        Me.GetOverlayGrid.AllowUserToDeleteRows = False
-        Me.GetOverlayGrid.AllowUserToResizeRows = False
-        Me.GetOverlayGrid.BackgroundColor = System.Drawing.SystemColors.Control
-        Me.GetOverlayGrid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.GetOverlayGrid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.GetNameColumn, Me.SetValueColumn})
-        Me.GetOverlayGrid.GridColor = System.Drawing.SystemColors.Control
-        Me.GetOverlayGrid.Location = New System.Drawing.Point(29, 95)
-        Me.GetOverlayGrid.MultiSelect = False
-        Me.GetOverlayGrid.Name = "GetOverlayGrid"
-        Me.GetOverlayGrid.RowHeadersVisible = False
-        Me.GetOverlayGrid.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.CellSelect
-        Me.GetOverlayGrid.ShowCellErrors = False
-        Me.GetOverlayGrid.ShowCellToolTips = False
-        Me.GetOverlayGrid.ShowEditingIcon = False
-        Me.GetOverlayGrid.ShowRowErrors = False
-        Me.GetOverlayGrid.Size = New System.Drawing.Size(335, 205)
-        Me.GetOverlayGrid.TabIndex = 1017
-        Me.GetOverlayGrid.Visible = False
-        'GetNameColumn
-        Me.GetNameColumn.HeaderText = "Status"
-        Me.GetNameColumn.Name = "Status"
-        Me.GetNameColumn.ReadOnly = True
-        'SetValueColumn
-        Me.SetValueColumn.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
-        Me.SetValueColumn.HeaderText = "Output File"
-        Me.SetValueColumn.Name = "SetValueColumn"
-        'GetTitleLabel
-        Me.GetTitleLabel.AutoSize = True
-        Me.GetTitleLabel.Location = New System.Drawing.Point(26, 33)
-        Me.GetTitleLabel.Name = "GetTitleLabel"
-        Me.GetTitleLabel.Size = New System.Drawing.Size(168, 15)
-        Me.GetTitleLabel.TabIndex = 1016
-        Me.GetTitleLabel.Text = "Click Print to Export the Page(s)"
-        'GetFooterLabel
-        Me.GetFooterLabel.AutoSize = True
-        Me.GetFooterLabel.Location = New System.Drawing.Point(29, 79)
-        Me.GetFooterLabel.Name = "GetFooterLabel"
-        Me.GetFooterLabel.Size = New System.Drawing.Size(344, 15)
-        Me.GetFooterLabel.TabIndex = 1018
-        Me.GetFooterLabel.Text = "The printing output is logged in the following list of columns:"
-        Me.GetFooterLabel.Visible = False
+        Me.PlotProgressBar.Location = New System.Drawing.Point(27, 258)
+        Me.PlotProgressBar.Name = "GetProgressBar"
+        Me.PlotProgressBar.Size = New System.Drawing.Size(320, 13)
+        Me.PlotProgressBar.TabIndex = 1019
+        Me.PlotProgressBar.Visible = False
+        'BookLabelGrid
+        Me.BookLabelGrid.AllowUserToAddRows = False
+        Me.BookLabelGrid.AllowUserToDeleteRows = False
+        Me.BookLabelGrid.AllowUserToResizeRows = False
+        Me.BookLabelGrid.BackgroundColor = System.Drawing.SystemColors.Control
+        Me.BookLabelGrid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.BookLabelGrid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.BookLabelNameColumn, Me.BookLabelValueColumn})
+        Me.BookLabelGrid.GridColor = System.Drawing.SystemColors.Control
+        Me.BookLabelGrid.Location = New System.Drawing.Point(29, 95)
+        Me.BookLabelGrid.MultiSelect = False
+        Me.BookLabelGrid.Name = "GetOverlayGrid"
+        Me.BookLabelGrid.RowHeadersVisible = False
+        Me.BookLabelGrid.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.CellSelect
+        Me.BookLabelGrid.ShowCellErrors = False
+        Me.BookLabelGrid.ShowCellToolTips = False
+        Me.BookLabelGrid.ShowEditingIcon = False
+        Me.BookLabelGrid.ShowRowErrors = False
+        Me.BookLabelGrid.Size = New System.Drawing.Size(335, 205)
+        Me.BookLabelGrid.TabIndex = 1017
+        Me.BookLabelGrid.Visible = False
+        'BookLabelNameColumn
+        Me.BookLabelNameColumn.HeaderText = "Status"
+        Me.BookLabelNameColumn.Name = "Status"
+        Me.BookLabelNameColumn.ReadOnly = True
+        'BookLabelValueColumn
+        Me.BookLabelValueColumn.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.BookLabelValueColumn.HeaderText = "Output File"
+        Me.BookLabelValueColumn.Name = "SetValueColumn"
+        'PageCountLabel
+        Me.PageCountLabel.AutoSize = True
+        Me.PageCountLabel.Location = New System.Drawing.Point(26, 33)
+        Me.PageCountLabel.Name = "GetTitleLabel"
+        Me.PageCountLabel.Size = New System.Drawing.Size(168, 15)
+        Me.PageCountLabel.TabIndex = 1016
+        Me.PageCountLabel.Text = "Click Print to Export the Page(s)"
+        'BookLabelGridLabel
+        Me.BookLabelGridLabel.AutoSize = True
+        Me.BookLabelGridLabel.Location = New System.Drawing.Point(29, 79)
+        Me.BookLabelGridLabel.Name = "GetFooterLabel"
+        Me.BookLabelGridLabel.Size = New System.Drawing.Size(344, 15)
+        Me.BookLabelGridLabel.TabIndex = 1018
+        Me.BookLabelGridLabel.Text = "The printing output is logged in the following list of columns:"
+        Me.BookLabelGridLabel.Visible = False
         'FormBookPlotter
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -795,7 +795,7 @@ Partial Public Class FormBookPlotter
         Me.OutputsPage.PerformLayout()
         Me.FinishPage.ResumeLayout(False)
         Me.FinishPage.PerformLayout()
-        CType(Me.GetOverlayGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.BookLabelGrid, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub

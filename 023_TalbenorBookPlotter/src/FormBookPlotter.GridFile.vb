@@ -41,7 +41,7 @@ Partial Public Class FormBookPlotter
                     str.Append(ResourceStrings.GetString(-268138401))
                 End If
 
-                GetTitleLabel.Text = str.ToString()
+                PageCountLabel.Text = str.ToString()
 
             Case ExtentOption.PagePerItem
                 ' Templates are selected
@@ -69,13 +69,13 @@ Partial Public Class FormBookPlotter
 
                         End If
 
-                        GetTitleLabel.Text = sb.ToString()
+                        PageCountLabel.Text = sb.ToString()
 
                     Case 1
-                        GetTitleLabel.Text = ResourceStrings.GetString(-268138493)
+                        PageCountLabel.Text = ResourceStrings.GetString(-268138493)
 
                     Case Else
-                        GetTitleLabel.Text = gvars.numPagesCalculated() & ResourceStrings.GetString(-268138463)
+                        PageCountLabel.Text = gvars.numPagesCalculated() & ResourceStrings.GetString(-268138463)
 
                 End Select
 
@@ -84,7 +84,7 @@ Partial Public Class FormBookPlotter
 
                 If gvars.IsMultiGrid() Then
                     ' Multi-grid shows only a fixed message and leaves bCanContinue set.
-                    GetTitleLabel.Text = ResourceStrings.GetString(-268138289)
+                    PageCountLabel.Text = ResourceStrings.GetString(-268138289)
                 Else
                     Call LoadPlotSetup()
 
@@ -108,13 +108,13 @@ Partial Public Class FormBookPlotter
                         End If
                     End If
 
-                    GetTitleLabel.Text = str.ToString()
+                    PageCountLabel.Text = str.ToString()
 
                 End If
 
             Case ExtentOption.None
 
-                GetTitleLabel.Text = ResourceStrings.GetString(-268138687)
+                PageCountLabel.Text = ResourceStrings.GetString(-268138687)
 
         End Select
 
@@ -134,27 +134,27 @@ Partial Public Class FormBookPlotter
 
                 ' Refresh the grid
                 gvars.bookLabels.Sort()
-                GetOverlayGrid.Rows.Clear()
+                BookLabelGrid.Rows.Clear()
 
                 ' idx matches the index of each new row only because Rows was cleared first.
                 Dim idx As Integer = 0
                 For Each r As String In gvars.bookLabels
                     ' Add labels to the datagrid view.
                     Dim aRow As New DataGridViewRow
-                    GetOverlayGrid.Rows.Add(aRow)
-                    GetOverlayGrid(0, idx).Value = r
+                    BookLabelGrid.Rows.Add(aRow)
+                    BookLabelGrid(0, idx).Value = r
 
                     idx += 1
                 Next
 
-                GetOverlayGrid.Visible = True
-                GetFooterLabel.Visible = True
+                BookLabelGrid.Visible = True
+                BookLabelGridLabel.Visible = True
                 ' Needs at least one row, which Count > 0 guarantees here.
-                GetOverlayGrid(1, 0).Selected = True
+                BookLabelGrid(1, 0).Selected = True
 
             Else
-                GetOverlayGrid.Visible = False
-                GetFooterLabel.Visible = False
+                BookLabelGrid.Visible = False
+                BookLabelGridLabel.Visible = False
             End If
 
             FinishPage.AllowNext = True

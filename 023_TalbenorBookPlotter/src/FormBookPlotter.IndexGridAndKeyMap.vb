@@ -478,9 +478,9 @@ Partial Public Class FormBookPlotter
                 If bandLabel.Length > 5 Then
                     Dim labelName As String = bandLabel.Substring(5, bandLabel.Length - 5)
 
-                    For rowIndex = 0 To GetOverlayGrid.RowCount - 1
-                        If GetOverlayGrid.Item(0, rowIndex).Value = labelName Then
-                            labelLocation = CStr(bandTheme & GetOverlayGrid.Item(1, rowIndex).Value)
+                    For rowIndex = 0 To BookLabelGrid.RowCount - 1
+                        If BookLabelGrid.Item(0, rowIndex).Value = labelName Then
+                            labelLocation = CStr(bandTheme & BookLabelGrid.Item(1, rowIndex).Value)
                             Exit For
                         End If
                     Next

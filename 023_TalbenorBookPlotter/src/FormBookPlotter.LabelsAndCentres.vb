@@ -361,7 +361,7 @@ Partial Public Class FormBookPlotter
                 Next
             Else
                 ' With no saved layers, no centres are built and True is still returned.
-                GetTitleLabel.Text = ResourceStrings.GetString(-268139272)
+                PageCountLabel.Text = ResourceStrings.GetString(-268139272)
             End If
 
 

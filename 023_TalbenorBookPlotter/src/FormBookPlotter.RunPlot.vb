@@ -16,16 +16,16 @@ Partial Public Class FormBookPlotter
 
       Dim pdfFiles As New List(Of String)
       Dim indexOverlay As Integer = -1
-      GetOverlayGrid().Visible = False
-      GetFooterLabel().Visible = False
+      BookLabelGrid().Visible = False
+      BookLabelGridLabel().Visible = False
 
       Dim savedFilter As String = String.Empty
       ' The overlay count is taken before any page adds overlays. It is the baseline that per-page
       ' cleanup trims back to.
       Dim overlayCount As Integer = _gisDesktop.GetInt(4, 0, ResourceStrings.GetString(-268129033))
 
-      GetProgressBar().Visible = True
-      GetDataLabel().Visible = True
+      PlotProgressBar().Visible = True
+      ProgressStepLabel().Visible = True
 
       ' Pages whose area ScanOverlays rejects are marked to skip here. The main loop still walks
       ' them, so rowIndex counts every centre while pageNumber counts only printed pages.
@@ -33,12 +33,12 @@ Partial Public Class FormBookPlotter
 
          Dim minX As Double, minY As Double, maxX As Double, maxY As Double
 
-         GetProgressBar().Maximum = BookPlotter.gvars.numPagesCalculated()
-         GetProgressBar().Value = 0
+         PlotProgressBar().Maximum = BookPlotter.gvars.numPagesCalculated()
+         PlotProgressBar().Value = 0
 
          For Each centre As CentrePoint In BookPlotter.gvars.centres
 
-            GetDataLabel().Text = ResourceStrings.GetString(-268136523)
+            ProgressStepLabel().Text = ResourceStrings.GetString(-268136523)
             Application.DoEvents()
 
             minX = centre.centreX - (centre.xSize / 2)
@@ -50,9 +50,9 @@ Partial Public Class FormBookPlotter
 
             ' ProgressBar.Value throws if set above Maximum, so every increment is guarded. This
             ' matters because Maximum is recomputed and the counts may not match.
-            If GetProgressBar().Value < GetProgressBar().Maximum Then
+            If PlotProgressBar().Value < PlotProgressBar().Maximum Then
 
-               GetProgressBar().Value = GetProgressBar().Value + 1
+               PlotProgressBar().Value = PlotProgressBar().Value + 1
 
             End If
 
@@ -62,33 +62,33 @@ Partial Public Class FormBookPlotter
 
       ' Maximum is one step per page, plus one for the index grid and one for the PDF merge when
       ' those options are ticked.
-      GetProgressBar().Maximum = BookPlotter.gvars.numPagesCalculated()
+      PlotProgressBar().Maximum = BookPlotter.gvars.numPagesCalculated()
 
       If IndexGridCheck().Checked = True Then
 
-         GetProgressBar().Maximum = GetProgressBar().Maximum + 1
+         PlotProgressBar().Maximum = PlotProgressBar().Maximum + 1
 
       End If
 
       If PdfMergeCheck().Checked = True Then
 
-         GetProgressBar().Maximum = GetProgressBar().Maximum + 1
+         PlotProgressBar().Maximum = PlotProgressBar().Maximum + 1
 
       End If
 
-      GetProgressBar().Value = 0
+      PlotProgressBar().Value = 0
 
 
       If IndexGridCheck().Checked = True Then
 
-         GetDataLabel().Text = ResourceStrings.GetString(-268136862)
+         ProgressStepLabel().Text = ResourceStrings.GetString(-268136862)
          Application.DoEvents()
 
          indexOverlay = CreateIndexGrid()
 
-         If GetProgressBar().Value < GetProgressBar().Maximum Then
+         If PlotProgressBar().Value < PlotProgressBar().Maximum Then
 
-            GetProgressBar().Value = GetProgressBar().Value + 1
+            PlotProgressBar().Value = PlotProgressBar().Value + 1
 
          End If
 
@@ -96,7 +96,7 @@ Partial Public Class FormBookPlotter
 
       End If
 
-      GetDataLabel().Text = ResourceStrings.GetString(-268136951)
+      ProgressStepLabel().Text = ResourceStrings.GetString(-268136951)
       Application.DoEvents()
 
       _gisDesktop.Compose()
@@ -225,9 +225,9 @@ Partial Public Class FormBookPlotter
 
             pageNumber = pageNumber + 1
 
-            GetOverlayLabel().Text = ResourceStrings.GetString(-268137395) & CStr(pageNumber) & ResourceStrings.GetString(-268137383) & CStr(BookPlotter.gvars.numPagesCalculated())
+            PageProgressLabel().Text = ResourceStrings.GetString(-268137395) & CStr(pageNumber) & ResourceStrings.GetString(-268137383) & CStr(BookPlotter.gvars.numPagesCalculated())
 
-            GetOverlayLabel().Visible = True
+            PageProgressLabel().Visible = True
 
 
             ' Cancel is only seen between pages, after DoEvents has let the button click run.
@@ -445,9 +445,9 @@ TIDY_UP:
             End If
 
 
-            If GetProgressBar().Value < GetProgressBar().Maximum Then
+            If PlotProgressBar().Value < PlotProgressBar().Maximum Then
 
-               GetProgressBar().Value = GetProgressBar().Value + 1
+               PlotProgressBar().Value = PlotProgressBar().Value + 1
 
             End If
 
@@ -515,7 +515,7 @@ PAGE_DONE:
 
          If pdfFiles.Count > 0 Then
 
-            GetDataLabel().Text = ResourceStrings.GetString(-268137507)
+            ProgressStepLabel().Text = ResourceStrings.GetString(-268137507)
             Dim mergedFileName As String = PdfFolderBox().Text & ResourceStrings.GetString(-268137499)
             Dim mergedDocument As New PdfDocument
 
@@ -565,9 +565,9 @@ PAGE_DONE:
 
          End If
 
-         If GetProgressBar().Value < GetProgressBar().Maximum Then
+         If PlotProgressBar().Value < PlotProgressBar().Maximum Then
 
-            GetProgressBar().Value = GetProgressBar().Value + 1
+            PlotProgressBar().Value = PlotProgressBar().Value + 1
 
          End If
 

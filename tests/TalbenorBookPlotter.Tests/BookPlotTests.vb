@@ -64,7 +64,7 @@ Public Class BookPlotTests
             Field(Of CheckBox)(form, "PdfMergeCheck").Checked = True
             PressNext(wizard)
             Assert.Same(Field(Of Object)(form, "FinishPage"), wizard.SelectedPage)
-            Assert.Equal("2" & Id(-268138463), Field(Of Label)(form, "GetTitleLabel").Text)
+            Assert.Equal("2" & Id(-268138463), Field(Of Label)(form, "PageCountLabel").Text)
             PressNext(wizard)
 
             Assert.Empty(boxes.Texts)
