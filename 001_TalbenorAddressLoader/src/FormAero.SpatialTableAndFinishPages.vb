@@ -347,8 +347,6 @@ ConnectionStringDefinition:
         ' rows were read in the list.
         If _postgisConnection.State <> ConnectionState.Open Then _postgisConnection.Open()
 
-        Dim currentTableName As String = ""
-
         ' The !~ regex drops names starting with pg_ or sql_, and relkind 'r' keeps ordinary
         ' tables only. The match against geometry_columns is by bare table name, with no schema.
         Dim sql As String = "SELECT relname FROM pg_class WHERE relname !~ '^(pg_|sql_)' AND relkind = 'r' AND relname IN (SELECT f_table_name FROM geometry_columns) ORDER BY relname"
@@ -359,8 +357,7 @@ ConnectionStringDefinition:
             rdr = myNCommand.ExecuteReader
 
             Do While rdr.Read
-                currentTableName = rdr.GetString(0)
-                tableList.Add(currentTableName)
+                tableList.Add(rdr.GetString(0))
             Loop
         Catch ex As Exception
             MyMsgBox(ex.Message, vbInformation, _appName)
@@ -422,7 +419,6 @@ ConnectionStringDefinition:
 
         'Return the name of the index on the given column of the given table
 
-        Dim sQLacmd As String = ""
         Dim myConnection As New OleDbConnection()
         myConnection.ConnectionString = _connectionString
 
@@ -437,7 +433,7 @@ ConnectionStringDefinition:
                 myConnection.Open()
             Catch ex1 As Exception
                 MyMsgBox("Unable to open Access database" & vbCrLf & ex1.Message, vbCritical, _appName)
-                Return sQLacmd
+                Return ""
             End Try
 
         End Try
@@ -512,8 +508,6 @@ ConnectionStringDefinition:
         tableList.Clear()
         If _oracleConnection.State <> ConnectionState.Open Then _oracleConnection.Open()
 
-        Dim currentTableName As String = ""
-
         ' Spatial tables are those present in both USER_SDO_GEOM_METADATA and USER_TABLES. The
         ' non-spatial query leaves out names ending in "$".
         Dim sql As String = "SELECT S.TABLE_NAME FROM USER_SDO_GEOM_METADATA S, USER_TABLES R WHERE S.TABLE_NAME=R.TABLE_NAME ORDER BY S.TABLE_NAME ASC"
@@ -526,8 +520,7 @@ ConnectionStringDefinition:
             rdr = OraCommand.ExecuteReader
 
             Do While rdr.Read
-                currentTableName = rdr.GetString(0)
-                tableList.Add(currentTableName)
+                tableList.Add(rdr.GetString(0))
             Loop
         Catch ex As Exception
             MyMsgBox(ex.Message, vbInformation, _appName)
