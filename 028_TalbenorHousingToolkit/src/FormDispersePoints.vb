@@ -429,7 +429,7 @@ Public Class FormDispersePoints
         Dim currentActiveOverlayIndex As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVSET_CURRENT)
 
         Dim targetOverlayIndex As Integer = -1
-        Dim useMyWrapper As Boolean = False
+        Dim updateSourceItems As Boolean = False
         If CreateNewRadio.Checked = True Then
             ' The new overlay is created at the overlay count, the same bound
             ' findDispersedOverlay loops up to, and takes the schema of the target overlay.
@@ -445,7 +445,7 @@ Public Class FormDispersePoints
             ' The remaining choice updates the scanned items in place, so the target is the point
             ' overlay itself.
             targetOverlayIndex = _pointOverlayIndex
-            useMyWrapper = True
+            updateSourceItems = True
 
         End If
         Try
@@ -465,7 +465,7 @@ Public Class FormDispersePoints
         Select Case _pointSelectionSource
             Case DisperseMode.locusPoints
                 _sisApp.CreateListFromSelection(MapLocus)
-                DisperseLinesPointsForLocii(MapLocus, useMyWrapper)
+                DisperseLinesPointsForLocii(MapLocus, updateSourceItems)
                 _sisApp.EmptyList(MapLocus)
 
                 If ApplySpacingRadio.Checked Then
@@ -496,7 +496,7 @@ Public Class FormDispersePoints
                 Dim xCentroid As Double = (xMin + xMax) / 2
                 Dim yCentroid As Double = (yMin + yMax) / 2
 
-                DisperseLinesPointsForPoints(MapScatterPoints, useMyWrapper, xCentroid, yCentroid)
+                DisperseLinesPointsForPoints(MapScatterPoints, updateSourceItems, xCentroid, yCentroid)
                 _sisApp.EmptyList(MapScatterPoints)
 
             Case DisperseMode.allPointsInOverlay
@@ -506,7 +506,7 @@ Public Class FormDispersePoints
                 ' handled as a locus.
                 If _sisApp.ScanOverlay(MapLocus, _locusOverlayIndex, MapScatterPointsFilter, String.Empty) > 0 Then
 
-                    DisperseLinesPointsForLocii(MapLocus, useMyWrapper)
+                    DisperseLinesPointsForLocii(MapLocus, updateSourceItems)
                     _sisApp.EmptyList(MapLocus)
                     If ApplySpacingRadio.Checked Then
                         _sisApp.Redraw(1)
@@ -533,7 +533,7 @@ Public Class FormDispersePoints
     ''' around the item's dispersion origin. KeepSpacingRadio chooses rings; otherwise they go on a
     ''' grid.
     ''' </summary>
-    Private Sub DisperseLinesPointsForLocii(ByVal sisList As String, ByVal useMyWrapper As Boolean)
+    Private Sub DisperseLinesPointsForLocii(ByVal sisList As String, ByVal updateSourceItems As Boolean)
 
         Dim progress As FormProgress
         Dim itemId As Integer
@@ -582,9 +582,9 @@ Public Class FormDispersePoints
             If _sisApp.ScanOverlay(MapScatterPoints, _pointOverlayIndex, "HousingToolkitFilter", "HousingToolkitLocus") > 0 Then
 
                 If KeepSpacingRadio.Checked Then
-                    DisperseLinesPointsForPoints(MapScatterPoints, useMyWrapper, originX, originY)
+                    DisperseLinesPointsForPoints(MapScatterPoints, updateSourceItems, originX, originY)
                 Else
-                    Dim gridResult As Integer = DisperseOnGrid(MapScatterPoints, useMyWrapper, originX, originY)
+                    Dim gridResult As Integer = DisperseOnGrid(MapScatterPoints, updateSourceItems, originX, originY)
 
                     If gridResult <> 0 Then
                         Dim errmsg As String = Nothing
@@ -624,7 +624,7 @@ Public Class FormDispersePoints
         progress.Close()
     End Sub
 
-    Private Sub DisperseLinesPointsForPoints(ByVal sisList As String, ByVal useMyWrapper As Boolean, ByVal originX As Double, ByVal originY As Double)
+    Private Sub DisperseLinesPointsForPoints(ByVal sisList As String, ByVal updateSourceItems As Boolean, ByVal originX As Double, ByVal originY As Double)
 
         Const labelType As String = "Map Label Point"
 
@@ -667,10 +667,10 @@ Public Class FormDispersePoints
                         y2 = originY + radius * Math.Sin(angle)
 
                     End If
-                    ' With useMyWrapper the source item is moved by writing the new coordinates
+                    ' With updateSourceItems the source item is moved by writing the new coordinates
                     ' into the fields chosen in XFieldBox and YFieldBox. Otherwise a new label
                     ' point is created and the source item's fields are copied onto it.
-                    If useMyWrapper = True Then
+                    If updateSourceItems = True Then
                         ' cntr runs across all rings, so list order decides which item lands on
                         ' which ring.
                         _sisApp.OpenList(sisList, cntr)
@@ -793,7 +793,7 @@ Public Class FormDispersePoints
     ''' run, and -2 when the grid has fewer points than items or building it failed. A single item
     ''' goes straight to the origin, and an empty list returns 0 without changes.
     ''' </summary>
-    Private Function DisperseOnGrid(ByVal overlayWithTheseCoordinates As String, ByVal otherList As Boolean, ByVal originX As Double, ByVal originY As Double) As Integer
+    Private Function DisperseOnGrid(ByVal sisList As String, ByVal updateSourceItems As Boolean, ByVal originX As Double, ByVal originY As Double) As Integer
         Const labelType As String = "Map Label Point"
 
         Dim xMin As Double
@@ -808,7 +808,7 @@ Public Class FormDispersePoints
 
         Dim gridOverlayIndex As Integer = -1
 
-        Dim numSel As Integer = _sisApp.GetListSize(overlayWithTheseCoordinates)
+        Dim numSel As Integer = _sisApp.GetListSize(sisList)
 
         Dim pass As Boolean = True
 
@@ -1064,9 +1064,9 @@ Public Class FormDispersePoints
                 End If
             End If
 
-            If otherList = True Then
+            If updateSourceItems = True Then
 
-                _sisApp.OpenList(overlayWithTheseCoordinates, count)
+                _sisApp.OpenList(sisList, count)
                 SetFieldValue(CStr(XFieldBox.SelectedItem), x2)
                 SetFieldValue(CStr(YFieldBox.SelectedItem), y2)
                 _sisApp.UpdateItem()
@@ -1074,7 +1074,7 @@ Public Class FormDispersePoints
 
                 _sisApp.CreatePoint(x2, y2, 0.0, labelType, 0.0, 1.0)
                 _sisApp.AddToList(dispersedPoints)
-                CopyItemFields(overlayWithTheseCoordinates, count, dispersedPoints, 0)
+                CopyItemFields(sisList, count, dispersedPoints, 0)
 
                 _sisApp.EmptyList(dispersedPoints)
 
