@@ -425,7 +425,7 @@ Partial Public Class FormBookPlotter
         _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268140061), ResourceStrings.GetString(-268140155))
     End Sub
 
-    Private Sub OnSettingsChanged(sender As Object, e As EventArgs) Handles WizardControl1.Cancelling
+    Private Sub OnWizardCancelling(sender As Object, e As EventArgs) Handles WizardControl1.Cancelling
         _cancelRequested = True
     End Sub
 

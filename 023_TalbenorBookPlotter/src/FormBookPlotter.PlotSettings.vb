@@ -374,7 +374,7 @@ Partial Public Class FormBookPlotter
         _gisDesktop.Dispose()
     End Sub
 
-    Private Sub OnExitClick(ByVal sender As Object, ByVal e As EventArgs) Handles WizardControl1.Finished
+    Private Sub OnWizardFinished(ByVal sender As Object, ByVal e As EventArgs) Handles WizardControl1.Finished
         ' RunPlot returns before the desktop is disposed and the wizard closes.
         RunPlot()
         _gisDesktop.Dispose()

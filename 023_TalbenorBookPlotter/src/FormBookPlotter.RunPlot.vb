@@ -622,11 +622,11 @@ PAGE_DONE:
       ' An empty print scale gets a default, because CDbl on an empty string would throw.
       If BookPlotter.gvars.printScale = String.Empty Then BookPlotter.gvars.printScale = ResourceStrings.GetString(-268137545)
       _gisDesktop.PlacePrintTemplate(BookPlotter.gvars.printTemplate, 0, CDbl(BookPlotter.gvars.printScale))
-      Dim bookObjectId As String = DesktopExtensions.GetDatasetExtentOrEmpty(_gisDesktop, 0)
+      Dim templateDatasetExtent As String = DesktopExtensions.GetDatasetExtentOrEmpty(_gisDesktop, 0)
 
       ' Without a dataset extent from the placed template, setup stops before any pages or labels
       ' are built.
-      If bookObjectId = String.Empty Then
+      If templateDatasetExtent = String.Empty Then
          MsgBox(ResourceStrings.GetString(-268137905), MsgBoxStyle.Critical, BookPlotter.gvars.appTitle)
          Exit Sub
       End If
@@ -634,7 +634,7 @@ PAGE_DONE:
       Dim minX As Double, minY As Double, minZ As Double
       Dim maxX As Double, maxY As Double, maxZ As Double
 
-      DesktopExtensions.TrySplitExtent(_gisDesktop, minX, minY, minZ, maxX, maxY, maxZ, bookObjectId)
+      DesktopExtensions.TrySplitExtent(_gisDesktop, minX, minY, minZ, maxX, maxY, maxZ, templateDatasetExtent)
       ' A template wider than tall is treated as landscape. This code never sets the flag back to
       ' True.
       If (maxX - minX) > (maxY - minY) Then BookPlotter.gvars.printTemplateIsPortrait = False
