@@ -11,8 +11,8 @@ Public Class FormMatchPoints
     Dim Sis As Desktop
     Dim FromOverlaySchema As ArrayList = New ArrayList
     Dim ToOverlaySchema As ArrayList = New ArrayList
-    Dim FromProperitesSchema As ArrayList = New ArrayList
-    Dim ToProperitesSchema As ArrayList = New ArrayList
+    Dim FromPropertiesSchema As ArrayList = New ArrayList
+    Dim ToPropertiesSchema As ArrayList = New ArrayList
     Dim AttributeTypeIndexTo As Integer = -1
     Dim AttributeTypeIndexFrom As Integer = -1
     Dim MatchProgress As FormProgress
@@ -87,14 +87,14 @@ Public Class FormMatchPoints
         End If
 
         Dim EngineName As String = String.Empty
+        Dim CurrentExpressionName As String = String.Empty
         Dim CurrentExpression As String = String.Empty
-        Dim CurrentFilter As String = String.Empty
         Dim CurrentUnits As String = String.Empty
         Dim CurrentNoGoArea As String = String.Empty
 
         ' The OK button is re-enabled only when RunButton_Click exits before this point, so a
         ' failed check leaves the dialog usable.
-        If RoutingExpressions.GetSelectedRoutingExpression(OptionTabs, EngineName, CurrentExpression, CurrentFilter, CurrentUnits) = True Then
+        If RoutingExpressions.GetSelectedRoutingExpression(OptionTabs, EngineName, CurrentExpressionName, CurrentExpression, CurrentUnits) = True Then
 
             If RoutingHelpers.ValidateSpatialFilter(Sis, SpatialFilterBox, CurrentNoGoArea) = False Then
                 Exit Sub
@@ -188,8 +188,8 @@ Public Class FormMatchPoints
 
         ' These fill the lists that AddAttributesToCurrentItem walks, so they must run before
         ' CreateRoutes.
-        ReadAttributesForMatchPoints(Sis, AttributeTypeIndexFrom, FromOverlaySchema, FromProperitesSchema)
-        ReadAttributesForMatchPoints(Sis, AttributeTypeIndexTo, ToOverlaySchema, ToProperitesSchema)
+        ReadAttributesForMatchPoints(Sis, AttributeTypeIndexFrom, FromOverlaySchema, FromPropertiesSchema)
+        ReadAttributesForMatchPoints(Sis, AttributeTypeIndexTo, ToOverlaySchema, ToPropertiesSchema)
 
         ' The To layer is read only if Cancel was not pressed while the From layer was written.
         InsertMatchPointRecords(db, MatchFrom, ReturnAttributes(AttributeTypeIndexFrom, FromSchemaField, FromOverlaySchema), CountMatchPointFrom)
@@ -225,7 +225,7 @@ Public Class FormMatchPoints
                 End If
                 ' Any answer whose text contains YES, in any case, counts as consent.
                 If Sis.ShowUI("Routes ready to create", String.Format("No. of routes to create is {0}. Would you like to proceed?", RouteEntities)).ToUpper.Contains("YES") Then
-                    CreateRoutes(db, EngineName, CurrentFilter, CurrentUnits, CurrentNoGoArea, NumRoutes)
+                    CreateRoutes(db, EngineName, CurrentExpression, CurrentUnits, CurrentNoGoArea, NumRoutes)
                 End If
             Else
                 Sis.ShowUI("No Match Points", "There are no match points to match")
@@ -245,7 +245,7 @@ Public Class FormMatchPoints
         ' Reached only when the database opened and its tables were created; the earlier exits
         ' leave the stored profile unchanged.
         Sis.SetProfileStr(RoutingEngineProfile, EngineName)
-        Sis.SetProfileStr(LastMatchProfile, CurrentExpression)
+        Sis.SetProfileStr(LastMatchProfile, CurrentExpressionName)
 
         Me.Close()
 
@@ -258,12 +258,12 @@ Public Class FormMatchPoints
     End Sub
 
     Private Sub SpatialFilterBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles SpatialFilterBox.SelectedIndexChanged
-        Dim EngineName As String = String.Empty
-        ' The first entry is stored as an empty engine name.
+        Dim SpatialFilter As String = String.Empty
+        ' The first entry is stored as an empty spatial filter.
         If SpatialFilterBox.SelectedIndex > 0 Then
-            EngineName = SpatialFilterBox.SelectedItem.ToString
+            SpatialFilter = SpatialFilterBox.SelectedItem.ToString
         End If
-        Sis.SetProfileStr(CurrentEnginProfile, EngineName)
+        Sis.SetProfileStr(SpatialFilterProfile, SpatialFilter)
 
     End Sub
 
@@ -430,7 +430,7 @@ Public Class FormMatchPoints
         ' at column 5, first the From list and then the To list.
         Dim HeadersCount As Integer = 5
 
-        For Each header As String In FromProperitesSchema
+        For Each header As String In FromPropertiesSchema
             ' The last character of the real field name selects the setter. Any other suffix, an
             ' empty name included, writes nothing but still advances the column so later fields
             ' stay aligned.
@@ -445,7 +445,7 @@ Public Class FormMatchPoints
             HeadersCount += 1
         Next
 
-        For Each header As String In ToProperitesSchema
+        For Each header As String In ToPropertiesSchema
             Select Case Strings.Right(header, 1)
                 Case "S"
                     Sis.SetStr(0, 0, "SetData " & header, dt.Rows(rowNo).Item(HeadersCount))
@@ -727,7 +727,7 @@ Public Class FormMatchPoints
     Private Sub InsertMatchPointRecords(db As RouteCostDatabase, Cursor As String, Attributes As String, ByVal TypeCount As Integer)
         Dim InsertString As String = String.Empty
         Dim FailedCount As Integer = 0
-        Dim StoreThouResult As Integer = 0
+        Dim RowsRead As Integer = 0
         Dim CountProgress As Integer = 0
 
         Dim Headings As String()
@@ -794,11 +794,11 @@ Public Class FormMatchPoints
                     End Select
                 Next
 
-                StoreThouResult += 1
+                RowsRead += 1
 
                 ' Example: 25 of 200 rows gives 12.5, which converts to 12 because VB rounds
                 ' halves to the even integer.
-                CountProgress = (StoreThouResult / TypeCount) * 100
+                CountProgress = (RowsRead / TypeCount) * 100
                 If CountProgress > frmProgress.ProgressBar.Value Then
                     frmProgress.ProgressBar.Value = CountProgress
                     Application.DoEvents()

@@ -282,7 +282,7 @@ Module RoutingConstants
     Public Const RouteCostNoNoGo As String = "StraightDistance#"
     Public Const RoutingEngineProfile As String = "RoutingTools::MatchPoints::Engine$"
     Public Const LastMatchProfile As String = "RoutingTools::MatchPoints::Expression$"
-    Public Const CurrentEnginProfile As String = "RoutingTools::MatchPoints::SpatialFilter$"
+    Public Const SpatialFilterProfile As String = "RoutingTools::MatchPoints::SpatialFilter$"
 
     Public NotInheritable Class DesktopExt
         ''' <summary>The overlay new items go to.</summary>
