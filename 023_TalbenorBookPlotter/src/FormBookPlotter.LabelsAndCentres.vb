@@ -10,48 +10,45 @@ Partial Public Class FormBookPlotter
 
     Public Sub LabelAdjacent(ByVal SheetNo As Int16, Optional ByVal UserGridFile As String = "")
         Dim i As Integer
-        Dim left As Int16 = 0
-        Dim right As Int16 = 0
-        Dim up As Int16 = 0
-        Dim down As Int16 = 0
-        Dim upleft As Int16 = 0
-        Dim downleft As Int16 = 0
-        Dim upright As Int16 = 0
-        Dim downright As Int16 = 0
-        Dim lefttext As String = String.Empty
-        Dim righttext As String = String.Empty
-        Dim uptext As String = String.Empty
-        Dim downtext As String = String.Empty
-        ' uprtext holds the upleft neighbour, downrtext downleft, uplftext upright and dnlftext
-        ' downright. The placeholders below are matched to what these variables hold, not to their
-        ' names.
-        Dim uprtext As String = String.Empty
-        Dim downrtext As String = String.Empty
-        Dim uplftext As String = String.Empty
-        Dim dnlftext As String = String.Empty
+        Dim north As Int16 = 0
+        Dim south As Int16 = 0
+        Dim east As Int16 = 0
+        Dim west As Int16 = 0
+        Dim northEast As Int16 = 0
+        Dim northWest As Int16 = 0
+        Dim southEast As Int16 = 0
+        Dim southWest As Int16 = 0
+        Dim northText As String = String.Empty
+        Dim southText As String = String.Empty
+        Dim eastText As String = String.Empty
+        Dim westText As String = String.Empty
+        Dim northEastText As String = String.Empty
+        Dim northWestText As String = String.Empty
+        Dim southEastText As String = String.Empty
+        Dim southWestText As String = String.Empty
         Dim newtext As String = String.Empty
         Dim newtext2 As String = String.Empty
 
-        ' Sheets are 1-based and numbered so that a step left or right moves by matrixWidth and a
-        ' step up or down moves by 1. 0 means no neighbour and gives an empty label text. IIf
-        ' evaluates both branches and returns Object, which is converted to Int16 on assignment.
-        ' Example with matrixWidth 3 and matrixHeight 4 (12 sheets): sheet 5 gets left 2, right 8,
-        ' up 6 and down 4. Sheet 6 has no up because 6 Mod 3 = 0, and sheet 4 has no down because
-        ' 3 Mod 3 = 0.
-        left = IIf((SheetNo - gvars.matrixWidth) > 0, (SheetNo - gvars.matrixWidth), 0)
-        ' The right bound is the last sheet, matrixHeight * matrixWidth.
-        right = IIf(SheetNo + gvars.matrixWidth <= (gvars.matrixHeight * gvars.matrixWidth), SheetNo + gvars.matrixWidth, 0)
-        up = IIf(SheetNo Mod gvars.matrixWidth > 0, SheetNo + 1, 0)
-        down = IIf((SheetNo - 1) Mod gvars.matrixWidth > 0, SheetNo - 1, 0)
+        ' Sheets are 1-based and numbered row by row, so a step north or south moves by matrixWidth
+        ' and a step east or west moves by 1. 0 means no neighbour and gives an empty label text.
+        ' IIf evaluates both branches and returns Object, which is converted to Int16 on assignment.
+        ' Example with matrixWidth 3 and matrixHeight 4 (12 sheets): sheet 5 gets north 2, south 8,
+        ' east 6 and west 4. Sheet 6 has no east because 6 Mod 3 = 0, and sheet 4 has no west
+        ' because 3 Mod 3 = 0.
+        north = IIf((SheetNo - gvars.matrixWidth) > 0, (SheetNo - gvars.matrixWidth), 0)
+        ' The south bound is the last sheet, matrixHeight * matrixWidth.
+        south = IIf(SheetNo + gvars.matrixWidth <= (gvars.matrixHeight * gvars.matrixWidth), SheetNo + gvars.matrixWidth, 0)
+        east = IIf(SheetNo Mod gvars.matrixWidth > 0, SheetNo + 1, 0)
+        west = IIf((SheetNo - 1) Mod gvars.matrixWidth > 0, SheetNo - 1, 0)
 
-        ' Diagonals combine the up or down test with the left or right test, so a sheet on an edge
-        ' gets 0 for the diagonals on that edge. Sheet 5 in the 3 by 4 grid gets upleft 3,
-        ' downleft 1, upright 9 and downright 7.
-        upleft = IIf(SheetNo Mod gvars.matrixWidth > 0, IIf(SheetNo - gvars.matrixWidth > 0, SheetNo - gvars.matrixWidth + 1, 0), 0)
-        downleft = IIf((SheetNo - 1) Mod gvars.matrixWidth > 0, IIf((SheetNo - gvars.matrixWidth) > 0, SheetNo - gvars.matrixWidth - 1, 0), 0)
+        ' Diagonals combine the east or west test with the north or south test, so a sheet on an
+        ' edge gets 0 for the diagonals on that edge. Sheet 5 in the 3 by 4 grid gets north-east 3,
+        ' north-west 1, south-east 9 and south-west 7.
+        northEast = IIf(SheetNo Mod gvars.matrixWidth > 0, IIf(SheetNo - gvars.matrixWidth > 0, SheetNo - gvars.matrixWidth + 1, 0), 0)
+        northWest = IIf((SheetNo - 1) Mod gvars.matrixWidth > 0, IIf((SheetNo - gvars.matrixWidth) > 0, SheetNo - gvars.matrixWidth - 1, 0), 0)
 
-        upright = IIf(SheetNo Mod gvars.matrixWidth > 0, IIf(SheetNo + gvars.matrixWidth <= (gvars.matrixHeight * gvars.matrixWidth), SheetNo + gvars.matrixWidth + 1, 0), 0)
-        downright = IIf((SheetNo - 1) Mod gvars.matrixWidth > 0, IIf(SheetNo + gvars.matrixWidth <= (gvars.matrixHeight * gvars.matrixWidth), SheetNo + gvars.matrixWidth - 1, 0), 0)
+        southEast = IIf(SheetNo Mod gvars.matrixWidth > 0, IIf(SheetNo + gvars.matrixWidth <= (gvars.matrixHeight * gvars.matrixWidth), SheetNo + gvars.matrixWidth + 1, 0), 0)
+        southWest = IIf((SheetNo - 1) Mod gvars.matrixWidth > 0, IIf(SheetNo + gvars.matrixWidth <= (gvars.matrixHeight * gvars.matrixWidth), SheetNo + gvars.matrixWidth - 1, 0), 0)
 
         'if we are doing a grid-relative plot
         '=========================
@@ -59,81 +56,81 @@ Partial Public Class FormBookPlotter
             ' Missing neighbours are still looked up, as centres(0). So centres must have entries
             ' for every index from 0 to matrixHeight * matrixWidth, and the userMatrix found there
             ' replaces the 0.
-            left = gvars.centres(left).userMatrix
-            right = gvars.centres(right).userMatrix
-            up = gvars.centres(up).userMatrix
-            down = gvars.centres(down).userMatrix
+            north = gvars.centres(north).userMatrix
+            south = gvars.centres(south).userMatrix
+            east = gvars.centres(east).userMatrix
+            west = gvars.centres(west).userMatrix
 
-            upleft = gvars.centres(upleft).userMatrix
-            downleft = gvars.centres(downleft).userMatrix
+            northEast = gvars.centres(northEast).userMatrix
+            northWest = gvars.centres(northWest).userMatrix
 
-            upright = gvars.centres(upright).userMatrix
-            downright = gvars.centres(downright).userMatrix
+            southEast = gvars.centres(southEast).userMatrix
+            southWest = gvars.centres(southWest).userMatrix
 
         End If
 
         '=========================
 
         If gvars.extentOption = ExtentOption.UserDefinedGrid Then 'ALternate Page Ref
-            'left
-            lefttext = gvars.altPageRef(left)
+            'north
+            northText = gvars.altPageRef(north)
 
             ' An empty alternative reference falls back to the sheet number, or to empty text when
             ' there is no neighbour.
-            If lefttext = String.Empty Then
-                lefttext = IIf(left > 0, CStr(left), String.Empty)
+            If northText = String.Empty Then
+                northText = IIf(north > 0, CStr(north), String.Empty)
             End If
 
-            'right
-            righttext = gvars.altPageRef(right)
-            If righttext = String.Empty Then
-                righttext = IIf(right > 0, CStr(right), String.Empty)
+            'south
+            southText = gvars.altPageRef(south)
+            If southText = String.Empty Then
+                southText = IIf(south > 0, CStr(south), String.Empty)
             End If
 
-            'up
-            uptext = gvars.altPageRef(up)
-            If uptext = String.Empty Then
-                uptext = IIf(up > 0, CStr(up), String.Empty)
+            'east
+            eastText = gvars.altPageRef(east)
+            If eastText = String.Empty Then
+                eastText = IIf(east > 0, CStr(east), String.Empty)
             End If
 
-            'down
-            downtext = gvars.altPageRef(down)
-            If downtext = String.Empty Then
-                downtext = IIf(down > 0, CStr(down), String.Empty)
+            'west
+            westText = gvars.altPageRef(west)
+            If westText = String.Empty Then
+                westText = IIf(west > 0, CStr(west), String.Empty)
             End If
 
-            'upleft
-            uprtext = gvars.altPageRef(upleft)
-            If uprtext = String.Empty Then
-                uprtext = IIf(upleft > 0, CStr(upleft), String.Empty)
+            'north-east
+            northEastText = gvars.altPageRef(northEast)
+            If northEastText = String.Empty Then
+                northEastText = IIf(northEast > 0, CStr(northEast), String.Empty)
             End If
 
-            'downleft
-            downrtext = gvars.altPageRef(downleft)
-            If downrtext = String.Empty Then
-                downrtext = IIf(downleft > 0, CStr(downleft), String.Empty)
+            'north-west
+            northWestText = gvars.altPageRef(northWest)
+            If northWestText = String.Empty Then
+                northWestText = IIf(northWest > 0, CStr(northWest), String.Empty)
             End If
 
-            'upright
-            uplftext = gvars.altPageRef(upright)
-            If uplftext = String.Empty Then
-                uplftext = IIf(upright > 0, CStr(upright), String.Empty)
+            'south-east
+            southEastText = gvars.altPageRef(southEast)
+            If southEastText = String.Empty Then
+                southEastText = IIf(southEast > 0, CStr(southEast), String.Empty)
             End If
 
-            'downright
-            dnlftext = gvars.altPageRef(downright)
-            If dnlftext = String.Empty Then
-                dnlftext = IIf(downright > 0, CStr(downright), String.Empty)
+            'south-west
+            southWestText = gvars.altPageRef(southWest)
+            If southWestText = String.Empty Then
+                southWestText = IIf(southWest > 0, CStr(southWest), String.Empty)
             End If
         Else
-            lefttext = IIf(left > 0, CStr(left), String.Empty)
-            righttext = IIf(right > 0, CStr(right), String.Empty)
-            uptext = IIf(up > 0, CStr(up), String.Empty)
-            downtext = IIf(down > 0, CStr(down), String.Empty)
-            uprtext = IIf(upleft > 0, CStr(upleft), String.Empty)
-            downrtext = IIf(downleft > 0, CStr(downleft), String.Empty)
-            uplftext = IIf(upright > 0, CStr(upright), String.Empty)
-            dnlftext = IIf(downright > 0, CStr(downright), String.Empty)
+            northText = IIf(north > 0, CStr(north), String.Empty)
+            southText = IIf(south > 0, CStr(south), String.Empty)
+            eastText = IIf(east > 0, CStr(east), String.Empty)
+            westText = IIf(west > 0, CStr(west), String.Empty)
+            northEastText = IIf(northEast > 0, CStr(northEast), String.Empty)
+            northWestText = IIf(northWest > 0, CStr(northWest), String.Empty)
+            southEastText = IIf(southEast > 0, CStr(southEast), String.Empty)
+            southWestText = IIf(southWest > 0, CStr(southWest), String.Empty)
 
         End If
 
@@ -152,36 +149,36 @@ Partial Public Class FormBookPlotter
                 ' Only the first placeholder found is handled, in the order of this ElseIf chain,
                 ' but Replace$ swaps every occurrence of that one placeholder. When the neighbour
                 ' text is empty, the whole label is cleared rather than just the placeholder.
-                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139180), lefttext)
-                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(lefttext <> String.Empty, newtext2, String.Empty))
+                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139180), northText)
+                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(northText <> String.Empty, newtext2, String.Empty))
 
             ElseIf InStr(newtext, ResourceStrings.GetString(-268139168)) > 0 Then
-                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139168), righttext)
-                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(righttext <> String.Empty, newtext2, String.Empty))
+                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139168), southText)
+                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(southText <> String.Empty, newtext2, String.Empty))
 
             ElseIf InStr(newtext, ResourceStrings.GetString(-268139140)) > 0 Then
-                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139140), uptext)
-                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(uptext <> String.Empty, newtext2, String.Empty))
+                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139140), eastText)
+                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(eastText <> String.Empty, newtext2, String.Empty))
 
             ElseIf InStr(newtext, ResourceStrings.GetString(-268139145)) > 0 Then
-                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139145), downtext)
-                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(downtext <> String.Empty, newtext2, String.Empty))
+                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139145), westText)
+                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(westText <> String.Empty, newtext2, String.Empty))
 
             ElseIf InStr(newtext, ResourceStrings.GetString(-268139262)) > 0 Then
-                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139262), downrtext)
-                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(downrtext <> String.Empty, newtext2, String.Empty))
+                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139262), northWestText)
+                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(northWestText <> String.Empty, newtext2, String.Empty))
 
             ElseIf InStr(newtext, ResourceStrings.GetString(-268139237)) > 0 Then
-                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139237), uprtext)
-                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(uprtext <> String.Empty, newtext2, String.Empty))
+                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139237), northEastText)
+                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(northEastText <> String.Empty, newtext2, String.Empty))
 
             ElseIf InStr(newtext, ResourceStrings.GetString(-268139244)) > 0 Then
-                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139244), dnlftext)
-                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(dnlftext <> String.Empty, newtext2, String.Empty))
+                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139244), southWestText)
+                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(southWestText <> String.Empty, newtext2, String.Empty))
 
             ElseIf InStr(newtext, ResourceStrings.GetString(-268139219)) > 0 Then
-                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139219), uplftext)
-                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(uplftext <> String.Empty, newtext2, String.Empty))
+                newtext2 = Replace$(newtext, ResourceStrings.GetString(-268139219), southEastText)
+                _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268138546), IIf(southEastText <> String.Empty, newtext2, String.Empty))
 
                 'this has been assigned, clear it.
             ElseIf newtext.StartsWith(ResourceStrings.GetString(-268139226)) Then
