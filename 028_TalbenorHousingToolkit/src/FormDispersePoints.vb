@@ -1107,19 +1107,19 @@ Public Class FormDispersePoints
     End Function
 
     ''' <summary>
-    ''' Builds the locus named list1 and returns False when the boundary leaves no room for the
+    ''' Builds the locus named by locus and returns False when the boundary leaves no room for the
     ''' grain. The temporary overlay made here is removed on every path.
     ''' </summary>
-    Private Function pointsInArea(ByVal list1 As String, ByVal fieldSize As Double, ByVal typeInt As Integer, ByVal mapObjectFp As Integer) As Boolean
+    Private Function pointsInArea(ByVal locus As String, ByVal grain As Double, ByVal geomTest As Integer, ByVal geomMode As Integer) As Boolean
 
         Dim returnValue As Boolean = True
 
         ' A grain below 0.01 skips the shrink test and builds the locus straight from the item,
         ' which counts as a pass unless that call throws.
-        If Math.Abs(fieldSize) < 0.01 Then
+        If Math.Abs(grain) < 0.01 Then
 
             Try
-                _sisApp.CreateLocusFromItem(list1, typeInt, mapObjectFp)
+                _sisApp.CreateLocusFromItem(locus, geomTest, geomMode)
 
             Catch
                 returnValue = False
@@ -1151,11 +1151,11 @@ Public Class FormDispersePoints
             ' The buffer threshold is a tenth of the grain but never below 0.1: a grain of 0.4
             ' gives 0.1, a grain of 5 gives 0.5.
             Dim bufferThreshold As Double = 0.1
-            If fieldSize > 1 Then
-                bufferThreshold = fieldSize / 10
+            If grain > 1 Then
+                bufferThreshold = grain / 10
             End If
 
-            _sisApp.CreateBufferFromItems(bufferList, fieldSize, bufferThreshold)
+            _sisApp.CreateBufferFromItems(bufferList, grain, bufferThreshold)
             _sisApp.AddToList(processList)
             _sisApp.CombineLists(processList, "HousingToolkitCapture", processList, 2)
 
@@ -1165,12 +1165,12 @@ Public Class FormDispersePoints
             _sisApp.EmptyList(processList)
             _sisApp.EmptyList("HousingToolkitThreshold")
 
-            ' df starts equal to the earlier value, so if the second read fails the comparison
-            ' below fails too.
-            Dim df As Double = locusThreshold
+            ' locusThresholdAfter starts equal to the earlier value, so if the second read fails the
+            ' comparison below fails too.
+            Dim locusThresholdAfter As Double = locusThreshold
 
             Try
-                df = _sisApp.GetFlt(0, 0, "lm")
+                locusThresholdAfter = _sisApp.GetFlt(0, 0, "lm")
 
             Catch
                 returnValue = False
@@ -1180,9 +1180,9 @@ Public Class FormDispersePoints
             ' The locus is built only when 'lm' read after the boolean step is smaller than
             ' before. Otherwise the function returns False and the caller reports not enough
             ' space.
-            If df < locusThreshold Then
+            If locusThresholdAfter < locusThreshold Then
 
-                _sisApp.CreateLocusFromItem(list1, typeInt, mapObjectFp)
+                _sisApp.CreateLocusFromItem(locus, geomTest, geomMode)
             Else
                 returnValue = False
             End If
