@@ -610,31 +610,31 @@ Partial Public Class FormAero
             ' The result is ignored, so a missing index does not stop creation.
             ExecuteSql("DROP INDEX " & indexName, False, 0)
 
-            Dim usil As New StringBuilder
-            usil.Append("CREATE INDEX ")
-            usil.Append(indexName)
-            usil.Append(" ON ")
+            Dim indexSql As New StringBuilder
+            indexSql.Append("CREATE INDEX ")
+            indexSql.Append(indexName)
+            indexSql.Append(" ON ")
 
             Select Case _databaseType
                 Case databaseType.Oracle, databaseType.Access
-                    usil.Append(objectName)
-                    usil.Append("(")
-                    usil.Append(dbFormatObjectName(fieldName))
-                    usil.Append(")")
+                    indexSql.Append(objectName)
+                    indexSql.Append("(")
+                    indexSql.Append(dbFormatObjectName(fieldName))
+                    indexSql.Append(")")
 
                 Case databaseType.Postgis
-                    usil.Append(objectName)
-                    usil.Append(" USING btree")
-                    usil.Append("(")
-                    usil.Append(fieldName)
-                    usil.Append(")")
+                    indexSql.Append(objectName)
+                    indexSql.Append(" USING btree")
+                    indexSql.Append("(")
+                    indexSql.Append(fieldName)
+                    indexSql.Append(")")
 
                 Case databaseType.SqlServer, databaseType.SqlServer2005
-                    usil.Append("[")
-                    usil.Append(objectName)
-                    usil.Append("] (")
-                    usil.Append(dbFormatObjectName(fieldName))
-                    usil.Append(")")
+                    indexSql.Append("[")
+                    indexSql.Append(objectName)
+                    indexSql.Append("] (")
+                    indexSql.Append(dbFormatObjectName(fieldName))
+                    indexSql.Append(")")
                 Case Else
                     MyMsgBox("Database support not implemented in addTableIndexes()", MsgBoxStyle.Critical, _appName)
                     Return
@@ -642,7 +642,7 @@ Partial Public Class FormAero
 
             _log.WriteWithTime("Creating index: " & indexName)
             AddToLog("Creating index: " & indexName)
-            If Not ExecuteSql(usil.ToString, False, 0) Then
+            If Not ExecuteSql(indexSql.ToString, False, 0) Then
                 ' Once the database reports too many indexes, the remaining fields are skipped for
                 ' this table.
                 If _exceptionMessage.ToLower.Contains("too many indexes") Then

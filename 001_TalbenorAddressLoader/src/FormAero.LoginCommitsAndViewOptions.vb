@@ -16,7 +16,7 @@ Partial Public Class FormAero
 
             Dim OKayToMoveNext As Boolean = True
 
-            Dim tx As Integer = -1
+            Dim transactionSize As Integer = -1
 
             Try
 
@@ -24,26 +24,26 @@ Partial Public Class FormAero
                 ' or "Whole file" (stored as -1). The words are matched case-insensitively. CInt
                 ' rounds decimal text, so "12.6" becomes 13. A typed negative number such as "-5"
                 ' is rejected, so only the "Whole file" text can produce -1.
-                tx = CInt(ComboBoxSqlServerTransactionSize.Text)
-                If tx < 0 Then
+                transactionSize = CInt(ComboBoxSqlServerTransactionSize.Text)
+                If transactionSize < 0 Then
                     OKayToMoveNext = False
                 End If
             Catch ex As Exception
 
                 If ComboBoxSqlServerTransactionSize.Text.ToUpper = "NO TRANSACTIONS" Then
-                    tx = 0
+                    transactionSize = 0
                 ElseIf ComboBoxSqlServerTransactionSize.Text.ToUpper = "WHOLE FILE" Then
-                    tx = -1
+                    transactionSize = -1
                 Else
                     OKayToMoveNext = False
                 End If
             End Try
 
             If OKayToMoveNext Then
-                _transactionSize = tx
+                _transactionSize = transactionSize
                 PanelSqlServerTransactionSize.Visible = False
                 ' Stored as text, so "Whole file" round-trips as "-1".
-                My.Settings.SqlServerTransactionSize = CType(tx, String)
+                My.Settings.SqlServerTransactionSize = CType(transactionSize, String)
                 ' Bulk copy not supported in non-geo chunked COU mode:
                 If Not _nonGeoChunkedCou Then
                     ' Store the Bulk Copy flag:
@@ -302,9 +302,9 @@ Partial Public Class FormAero
         ' build array of matching files in this top-level folder, appending the full path to the name
         ArrayToReceiveNames.Clear()
         Dim di As New System.IO.DirectoryInfo(DataFolderTopLevel)
-        Dim fies As System.IO.FileInfo() = di.GetFiles("*." & fileExtension)
+        Dim files As System.IO.FileInfo() = di.GetFiles("*." & fileExtension)
         ' exclude *_header.csv files
-        For Each fi As System.IO.FileInfo In fies
+        For Each fi As System.IO.FileInfo In files
             If Not fi.Name.ToUpper.EndsWith("_HEADER.CSV") Then
                 ArrayToReceiveNames.Add(DataFolderTopLevel & "\" & fi.Name)
             End If
@@ -319,8 +319,8 @@ Partial Public Class FormAero
             While SubDirs.MoveNext()
                 Dim SubDirPath As String = CStr(SubDirs.Current)
                 di = New System.IO.DirectoryInfo(SubDirPath)
-                fies = di.GetFiles("*." & fileExtension)
-                For Each fi As System.IO.FileInfo In fies
+                files = di.GetFiles("*." & fileExtension)
+                For Each fi As System.IO.FileInfo In files
                     If Not fi.Name.ToUpper.EndsWith("_HEADER.CSV") Then
                         ArrayToReceiveNames.Add(SubDirPath & "\" & fi.Name)
                     End If
@@ -338,11 +338,11 @@ Partial Public Class FormAero
 
         ' Purpose: Returns a list of subdirectories to the specified directory.
         Dim di As New System.IO.DirectoryInfo(strDir)
-        Dim diar1 As System.IO.DirectoryInfo() = di.GetDirectories
+        Dim subDirectories As System.IO.DirectoryInfo() = di.GetDirectories
         Dim subDir As System.IO.DirectoryInfo
         Dim subDirPath As String
 
-        For Each subDir In diar1
+        For Each subDir In subDirectories
             subDirPath = strDir & "\" & subDir.Name
             DirList.Add(subDirPath)
 
@@ -361,29 +361,29 @@ Partial Public Class FormAero
 
             Dim OKayToMoveNext As Boolean = True
 
-            Dim tx As Integer = -1
+            Dim transactionSize As Integer = -1
 
             Try
 
-                tx = CInt(ComboBoxOracleTransactionSize.Text)
-                If tx < 0 Then
+                transactionSize = CInt(ComboBoxOracleTransactionSize.Text)
+                If transactionSize < 0 Then
                     OKayToMoveNext = False
                 End If
             Catch ex As Exception
 
                 If ComboBoxOracleTransactionSize.Text.ToUpper = "NO TRANSACTIONS" Then
-                    tx = 0
+                    transactionSize = 0
                 ElseIf ComboBoxOracleTransactionSize.Text.ToUpper = "WHOLE FILE" Then
-                    tx = -1
+                    transactionSize = -1
                 Else
                     OKayToMoveNext = False
                 End If
             End Try
 
             If OKayToMoveNext Then
-                _transactionSize = tx
+                _transactionSize = transactionSize
                 PanelOracleTransactionSize.Visible = False
-                My.Settings.OracleTransactionSize = CType(tx, String)
+                My.Settings.OracleTransactionSize = CType(transactionSize, String)
                 My.Settings.Save()
             Else
                 PanelOracleTransactionSize.Visible = True
@@ -742,12 +742,12 @@ Partial Public Class FormAero
         End If
 
         createIfaceTableNow = False
-        Dim ftiOps As New FormInterfaceTableOptions(chooseFileOkay)
+        Dim optionsForm As New FormInterfaceTableOptions(chooseFileOkay)
 
 
-        ftiOps.StartPosition = FormStartPosition.CenterParent
-        ftiOps.Owner = Me
-        ftiOps.ShowDialog()
+        optionsForm.StartPosition = FormStartPosition.CenterParent
+        optionsForm.Owner = Me
+        optionsForm.ShowDialog()
         If createIfaceTableNow Then
             ' Move to the finish page and show the log while the interface table is created
 

@@ -237,9 +237,9 @@ ConnectionStringDefinition:
                 ' Get the target table name, which may have been specified by a command line parameter
                 ' In GUI mode the user is instructed to choose from a drop down list when mapping the input file column names
                 ' In command line mode the input column names are overwritten automatically
-                Dim targs As Integer = _cla.FindMatchSupplied("table")
-                If targs > -1 Then
-                    Dim tmpTableName As String = _cla.Arguments(targs).SuppliedValue
+                Dim argIndex As Integer = _cla.FindMatchSupplied("table")
+                If argIndex > -1 Then
+                    Dim tmpTableName As String = _cla.Arguments(argIndex).SuppliedValue
                     If Not String.IsNullOrWhiteSpace(tmpTableName) Then
                         If tmpTableName.Contains(" ") = False Then
                             ComboBoxSpatialTables.Text = dbFormatObjectName(tmpTableName)
@@ -297,9 +297,9 @@ ConnectionStringDefinition:
             If _gvRunFromCommandLine Then
                 ' -gazetteerView is optional. If given without a value the run exits, and the view
                 ' name box is locked to the supplied name.
-                Dim targs As Integer = _cla.FindMatchSupplied("gazetteerView")
-                If targs > -1 Then
-                    Dim tmpViewName As String = _cla.Arguments(targs).SuppliedValue
+                Dim argIndex As Integer = _cla.FindMatchSupplied("gazetteerView")
+                If argIndex > -1 Then
+                    Dim tmpViewName As String = _cla.Arguments(argIndex).SuppliedValue
                     If Not String.IsNullOrWhiteSpace(tmpViewName) Then
                         TextBoxGazetteerViewName.Text = dbFormatObjectName(tmpViewName)
                         CheckBoxGazetteerView.Checked = True
@@ -351,10 +351,10 @@ ConnectionStringDefinition:
         ' tables only. The match against geometry_columns is by bare table name, with no schema.
         Dim sql As String = "SELECT relname FROM pg_class WHERE relname !~ '^(pg_|sql_)' AND relkind = 'r' AND relname IN (SELECT f_table_name FROM geometry_columns) ORDER BY relname"
         If Not SpatialOnly Then sql = "SELECT relname FROM pg_class WHERE relname !~ '^(pg_|sql_)' AND relkind = 'r'  ORDER BY relname"
-        Dim myNCommand As New NpgsqlCommand(sql, _postgisConnection)
+        Dim postgisCommand As New NpgsqlCommand(sql, _postgisConnection)
         Dim rdr As NpgsqlDataReader
         Try
-            rdr = myNCommand.ExecuteReader
+            rdr = postgisCommand.ExecuteReader
 
             Do While rdr.Read
                 tableList.Add(rdr.GetString(0))
@@ -443,11 +443,11 @@ ConnectionStringDefinition:
         ' NB, in an MS Access database you cannot have an index of the same name on different tables
         Dim indexName As String = ""
         Try
-            Dim ixds = myConnection.GetSchema("Indexes")
+            Dim indexes = myConnection.GetSchema("Indexes")
 
-            For i As Integer = 0 To ixds.Rows.Count - 1
-                If ixds.Rows(i)("TABLE_NAME").ToString.ToUpper = tableName.ToUpper AndAlso ixds.Rows(i)("COLUMN_NAME").ToString.ToUpper = columnName.ToUpper Then
-                    indexName = ixds.Rows(i)("INDEX_NAME").ToString.ToUpper
+            For i As Integer = 0 To indexes.Rows.Count - 1
+                If indexes.Rows(i)("TABLE_NAME").ToString.ToUpper = tableName.ToUpper AndAlso indexes.Rows(i)("COLUMN_NAME").ToString.ToUpper = columnName.ToUpper Then
+                    indexName = indexes.Rows(i)("INDEX_NAME").ToString.ToUpper
                     Exit For
                 End If
             Next
@@ -616,9 +616,9 @@ ConnectionStringDefinition:
 
         If _postgisConnection.State <> ConnectionState.Open Then _postgisConnection.Open()
 
-        Dim myNCommand As New NpgsqlCommand(sql, _postgisConnection)
-        myNCommand.Parameters.AddWithValue("tableName", dbFormatObjectName(tableName))
-        Dim rdr As NpgsqlDataReader = myNCommand.ExecuteReader
+        Dim postgisCommand As New NpgsqlCommand(sql, _postgisConnection)
+        postgisCommand.Parameters.AddWithValue("tableName", dbFormatObjectName(tableName))
+        Dim rdr As NpgsqlDataReader = postgisCommand.ExecuteReader
 
         Do While rdr.Read
             Dim columnName As String = rdr.GetString(0).ToUpper

@@ -55,43 +55,43 @@ Partial Public Class FormAero
           Dim tableExists As Boolean = False
           ' Both sides are compared in upper case, so the match ignores case, and the upper-case
           ' name is what is passed on for the column lookup.
-          Dim pdbTableName As String = addressBaseTableName.ToUpper
+          Dim upperTableName As String = addressBaseTableName.ToUpper
           For Each databaseTable As String In databaseTableNames
-            If databaseTable.ToUpper = pdbTableName Then
+            If databaseTable.ToUpper = upperTableName Then
               tableExists = True
               Exit For
             End If
           Next
           If tableExists Then
             result = Enums.addressBase.unrecognisedTable
-            Dim tableColumns As List(Of String) = getListOfTableColumns(pdbTableName)
+            Dim tableColumns As List(Of String) = getListOfTableColumns(upperTableName)
             ' The first format whose required columns are all present wins, so a table holding
             ' every column of two formats is reported as the earlier one in this chain; keep
             ' standard, standard_v2, plus and plus_v2 ahead of the premium checks.
-            If columnsInFormat(pdbTableName, tableColumns, Enums.addressBase.standard) Then
+            If columnsInFormat(upperTableName, tableColumns, Enums.addressBase.standard) Then
               result = Enums.addressBase.standard
-            ElseIf columnsInFormat(pdbTableName, tableColumns, Enums.addressBase.standard_v2) Then
+            ElseIf columnsInFormat(upperTableName, tableColumns, Enums.addressBase.standard_v2) Then
               result = Enums.addressBase.standard_v2
-            ElseIf columnsInFormat(pdbTableName, tableColumns, Enums.addressBase.plus) Then
+            ElseIf columnsInFormat(upperTableName, tableColumns, Enums.addressBase.plus) Then
               result = Enums.addressBase.plus
-            ElseIf columnsInFormat(pdbTableName, tableColumns, Enums.addressBase.plus_v2) Then
+            ElseIf columnsInFormat(upperTableName, tableColumns, Enums.addressBase.plus_v2) Then
               result = Enums.addressBase.plus_v2
             Else
               ' Each premium table found in the database is tested in turn. A match on exactly one
               ' premium format decides the result and stops the search, a match on neither stops
               ' it with unrecognisedTable, and a match on both moves on to the next table.
-              Dim ft1PremiumColumnsInFormat As Boolean = columnsInFormat(pdbTableName, tableColumns, Enums.addressBase.premium)
-              Dim ft2PremiumColumnsInFormat As Boolean = columnsInFormat(pdbTableName, tableColumns, Enums.addressBase.premium_v2)
+              Dim premiumColumnsInFormat As Boolean = columnsInFormat(upperTableName, tableColumns, Enums.addressBase.premium)
+              Dim premiumV2ColumnsInFormat As Boolean = columnsInFormat(upperTableName, tableColumns, Enums.addressBase.premium_v2)
               'premium_v2 superset of premium, therefore cannot check for two premium versions in single table
               'and v2 overrules premium in establishing the identitiy of a file to import
-              If ft1PremiumColumnsInFormat And ft2PremiumColumnsInFormat Then
+              If premiumColumnsInFormat And premiumV2ColumnsInFormat Then
                 'they cannot both be in one table
                 'do nothing and leave the result as unrecognisedTable
               Else
-                If ft1PremiumColumnsInFormat Then
+                If premiumColumnsInFormat Then
                   result = Enums.addressBase.premium
                 End If
-                If ft2PremiumColumnsInFormat Then
+                If premiumV2ColumnsInFormat Then
                   result = Enums.addressBase.premium_v2
                 End If
                 Exit For
@@ -112,11 +112,11 @@ Partial Public Class FormAero
       If Not IsNothing(tableColumns) Then
         'both lists should already be in upper case
         For Each columnInputFile As tableInfo In columnInputFiles
-          Dim runtest As Boolean = True
+          Dim testThisTable As Boolean = True
           ' A format defined by a single table is tested against any table name; with several
           ' definitions only the one named tablename is tested.
-          If columnInputFiles.Count > 1 Then runtest = tablename.ToUpper = columnInputFile.name.ToUpper
-          If runtest Then
+          If columnInputFiles.Count > 1 Then testThisTable = tablename.ToUpper = columnInputFile.name.ToUpper
+          If testThisTable Then
             For Each column As columnInfo In columnInputFile.columns
               ' Columns typed OMIT are not required, so the test only asks that every other
               ' defined column be present; extra columns in the table do not prevent a match.
