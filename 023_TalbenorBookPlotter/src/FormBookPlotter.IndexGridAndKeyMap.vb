@@ -113,10 +113,10 @@ Partial Public Class FormBookPlotter
 
         ' Adds 5 percent of the width and height on each side. A grid 2000 wide gets 100 extra on
         ' the left and 100 on the right.
-        Dim boarderWidth As Double = (zoomRight - zoomLeft) * 0.05
-        Dim boarderArea As Double = (zoomTop - zoomBottom) * 0.05
-        _gisDesktop.SetViewExtent(zoomLeft - boarderWidth, zoomBottom - boarderArea, zLow, _
-                           zoomRight + boarderWidth, zoomTop + boarderArea, zHigh)
+        Dim borderWidth As Double = (zoomRight - zoomLeft) * 0.05
+        Dim borderHeight As Double = (zoomTop - zoomBottom) * 0.05
+        _gisDesktop.SetViewExtent(zoomLeft - borderWidth, zoomBottom - borderHeight, zLow, _
+                           zoomRight + borderWidth, zoomTop + borderHeight, zHigh)
         ' The view is saved while the grid is fully in sight, before the items are grouped.
         _gisDesktop.DefineNolView(BookPlotter.gvars.keyMapName)
 
@@ -225,25 +225,25 @@ Partial Public Class FormBookPlotter
         _gisDesktop.OpenList(ResourceStrings.GetString(-268139875), 0)
         ' The style and extent are read first, because the item is deleted before the new key map
         ' is created.
-        Dim strRadial As String = _gisDesktop.GetStr(0, 0, ResourceStrings.GetString(-268129384))
-        Dim strThemeCurrent As String = _gisDesktop.GetStr(0, 0, ResourceStrings.GetString(-268129348))
+        Dim strPen As String = _gisDesktop.GetStr(0, 0, ResourceStrings.GetString(-268129384))
+        Dim strBrush As String = _gisDesktop.GetStr(0, 0, ResourceStrings.GetString(-268129348))
 
         Dim lWest As Double
-        Dim lNorth As Double
         Dim lSouth As Double
+        Dim lNorth As Double
         Dim lEast As Double
         Dim dBottom As Double
         Dim dTop As Double
-        ' lNorth receives the second returned value and lSouth the fifth. CreateKeyMap is given
+        ' lSouth receives the second returned value and lNorth the fifth. CreateKeyMap is given
         ' them in that same position order.
-        DesktopExtensions.TrySplitExtent(_gisDesktop, lWest, lNorth, dBottom, lEast, lSouth, dTop, _gisDesktop.GetListExtent(ResourceStrings.GetString(-268139875)))
+        DesktopExtensions.TrySplitExtent(_gisDesktop, lWest, lSouth, dBottom, lEast, lNorth, dTop, _gisDesktop.GetListExtent(ResourceStrings.GetString(-268139875)))
 
         _gisDesktop.Delete(ResourceStrings.GetString(-268139875))
 
-        _gisDesktop.CreateKeyMap(lWest, lNorth, lEast, lSouth, ResourceStrings.GetString(-268137458), strNolview, strNolview)
+        _gisDesktop.CreateKeyMap(lWest, lSouth, lEast, lNorth, ResourceStrings.GetString(-268137458), strNolview, strNolview)
         _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268140181), ResourceStrings.GetString(-268131026))
-        _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129384), strRadial)
-        _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129348), strThemeCurrent)
+        _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129384), strPen)
+        _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129348), strBrush)
         _gisDesktop.UpdateItem()
     End Sub
 
@@ -261,9 +261,9 @@ Partial Public Class FormBookPlotter
         Dim dBottom As Double
         Dim dTop As Double
 
-        'get original radial and theme
-        Dim oldRadial As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268140176), BookPlotter.gvars.styleOverlapDefaultPen)
-        Dim oldTheme As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268140257), BookPlotter.gvars.styleOverlapDefaultBrush)
+        'get the overlap pen and brush
+        Dim overlapPen As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268140176), BookPlotter.gvars.styleOverlapDefaultPen)
+        Dim overlapBrush As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268140257), BookPlotter.gvars.styleOverlapDefaultBrush)
 
         TryOpenNamedList(_gisDesktop)
 
@@ -281,33 +281,33 @@ Partial Public Class FormBookPlotter
 
         ' For a view 1000 units wide and 600 high with a 10 percent overlap, the east and west
         ' strips are 100 wide and the north and south strips are 60 high.
-        Dim lHEat As Double = lEast - lWest ' Width of extent
-        Dim lVert As Double = lNorth - lSouth ' Height of extent
-        Dim lhst As Double
-        Dim lvst As Double
+        Dim extentWidth As Double = lEast - lWest ' Width of extent
+        Dim extentHeight As Double = lNorth - lSouth ' Height of extent
+        Dim stripWidth As Double
+        Dim stripHeight As Double
 
         ' Scale units, so handle overlap
-        lhst = lHEat * CDbl(BookPlotter.gvars.printOverlap) / 100
-        lvst = lVert * CDbl(BookPlotter.gvars.printOverlap) / 100
+        stripWidth = extentWidth * CDbl(BookPlotter.gvars.printOverlap) / 100
+        stripHeight = extentHeight * CDbl(BookPlotter.gvars.printOverlap) / 100
 
         'calculate the overlap rectangles
         _gisDesktop.Delete(ResourceStrings.GetString(-268140240))
         ' Each strip is collected in a temporary list, which is combined into one item below and
         ' then deleted.
         If hasNorth Then
-            _gisDesktop.CreateRectangle(lWest, lNorth, lEast, lNorth - lvst)
+            _gisDesktop.CreateRectangle(lWest, lNorth, lEast, lNorth - stripHeight)
             _gisDesktop.AddToList(ResourceStrings.GetString(-268140082))
         End If
         If hasSouth Then
-            _gisDesktop.CreateRectangle(lWest, lSouth, lEast, lSouth + lvst)
+            _gisDesktop.CreateRectangle(lWest, lSouth, lEast, lSouth + stripHeight)
             _gisDesktop.AddToList(ResourceStrings.GetString(-268140082))
         End If
         If hasEast Then
-            _gisDesktop.CreateRectangle(lEast - lhst, lSouth, lEast, lNorth)
+            _gisDesktop.CreateRectangle(lEast - stripWidth, lSouth, lEast, lNorth)
             _gisDesktop.AddToList(ResourceStrings.GetString(-268140082))
         End If
         If hasWest Then
-            _gisDesktop.CreateRectangle(lWest, lSouth, lWest + lhst, lNorth)
+            _gisDesktop.CreateRectangle(lWest, lSouth, lWest + stripWidth, lNorth)
             _gisDesktop.AddToList(ResourceStrings.GetString(-268140082))
         End If
 
@@ -316,8 +316,8 @@ Partial Public Class FormBookPlotter
         ' The combined item takes the pen and brush read from the profile, or the configured
         ' overlap defaults when none are stored.
         _gisDesktop.SetInt(0, 0, ResourceStrings.GetString(-268140070), 2)
-        _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129384), oldRadial)
-        _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129348), oldTheme)
+        _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129384), overlapPen)
+        _gisDesktop.SetStr(0, 0, ResourceStrings.GetString(-268129348), overlapBrush)
         _gisDesktop.UpdateItem()
         _gisDesktop.AddToList(ResourceStrings.GetString(-268140240))
 
