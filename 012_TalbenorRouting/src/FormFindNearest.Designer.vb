@@ -30,19 +30,19 @@ Partial Class FormFindNearest
         Me.TextBoxRadius = New System.Windows.Forms.TextBox()
         Me.TabsMain = New System.Windows.Forms.TabControl()
         Me.TabPageExpression = New System.Windows.Forms.TabPage()
-        Me.TextBoxExpression = New System.Windows.Forms.TextBox()
-        Me.ButtonBrowseExpression = New System.Windows.Forms.Button()
-        Me.LabelExpression = New System.Windows.Forms.Label()
-        Me.LabelType = New System.Windows.Forms.Label()
-        Me.ComboBoxExpressionType = New System.Windows.Forms.ComboBox()
+        Me.TextBoxNetworkOverlay = New System.Windows.Forms.TextBox()
+        Me.ButtonBrowseNetworkOverlay = New System.Windows.Forms.Button()
+        Me.LabelNetworkOverlay = New System.Windows.Forms.Label()
+        Me.LabelSpatialFilter = New System.Windows.Forms.Label()
+        Me.ComboBoxSpatialFilter = New System.Windows.Forms.ComboBox()
         Me.TreeViewExpressions = New System.Windows.Forms.TreeView()
         Me.CheckBoxOneWay = New System.Windows.Forms.CheckBox()
         Me.TextBoxTolerance = New System.Windows.Forms.TextBox()
         Me.LabelTolerance = New System.Windows.Forms.Label()
-        Me.TabPageOverlay = New System.Windows.Forms.TabPage()
-        Me.ListBoxOverlayItems = New System.Windows.Forms.ListBox()
-        Me.TabPageOptions = New System.Windows.Forms.TabPage()
-        Me.ListBoxFields = New System.Windows.Forms.ListBox()
+        Me.TabPageOsrm = New System.Windows.Forms.TabPage()
+        Me.ListBoxOsrm = New System.Windows.Forms.ListBox()
+        Me.TabPageValhalla = New System.Windows.Forms.TabPage()
+        Me.ListBoxValhalla = New System.Windows.Forms.ListBox()
         Me.ButtonCancel = New System.Windows.Forms.Button()
         Me.ButtonRun = New System.Windows.Forms.Button()
         Me.TextBoxName = New System.Windows.Forms.TextBox()
@@ -54,8 +54,8 @@ Partial Class FormFindNearest
         Me.NumericUpDownCount = New System.Windows.Forms.NumericUpDown()
         Me.TabsMain.SuspendLayout()
         Me.TabPageExpression.SuspendLayout()
-        Me.TabPageOverlay.SuspendLayout()
-        Me.TabPageOptions.SuspendLayout()
+        Me.TabPageOsrm.SuspendLayout()
+        Me.TabPageValhalla.SuspendLayout()
         CType(Me.NumericUpDownCount, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
@@ -111,8 +111,8 @@ Partial Class FormFindNearest
         'TabsMain
         '
         Me.TabsMain.Controls.Add(Me.TabPageExpression)
-        Me.TabsMain.Controls.Add(Me.TabPageOverlay)
-        Me.TabsMain.Controls.Add(Me.TabPageOptions)
+        Me.TabsMain.Controls.Add(Me.TabPageOsrm)
+        Me.TabsMain.Controls.Add(Me.TabPageValhalla)
         Me.TabsMain.Location = New System.Drawing.Point(12, 12)
         Me.TabsMain.Name = "TabsMain"
         Me.TabsMain.SelectedIndex = 0
@@ -121,11 +121,11 @@ Partial Class FormFindNearest
         '
         'TabPageExpression
         '
-        Me.TabPageExpression.Controls.Add(Me.TextBoxExpression)
-        Me.TabPageExpression.Controls.Add(Me.ButtonBrowseExpression)
-        Me.TabPageExpression.Controls.Add(Me.LabelExpression)
-        Me.TabPageExpression.Controls.Add(Me.LabelType)
-        Me.TabPageExpression.Controls.Add(Me.ComboBoxExpressionType)
+        Me.TabPageExpression.Controls.Add(Me.TextBoxNetworkOverlay)
+        Me.TabPageExpression.Controls.Add(Me.ButtonBrowseNetworkOverlay)
+        Me.TabPageExpression.Controls.Add(Me.LabelNetworkOverlay)
+        Me.TabPageExpression.Controls.Add(Me.LabelSpatialFilter)
+        Me.TabPageExpression.Controls.Add(Me.ComboBoxSpatialFilter)
         Me.TabPageExpression.Controls.Add(Me.TreeViewExpressions)
         Me.TabPageExpression.Controls.Add(Me.CheckBoxOneWay)
         Me.TabPageExpression.Controls.Add(Me.TextBoxTolerance)
@@ -139,57 +139,57 @@ Partial Class FormFindNearest
         Me.TabPageExpression.Text = "Select"
         Me.TabPageExpression.UseVisualStyleBackColor = True
         '
-        'TextBoxExpression
+        'TextBoxNetworkOverlay
         '
-        Me.TextBoxExpression.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.TextBoxNetworkOverlay.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.TextBoxExpression.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
-        Me.TextBoxExpression.Location = New System.Drawing.Point(79, 268)
-        Me.TextBoxExpression.Name = "TextBoxExpression"
-        Me.TextBoxExpression.Size = New System.Drawing.Size(238, 23)
-        Me.TextBoxExpression.TabIndex = 44
+        Me.TextBoxNetworkOverlay.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
+        Me.TextBoxNetworkOverlay.Location = New System.Drawing.Point(79, 268)
+        Me.TextBoxNetworkOverlay.Name = "TextBoxNetworkOverlay"
+        Me.TextBoxNetworkOverlay.Size = New System.Drawing.Size(238, 23)
+        Me.TextBoxNetworkOverlay.TabIndex = 44
         '
-        'ButtonBrowseExpression
+        'ButtonBrowseNetworkOverlay
         '
-        Me.ButtonBrowseExpression.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonBrowseExpression.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
-        Me.ButtonBrowseExpression.Location = New System.Drawing.Point(323, 267)
-        Me.ButtonBrowseExpression.Name = "ButtonBrowseExpression"
-        Me.ButtonBrowseExpression.Size = New System.Drawing.Size(27, 24)
-        Me.ButtonBrowseExpression.TabIndex = 2
-        Me.ButtonBrowseExpression.Text = "..."
-        Me.ButtonBrowseExpression.UseVisualStyleBackColor = True
+        Me.ButtonBrowseNetworkOverlay.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ButtonBrowseNetworkOverlay.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
+        Me.ButtonBrowseNetworkOverlay.Location = New System.Drawing.Point(323, 267)
+        Me.ButtonBrowseNetworkOverlay.Name = "ButtonBrowseNetworkOverlay"
+        Me.ButtonBrowseNetworkOverlay.Size = New System.Drawing.Size(27, 24)
+        Me.ButtonBrowseNetworkOverlay.TabIndex = 2
+        Me.ButtonBrowseNetworkOverlay.Text = "..."
+        Me.ButtonBrowseNetworkOverlay.UseVisualStyleBackColor = True
         '
-        'LabelExpression
+        'LabelNetworkOverlay
         '
-        Me.LabelExpression.AutoSize = True
-        Me.LabelExpression.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
-        Me.LabelExpression.Location = New System.Drawing.Point(6, 271)
-        Me.LabelExpression.Name = "LabelExpression"
-        Me.LabelExpression.Size = New System.Drawing.Size(52, 15)
-        Me.LabelExpression.TabIndex = 42
-        Me.LabelExpression.Text = "Output"
+        Me.LabelNetworkOverlay.AutoSize = True
+        Me.LabelNetworkOverlay.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
+        Me.LabelNetworkOverlay.Location = New System.Drawing.Point(6, 271)
+        Me.LabelNetworkOverlay.Name = "LabelNetworkOverlay"
+        Me.LabelNetworkOverlay.Size = New System.Drawing.Size(52, 15)
+        Me.LabelNetworkOverlay.TabIndex = 42
+        Me.LabelNetworkOverlay.Text = "Output"
         '
-        'LabelType
+        'LabelSpatialFilter
         '
-        Me.LabelType.AutoSize = True
-        Me.LabelType.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
-        Me.LabelType.Location = New System.Drawing.Point(6, 242)
-        Me.LabelType.Name = "LabelType"
-        Me.LabelType.Size = New System.Drawing.Size(67, 15)
-        Me.LabelType.TabIndex = 2
-        Me.LabelType.Text = "Start point"
+        Me.LabelSpatialFilter.AutoSize = True
+        Me.LabelSpatialFilter.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
+        Me.LabelSpatialFilter.Location = New System.Drawing.Point(6, 242)
+        Me.LabelSpatialFilter.Name = "LabelSpatialFilter"
+        Me.LabelSpatialFilter.Size = New System.Drawing.Size(67, 15)
+        Me.LabelSpatialFilter.TabIndex = 2
+        Me.LabelSpatialFilter.Text = "Start point"
         '
-        'ComboBoxExpressionType
+        'ComboBoxSpatialFilter
         '
-        Me.ComboBoxExpressionType.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboBoxExpressionType.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
-        Me.ComboBoxExpressionType.FormattingEnabled = True
-        Me.ComboBoxExpressionType.Location = New System.Drawing.Point(79, 239)
-        Me.ComboBoxExpressionType.Name = "ComboBoxExpressionType"
-        Me.ComboBoxExpressionType.Size = New System.Drawing.Size(237, 23)
-        Me.ComboBoxExpressionType.TabIndex = 1
+        Me.ComboBoxSpatialFilter.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ComboBoxSpatialFilter.Font = New System.Drawing.Font("Verdana", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
+        Me.ComboBoxSpatialFilter.FormattingEnabled = True
+        Me.ComboBoxSpatialFilter.Location = New System.Drawing.Point(79, 239)
+        Me.ComboBoxSpatialFilter.Name = "ComboBoxSpatialFilter"
+        Me.ComboBoxSpatialFilter.Size = New System.Drawing.Size(237, 23)
+        Me.ComboBoxSpatialFilter.TabIndex = 1
         '
         'TreeViewExpressions
         '
@@ -233,51 +233,51 @@ Partial Class FormFindNearest
         Me.LabelTolerance.TabIndex = 38
         Me.LabelTolerance.Text = "Cost on"
         '
-        'TabPageOverlay
+        'TabPageOsrm
         '
-        Me.TabPageOverlay.Controls.Add(Me.ListBoxOverlayItems)
-        Me.TabPageOverlay.Location = New System.Drawing.Point(4, 22)
-        Me.TabPageOverlay.Name = "TabPageOverlay"
-        Me.TabPageOverlay.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPageOverlay.Size = New System.Drawing.Size(358, 324)
-        Me.TabPageOverlay.TabIndex = 1
-        Me.TabPageOverlay.Tag = "OSRM"
-        Me.TabPageOverlay.Text = "Layer"
-        Me.TabPageOverlay.UseVisualStyleBackColor = True
+        Me.TabPageOsrm.Controls.Add(Me.ListBoxOsrm)
+        Me.TabPageOsrm.Location = New System.Drawing.Point(4, 22)
+        Me.TabPageOsrm.Name = "TabPageOsrm"
+        Me.TabPageOsrm.Padding = New System.Windows.Forms.Padding(3)
+        Me.TabPageOsrm.Size = New System.Drawing.Size(358, 324)
+        Me.TabPageOsrm.TabIndex = 1
+        Me.TabPageOsrm.Tag = "OSRM"
+        Me.TabPageOsrm.Text = "Layer"
+        Me.TabPageOsrm.UseVisualStyleBackColor = True
         '
-        'ListBoxOverlayItems
+        'ListBoxOsrm
         '
-        Me.ListBoxOverlayItems.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.ListBoxOsrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ListBoxOverlayItems.FormattingEnabled = True
-        Me.ListBoxOverlayItems.Location = New System.Drawing.Point(6, 6)
-        Me.ListBoxOverlayItems.Name = "lbOsrmExpression"
-        Me.ListBoxOverlayItems.Size = New System.Drawing.Size(314, 303)
-        Me.ListBoxOverlayItems.TabIndex = 1
+        Me.ListBoxOsrm.FormattingEnabled = True
+        Me.ListBoxOsrm.Location = New System.Drawing.Point(6, 6)
+        Me.ListBoxOsrm.Name = "lbOsrmExpression"
+        Me.ListBoxOsrm.Size = New System.Drawing.Size(314, 303)
+        Me.ListBoxOsrm.TabIndex = 1
         '
-        'TabPageOptions
+        'TabPageValhalla
         '
-        Me.TabPageOptions.Controls.Add(Me.ListBoxFields)
-        Me.TabPageOptions.Location = New System.Drawing.Point(4, 22)
-        Me.TabPageOptions.Name = "TabPageOptions"
-        Me.TabPageOptions.Padding = New System.Windows.Forms.Padding(3)
-        Me.TabPageOptions.Size = New System.Drawing.Size(358, 324)
-        Me.TabPageOptions.TabIndex = 2
-        Me.TabPageOptions.Tag = "VALHALLA"
-        Me.TabPageOptions.Text = "List"
-        Me.TabPageOptions.UseVisualStyleBackColor = True
+        Me.TabPageValhalla.Controls.Add(Me.ListBoxValhalla)
+        Me.TabPageValhalla.Location = New System.Drawing.Point(4, 22)
+        Me.TabPageValhalla.Name = "TabPageValhalla"
+        Me.TabPageValhalla.Padding = New System.Windows.Forms.Padding(3)
+        Me.TabPageValhalla.Size = New System.Drawing.Size(358, 324)
+        Me.TabPageValhalla.TabIndex = 2
+        Me.TabPageValhalla.Tag = "VALHALLA"
+        Me.TabPageValhalla.Text = "List"
+        Me.TabPageValhalla.UseVisualStyleBackColor = True
         '
-        'ListBoxFields
+        'ListBoxValhalla
         '
-        Me.ListBoxFields.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.ListBoxValhalla.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ListBoxFields.FormattingEnabled = True
-        Me.ListBoxFields.Location = New System.Drawing.Point(6, 6)
-        Me.ListBoxFields.Name = "lbValhallaExpression"
-        Me.ListBoxFields.Size = New System.Drawing.Size(314, 303)
-        Me.ListBoxFields.TabIndex = 1
+        Me.ListBoxValhalla.FormattingEnabled = True
+        Me.ListBoxValhalla.Location = New System.Drawing.Point(6, 6)
+        Me.ListBoxValhalla.Name = "lbValhallaExpression"
+        Me.ListBoxValhalla.Size = New System.Drawing.Size(314, 303)
+        Me.ListBoxValhalla.TabIndex = 1
         '
         'ButtonCancel
         '
@@ -397,8 +397,8 @@ Partial Class FormFindNearest
         Me.TabsMain.ResumeLayout(False)
         Me.TabPageExpression.ResumeLayout(False)
         Me.TabPageExpression.PerformLayout()
-        Me.TabPageOverlay.ResumeLayout(False)
-        Me.TabPageOptions.ResumeLayout(False)
+        Me.TabPageOsrm.ResumeLayout(False)
+        Me.TabPageValhalla.ResumeLayout(False)
         CType(Me.NumericUpDownCount, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
@@ -411,19 +411,19 @@ Partial Class FormFindNearest
     Friend WithEvents TextBoxRadius As System.Windows.Forms.TextBox
     Friend WithEvents TabsMain As System.Windows.Forms.TabControl
     Friend WithEvents TabPageExpression As System.Windows.Forms.TabPage
-    Friend WithEvents TextBoxExpression As System.Windows.Forms.TextBox
-    Friend WithEvents ButtonBrowseExpression As System.Windows.Forms.Button
-    Friend WithEvents LabelExpression As System.Windows.Forms.Label
-    Friend WithEvents LabelType As System.Windows.Forms.Label
-    Friend WithEvents ComboBoxExpressionType As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBoxNetworkOverlay As System.Windows.Forms.TextBox
+    Friend WithEvents ButtonBrowseNetworkOverlay As System.Windows.Forms.Button
+    Friend WithEvents LabelNetworkOverlay As System.Windows.Forms.Label
+    Friend WithEvents LabelSpatialFilter As System.Windows.Forms.Label
+    Friend WithEvents ComboBoxSpatialFilter As System.Windows.Forms.ComboBox
     Friend WithEvents TreeViewExpressions As System.Windows.Forms.TreeView
     Friend WithEvents CheckBoxOneWay As System.Windows.Forms.CheckBox
     Friend WithEvents TextBoxTolerance As System.Windows.Forms.TextBox
     Friend WithEvents LabelTolerance As System.Windows.Forms.Label
-    Friend WithEvents TabPageOverlay As System.Windows.Forms.TabPage
-    Friend WithEvents ListBoxOverlayItems As System.Windows.Forms.ListBox
-    Friend WithEvents TabPageOptions As System.Windows.Forms.TabPage
-    Friend WithEvents ListBoxFields As System.Windows.Forms.ListBox
+    Friend WithEvents TabPageOsrm As System.Windows.Forms.TabPage
+    Friend WithEvents ListBoxOsrm As System.Windows.Forms.ListBox
+    Friend WithEvents TabPageValhalla As System.Windows.Forms.TabPage
+    Friend WithEvents ListBoxValhalla As System.Windows.Forms.ListBox
     Friend WithEvents ButtonCancel As System.Windows.Forms.Button
     Friend WithEvents ButtonRun As System.Windows.Forms.Button
     Friend WithEvents TextBoxName As System.Windows.Forms.TextBox

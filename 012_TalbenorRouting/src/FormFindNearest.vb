@@ -69,7 +69,7 @@ Public Class FormFindNearest
 
     End Sub
 
-    Private Sub tvwItem_DrawNode(sender As Object, e As DrawTreeNodeEventArgs) Handles TreeViewExpressions.DrawNode
+    Private Sub TreeViewExpressions_DrawNode(sender As Object, e As DrawTreeNodeEventArgs) Handles TreeViewExpressions.DrawNode
 
         'Support for the multi-select colouring of TreeNodes.
         If (e.State And TreeNodeStates.Selected) <> 0 And Not TreeViewExpressions.Focused Then
@@ -86,7 +86,7 @@ Public Class FormFindNearest
     ''' <summary>
     ''' The previous node is reset to black so only one node shows blue.
     ''' </summary>
-    Private Sub tvwItem_BeforeSelect(sender As Object, e As TreeViewCancelEventArgs) Handles TreeViewExpressions.BeforeSelect
+    Private Sub TreeViewExpressions_BeforeSelect(sender As Object, e As TreeViewCancelEventArgs) Handles TreeViewExpressions.BeforeSelect
 
         If Not IsNothing(TreeViewExpressions.SelectedNode) Then
 
@@ -99,12 +99,12 @@ Public Class FormFindNearest
 
     End Sub
 
-    Private Sub btnFindLayerItems_Click(sender As Object, e As EventArgs) Handles ButtonBrowseExpression.Click
+    Private Sub ButtonBrowseNetworkOverlay_Click(sender As Object, e As EventArgs) Handles ButtonBrowseNetworkOverlay.Click
 
         Try
             ' A value of -1 means no overlay has that name, so the picker opens with the
             ' select-first option instead of a preselected overlay.
-            Dim overlayID As Integer = RoutingHelpers.FindListIndexByName(_sis, TextBoxExpression.Text)
+            Dim overlayID As Integer = RoutingHelpers.FindListIndexByName(_sis, TextBoxNetworkOverlay.Text)
 
             Dim extraInfos As String = P_EXTRA_INF_SELECT_FIRST
             If overlayID <> -1 Then
@@ -115,9 +115,9 @@ Public Class FormFindNearest
 
             Dim objId As Integer = Convert.ToInt32(result.PickedOverlay)
 
-            TextBoxExpression.Text = _sis.GetStr(5, objId, KeyDatName)
+            TextBoxNetworkOverlay.Text = _sis.GetStr(5, objId, KeyDatName)
 
-            _sis.SetProfileStr(KeyProFindNearestExpressionOverlayName, TextBoxExpression.Text)
+            _sis.SetProfileStr(KeyProFindNearestExpressionOverlayName, TextBoxNetworkOverlay.Text)
 
         Catch error_variable As Exception
             Return
@@ -125,13 +125,13 @@ Public Class FormFindNearest
 
     End Sub
 
-    Private Sub btnCloseForm_Click(sender As Object, e As EventArgs) Handles ButtonCancel.Click
+    Private Sub ButtonCancel_Click(sender As Object, e As EventArgs) Handles ButtonCancel.Click
 
         Me.Close()
 
     End Sub
 
-    Private Sub btnFindNearestRoute_Click(sender As Object, e As EventArgs) Handles ButtonRun.Click
+    Private Sub ButtonRun_Click(sender As Object, e As EventArgs) Handles ButtonRun.Click
 
         Dim cost As String = String.Empty
         Dim direction As String = String.Empty
@@ -146,7 +146,7 @@ Public Class FormFindNearest
         ' validated only for the default network expression.
         If RoutingExpressions.GetSelectedRoutingExpression(TabsMain, cost, direction, key, overlayName) Then
             'Route a single chosen expression.
-            If cost = PROFILE_DEFAULT_NETWORK_EXPRESSION AndAlso Not RoutingHelpers.ValidateSpatialFilter(_sis, ComboBoxExpressionType, filter) Then
+            If cost = PROFILE_DEFAULT_NETWORK_EXPRESSION AndAlso Not RoutingHelpers.ValidateSpatialFilter(_sis, ComboBoxSpatialFilter, filter) Then
                 Return
             End If
         Else
@@ -261,7 +261,7 @@ Public Class FormFindNearest
                                                                             TextBoxRadius.Text,
                                                                             TextBoxTolerance.Text,
                                                                             CheckBoxOneWay.Checked,
-                                                                            RoutingHelpers.FindListIndexByName(_sis, TextBoxExpression.Text),
+                                                                            RoutingHelpers.FindListIndexByName(_sis, TextBoxNetworkOverlay.Text),
                                                                             filter, P_FIND_NEAREST, P_FIND_NEAREST,
                                                                             OverlayFindNearestResults))
 
@@ -488,7 +488,7 @@ Public Class FormFindNearest
 
     End Function
 
-    Private Sub txt_massCost_Leave(sender As Object, e As EventArgs) Handles TextBoxTolerance.Leave
+    Private Sub TextBoxTolerance_Leave(sender As Object, e As EventArgs) Handles TextBoxTolerance.Leave
 
         ' The parsed value goes to selectedLengthBasic and is saved to the profile only when
         ' parsing succeeds. On failure the error is shown, but the text stays as typed.
@@ -553,9 +553,9 @@ Public Class FormFindNearest
         Dim metadata As String = String.Empty
 
         ' Index 0 is saved as an empty string.
-        If ComboBoxExpressionType.SelectedIndex > 0 Then
+        If ComboBoxSpatialFilter.SelectedIndex > 0 Then
 
-            metadata = ComboBoxExpressionType.SelectedItem.ToString()
+            metadata = ComboBoxSpatialFilter.SelectedItem.ToString()
         End If
 
         _sis.SetProfileStr(KeyProFindNearestLastUsedExpectedValue, metadata)
@@ -589,7 +589,7 @@ Public Class FormFindNearest
     ''' whose SystemCostTag equals that overlay id is used as the output overlay, and manual
     ''' picking is disabled. If no overlay matches, the name box is left as it was.
     ''' </summary>
-    Private Sub OptMultipleSolutions_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxUseSelection.CheckedChanged
+    Private Sub CheckBoxUseSelection_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxUseSelection.CheckedChanged
 
         If CheckBoxUseSelection.Checked Then
 
@@ -634,7 +634,7 @@ Public Class FormFindNearest
         Return False
     End Function
 
-    Private Sub btnFindLayerItemsOverlayID_Click(sender As Object, e As EventArgs) Handles ButtonPick.Click
+    Private Sub ButtonPick_Click(sender As Object, e As EventArgs) Handles ButtonPick.Click
 
         Dim createOverlayID As Integer = -1
         Dim overlayName As String = String.Empty
@@ -651,7 +651,7 @@ Public Class FormFindNearest
 
     End Sub
 
-    Private Sub txtOutputOverlay_TextChanged(sender As Object, e As EventArgs) Handles TextBoxRadius.TextChanged
+    Private Sub TextBoxRadius_TextChanged(sender As Object, e As EventArgs) Handles TextBoxRadius.TextChanged
 
         ' The Run button follows the radius validity on every edit, without showing warnings.
         ButtonRun.Enabled = EnableOutputOverly(False)
