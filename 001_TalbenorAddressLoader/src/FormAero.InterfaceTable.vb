@@ -506,13 +506,13 @@ Partial Public Class FormAero
         Dim tableName As String = dbFormatObjectName(tableInfo.name)
         Dim stdTableName As String = dbFormatObjectName(tableInfo.nameWithoutPrefix)
         Dim colAliases As New List(Of String)
-        For Each _col As columnInfo In tableInfo.columns
+        For Each column As columnInfo In tableInfo.columns
             ' A column is included only when flagged for the interface table and its type is not
             ' OMIT, in any letter case.
-            If _col.includeInPremiumInterfaceTable And _col.dataType.ToUpper <> "OMIT" Then
-                fieldNames.Add(tableName & "." & dbFormatFieldName(_col.Name))
-                fieldTypes.Add(dbFormatFieldType(_col.dataType, False))
-                Dim aliasCol As String = dbFormatObjectName(stdTableName & "_" & _col.Name)
+            If column.includeInPremiumInterfaceTable And column.dataType.ToUpper <> "OMIT" Then
+                fieldNames.Add(tableName & "." & dbFormatFieldName(column.Name))
+                fieldTypes.Add(dbFormatFieldType(column.dataType, False))
+                Dim aliasCol As String = dbFormatObjectName(stdTableName & "_" & column.Name)
                 ' On a clash the counter overwrites the alias's trailing characters, so the length
                 ' never grows. k = 1 replaces one character and k = 10 replaces two. colAliases is
                 ' local to this call, so clashes are caught only within one record type, not
@@ -526,7 +526,7 @@ Partial Public Class FormAero
                         If Not IsInStringList(colAliases, newAliasCol) Then
                             colAliases.Add(newAliasCol)
                             fieldAliases.Add(newAliasCol)
-                            If _col.indexInPremiumInterfaceTable Then fieldsToIndex.Add(newAliasCol)
+                            If column.indexInPremiumInterfaceTable Then fieldsToIndex.Add(newAliasCol)
                             j = True
                         Else
                             k += 1
@@ -535,7 +535,7 @@ Partial Public Class FormAero
                 Else
                     colAliases.Add(aliasCol)
                     fieldAliases.Add(aliasCol)
-                    If _col.indexInPremiumInterfaceTable Then fieldsToIndex.Add(aliasCol)
+                    If column.indexInPremiumInterfaceTable Then fieldsToIndex.Add(aliasCol)
                 End If
             End If
         Next
