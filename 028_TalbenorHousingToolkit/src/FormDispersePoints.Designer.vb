@@ -45,14 +45,14 @@ Partial Class FormDispersePoints
         Me.SpacingUnitLabelX = New System.Windows.Forms.Label()
         Me.SpacingUnitLabelY = New System.Windows.Forms.Label()
         Me.SpacingMinimumLabel = New System.Windows.Forms.Label()
-        Me.SpacingStepBox = New System.Windows.Forms.NumericUpDown()
+        Me.DeclutterDistanceBox = New System.Windows.Forms.NumericUpDown()
         Me.SpacingStepLabel = New System.Windows.Forms.Label()
         Me.SpacingModeLabel = New System.Windows.Forms.Label()
         Me.KeepSpacingRadio = New System.Windows.Forms.RadioButton()
         Me.ApplySpacingRadio = New System.Windows.Forms.RadioButton()
         Me.SpacingRangeLabel = New System.Windows.Forms.Label()
-        Me.SpacingMinimumBox = New System.Windows.Forms.NumericUpDown()
-        Me.SpacingMaximumBox = New System.Windows.Forms.NumericUpDown()
+        Me.GridSpacingBox = New System.Windows.Forms.NumericUpDown()
+        Me.RingSpacingBox = New System.Windows.Forms.NumericUpDown()
         Me.SpacingMaximumLabel = New System.Windows.Forms.Label()
         Me.SpacingHeadingLabel = New System.Windows.Forms.Label()
         Me.FinishPage = New AeroWizard.WizardPage()
@@ -71,9 +71,9 @@ Partial Class FormDispersePoints
         Me.OverlayGroup.SuspendLayout()
         Me.OverlayPanel.SuspendLayout()
         Me.SpacingPage.SuspendLayout()
-        CType(Me.SpacingStepBox, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.SpacingMinimumBox, System.ComponentModel.ISupportInitialize).BeginInit()
-        CType(Me.SpacingMaximumBox, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.DeclutterDistanceBox, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.GridSpacingBox, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.RingSpacingBox, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.FinishPage.SuspendLayout()
         Me.SuspendLayout()
         '
@@ -255,14 +255,14 @@ Partial Class FormDispersePoints
         Me.SpacingPage.Controls.Add(Me.SpacingUnitLabelX)
         Me.SpacingPage.Controls.Add(Me.SpacingUnitLabelY)
         Me.SpacingPage.Controls.Add(Me.SpacingMinimumLabel)
-        Me.SpacingPage.Controls.Add(Me.SpacingStepBox)
+        Me.SpacingPage.Controls.Add(Me.DeclutterDistanceBox)
         Me.SpacingPage.Controls.Add(Me.SpacingStepLabel)
         Me.SpacingPage.Controls.Add(Me.SpacingModeLabel)
         Me.SpacingPage.Controls.Add(Me.KeepSpacingRadio)
         Me.SpacingPage.Controls.Add(Me.ApplySpacingRadio)
         Me.SpacingPage.Controls.Add(Me.SpacingRangeLabel)
-        Me.SpacingPage.Controls.Add(Me.SpacingMinimumBox)
-        Me.SpacingPage.Controls.Add(Me.SpacingMaximumBox)
+        Me.SpacingPage.Controls.Add(Me.GridSpacingBox)
+        Me.SpacingPage.Controls.Add(Me.RingSpacingBox)
         Me.SpacingPage.Controls.Add(Me.SpacingMaximumLabel)
         Me.SpacingPage.Controls.Add(Me.SpacingHeadingLabel)
         Me.SpacingPage.Name = "SpacingPage"
@@ -310,18 +310,18 @@ Partial Class FormDispersePoints
         Me.SpacingMinimumLabel.Text = "Layer 1"
         Me.SpacingMinimumLabel.Visible = False
         '
-        'SpacingStepBox
+        'DeclutterDistanceBox
         '
-        Me.SpacingStepBox.DecimalPlaces = 1
-        Me.SpacingStepBox.Increment = New Decimal(New Integer() {1, 0, 0, 65536})
-        Me.SpacingStepBox.Location = New System.Drawing.Point(89, 125)
-        Me.SpacingStepBox.Maximum = New Decimal(New Integer() {50, 0, 0, 0})
-        Me.SpacingStepBox.Name = "SpacingStepBox"
-        Me.SpacingStepBox.Size = New System.Drawing.Size(61, 23)
-        Me.SpacingStepBox.TabIndex = 25
-        Me.SpacingStepBox.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.SpacingStepBox.Value = New Decimal(New Integer() {1, 0, 0, 0})
-        Me.SpacingStepBox.Visible = False
+        Me.DeclutterDistanceBox.DecimalPlaces = 1
+        Me.DeclutterDistanceBox.Increment = New Decimal(New Integer() {1, 0, 0, 65536})
+        Me.DeclutterDistanceBox.Location = New System.Drawing.Point(89, 125)
+        Me.DeclutterDistanceBox.Maximum = New Decimal(New Integer() {50, 0, 0, 0})
+        Me.DeclutterDistanceBox.Name = "SpacingStepBox"
+        Me.DeclutterDistanceBox.Size = New System.Drawing.Size(61, 23)
+        Me.DeclutterDistanceBox.TabIndex = 25
+        Me.DeclutterDistanceBox.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.DeclutterDistanceBox.Value = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.DeclutterDistanceBox.Visible = False
         '
         'SpacingStepLabel
         '
@@ -376,29 +376,29 @@ Partial Class FormDispersePoints
         Me.SpacingRangeLabel.Text = "Locus Points"
         Me.SpacingRangeLabel.Visible = False
         '
-        'SpacingMinimumBox
+        'GridSpacingBox
         '
-        Me.SpacingMinimumBox.DecimalPlaces = 1
-        Me.SpacingMinimumBox.Increment = New Decimal(New Integer() {1, 0, 0, 65536})
-        Me.SpacingMinimumBox.Location = New System.Drawing.Point(89, 99)
-        Me.SpacingMinimumBox.Minimum = New Decimal(New Integer() {5, 0, 0, 65536})
-        Me.SpacingMinimumBox.Name = "SpacingMinimumBox"
-        Me.SpacingMinimumBox.Size = New System.Drawing.Size(61, 23)
-        Me.SpacingMinimumBox.TabIndex = 19
-        Me.SpacingMinimumBox.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.SpacingMinimumBox.Value = New Decimal(New Integer() {3, 0, 0, 0})
-        Me.SpacingMinimumBox.Visible = False
+        Me.GridSpacingBox.DecimalPlaces = 1
+        Me.GridSpacingBox.Increment = New Decimal(New Integer() {1, 0, 0, 65536})
+        Me.GridSpacingBox.Location = New System.Drawing.Point(89, 99)
+        Me.GridSpacingBox.Minimum = New Decimal(New Integer() {5, 0, 0, 65536})
+        Me.GridSpacingBox.Name = "SpacingMinimumBox"
+        Me.GridSpacingBox.Size = New System.Drawing.Size(61, 23)
+        Me.GridSpacingBox.TabIndex = 19
+        Me.GridSpacingBox.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.GridSpacingBox.Value = New Decimal(New Integer() {3, 0, 0, 0})
+        Me.GridSpacingBox.Visible = False
         '
-        'SpacingMaximumBox
+        'RingSpacingBox
         '
-        Me.SpacingMaximumBox.Location = New System.Drawing.Point(89, 31)
-        Me.SpacingMaximumBox.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
-        Me.SpacingMaximumBox.Name = "SpacingMaximumBox"
-        Me.SpacingMaximumBox.Size = New System.Drawing.Size(61, 23)
-        Me.SpacingMaximumBox.TabIndex = 18
-        Me.SpacingMaximumBox.TabStop = False
-        Me.SpacingMaximumBox.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
-        Me.SpacingMaximumBox.Value = New Decimal(New Integer() {3, 0, 0, 0})
+        Me.RingSpacingBox.Location = New System.Drawing.Point(89, 31)
+        Me.RingSpacingBox.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.RingSpacingBox.Name = "SpacingMaximumBox"
+        Me.RingSpacingBox.Size = New System.Drawing.Size(61, 23)
+        Me.RingSpacingBox.TabIndex = 18
+        Me.RingSpacingBox.TabStop = False
+        Me.RingSpacingBox.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        Me.RingSpacingBox.Value = New Decimal(New Integer() {3, 0, 0, 0})
         '
         'SpacingMaximumLabel
         '
@@ -527,9 +527,9 @@ Partial Class FormDispersePoints
         Me.OverlayPanel.PerformLayout()
         Me.SpacingPage.ResumeLayout(False)
         Me.SpacingPage.PerformLayout()
-        CType(Me.SpacingStepBox, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.SpacingMinimumBox, System.ComponentModel.ISupportInitialize).EndInit()
-        CType(Me.SpacingMaximumBox, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.DeclutterDistanceBox, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.GridSpacingBox, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.RingSpacingBox, System.ComponentModel.ISupportInitialize).EndInit()
         Me.FinishPage.ResumeLayout(False)
         Me.FinishPage.PerformLayout()
         Me.ResumeLayout(False)
@@ -558,14 +558,14 @@ Partial Class FormDispersePoints
     Friend WithEvents SpacingUnitLabelX As System.Windows.Forms.Label
     Friend WithEvents SpacingUnitLabelY As System.Windows.Forms.Label
     Friend WithEvents SpacingMinimumLabel As System.Windows.Forms.Label
-    Friend WithEvents SpacingStepBox As System.Windows.Forms.NumericUpDown
+    Friend WithEvents DeclutterDistanceBox As System.Windows.Forms.NumericUpDown
     Friend WithEvents SpacingStepLabel As System.Windows.Forms.Label
     Friend WithEvents SpacingModeLabel As System.Windows.Forms.Label
     Friend WithEvents KeepSpacingRadio As System.Windows.Forms.RadioButton
     Friend WithEvents ApplySpacingRadio As System.Windows.Forms.RadioButton
     Friend WithEvents SpacingRangeLabel As System.Windows.Forms.Label
-    Friend WithEvents SpacingMinimumBox As System.Windows.Forms.NumericUpDown
-    Friend WithEvents SpacingMaximumBox As System.Windows.Forms.NumericUpDown
+    Friend WithEvents GridSpacingBox As System.Windows.Forms.NumericUpDown
+    Friend WithEvents RingSpacingBox As System.Windows.Forms.NumericUpDown
     Friend WithEvents SpacingMaximumLabel As System.Windows.Forms.Label
     Friend WithEvents SpacingHeadingLabel As System.Windows.Forms.Label
     Friend WithEvents UseOverlayRadio As System.Windows.Forms.RadioButton

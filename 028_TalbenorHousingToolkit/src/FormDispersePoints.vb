@@ -305,24 +305,24 @@ Public Class FormDispersePoints
         SpacingRangeLabel.Visible = visible1
         ApplySpacingRadio.Visible = visible1
         KeepSpacingRadio.Visible = visible1
-        SpacingMinimumBox.Visible = visible1
+        GridSpacingBox.Visible = visible1
         SpacingStepLabel.Visible = visible1
         SpacingMinimumLabel.Visible = visible1
         SpacingUnitLabelY.Visible = visible1
         SpacingUnitLabelX.Visible = visible1
-        SpacingStepBox.Visible = visible1
+        DeclutterDistanceBox.Visible = visible1
 
         Dim str As String = _sisApp.GetProfileStr(hrSamplingMethodLocusDistance, "3")
         ' Blank profile values keep the designer defaults. CDbl reads with the current culture,
         ' matching CStr in StoreSamplingMethod. NumericUpDown throws when a value lies outside its
         ' Minimum and Maximum.
-        If Not String.IsNullOrWhiteSpace(str) Then SpacingMaximumBox.Value = CDbl(str)
+        If Not String.IsNullOrWhiteSpace(str) Then RingSpacingBox.Value = CDbl(str)
 
         str = _sisApp.GetProfileStr(hrSamplingMethodGridSpacing, "3")
-        If Not String.IsNullOrWhiteSpace(str) Then SpacingMinimumBox.Value = CDbl(str)
+        If Not String.IsNullOrWhiteSpace(str) Then GridSpacingBox.Value = CDbl(str)
 
         str = _sisApp.GetProfileStr(hrSamplingMethodDeclutterDistance, "0.4")
-        If Not String.IsNullOrWhiteSpace(str) Then SpacingStepBox.Value = CDbl(str)
+        If Not String.IsNullOrWhiteSpace(str) Then DeclutterDistanceBox.Value = CDbl(str)
 
         SpacingOptionCheck.Checked = (_sisApp.GetProfileStr(hrSamplingMethodLocusThresholdSizeEnable, SisHousingToolkitNO) = SisHousingToolkitYES)
 
@@ -339,9 +339,9 @@ Public Class FormDispersePoints
             samplingmethod = SisHousingToolkitSamplingMethodGridPattern
         End If
         _sisApp.SetProfileStr(SisHousingToolkitSamplingMethodEnable, samplingmethod)
-        _sisApp.SetProfileStr(hrSamplingMethodLocusDistance, CStr(SpacingMaximumBox.Value))
-        _sisApp.SetProfileStr(hrSamplingMethodGridSpacing, CStr(SpacingMinimumBox.Value))
-        _sisApp.SetProfileStr(hrSamplingMethodDeclutterDistance, CStr(SpacingStepBox.Value))
+        _sisApp.SetProfileStr(hrSamplingMethodLocusDistance, CStr(RingSpacingBox.Value))
+        _sisApp.SetProfileStr(hrSamplingMethodGridSpacing, CStr(GridSpacingBox.Value))
+        _sisApp.SetProfileStr(hrSamplingMethodDeclutterDistance, CStr(DeclutterDistanceBox.Value))
 
         samplingmethod = SisHousingToolkitNO
         If SpacingOptionCheck.Checked Then
@@ -354,21 +354,21 @@ Public Class FormDispersePoints
         SpacingRangeLabel.Visible = visible1
         ApplySpacingRadio.Visible = visible1
         KeepSpacingRadio.Visible = visible1
-        SpacingMinimumBox.Visible = visible1
+        GridSpacingBox.Visible = visible1
         SpacingStepLabel.Visible = visible1
         SpacingMinimumLabel.Visible = visible1
         SpacingUnitLabelY.Visible = visible1
         SpacingUnitLabelX.Visible = visible1
-        SpacingStepBox.Visible = visible1
+        DeclutterDistanceBox.Visible = visible1
 
         Dim str As String = _sisApp.GetProfileStr(hrSamplingMethodLocusDistance, "3")
-        If Not String.IsNullOrWhiteSpace(str) Then SpacingMaximumBox.Value = CDbl(str)
+        If Not String.IsNullOrWhiteSpace(str) Then RingSpacingBox.Value = CDbl(str)
 
         str = _sisApp.GetProfileStr(hrSamplingMethodGridSpacing, "3")
-        If Not String.IsNullOrWhiteSpace(str) Then SpacingMinimumBox.Value = CDbl(str)
+        If Not String.IsNullOrWhiteSpace(str) Then GridSpacingBox.Value = CDbl(str)
 
         str = _sisApp.GetProfileStr(hrSamplingMethodDeclutterDistance, "0.4")
-        If Not String.IsNullOrWhiteSpace(str) Then SpacingStepBox.Value = CDbl(str)
+        If Not String.IsNullOrWhiteSpace(str) Then DeclutterDistanceBox.Value = CDbl(str)
 
         SpacingOptionCheck.Checked = (_sisApp.GetProfileStr(hrSamplingMethodLocusThresholdSizeEnable, SisHousingToolkitNO) = SisHousingToolkitYES)
 
@@ -628,14 +628,14 @@ Public Class FormDispersePoints
 
         Const labelType As String = "Map Label Point"
 
-        Dim ringSpacing As Double = Double.Parse(SpacingMaximumBox.Value)
+        Dim ringSpacing As Double = Double.Parse(RingSpacingBox.Value)
 
         Dim numSel As Integer = _sisApp.GetListSize(sisList)
 
         Dim ring As Integer = 1
         Dim cntr As Integer = 0
 
-        ' SpacingMaximumBox has a minimum of 1 and no decimal places, so each ring holds at least
+        ' RingSpacingBox has a minimum of 1 and no decimal places, so each ring holds at least
         ' one item and numSel falls on every pass until the loop ends.
         Do While numSel > 0
             Dim angle As Double = 0
@@ -803,8 +803,8 @@ Public Class FormDispersePoints
         Dim yMax As Double
         Dim zMax As Double
 
-        Dim gridSpacing As Double = Double.Parse(SpacingMinimumBox.Value)
-        Dim grainMaximum As Double = Double.Parse(SpacingStepBox.Value)
+        Dim gridSpacing As Double = Double.Parse(GridSpacingBox.Value)
+        Dim grainMaximum As Double = Double.Parse(DeclutterDistanceBox.Value)
 
         Dim gridOverlayIndex As Integer = -1
 

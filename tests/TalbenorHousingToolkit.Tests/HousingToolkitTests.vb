@@ -300,8 +300,8 @@ Public Class HousingToolkitTests
                                    form.OverlayBrowseButton.PerformClick()
                                    form.Wizard.NextPage()
                                    form.ApplySpacingRadio.Checked = True
-                                   form.SpacingMinimumBox.Value = 4
-                                   form.SpacingStepBox.Value = 0
+                                   form.GridSpacingBox.Value = 4
+                                   form.DeclutterDistanceBox.Value = 0
                                    form.Wizard.NextPage()
                                    form.CreateNewRadio.Checked = True
                                    form.Wizard.NextPage()
