@@ -378,12 +378,12 @@ Partial Public Class FormBookPlotter
         Try
             ' When several tokens match, the last matching line wins. If none match, the alignment
             ' already in gvars is kept.
-            If opts(0).Contains(ResourceStrings.GetString(-268140139)) Then BookPlotter.gvars.horizontalGridAlignment = 2
-            If opts(0).Contains(ResourceStrings.GetString(-268140128)) Then BookPlotter.gvars.horizontalGridAlignment = 0
-            If opts(0).Contains(ResourceStrings.GetString(-268140099)) Then BookPlotter.gvars.horizontalGridAlignment = 4
-            If opts(1).Contains(ResourceStrings.GetString(-268140471)) Then BookPlotter.gvars.verticalGridAlignment = 3
-            If opts(1).Contains(ResourceStrings.GetString(-268140477)) Then BookPlotter.gvars.verticalGridAlignment = 0
-            If opts(1).Contains(ResourceStrings.GetString(-268140464)) Then BookPlotter.gvars.verticalGridAlignment = 6
+            If opts(0).Contains(ResourceStrings.GetString(-268140139)) Then BookPlotter.gvars.horizontalGridAlignment = GridAlign.Left
+            If opts(0).Contains(ResourceStrings.GetString(-268140128)) Then BookPlotter.gvars.horizontalGridAlignment = GridAlign.Centre
+            If opts(0).Contains(ResourceStrings.GetString(-268140099)) Then BookPlotter.gvars.horizontalGridAlignment = GridAlign.Right
+            If opts(1).Contains(ResourceStrings.GetString(-268140471)) Then BookPlotter.gvars.verticalGridAlignment = GridAlign.Top
+            If opts(1).Contains(ResourceStrings.GetString(-268140477)) Then BookPlotter.gvars.verticalGridAlignment = GridAlign.Middle
+            If opts(1).Contains(ResourceStrings.GetString(-268140464)) Then BookPlotter.gvars.verticalGridAlignment = GridAlign.Bottom
 
             ApplyGridAlignmentLabel()
         Catch
@@ -419,8 +419,8 @@ Partial Public Class FormBookPlotter
     End Sub
 
     Private Sub ResetGridAlignment()
-        BookPlotter.gvars.horizontalGridAlignment = 0
-        BookPlotter.gvars.verticalGridAlignment = 0
+        BookPlotter.gvars.horizontalGridAlignment = GridAlign.Centre
+        BookPlotter.gvars.verticalGridAlignment = GridAlign.Middle
         GridAlignmentLabel.Text = ResourceStrings.GetString(-268140155)
         _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268140061), ResourceStrings.GetString(-268140155))
     End Sub

@@ -799,16 +799,16 @@ PAGE_DONE:
       Dim offsetX As Double
       Dim offsetY As Double
 
-      If BookPlotter.gvars.horizontalGridAlignment = 0 Then
+      If BookPlotter.gvars.horizontalGridAlignment = GridAlign.Centre Then
 
          ' Centred alignment splits the excess evenly: (1080 - 1000) / 2 = 40 on each side.
          offsetX = (totalWidth - gridWidth) / 2
 
-      ElseIf BookPlotter.gvars.horizontalGridAlignment = 2 Then
+      ElseIf BookPlotter.gvars.horizontalGridAlignment = GridAlign.Left Then
 
          offsetX = 0
 
-      ElseIf BookPlotter.gvars.horizontalGridAlignment = 4 Then
+      ElseIf BookPlotter.gvars.horizontalGridAlignment = GridAlign.Right Then
 
          ' Right or bottom alignment puts all the excess on the near side, plus one overlap strip.
          ' That is 80 + 20 = 100 in the example.
@@ -816,15 +816,15 @@ PAGE_DONE:
 
       End If
 
-      If BookPlotter.gvars.verticalGridAlignment = 0 Then
+      If BookPlotter.gvars.verticalGridAlignment = GridAlign.Middle Then
 
          offsetY = (totalHeight - gridHeight) / 2
 
-      ElseIf BookPlotter.gvars.verticalGridAlignment = 3 Then
+      ElseIf BookPlotter.gvars.verticalGridAlignment = GridAlign.Top Then
 
          offsetY = 0
 
-      ElseIf BookPlotter.gvars.verticalGridAlignment = 6 Then
+      ElseIf BookPlotter.gvars.verticalGridAlignment = GridAlign.Bottom Then
 
          offsetY = totalHeight - gridHeight + (cellHeight * CDbl(BookPlotter.gvars.printOverlap) / 100)
 
