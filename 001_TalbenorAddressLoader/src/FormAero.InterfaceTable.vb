@@ -12,8 +12,6 @@ Partial Public Class FormAero
         LabelFinishPageHelp.Text = ""
         _loadStatus = loadStatus.inProgress
 
-        Dim columnInfo As New addressBaseColumnNo(_addressdata)
-
         ' With no recorded target format, the format of the current data is taken as the target.
         If (_targetTableFormat = addressBase.None) Then _targetTableFormat = _addressdata
 
