@@ -828,7 +828,7 @@ Public Class FormDispersePoints
 
                 Loader.sisSplitExtent(_sisApp, xMin, yMin, zMin, xMax, yMax, zMax, _sisApp.GetListExtent("HousingToolkitExtent"))
 
-                pass = pointsInArea(MapSeasideABITABFilter, grainMaximum, 7, 2)
+                pass = pointsInArea(boundaryLocus, grainMaximum, 7, 2)
                 _sisApp.EmptyList("HousingToolkitExtent")
 
                 If Not pass Then
@@ -917,7 +917,7 @@ Public Class FormDispersePoints
 
                     ' revisedPointList holds the grid points that fall inside the locus built by
                     ' pointsInArea; these are marked contained and used first.
-                    _sisApp.ScanList(revisedPointList, pointsCaptureList, String.Empty, MapSeasideABITABFilter)
+                    _sisApp.ScanList(revisedPointList, pointsCaptureList, String.Empty, boundaryLocus)
 
                     _sisApp.CombineLists(sortedPointList, pointsCaptureList, revisedPointList, 4)
 

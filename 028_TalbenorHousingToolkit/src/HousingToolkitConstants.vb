@@ -61,7 +61,7 @@ Friend Module HousingToolkitConstants
     ' Loci, filters, a cursor, schemas, snap codes and temporary overlays.
     Public Const VL_SEARCH_LOOKUP As String = "NNTSearchLocus"
     Public Const VL_DESELECT As String = "NNTDeselectLocus"
-    Public Const MapSeasideABITABFilter As String = "HousingToolkitBoundary"
+    Public Const boundaryLocus As String = "HousingToolkitBoundary"
     Public Const PROPERTY_FILTER_NAME As String = "NNTLayerFilter"
     Public Const MapScatterPointsFilter As String = "HousingToolkitLocusFilter"
     Public Const myWorkScanFilter As String = "Type= ='" & areaType & "' Or Type= ='" & arealType & "'"
