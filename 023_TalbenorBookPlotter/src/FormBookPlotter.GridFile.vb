@@ -262,10 +262,10 @@ Partial Public Class FormBookPlotter
             Dim nCentre As CentrePoint
             Dim xpn As XPathNodeIterator
             Dim strID As String
-            Dim strBook As String
+            Dim strTitle As String
             Dim strTemplate As String
             Dim strScale As String
-            Dim strSheet As String
+            Dim strMode As String
             Dim strxmin As String
             Dim stryMin As String
             Dim strxMax As String
@@ -426,7 +426,7 @@ Partial Public Class FormBookPlotter
 
                 _hasMatrixSuffix = True
 
-                Dim prev_book As String = String.Empty
+                Dim firstTemplate As String = String.Empty
                 Dim bMultipleTemplates As Boolean = False
                 Dim str As StreamReader = Nothing
 
@@ -460,10 +460,10 @@ Partial Public Class FormBookPlotter
 
                         ' These nodes are required. A missing one makes .Value throw, which aborts
                         ' the remaining rows; centres added before it stay.
-                        strBook = xpn.Current.SelectSingleNode(ResourceStrings.GetString(-268131252)).Value
+                        strTitle = xpn.Current.SelectSingleNode(ResourceStrings.GetString(-268131252)).Value
                         strTemplate = xpn.Current.SelectSingleNode(ResourceStrings.GetString(-268131240)).Value
                         strScale = xpn.Current.SelectSingleNode(ResourceStrings.GetString(-268131241)).Value
-                        strSheet = xpn.Current.SelectSingleNode(ResourceStrings.GetString(-268131229)).Value
+                        strMode = xpn.Current.SelectSingleNode(ResourceStrings.GetString(-268131229)).Value
 
                         strxmin = xpn.Current.SelectSingleNode(ResourceStrings.GetString(-268131202)).Value
                         strxMax = xpn.Current.SelectSingleNode(ResourceStrings.GetString(-268131328)).Value
@@ -474,14 +474,14 @@ Partial Public Class FormBookPlotter
                         ' are compared with the first template, not with each other.
                         If firstRow Then
                             ' Allow user the option to change the Index Grid datalayer filter
-                            prev_book = strTemplate
-                            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127565), prev_book)
+                            firstTemplate = strTemplate
+                            _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127565), firstTemplate)
                             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127873), ResourceStrings.GetString(-268130905))
                             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127915), strScale)
                             firstRow = False
                         Else
                             ' Check that all Index Grids have the same filter (We should only have one datalabel / page)
-                            If prev_book <> strTemplate Then
+                            If firstTemplate <> strTemplate Then
                                 ' Differing filters
                                 bMultipleTemplates = True
                             End If
@@ -548,7 +548,7 @@ Partial Public Class FormBookPlotter
 
                     ' Shown once after all rows, naming the first row's template.
                     If bMultipleTemplates Then
-                        _gisDesktop.ShowUI(ResourceStrings.GetString(-268129243), String.Format(ResourceStrings.GetString(-268138587), prev_book))
+                        _gisDesktop.ShowUI(ResourceStrings.GetString(-268129243), String.Format(ResourceStrings.GetString(-268138587), firstTemplate))
                     End If
 
                 Catch ex As Exception
