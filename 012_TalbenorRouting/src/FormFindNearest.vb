@@ -10,7 +10,7 @@ Imports Newtonsoft.Json
 Public Class FormFindNearest
     Dim _sis As Desktop
 
-    Private selectedLengthBasic As Double
+    Private tolerance As Double
 
     Public Sub New(ByVal Sis As Desktop)
 
@@ -33,7 +33,7 @@ Public Class FormFindNearest
             TextBoxName.Text = str
         End If
 
-        TextBoxRadius.Text = _sis.GetProfileStr(KeyProFindNearestWaypointOverlayName, String.Empty)
+        TextBoxRadius.Text = _sis.GetProfileStr(KeyProFindNearestSearchRadius, String.Empty)
 
         ' The selection option is offered only when exactly one item is selected. The
         ' selection path reads item 0 of the selection.
@@ -50,7 +50,7 @@ Public Class FormFindNearest
         NumericUpDownCount.Value = Convert.ToInt32(_sis.GetProfileStr(KeyProFindNearestMaxItems, PROFILE_DEFAULT_MULTIPLE_SOLUTION_COUNT))
 
         ' False keeps load silent, with no error dialog for an empty or invalid value.
-        ButtonRun.Enabled = EnableOutputOverly(False)
+        ButtonRun.Enabled = IsSearchRadiusValid(False)
 
     End Sub
 
@@ -117,7 +117,7 @@ Public Class FormFindNearest
 
             TextBoxNetworkOverlay.Text = _sis.GetStr(5, objId, KeyDatName)
 
-            _sis.SetProfileStr(KeyProFindNearestExpressionOverlayName, TextBoxNetworkOverlay.Text)
+            _sis.SetProfileStr(KeyProFindNearestNetworkOverlay, TextBoxNetworkOverlay.Text)
 
         Catch error_variable As Exception
             Return
@@ -133,20 +133,20 @@ Public Class FormFindNearest
 
     Private Sub ButtonRun_Click(sender As Object, e As EventArgs) Handles ButtonRun.Click
 
-        Dim cost As String = String.Empty
-        Dim direction As String = String.Empty
+        Dim engine As String = String.Empty
+        Dim expressionName As String = String.Empty
 
-        Dim key As String = String.Empty
+        Dim expression As String = String.Empty
 
-        Dim overlayName As String = String.Empty
+        Dim units As String = String.Empty
 
-        Dim filter As String = String.Empty
+        Dim spatialFilter As String = String.Empty
 
-        ' This fills cost, direction, key and overlayName by reference. The spatial filter is
+        ' This fills engine, expressionName, expression and units by reference. The spatial filter is
         ' validated only for the default network expression.
-        If RoutingExpressions.GetSelectedRoutingExpression(TabsMain, cost, direction, key, overlayName) Then
+        If RoutingExpressions.GetSelectedRoutingExpression(TabsMain, engine, expressionName, expression, units) Then
             'Route a single chosen expression.
-            If cost = PROFILE_DEFAULT_NETWORK_EXPRESSION AndAlso Not RoutingHelpers.ValidateSpatialFilter(_sis, ComboBoxSpatialFilter, filter) Then
+            If engine = PROFILE_DEFAULT_NETWORK_EXPRESSION AndAlso Not RoutingHelpers.ValidateSpatialFilter(_sis, ComboBoxSpatialFilter, spatialFilter) Then
                 Return
             End If
         Else
@@ -156,11 +156,11 @@ Public Class FormFindNearest
             Return
         End If
 
-        If EnableOutputOverly(True) = True Then
+        If IsSearchRadiusValid(True) = True Then
 
             ' Settings are saved before the start point is prompted for, so they stay saved
             ' even if the prompt is cancelled.
-            Call SaveParameters(cost, direction)
+            Call SaveParameters(engine, expressionName)
 
             ' The form is hidden so the map can take the point input.
             Me.Visible = False
@@ -256,13 +256,13 @@ Public Class FormFindNearest
                 'Perform the Matrix function.
                 json = _sis.RouteMatrix(ListFindNearestFromView,
                                         ListFindNearestToView,
-                                        key,
-                                        RoutingHelpers.BuildInstructionText(cost,
+                                        expression,
+                                        RoutingHelpers.BuildInstructionText(engine,
                                                                             TextBoxRadius.Text,
                                                                             TextBoxTolerance.Text,
                                                                             CheckBoxOneWay.Checked,
                                                                             RoutingHelpers.FindListIndexByName(_sis, TextBoxNetworkOverlay.Text),
-                                                                            filter, P_FIND_NEAREST, P_FIND_NEAREST,
+                                                                            spatialFilter, P_FIND_NEAREST, P_FIND_NEAREST,
                                                                             OverlayFindNearestResults))
 
                 ' An empty response or FEATURE_NOT_LICENSED goes to the no-costs branch, which
@@ -319,7 +319,7 @@ Public Class FormFindNearest
                         _sis.OpenList(ListFindNearestResults, 0)
                         _sis.AddToList(ListFindNearestPoints)
                         _sis.SetStr(0, 0, KeyColRouteProfile, RoutingHelpers.DefaultProfileName)
-                        _sis.SetStr(0, 0, KeyColItem, key)
+                        _sis.SetStr(0, 0, KeyColItem, expression)
                         RoutingHelpers.DrawRouteMarkers(_sis, ActionSelectPointInFocus, P_OVERLAY_NAME)
 
                     ElseIf itemsFound > 1 Then
@@ -339,7 +339,7 @@ Public Class FormFindNearest
                                 End If
                                 _sis.SetInt(0, 0, KeyColIndex, i + 1)
                                 _sis.SetStr(0, 0, KeyColRouteProfile, RoutingHelpers.DefaultProfileName)
-                                _sis.SetStr(0, 0, KeyColItem, key)
+                                _sis.SetStr(0, 0, KeyColItem, expression)
                                 RoutingHelpers.DrawRouteMarkers(_sis, GetPointSelectionCommand(i + 1), GetPointDescriptionCommand(i + 1))
                                 ' The list is emptied so the next row's scan starts from an
                                 ' empty list.
@@ -356,7 +356,7 @@ Public Class FormFindNearest
                     RoutingHelpers.ClearListSafely(_sis, ListFindNearestResults)
 
                     'Display the calculated routing costs.
-                    Loader.RouteCostMessage = P_INFO_TEXT & RoutingHelpers.FormatMeasurement(_sis, key, overlayName, CDbl(DT.Rows(0)(2)), CDbl(DT.Rows(0)(3)))
+                    Loader.RouteCostMessage = P_INFO_TEXT & RoutingHelpers.FormatMeasurement(_sis, expression, units, CDbl(DT.Rows(0)(2)), CDbl(DT.Rows(0)(3)))
 
                     'Enable the route directions display.
                     Loader.ShowDirections = True
@@ -490,15 +490,15 @@ Public Class FormFindNearest
 
     Private Sub TextBoxTolerance_Leave(sender As Object, e As EventArgs) Handles TextBoxTolerance.Leave
 
-        ' The parsed value goes to selectedLengthBasic and is saved to the profile only when
+        ' The parsed value goes to tolerance and is saved to the profile only when
         ' parsing succeeds. On failure the error is shown, but the text stays as typed.
-        If RoutingHelpers.TryParseNonNegativeDouble(TextBoxTolerance.Text, True, selectedLengthBasic) Then
-            'Save the user selected mass value into the profile.
-            _sis.SetProfileStr(KeyProFindNearestNetworkMassCost, TextBoxTolerance.Text)
+        If RoutingHelpers.TryParseNonNegativeDouble(TextBoxTolerance.Text, True, tolerance) Then
+            'Save the user selected tolerance value into the profile.
+            _sis.SetProfileStr(KeyProFindNearestTolerance, TextBoxTolerance.Text)
             Return
         End If
 
-        _sis.ShowUI(P_ERROR_SID, P_INVALID_MASS_VALUE_GREATER_THAN_ZERO)
+        _sis.ShowUI(P_ERROR_SID, P_INVALID_TOLERANCE_VALUE)
 
     End Sub
 
@@ -507,7 +507,7 @@ Public Class FormFindNearest
     ''' example, "2.5" passes, while "0", "-1", "abc" and blank fail. Parsing uses the current
     ''' culture. Error dialogs are shown only when warning is True.
     ''' </summary>
-    Private Function EnableOutputOverly(ByVal warning As Boolean) As Boolean
+    Private Function IsSearchRadiusValid(ByVal warning As Boolean) As Boolean
 
         Dim returnValue As Boolean = True
 
@@ -548,32 +548,32 @@ Public Class FormFindNearest
 
     End Function
 
-    Private Sub SaveParameters(ByVal cost As String, ByVal direction As String)
+    Private Sub SaveParameters(ByVal engine As String, ByVal expressionName As String)
 
-        Dim metadata As String = String.Empty
+        Dim spatialFilter As String = String.Empty
 
         ' Index 0 is saved as an empty string.
         If ComboBoxSpatialFilter.SelectedIndex > 0 Then
 
-            metadata = ComboBoxSpatialFilter.SelectedItem.ToString()
+            spatialFilter = ComboBoxSpatialFilter.SelectedItem.ToString()
         End If
 
-        _sis.SetProfileStr(KeyProFindNearestLastUsedExpectedValue, metadata)
+        _sis.SetProfileStr(KeyProFindNearestSpatialFilter, spatialFilter)
 
-        _sis.SetProfileStr(KeyProFindNearestNetworkMassCost, TextBoxTolerance.Text)
+        _sis.SetProfileStr(KeyProFindNearestTolerance, TextBoxTolerance.Text)
 
         If CheckBoxOneWay.Checked = True Then
-            _sis.SetProfileStr(KeyProFindNearestMeasure, PROFILE_YES)
+            _sis.SetProfileStr(KeyProFindNearestOneWay, PROFILE_YES)
         Else
-            _sis.SetProfileStr(KeyProFindNearestMeasure, PROFILE_NO)
+            _sis.SetProfileStr(KeyProFindNearestOneWay, PROFILE_NO)
         End If
 
-        _sis.SetProfileStr(KeyProFindNearestCostExpression, cost)
-        _sis.SetProfileStr(KeyProFindNearestDirectionExpression, direction)
+        _sis.SetProfileStr(KeyProFindNearestEngine, engine)
+        _sis.SetProfileStr(KeyProFindNearestExpression, expressionName)
 
         'Save the current overlay and search radius to the profile.
         _sis.SetProfileStr(KeyProFindNearestCostOverlayName, TextBoxName.Text)
-        _sis.SetProfileStr(KeyProFindNearestWaypointOverlayName, TextBoxRadius.Text)
+        _sis.SetProfileStr(KeyProFindNearestSearchRadius, TextBoxRadius.Text)
 
         If CheckBoxKeepResults.Checked = True Then
             _sis.SetProfileStr(KeyProFindNearestCreatePoint, PROFILE_YES)
@@ -626,7 +626,7 @@ Public Class FormFindNearest
             TextBoxName.Text = String.Empty
         End If
 
-        EnableOutputOverly(False)
+        IsSearchRadiusValid(False)
 
     End Sub
 
@@ -643,18 +643,18 @@ Public Class FormFindNearest
         If RoutingHelpers.TryGetPickedOverlay(_sis, KeySketchInsertFile, TextBoxName.Text, 2, createOverlayID, overlayName) Then
 
             TextBoxName.Text = overlayName
-            _sis.SetProfileStr(KeyProFindNearestWaypointNumber, overlayName)
+            _sis.SetProfileStr(KeyProFindNearestPickedOverlay, overlayName)
 
         End If
 
-        EnableOutputOverly(False)
+        IsSearchRadiusValid(False)
 
     End Sub
 
     Private Sub TextBoxRadius_TextChanged(sender As Object, e As EventArgs) Handles TextBoxRadius.TextChanged
 
         ' The Run button follows the radius validity on every edit, without showing warnings.
-        ButtonRun.Enabled = EnableOutputOverly(False)
+        ButtonRun.Enabled = IsSearchRadiusValid(False)
 
     End Sub
 End Class

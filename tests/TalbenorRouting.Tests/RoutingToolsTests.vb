@@ -334,7 +334,7 @@ Public Class RoutingToolsTests
         End Using
 
         Assert.False(enabled)
-        Assert.Equal("250", host.Document.Profile(KeyProFindNearestWaypointOverlayName))
+        Assert.Equal("250", host.Document.Profile(KeyProFindNearestSearchRadius))
         Assert.True(Called(host, "Execute GisCreateInternalOverlay(""Find nearest start"", 2)"))
         Assert.True(Called(host, "Execute GisCreatePoint(100, 50, 0, """", 0, 1)"))
         ' The matrix options come from the hidden strings, so the run ends in its error path and
