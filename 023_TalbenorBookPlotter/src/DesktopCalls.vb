@@ -582,9 +582,9 @@ Friend Module DesktopCalls
     ''' Shows the exception message and returns False on failure, so callers need not report the
     ''' failure again.
     ''' </summary>
-    Public Function TryExportJpeg(ByVal desktop As Talbenor.SIS.GisLink.Library.Desktop, ByVal fileName As String, ByVal quality As Integer, ByVal resolution As Integer) As Boolean
+    Public Function TryExportJpeg(ByVal desktop As Talbenor.SIS.GisLink.Library.Desktop, ByVal fileName As String, ByVal width As Integer, ByVal height As Integer) As Boolean
         Try
-            desktop.ExportJpeg(fileName, quality, resolution)
+            desktop.ExportJpeg(fileName, width, height)
             Return True
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, ResourceStrings.GetString(-268137616))
@@ -595,9 +595,9 @@ Friend Module DesktopCalls
     ''' <summary>
     ''' Shows the exception message and returns False on failure, as TryExportJpeg does.
     ''' </summary>
-    Public Function TryExportPdf(ByVal desktop As Talbenor.SIS.GisLink.Library.Desktop, ByVal fileName As String, ByVal title As String, ByVal options As String) As Boolean
+    Public Function TryExportPdf(ByVal desktop As Talbenor.SIS.GisLink.Library.Desktop, ByVal fileName As String, ByVal paperFormat As String, ByVal parameters As String) As Boolean
         Try
-            desktop.ExportPdf(fileName, title, options)
+            desktop.ExportPdf(fileName, paperFormat, parameters)
             Return True
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, ResourceStrings.GetString(-268137640))
