@@ -396,15 +396,15 @@ Public Class FormDispersePoints
 
     ''' <summary>
     ''' Searches from the last overlay down, so the highest matching index wins. Returns -1 when no
-    ''' overlay has type 3 and the SisHousingToolkitEnable name.
+    ''' overlay has type 3 and the SisHousingToolkitDispersedOverlay name.
     ''' </summary>
     Private Function findDispersedOverlay() As Integer
         Dim result As Integer = -1
         Dim overlayCount As Integer = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
         For i As Integer = overlayCount - 1 To 0 Step -1
             Dim name As String = _sisApp.GetStr(5, i, Library.Desktop.constMPINFO_TEVES)
-            If name <> hrupdateofFirstMoveJobNumbersCONNECTIONLIST And name <> hrupdateofFirstMoveJobNumbersPOLYGONLIST AndAlso
-                (_sisApp.GetInt(5, i, "type") = 3 And name = SisHousingToolkitEnable) Then
+            If name <> connectionListOverlay And name <> polygonListOverlay AndAlso
+                (_sisApp.GetInt(5, i, "type") = 3 And name = SisHousingToolkitDispersedOverlay) Then
                 result = i
                 Exit For
             End If
@@ -434,7 +434,7 @@ Public Class FormDispersePoints
             ' The new overlay is created at the overlay count, the same bound
             ' findDispersedOverlay loops up to, and takes the schema of the target overlay.
             targetOverlayIndex = _sisApp.GetInt(4, 0, Library.Desktop.constOVINFO_TEVES)
-            _sisApp.CreateInternalOverlay(SisHousingToolkitEnable, targetOverlayIndex)
+            _sisApp.CreateInternalOverlay(SisHousingToolkitDispersedOverlay, targetOverlayIndex)
             _sisApp.SetFlt(5, targetOverlayIndex, "alpha", -0.5)
             _sisApp.GetOverlaySchema(_pointOverlayIndex, "Title")
             _sisApp.SetOverlaySchema(targetOverlayIndex, "Title")

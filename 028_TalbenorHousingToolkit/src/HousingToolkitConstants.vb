@@ -89,9 +89,9 @@ Friend Module HousingToolkitConstants
     Public Const cPAIR_JSONNVALUE As String = ":{0}"
 
     ' Overlays the dispersal makes or passes over.
-    Public Const SisHousingToolkitEnable As String = "Dispersed points"
-    Public Const hrupdateofFirstMoveJobNumbersCONNECTIONLIST As String = "Connection list"
-    Public Const hrupdateofFirstMoveJobNumbersPOLYGONLIST As String = "Polygon list"
+    Public Const SisHousingToolkitDispersedOverlay As String = "Dispersed points"
+    Public Const connectionListOverlay As String = "Connection list"
+    Public Const polygonListOverlay As String = "Polygon list"
 
     ' Profile keys and the values stored under them.
     Public Const SisHousingToolkitFolder As String = "SisHousingToolkitFolder"

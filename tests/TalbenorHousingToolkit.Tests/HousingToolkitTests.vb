@@ -230,7 +230,7 @@ Public Class HousingToolkitTests
 
         ' Three points fit the first ring (radius 3, room for 5), at 120 degrees to each other,
         ' around the middle of the selection's extent, (100, 50).
-        Dim dispersed As Overlay = host.Document.Overlays.Single(Function(o) o.Name = SisHousingToolkitEnable)
+        Dim dispersed As Overlay = host.Document.Overlays.Single(Function(o) o.Name = SisHousingToolkitDispersedOverlay)
         Assert.Equal(3, dispersed.Items.Count)
         For Each p As Item In dispersed.Items
             Assert.Equal(3.0, Distance(p, 100, 50), 6)
@@ -274,7 +274,7 @@ Public Class HousingToolkitTests
         Assert.Equal(2, CInt(request("Order")))
         Assert.Equal("Plots", host.Document.Profile(SisHousingToolkitDISPERSEALLPOINTSIN))
         Assert.Equal("Properties", host.Document.Profile(SisHousingToolkitFolder))
-        Dim dispersed As Overlay = host.Document.Overlays.Single(Function(o) o.Name = SisHousingToolkitEnable)
+        Dim dispersed As Overlay = host.Document.Overlays.Single(Function(o) o.Name = SisHousingToolkitDispersedOverlay)
         Assert.Equal(3, dispersed.Items.Count)
         For Each p As Item In dispersed.Items
             Assert.Equal(3.0, Distance(p, 200, 80), 6)
@@ -313,7 +313,7 @@ Public Class HousingToolkitTests
 
         ' The 4 m grid runs through the plot's centroid (200, 80): the first point goes there, the
         ' other two to grid points next to it.
-        Dim dispersed As Overlay = host.Document.Overlays.Single(Function(o) o.Name = SisHousingToolkitEnable)
+        Dim dispersed As Overlay = host.Document.Overlays.Single(Function(o) o.Name = SisHousingToolkitDispersedOverlay)
         Assert.Equal(3, dispersed.Items.Count)
         Assert.Equal(0.0, Distance(dispersed.Items(0), 200, 80), 6)
         Assert.Equal(4.0, Distance(dispersed.Items(1), 200, 80), 6)
