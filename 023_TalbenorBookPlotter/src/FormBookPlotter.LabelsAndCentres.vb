@@ -315,15 +315,15 @@ Partial Public Class FormBookPlotter
         ' centres added before it stopped.
         gvars.alternativePageReferences.Clear()
         Dim scale As Double = GetSheetScale(_gisDesktop)
-        Dim checkLayer As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127648), String.Empty)
+        Dim itemFilter As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127648), String.Empty)
 
-        Dim filterFlag As String = String.Empty
+        Dim filterName As String = String.Empty
 
-        'If there is a check layer, create a filter for it
-        If checkLayer <> String.Empty Then
-            _gisDesktop.CreatePropertyFilter(ResourceStrings.GetString(-268139451), checkLayer)
-            ' An empty flag means the scans below run unfiltered.
-            filterFlag = ResourceStrings.GetString(-268139451)
+        'If there is an item filter, create it
+        If itemFilter <> String.Empty Then
+            _gisDesktop.CreatePropertyFilter(ResourceStrings.GetString(-268139451), itemFilter)
+            ' An empty filter name means the scans below run unfiltered.
+            filterName = ResourceStrings.GetString(-268139451)
         End If
 
 
@@ -334,17 +334,17 @@ Partial Public Class FormBookPlotter
         If LayerItemsRadio.Checked Then  'Variable Mode
 
 
-            'Get untility lines
-            Dim tempStr As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127680), String.Empty)
+            'Get the saved layers
+            Dim savedLayers As String = _gisDesktop.GetProfileStr(ResourceStrings.GetString(-268127680), String.Empty)
 
-            If tempStr <> String.Empty Then
-                For Each s As String In tempStr.Split(ControlChars.Tab)
+            If savedLayers <> String.Empty Then
+                For Each s As String In savedLayers.Split(ControlChars.Tab)
                     Dim layerNo As Integer = DesktopExtensions.FindLayerIndexByName(_gisDesktop, s, False)
-                    Dim noUnVariables As Integer = _gisDesktop.ScanOverlay(ResourceStrings.GetString(-268139447), layerNo, filterFlag, String.Empty)
+                    Dim itemCount As Integer = _gisDesktop.ScanOverlay(ResourceStrings.GetString(-268139447), layerNo, filterName, String.Empty)
                     ' Above 1000 items the user is asked first. An answer containing that resource
                     ' string stops the build with False.
-                    If noUnVariables > 1000 Then
-                        Dim result As String = _gisDesktop.ShowUI(ResourceStrings.GetString(-268139418), String.Format(ResourceStrings.GetString(-268139511), s, noUnVariables))
+                    If itemCount > 1000 Then
+                        Dim result As String = _gisDesktop.ShowUI(ResourceStrings.GetString(-268139418), String.Format(ResourceStrings.GetString(-268139511), s, itemCount))
                         If result.ToUpper().Contains(ResourceStrings.GetString(-268139281)) Then
                             Return False
                         End If
@@ -500,7 +500,7 @@ Partial Public Class FormBookPlotter
         Dim drawingWidth As Double = width
         Dim drawingHeight As Double = height
         Dim drawingRatio As Double = 0
-        Dim photoWidthHeight As Double = 0
+        Dim pageScale As Double = 0
 
         ' Spherical axes are in degrees, and one degree is taken as 111,120 m.
         If gvars.axesAreSpherical Then
@@ -513,23 +513,23 @@ Partial Public Class FormBookPlotter
         'where one is a scaled-down version of the other
         If drawingHeight = 0 Then 'if the height isn't defined
             If drawingWidth = 0 Then 'nor the width
-                photoWidthHeight = 0
+                pageScale = 0
             Else
-                photoWidthHeight = drawingWidth / gvars.photoWidth
+                pageScale = drawingWidth / gvars.photoWidth
             End If
         ElseIf drawingWidth = 0 Then 'the width is not defined
-            photoWidthHeight = drawingHeight / gvars.photoHeight
+            pageScale = drawingHeight / gvars.photoHeight
         Else
-            Dim validPhotoRatio As Double = gvars.photoWidth / gvars.photoHeight
+            Dim photoRatio As Double = gvars.photoWidth / gvars.photoHeight
             drawingRatio = drawingWidth / drawingHeight
             ' Choosing by ratio always picks the larger of the two scales, so both sides fit.
             ' Example: photo 0.2 by 0.1 (ratio 2) and drawing 100 by 100 (ratio 1) uses height,
             ' 100 / 0.1 = 1000. Width alone would give 500, at which the drawing height would be
             ' 0.2, over the photo height.
-            If validPhotoRatio > drawingRatio Then
-                photoWidthHeight = drawingHeight / gvars.photoHeight
+            If photoRatio > drawingRatio Then
+                pageScale = drawingHeight / gvars.photoHeight
             Else
-                photoWidthHeight = drawingWidth / gvars.photoWidth
+                pageScale = drawingWidth / gvars.photoWidth
             End If
         End If
 
@@ -538,12 +538,12 @@ Partial Public Class FormBookPlotter
         ' because the formula would divide by zero there. Val reads the leading number and gives 0
         ' for non-numeric text, which leaves the scale unchanged.
         If Val(gvars.printOverlap) = 50 Then
-            photoWidthHeight *= 2
+            pageScale *= 2
         ElseIf Val(gvars.printOverlap) <> 0 Then
-            photoWidthHeight = photoWidthHeight / (100 - Val(gvars.printOverlap) * 2) * 100
+            pageScale = pageScale / (100 - Val(gvars.printOverlap) * 2) * 100
         End If
 
-        Return photoWidthHeight
+        Return pageScale
     End Function
 
     Private Sub PpiVariableThresholdCheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles PpiVariableThresholdCheck.CheckedChanged
