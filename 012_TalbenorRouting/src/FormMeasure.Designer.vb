@@ -29,20 +29,20 @@ Partial Class FormMeasure
         Me.OverlayTextBox = New System.Windows.Forms.TextBox()
         Me.PickOverlayButton = New System.Windows.Forms.Button()
         Me.RestrictionLabel = New System.Windows.Forms.Label()
-        Me.ExpressionLabel = New System.Windows.Forms.Label()
-        Me.ExpressionCombo = New System.Windows.Forms.ComboBox()
-        Me.LeftListTab = New System.Windows.Forms.TabPage()
-        Me.LeftList = New System.Windows.Forms.ListBox()
-        Me.RightListTab = New System.Windows.Forms.TabPage()
-        Me.RightList = New System.Windows.Forms.ListBox()
+        Me.SpatialFilterLabel = New System.Windows.Forms.Label()
+        Me.SpatialFilterCombo = New System.Windows.Forms.ComboBox()
+        Me.OsrmTab = New System.Windows.Forms.TabPage()
+        Me.OsrmList = New System.Windows.Forms.ListBox()
+        Me.ValhallaTab = New System.Windows.Forms.TabPage()
+        Me.ValhallaList = New System.Windows.Forms.ListBox()
         Me.InternalOverlayCheck = New System.Windows.Forms.CheckBox()
         Me.TemporaryOverlayCheck = New System.Windows.Forms.CheckBox()
         Me.CancelButton = New System.Windows.Forms.Button()
         Me.MeasureButton = New System.Windows.Forms.Button()
         Me.OptionTabs.SuspendLayout()
         Me.ExpressionTab.SuspendLayout()
-        Me.LeftListTab.SuspendLayout()
-        Me.RightListTab.SuspendLayout()
+        Me.OsrmTab.SuspendLayout()
+        Me.ValhallaTab.SuspendLayout()
         Me.SuspendLayout()
         '
         'ExpressionTree
@@ -63,8 +63,8 @@ Partial Class FormMeasure
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.OptionTabs.Controls.Add(Me.ExpressionTab)
-        Me.OptionTabs.Controls.Add(Me.LeftListTab)
-        Me.OptionTabs.Controls.Add(Me.RightListTab)
+        Me.OptionTabs.Controls.Add(Me.OsrmTab)
+        Me.OptionTabs.Controls.Add(Me.ValhallaTab)
         Me.OptionTabs.Font = New System.Drawing.Font("Segoe UI", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
         Me.OptionTabs.Location = New System.Drawing.Point(12, 12)
         Me.OptionTabs.Name = "OptionTabs"
@@ -77,8 +77,8 @@ Partial Class FormMeasure
         Me.ExpressionTab.Controls.Add(Me.OverlayTextBox)
         Me.ExpressionTab.Controls.Add(Me.PickOverlayButton)
         Me.ExpressionTab.Controls.Add(Me.RestrictionLabel)
-        Me.ExpressionTab.Controls.Add(Me.ExpressionLabel)
-        Me.ExpressionTab.Controls.Add(Me.ExpressionCombo)
+        Me.ExpressionTab.Controls.Add(Me.SpatialFilterLabel)
+        Me.ExpressionTab.Controls.Add(Me.SpatialFilterCombo)
         Me.ExpressionTab.Controls.Add(Me.ExpressionTree)
         Me.ExpressionTab.Location = New System.Drawing.Point(4, 24)
         Me.ExpressionTab.Name = "ExpressionTab"
@@ -117,73 +117,73 @@ Partial Class FormMeasure
         Me.RestrictionLabel.TabIndex = 48
         Me.RestrictionLabel.Text = "Restrict:"
         '
-        'ExpressionLabel
+        'SpatialFilterLabel
         '
-        Me.ExpressionLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.ExpressionLabel.AutoSize = True
-        Me.ExpressionLabel.Location = New System.Drawing.Point(6, 267)
-        Me.ExpressionLabel.Name = "ExpressionLabel"
-        Me.ExpressionLabel.Size = New System.Drawing.Size(67, 15)
-        Me.ExpressionLabel.TabIndex = 2
-        Me.ExpressionLabel.Text = "Cost Attribute:"
+        Me.SpatialFilterLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.SpatialFilterLabel.AutoSize = True
+        Me.SpatialFilterLabel.Location = New System.Drawing.Point(6, 267)
+        Me.SpatialFilterLabel.Name = "SpatialFilterLabel"
+        Me.SpatialFilterLabel.Size = New System.Drawing.Size(67, 15)
+        Me.SpatialFilterLabel.TabIndex = 2
+        Me.SpatialFilterLabel.Text = "Cost Attribute:"
         '
-        'ExpressionCombo
+        'SpatialFilterCombo
         '
-        Me.ExpressionCombo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.ExpressionCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ExpressionCombo.FormattingEnabled = True
-        Me.ExpressionCombo.Location = New System.Drawing.Point(79, 264)
-        Me.ExpressionCombo.Name = "ExpressionCombo"
-        Me.ExpressionCombo.Size = New System.Drawing.Size(206, 23)
-        Me.ExpressionCombo.TabIndex = 1
+        Me.SpatialFilterCombo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.SpatialFilterCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.SpatialFilterCombo.FormattingEnabled = True
+        Me.SpatialFilterCombo.Location = New System.Drawing.Point(79, 264)
+        Me.SpatialFilterCombo.Name = "SpatialFilterCombo"
+        Me.SpatialFilterCombo.Size = New System.Drawing.Size(206, 23)
+        Me.SpatialFilterCombo.TabIndex = 1
         '
-        'LeftListTab
+        'OsrmTab
         '
-        Me.LeftListTab.Controls.Add(Me.LeftList)
-        Me.LeftListTab.Location = New System.Drawing.Point(4, 24)
-        Me.LeftListTab.Name = "LeftListTab"
-        Me.LeftListTab.Padding = New System.Windows.Forms.Padding(3)
-        Me.LeftListTab.Size = New System.Drawing.Size(326, 322)
-        Me.LeftListTab.TabIndex = 1
-        Me.LeftListTab.Tag = "OSRM"
-        Me.LeftListTab.Text = "Point Snap"
-        Me.LeftListTab.UseVisualStyleBackColor = True
+        Me.OsrmTab.Controls.Add(Me.OsrmList)
+        Me.OsrmTab.Location = New System.Drawing.Point(4, 24)
+        Me.OsrmTab.Name = "OsrmTab"
+        Me.OsrmTab.Padding = New System.Windows.Forms.Padding(3)
+        Me.OsrmTab.Size = New System.Drawing.Size(326, 322)
+        Me.OsrmTab.TabIndex = 1
+        Me.OsrmTab.Tag = "OSRM"
+        Me.OsrmTab.Text = "Point Snap"
+        Me.OsrmTab.UseVisualStyleBackColor = True
         '
-        'LeftList
+        'OsrmList
         '
-        Me.LeftList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.OsrmList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.LeftList.FormattingEnabled = True
-        Me.LeftList.ItemHeight = 15
-        Me.LeftList.Location = New System.Drawing.Point(6, 11)
-        Me.LeftList.Name = "lbOsrmExpression"
-        Me.LeftList.Size = New System.Drawing.Size(314, 304)
-        Me.LeftList.TabIndex = 0
+        Me.OsrmList.FormattingEnabled = True
+        Me.OsrmList.ItemHeight = 15
+        Me.OsrmList.Location = New System.Drawing.Point(6, 11)
+        Me.OsrmList.Name = "lbOsrmExpression"
+        Me.OsrmList.Size = New System.Drawing.Size(314, 304)
+        Me.OsrmList.TabIndex = 0
         '
-        'RightListTab
+        'ValhallaTab
         '
-        Me.RightListTab.Controls.Add(Me.RightList)
-        Me.RightListTab.Location = New System.Drawing.Point(4, 24)
-        Me.RightListTab.Name = "RightListTab"
-        Me.RightListTab.Padding = New System.Windows.Forms.Padding(3)
-        Me.RightListTab.Size = New System.Drawing.Size(326, 322)
-        Me.RightListTab.TabIndex = 2
-        Me.RightListTab.Tag = "VALHALLA"
-        Me.RightListTab.Text = "Link Split"
-        Me.RightListTab.UseVisualStyleBackColor = True
+        Me.ValhallaTab.Controls.Add(Me.ValhallaList)
+        Me.ValhallaTab.Location = New System.Drawing.Point(4, 24)
+        Me.ValhallaTab.Name = "ValhallaTab"
+        Me.ValhallaTab.Padding = New System.Windows.Forms.Padding(3)
+        Me.ValhallaTab.Size = New System.Drawing.Size(326, 322)
+        Me.ValhallaTab.TabIndex = 2
+        Me.ValhallaTab.Tag = "VALHALLA"
+        Me.ValhallaTab.Text = "Link Split"
+        Me.ValhallaTab.UseVisualStyleBackColor = True
         '
-        'RightList
+        'ValhallaList
         '
-        Me.RightList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.ValhallaList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.RightList.FormattingEnabled = True
-        Me.RightList.ItemHeight = 15
-        Me.RightList.Location = New System.Drawing.Point(6, 11)
-        Me.RightList.Name = "lbValhallaExpression"
-        Me.RightList.Size = New System.Drawing.Size(314, 304)
-        Me.RightList.TabIndex = 0
+        Me.ValhallaList.FormattingEnabled = True
+        Me.ValhallaList.ItemHeight = 15
+        Me.ValhallaList.Location = New System.Drawing.Point(6, 11)
+        Me.ValhallaList.Name = "lbValhallaExpression"
+        Me.ValhallaList.Size = New System.Drawing.Size(314, 304)
+        Me.ValhallaList.TabIndex = 0
         '
         'InternalOverlayCheck
         '
@@ -246,8 +246,8 @@ Partial Class FormMeasure
         Me.OptionTabs.ResumeLayout(False)
         Me.ExpressionTab.ResumeLayout(False)
         Me.ExpressionTab.PerformLayout()
-        Me.LeftListTab.ResumeLayout(False)
-        Me.RightListTab.ResumeLayout(False)
+        Me.OsrmTab.ResumeLayout(False)
+        Me.ValhallaTab.ResumeLayout(False)
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -256,16 +256,16 @@ Partial Class FormMeasure
     Friend WithEvents ExpressionTree As TreeView
     Friend WithEvents OptionTabs As TabControl
     Friend WithEvents ExpressionTab As TabPage
-    Friend WithEvents LeftListTab As TabPage
-    Friend WithEvents RightListTab As TabPage
+    Friend WithEvents OsrmTab As TabPage
+    Friend WithEvents ValhallaTab As TabPage
     Friend WithEvents InternalOverlayCheck As CheckBox
     Friend WithEvents TemporaryOverlayCheck As CheckBox
     Friend WithEvents CancelButton As Button
     Friend WithEvents MeasureButton As Button
-    Friend WithEvents ExpressionLabel As Label
-    Friend WithEvents ExpressionCombo As ComboBox
-    Friend WithEvents LeftList As ListBox
-    Friend WithEvents RightList As ListBox
+    Friend WithEvents SpatialFilterLabel As Label
+    Friend WithEvents SpatialFilterCombo As ComboBox
+    Friend WithEvents OsrmList As ListBox
+    Friend WithEvents ValhallaList As ListBox
     Friend WithEvents OverlayTextBox As TextBox
     Friend WithEvents PickOverlayButton As Button
     Friend WithEvents RestrictionLabel As Label

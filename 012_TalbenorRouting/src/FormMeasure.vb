@@ -16,7 +16,7 @@ Public Class FormMeasure
 
     End Sub
 
-    Private Sub FormRouting_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub FormMeasure_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         RoutingHelpers.InitialiseRoutingPanel(m_Sis, RoutingCommand.MeasureSection, Me)
 
@@ -34,19 +34,19 @@ Public Class FormMeasure
 
     End Sub
 
-    Private Sub FormRouting_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub FormMeasure_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         ExpressionTree.Focus()
 
     End Sub
 
-    Private Sub buttonClose_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CancelButton.Click
+    Private Sub CancelButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CancelButton.Click
 
         'close screen
         Me.Close()
 
     End Sub
 
-    Private Sub ButtonMeasure_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MeasureButton.Click
+    Private Sub MeasureButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MeasureButton.Click
 
         Dim dRouteMsmt As Double
         Dim dCalibratedMsmt As Double
@@ -66,7 +66,7 @@ Public Class FormMeasure
             Exit Sub
         End If
 
-        If RoutingHelpers.ValidateSpatialFilter(m_Sis, ExpressionCombo, strMeasureCostExpression) = False Then Exit Sub
+        If RoutingHelpers.ValidateSpatialFilter(m_Sis, SpatialFilterCombo, strMeasureCostExpression) = False Then Exit Sub
 
         ' For the "Routing" tree, the overlay text must resolve to a list index. -1 means no
         ' match.
@@ -193,7 +193,7 @@ Public Class FormMeasure
 
     End Sub
 
-    Private Sub CheckBoxCreateResultMap_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TemporaryOverlayCheck.CheckedChanged
+    Private Sub TemporaryOverlayCheck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TemporaryOverlayCheck.CheckedChanged
         Dim strSaveRouteAsItem As String = SaveRouteOnMapFalse
         If TemporaryOverlayCheck.Checked Then
             strSaveRouteAsItem = SaveRouteOnMapTrue
@@ -209,7 +209,7 @@ Public Class FormMeasure
         End If
     End Sub
 
-    Private Sub CheckBoxSaveOnMap_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InternalOverlayCheck.CheckedChanged
+    Private Sub InternalOverlayCheck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InternalOverlayCheck.CheckedChanged
 
         If InternalOverlayCheck.Checked = True Then
             m_Sis.SetProfileStr("Create Route Map Item on Overlay for Measure Point to Point", SaveRouteOnMapTrue)
@@ -223,23 +223,23 @@ Public Class FormMeasure
         End If
     End Sub
 
-    Private Sub TabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OptionTabs.SelectedIndexChanged
+    Private Sub OptionTabs_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles OptionTabs.SelectedIndexChanged
         ' This compares with ExpressionTab's Tag, "SIS".
         If OptionTabs.SelectedTab.Tag = "SIS" Then ExpressionTree.Focus()
     End Sub
 
-    Private Sub ComboBoxTopoCostExpr_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ExpressionCombo.SelectedIndexChanged
+    Private Sub SpatialFilterCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SpatialFilterCombo.SelectedIndexChanged
         Dim strCostAttr As String = String.Empty
 
         ' Index 0 is treated as no cost attribute and is stored as an empty string.
-        If ExpressionCombo.SelectedIndex > 0 Then
-            strCostAttr = ExpressionCombo.SelectedItem.ToString
+        If SpatialFilterCombo.SelectedIndex > 0 Then
+            strCostAttr = SpatialFilterCombo.SelectedItem.ToString
         End If
 
         m_Sis.SetProfileStr(ProfileKeys.RouteCost, strCostAttr)
     End Sub
 
-    Private Sub TreeView_DrawNode(ByVal sender As Object, ByVal e As DrawTreeNodeEventArgs) Handles ExpressionTree.DrawNode
+    Private Sub ExpressionTree_DrawNode(ByVal sender As Object, ByVal e As DrawTreeNodeEventArgs) Handles ExpressionTree.DrawNode
 
         'draw selected node in blue when focus lost
         If (e.State And TreeNodeStates.Selected) <> 0 And Not ExpressionTree.Focused Then
@@ -251,7 +251,7 @@ Public Class FormMeasure
 
     End Sub
 
-    Private Sub TreeView_BeforeSelect(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles ExpressionTree.BeforeSelect
+    Private Sub ExpressionTree_BeforeSelect(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs) Handles ExpressionTree.BeforeSelect
 
         'reset forecolor of previously selected node
         If Not IsNothing(ExpressionTree.SelectedNode) Then ExpressionTree.SelectedNode.ForeColor = System.Drawing.Color.Black
@@ -261,7 +261,7 @@ Public Class FormMeasure
 
     End Sub
 
-    Private Sub ButtonRestrictionPick_Click(sender As Object, e As EventArgs) Handles PickOverlayButton.Click
+    Private Sub PickOverlayButton_Click(sender As Object, e As EventArgs) Handles PickOverlayButton.Click
         ' Any failure, such as a pick response that cannot be parsed, leaves the text box and the
         ' stored profile unchanged.
         Try
