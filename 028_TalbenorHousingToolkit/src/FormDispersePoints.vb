@@ -501,10 +501,10 @@ Public Class FormDispersePoints
 
             Case DisperseMode.allPointsInOverlay
 
-                _sisApp.CreateClassTreeFilter(MapScatterPointsFilter, myWorkScanFilter)
+                _sisApp.CreateClassTreeFilter(locusFilter, locusFilterExpression)
                 ' In all-points mode every item of the source overlay that passes the filter is
                 ' handled as a locus.
-                If _sisApp.ScanOverlay(MapLocus, _locusOverlayIndex, MapScatterPointsFilter, String.Empty) > 0 Then
+                If _sisApp.ScanOverlay(MapLocus, _locusOverlayIndex, locusFilter, String.Empty) > 0 Then
 
                     DisperseLinesPointsForLocii(MapLocus, updateSourceItems)
                     _sisApp.EmptyList(MapLocus)
