@@ -25,8 +25,8 @@ Public Class FormUserGrid
     Private userOverlap As Double
     Private areaMapX As Double
     Private areaMapY As Double
-    Private mapLength As Double
-    Private mapWidth As Double
+    Private photoWidth As Double
+    Private photoHeight As Double
     Private minX As Double
     Private minY As Double
     Private maxX As Double
@@ -102,7 +102,7 @@ Public Class FormUserGrid
         If Not activeTemplate = String.Empty Then
             ' Setting Text raises SelectedIndexChanged, which places and measures the template.
             ' This runs before the scale is set, so the scale handler already has the page size
-            ' when it computes areaMapX. Without a stored template, mapLength stays 0 until the
+            ' when it computes areaMapX. Without a stored template, photoWidth stays 0 until the
             ' user picks one.
             If DesktopExtensions.ComboBoxContains(TemplateComboBox, activeTemplate) Then
                 TemplateComboBox.Text = activeTemplate
@@ -207,13 +207,13 @@ Public Class FormUserGrid
             End If
             Return False
         Else
-            Dim alive As Double = 0
+            Dim parsedValue As Double = 0
             Try
-                alive = CDbl(inputBox.Text)
+                parsedValue = CDbl(inputBox.Text)
             Catch
                 Return False
             End Try
-            If alive <= 0 Then
+            If parsedValue <= 0 Then
                 Return False
             Else
                 DesktopCalls.SetProfileString(m_desktop, propName, inputBox.Text)
@@ -235,15 +235,15 @@ Public Class FormUserGrid
             End If
             Return False
         Else
-            Dim alive As Integer = 0
+            Dim parsedValue As Integer = 0
             Try
                 ' Parsed as Double, then rounded half to even. "0.4" fails as 0; "2.5" passes as
                 ' 2, but the text stored is "2.5".
-                alive = CInt(CDbl(inputBox.Text))
+                parsedValue = CInt(CDbl(inputBox.Text))
             Catch
                 Return False
             End Try
-            If alive <= 0 Then
+            If parsedValue <= 0 Then
                 Return False
             Else
                 DesktopCalls.SetProfileString(m_desktop, propName, inputBox.Text)
@@ -308,7 +308,7 @@ Public Class FormUserGrid
             Dim cellHeight As Double = CDbl(CellHeightBox.Text)
 
             'String to be input into the report script.
-            Dim squashVar As String = ColumnCountBox.Text & ResourceStrings.GetString(-268130228) &
+            Dim gridDefinition As String = ColumnCountBox.Text & ResourceStrings.GetString(-268130228) &
                 RowCountBox.Text & ResourceStrings.GetString(-268130228) &
                 CellWidthBox.Text & ResourceStrings.GetString(-268130228) &
                 CellHeightBox.Text
@@ -350,7 +350,7 @@ Public Class FormUserGrid
                                           column + 1)
                     DesktopCalls.WriteString(m_desktop, 0, 0,
                                              ResourceStrings.GetString(-268129737),
-                                             squashVar)
+                                             gridDefinition)
                     DesktopCalls.WriteString(m_desktop, 0, 0,
                                              ResourceStrings.GetString(-268129795),
                                              String.Empty)
@@ -369,8 +369,8 @@ Public Class FormUserGrid
         Dim listMinX, listMinY, listMaxX, listMaxY, listZ As Double
         Dim itemMinX, itemMinY, itemMaxX, itemMaxY, itemZ As Double
         Try
-            Dim lengthMapNo As Double
-            Dim widthMapNo As Double
+            Dim rowNo As Double
+            Dim columnNo As Double
             Dim xValue As Double
             Dim yValue As Double
             Dim overlayName As String = ResourceStrings.GetString(-268130943)
@@ -411,8 +411,8 @@ Public Class FormUserGrid
 
                         DesktopCalls.ClearList(Me.m_desktop, ResourceStrings.GetString(-268112150))
 
-                        For lengthMapNo = 0 To (Math.Ceiling(MapsNumY) - 1)
-                            For widthMapNo = 0 To (Math.Ceiling(MapsNumX) - 1)
+                        For rowNo = 0 To (Math.Ceiling(MapsNumY) - 1)
+                            For columnNo = 0 To (Math.Ceiling(MapsNumX) - 1)
                                 Me.m_desktop.CreatePoint(0, 0, 0,
                                            ResourceStrings.GetString(-268112308), 0, CInt(ScaleComboBox.Text) + 1)
                                 ' Each page steps by the page width less the overlap band and the
@@ -420,8 +420,8 @@ Public Class FormUserGrid
                                 ' have the opposite signs. With a page of 300, userOverlap 0 and
                                 ' xOffset 66.67, page centres sit at 150, 383.33, 616.67 and 850
                                 ' from minX.
-                                xValue = newCposX + areaMapX * widthMapNo - userOverlap * widthMapNo - xOffset * widthMapNo
-                                yValue = newCposY - areaMapY * lengthMapNo + userOverlap * lengthMapNo + yOffset * lengthMapNo
+                                xValue = newCposX + areaMapX * columnNo - userOverlap * columnNo - xOffset * columnNo
+                                yValue = newCposY - areaMapY * rowNo + userOverlap * rowNo + yOffset * rowNo
                                 Me.m_desktop.SetFlt(0, 0, ResourceStrings.GetString(-268112293), xValue)
                                 Me.m_desktop.SetFlt(0, 0, ResourceStrings.GetString(-268112298), yValue)
 
@@ -442,8 +442,8 @@ Public Class FormUserGrid
                                 Me.m_desktop.UpdateItem()
 
                                 Me.m_desktop.AddToList(ResourceStrings.GetString(-268112150))
-                            Next widthMapNo
-                        Next lengthMapNo
+                            Next columnNo
+                        Next rowNo
 
                         DesktopCalls.TrySplitExtent(Me.m_desktop, listMinX, listMinY, listZ,
                                                                   listMaxX, listMaxY, listZ,
@@ -492,13 +492,13 @@ Public Class FormUserGrid
 
                     If pagesLarge Then
 
-                        Dim mapsNoAcross As Integer = 1
+                        Dim pageNo As Integer = 1
 
                         DesktopCalls.ClearList(Me.m_desktop, ResourceStrings.GetString(-268112150))
 
                         Dim sheetEntries As New List(Of ListEntry)
 
-                        ' Each selected item gets one page, in selection-list order. mapsNoAcross
+                        ' Each selected item gets one page, in selection-list order. pageNo
                         ' numbers pages 1, 2, 3… in that order unless the sort below renumbers
                         ' them.
                         For mapNo As Integer = 0 To DesktopCalls.GetListCount(Me.m_desktop, ResourceStrings.GetString(-268135914)) - 1 Step 1
@@ -526,8 +526,8 @@ Public Class FormUserGrid
                             ' created.
                             Me.m_desktop.CreateRectangle(itemMinX, itemMinY, itemMaxX, itemMaxY)
 
-                            Dim DisWid As Double = Me.m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268112293))
-                            Dim disLen As Double = Me.m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268112298))
+                            Dim pageX As Double = Me.m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268112293))
+                            Dim pageY As Double = Me.m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268112298))
 
                             Me.m_desktop.DeleteItem()
 
@@ -560,8 +560,8 @@ Public Class FormUserGrid
                                                ResourceStrings.GetString(-268112308), 0, scaleM * CInt(ScaleComboBox.Text) *
                                          Me.m_desktop.GetListItemFlt(ResourceStrings.GetString(-268135914), mapNo, ResourceStrings.GetString(-268112350)))
 
-                            Me.m_desktop.SetFlt(0, 0, ResourceStrings.GetString(-268112293), DisWid)
-                            Me.m_desktop.SetFlt(0, 0, ResourceStrings.GetString(-268112298), disLen)
+                            Me.m_desktop.SetFlt(0, 0, ResourceStrings.GetString(-268112293), pageX)
+                            Me.m_desktop.SetFlt(0, 0, ResourceStrings.GetString(-268112298), pageY)
 
                             Me.m_desktop.UpdateItem()
 
@@ -570,9 +570,9 @@ Public Class FormUserGrid
                             Me.m_desktop.OpenSel(0)
 
                             Me.m_desktop.SetInt(0, 0, ResourceStrings.GetString(-268112510), mapNo)
-                            Me.m_desktop.SetInt(0, 0, ResourceStrings.GetString(-268130472), mapsNoAcross)
+                            Me.m_desktop.SetInt(0, 0, ResourceStrings.GetString(-268130472), pageNo)
 
-                            mapsNoAcross += 1
+                            pageNo += 1
 
                             ' Records the placed page's width divided by one page's ground width,
                             ' times the chosen scale, rounded by CInt. A page 450 wide against 300
@@ -613,7 +613,7 @@ Public Class FormUserGrid
                                                 Order By itm.Value
                                                 Select itm
 
-                            mapsNoAcross = 1
+                            pageNo = 1
                             For Each s In selectionSet2
                                 ' Each sorted entry finds its page through the selection-list
                                 ' index stored on the page as it was created, so that property
@@ -622,8 +622,8 @@ Public Class FormUserGrid
                                 Me.m_desktop.ScanList(ResourceStrings.GetString(-268112456), ResourceStrings.GetString(-268112150), ResourceStrings.GetString(-268112481),
                                             String.Empty)
                                 Me.m_desktop.OpenList(ResourceStrings.GetString(-268112456), 0)
-                                Me.m_desktop.SetInt(0, 0, ResourceStrings.GetString(-268130472), mapsNoAcross)
-                                mapsNoAcross += 1
+                                Me.m_desktop.SetInt(0, 0, ResourceStrings.GetString(-268130472), pageNo)
+                                pageNo += 1
                             Next
                         End If
                     End If
@@ -662,12 +662,12 @@ Public Class FormUserGrid
             BookPlotter.gvars.printTemplate = TemplateComboBox.Text
         End If
 
-        ' FeatureExtents sets mapLength and mapWidth, so the areas must be recomputed after it.
+        ' FeatureExtents sets photoWidth and photoHeight, so the areas must be recomputed after it.
         ' The ground size is the frame size times the scale: 0.2 × 5000 = 1000.
         FeatureExtents()
 
-        areaMapX = (mapLength * scaleNos)
-        areaMapY = (mapWidth * scaleNos)
+        areaMapX = (photoWidth * scaleNos)
+        areaMapY = (photoHeight * scaleNos)
 
         SummaryLabel.Text = XYcalculation()
     End Sub
@@ -687,8 +687,8 @@ Public Class FormUserGrid
                     scaleNos = userScaleVerify
                     DesktopCalls.SetProfileString(m_desktop, ResourceStrings.GetString(-268127915), ScaleComboBox.Text)
                     BookPlotter.gvars.printScale = ScaleComboBox.Text
-                    areaMapX = (mapLength * scaleNos)
-                    areaMapY = (mapWidth * scaleNos)
+                    areaMapX = (photoWidth * scaleNos)
+                    areaMapY = (photoHeight * scaleNos)
                     SummaryLabel.Text = XYcalculation()
                 End If
             Catch
@@ -713,8 +713,8 @@ Public Class FormUserGrid
             adjOverlap = Convert.ToInt32(OverlapComboBox.Text)
         End If
 
-        areaMapX = (mapLength * scaleNos)
-        areaMapY = (mapWidth * scaleNos)
+        areaMapX = (photoWidth * scaleNos)
+        areaMapY = (photoHeight * scaleNos)
 
         SummaryLabel.Text = XYcalculation()
     End Sub
@@ -817,7 +817,7 @@ Public Class FormUserGrid
             m_desktop.CreateClassTreeFilter(ResourceStrings.GetString(-268132832), ResourceStrings.GetString(-268132666))
             m_desktop.ScanList(ResourceStrings.GetString(-268111995), ResourceStrings.GetString(-268136264), ResourceStrings.GetString(-268132832), String.Empty)
 
-            ' Only the first item found by the class-tree scan sets mapLength and mapWidth.
+            ' Only the first item found by the class-tree scan sets photoWidth and photoHeight.
             m_desktop.OpenList(ResourceStrings.GetString(-268111995), 0)
 
             reproductionId = m_desktop.GetInt(0, 0, ResourceStrings.GetString(-268137139))
@@ -827,8 +827,8 @@ Public Class FormUserGrid
             m_desktop.DoCommand(ResourceStrings.GetString(-268111982))
             m_desktop.DoCommand(ResourceStrings.GetString(-268111963))
 
-            mapLength = m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268137863))
-            mapWidth = m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268137868))
+            photoWidth = m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268137863))
+            photoHeight = m_desktop.GetFlt(0, 0, ResourceStrings.GetString(-268137868))
 
             ' Defined under the same shape name the page points are later created with, at that
             ' item's position.
