@@ -286,17 +286,17 @@ Public Class BookPlotter
             ' match the filter values.
             Dim nCells(nRows) As String
 
-            Dim selListName As String = ResourceStrings.GetString(-268129958)
-            Dim selTargetString As String = ResourceStrings.GetString(-268129945)
+            Dim cellFilter As String = ResourceStrings.GetString(-268129958)
+            Dim cellFilterPrefix As String = ResourceStrings.GetString(-268129945)
             Dim rowCells As System.Text.StringBuilder
             Dim cellPageNo As Integer = 0
             Dim pageReferences As List(Of pageReference) = New List(Of pageReference)
             For i = 1 To nRows
                 rowCells = New System.Text.StringBuilder()
                 For j = 1 To nCols
-                    DesktopCalls.TryCreatePropertyFilter(e.Desktop, selListName, selTargetString & CStr(i) & ResourceStrings.GetString(-268129929) & CStr(j))
+                    DesktopCalls.TryCreatePropertyFilter(e.Desktop, cellFilter, cellFilterPrefix & CStr(i) & ResourceStrings.GetString(-268129929) & CStr(j))
                     Dim nSels As Integer = DesktopCalls.ScanList(e.Desktop, ResourceStrings.GetString(-268130020), _
-                        ResourceStrings.GetString(-268129660), selListName, String.Empty)
+                        ResourceStrings.GetString(-268129660), cellFilter, String.Empty)
 
                     ' Each grid cell must hold at most one sheet. A duplicate stops the export
                     ' with no file written, and the scan lists are cleared first.
@@ -325,15 +325,15 @@ Public Class BookPlotter
                 nCells(i) = rowCells.ToString
             Next
 
-            Dim SISSave As System.Windows.Forms.SaveFileDialog = New Windows.Forms.SaveFileDialog
-            SISSave.Title = ResourceStrings.GetString(-268129920)
-            SISSave.OverwritePrompt = True
-            SISSave.Filter = ResourceStrings.GetString(-268129875)
+            Dim saveDialog As System.Windows.Forms.SaveFileDialog = New Windows.Forms.SaveFileDialog
+            saveDialog.Title = ResourceStrings.GetString(-268129920)
+            saveDialog.OverwritePrompt = True
+            saveDialog.Filter = ResourceStrings.GetString(-268129875)
 
-            If SISSave.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If saveDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Dim TxtWriter As StreamWriter = Nothing
                 Try
-                    TxtWriter = File.CreateText(SISSave.FileName)
+                    TxtWriter = File.CreateText(saveDialog.FileName)
                     TxtWriter.WriteLine(Values(0) & ResourceStrings.GetString(-268130228) & Values(1))
                     TxtWriter.WriteLine(Values(2) & ResourceStrings.GetString(-268130228) & Values(3))
                     ' The reader takes this line as the grid's left x and top y and lays boxes out
@@ -366,36 +366,36 @@ Public Class BookPlotter
             DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
         Else
 
-            Dim num_selDs As Integer = DesktopCalls.ScanDataset(e.Desktop, ResourceStrings.GetString(-268129660), datasetId, ResourceStrings.GetString(-268128817), String.Empty)
+            Dim sheetCount As Integer = DesktopCalls.ScanDataset(e.Desktop, ResourceStrings.GetString(-268129660), datasetId, ResourceStrings.GetString(-268128817), String.Empty)
 
-            Dim SISSave As System.Windows.Forms.SaveFileDialog = New Windows.Forms.SaveFileDialog
-            SISSave.Title = ResourceStrings.GetString(-268130291)
-            SISSave.OverwritePrompt = True
-            SISSave.Filter = ResourceStrings.GetString(-268130258)
+            Dim saveDialog As System.Windows.Forms.SaveFileDialog = New Windows.Forms.SaveFileDialog
+            saveDialog.Title = ResourceStrings.GetString(-268130291)
+            saveDialog.OverwritePrompt = True
+            saveDialog.Filter = ResourceStrings.GetString(-268130258)
 
-            If SISSave.ShowDialog = Windows.Forms.DialogResult.OK Then
+            If saveDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Dim TxtWriter As StreamWriter = Nothing
                 Try
                     Dim template As String = String.Empty
                     Dim multipleTemplates As Boolean = False
-                    TxtWriter = File.CreateText(SISSave.FileName)
+                    TxtWriter = File.CreateText(saveDialog.FileName)
                     'write the column names
                     TxtWriter.WriteLine(ResourceStrings.GetString(-268130100))
                     TxtWriter.WriteLine(ResourceStrings.GetString(-268130055))
                     TxtWriter.WriteLine(ResourceStrings.GetString(-268130158))
 
                     ' Each scanned item is opened in turn and written as one block of fixed lines.
-                    For i As Integer = 0 To num_selDs - 1
+                    For i As Integer = 0 To sheetCount - 1
                         e.Desktop.OpenList(ResourceStrings.GetString(-268129660), i)
 
                         TxtWriter.WriteLine(ResourceStrings.GetString(-268130144))
                         TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130115), DesktopCalls.ReadInt(e.Desktop, 0, 0, ResourceStrings.GetString(-268130472))))
 
-                        Dim en As String = e.Desktop.GetExtent
+                        Dim sheetExtent As String = e.Desktop.GetExtent
                         TxtWriter.WriteLine(ResourceStrings.GetString(-268130473))
 
                         Dim dX1, dY1, dZ1, dX2, dY2, dZ2 As Double
-                        DesktopCalls.TrySplitExtent(e.Desktop, dX1, dY1, dZ1, dX2, dY2, dZ2, en)
+                        DesktopCalls.TrySplitExtent(e.Desktop, dX1, dY1, dZ1, dX2, dY2, dZ2, sheetExtent)
 
                         TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130458), dX1))
                         TxtWriter.WriteLine(String.Format(ResourceStrings.GetString(-268130547), dX2))
@@ -433,7 +433,7 @@ Public Class BookPlotter
                 End Try
             End If
             ' Clears the list even when the save dialog was cancelled.
-            If num_selDs > 0 Then DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
+            If sheetCount > 0 Then DesktopCalls.ClearList(e.Desktop, ResourceStrings.GetString(-268129660))
         End If
 
     End Sub
