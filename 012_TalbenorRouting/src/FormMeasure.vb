@@ -51,26 +51,26 @@ Public Class FormMeasure
         Dim dRouteMsmt As Double
         Dim dCalibratedMsmt As Double
         Dim iRouteOverlay As Short
-        Dim lshortNetkey As Integer
+        Dim pickResult As Integer
 
-        Dim strSelectedTopoExpression As String = String.Empty
-        Dim strTopoCostExpression As String
-        Dim strTMLookup As String = String.Empty
-        strTopoCostExpression = String.Empty
-        Dim strRouteCostExpression As String = String.Empty
-        Dim strMeasureCostExpression As String = String.Empty
+        Dim strEngine As String = String.Empty
+        Dim strExpression As String
+        Dim strExpressionName As String = String.Empty
+        strExpression = String.Empty
+        Dim strUnits As String = String.Empty
+        Dim strSpatialFilter As String = String.Empty
 
         'get any helper routine and package
-        If RoutingExpressions.GetSelectedRoutingExpression(OptionTabs, strSelectedTopoExpression, strTMLookup, strTopoCostExpression, strRouteCostExpression) = False Then
+        If RoutingExpressions.GetSelectedRoutingExpression(OptionTabs, strEngine, strExpressionName, strExpression, strUnits) = False Then
             m_Sis.ShowUI("Error", "Invalid routing expression.")
             Exit Sub
         End If
 
-        If RoutingHelpers.ValidateSpatialFilter(m_Sis, SpatialFilterCombo, strMeasureCostExpression) = False Then Exit Sub
+        If RoutingHelpers.ValidateSpatialFilter(m_Sis, SpatialFilterCombo, strSpatialFilter) = False Then Exit Sub
 
         ' For the "Routing" tree, the overlay text must resolve to a list index. -1 means no
         ' match.
-        If strSelectedTopoExpression = "SIS" And RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text) = -1 Then
+        If strEngine = "SIS" And RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text) = -1 Then
             m_Sis.ShowUI("Error", "You can only specify a restriction expression for the Routing tree.")
             Exit Sub
         End If
@@ -89,11 +89,11 @@ Public Class FormMeasure
         While True
             ' GetPosEx is called until it returns 3 (a point was picked) or 0 (the pick was
             ' abandoned). Any other value asks for the point again.
-            lshortNetkey = m_Sis.GetPosEx(xs, ys, zs)
-            If lshortNetkey = 3 Then Exit While
+            pickResult = m_Sis.GetPosEx(xs, ys, zs)
+            If pickResult = 3 Then Exit While
             ' On abandon, the snap settings are reset before closing so that later map picks are
             ' not left snapping as route points.
-            If lshortNetkey = 0 Then
+            If pickResult = 0 Then
                 m_Sis.SetStr(2, 0, "RoutePtSnapType", String.Empty)
                 m_Sis.SetInt(2, 0, "RoutePtNumeric1", 0)
                 Me.Close()
@@ -109,9 +109,9 @@ Public Class FormMeasure
         Dim xe, ye, ze As Double
         'acquire the last point
         While True
-            lshortNetkey = m_Sis.GetPosEx(xe, ye, ze)
-            If lshortNetkey = 3 Then Exit While
-            If lshortNetkey = 0 Then
+            pickResult = m_Sis.GetPosEx(xe, ye, ze)
+            If pickResult = 3 Then Exit While
+            If pickResult = 0 Then
                 m_Sis.SetStr(2, 0, "RoutePtSnapType", String.Empty)
                 m_Sis.SetInt(2, 0, "RoutePtNumeric1", 0)
                 Me.Close()
@@ -140,14 +140,14 @@ Public Class FormMeasure
 
         Try
             Dim strResult As String = m_Sis.FindRoute(xs, ys, zs, xe, ye, ze, _
-                                              strTopoCostExpression, _
-                                              RoutingHelpers.BuildSegmentLabel(strSelectedTopoExpression, TemporaryOverlayCheck.Checked Or InternalOverlayCheck.Checked, _
-                                                                  RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text), strMeasureCostExpression))
+                                              strExpression, _
+                                              RoutingHelpers.BuildSegmentLabel(strEngine, TemporaryOverlayCheck.Checked Or InternalOverlayCheck.Checked, _
+                                                                  RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text), strSpatialFilter))
 
-            If RoutingHelpers.TryReadRouteSummary(strSelectedTopoExpression, strResult, dRouteMsmt, dCalibratedMsmt) Then
+            If RoutingHelpers.TryReadRouteSummary(strEngine, strResult, dRouteMsmt, dCalibratedMsmt) Then
 
                 'store measured distance for later dialog display
-                Loader.RouteCostMessage = RoutingHelpers.FormatMeasurement(m_Sis, strTopoCostExpression, strRouteCostExpression, dRouteMsmt, dCalibratedMsmt)
+                Loader.RouteCostMessage = RoutingHelpers.FormatMeasurement(m_Sis, strExpression, strUnits, dRouteMsmt, dCalibratedMsmt)
                 ' The map item attributes are written only when one of the overlay options is
                 ' checked.
                 If TemporaryOverlayCheck.Checked Or InternalOverlayCheck.Checked Then
@@ -186,8 +186,8 @@ Public Class FormMeasure
 
         ' These profile writes come after the Try, so they run on success, on no route and on an
         ' exception alike. Only the earlier validation failures and abandoned picks skip them.
-        m_Sis.SetProfileStr(ProfileKeys.RoutingNetworkKey, strSelectedTopoExpression)
-        m_Sis.SetProfileStr(ProfileKeys.RoutingTURNKey, strTMLookup)
+        m_Sis.SetProfileStr(ProfileKeys.Engine, strEngine)
+        m_Sis.SetProfileStr(ProfileKeys.ExpressionName, strExpressionName)
 
         Me.Close()
 
@@ -199,7 +199,7 @@ Public Class FormMeasure
             strSaveRouteAsItem = SaveRouteOnMapTrue
         End If
 
-        m_Sis.SetProfileStr(ProfileKeys.CreateRouteMap, strSaveRouteAsItem)
+        m_Sis.SetProfileStr(ProfileKeys.TemporaryOverlay, strSaveRouteAsItem)
 
         ' The two overlay checks are mutually exclusive. Clearing the other one fires its own
         ' handler, which writes its profile value too.
@@ -219,7 +219,7 @@ Public Class FormMeasure
 
         If InternalOverlayCheck.Checked Then
             TemporaryOverlayCheck.Checked = False
-            m_Sis.GetProfileStr(ProfileKeys.CreateRouteMap, SaveRouteOnMapFalse)
+            m_Sis.GetProfileStr(ProfileKeys.TemporaryOverlay, SaveRouteOnMapFalse)
         End If
     End Sub
 
@@ -229,14 +229,14 @@ Public Class FormMeasure
     End Sub
 
     Private Sub SpatialFilterCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles SpatialFilterCombo.SelectedIndexChanged
-        Dim strCostAttr As String = String.Empty
+        Dim strSpatialFilter As String = String.Empty
 
         ' Index 0 is treated as no cost attribute and is stored as an empty string.
         If SpatialFilterCombo.SelectedIndex > 0 Then
-            strCostAttr = SpatialFilterCombo.SelectedItem.ToString
+            strSpatialFilter = SpatialFilterCombo.SelectedItem.ToString
         End If
 
-        m_Sis.SetProfileStr(ProfileKeys.RouteCost, strCostAttr)
+        m_Sis.SetProfileStr(ProfileKeys.SpatialFilter, strSpatialFilter)
     End Sub
 
     Private Sub ExpressionTree_DrawNode(ByVal sender As Object, ByVal e As DrawTreeNodeEventArgs) Handles ExpressionTree.DrawNode
@@ -266,12 +266,12 @@ Public Class FormMeasure
         ' stored profile unchanged.
         Try
 
-            Dim iTopo As Integer = RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text)
+            Dim iNetwork As Integer = RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text)
 
             Dim strWhereClause As String = "Routing"
             ' When the text resolves to a network index, the pick is limited to that network.
             ' Otherwise the plain "Routing" filter is used.
-            If iTopo <> -1 Then strWhereClause = String.Format("Routing Turn Network = '{0}' ", iTopo)
+            If iNetwork <> -1 Then strWhereClause = String.Format("Routing Turn Network = '{0}' ", iNetwork)
 
             Dim response As RoutingHelpers.PickResponse = JsonConvert.DeserializeObject(Of RoutingHelpers.PickResponse)(m_Sis.ShowUI("OverlayPickCommand", strWhereClause))
 

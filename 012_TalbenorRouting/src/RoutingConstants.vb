@@ -296,10 +296,10 @@ Module RoutingConstants
     Public Const SaveRouteOnMapFalse As String = "False"
 
     Public NotInheritable Class ProfileKeys
-        Public Const RoutingNetworkKey As String = "RoutingTools::Measure::Engine$"
-        Public Const RoutingTURNKey As String = "RoutingTools::Measure::Expression$"
-        Public Const CreateRouteMap As String = "RoutingTools::Measure::TemporaryOverlay$"
-        Public Const RouteCost As String = "RoutingTools::Measure::SpatialFilter$"
+        Public Const Engine As String = "RoutingTools::Measure::Engine$"
+        Public Const ExpressionName As String = "RoutingTools::Measure::Expression$"
+        Public Const TemporaryOverlay As String = "RoutingTools::Measure::TemporaryOverlay$"
+        Public Const SpatialFilter As String = "RoutingTools::Measure::SpatialFilter$"
     End Class
 #End Region
 

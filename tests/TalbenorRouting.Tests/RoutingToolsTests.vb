@@ -83,8 +83,8 @@ Public Class RoutingToolsTests
         ' the measure ends in its own error path and the route is not asked for.
         Assert.True(Called(host, "Request GisShowUI$(""Error"", "" @  execution failed : 480925193"")"))
         Assert.False(Called(host, "Request GisFindRoute$"))
-        Assert.Equal("SIS", host.Document.Profile(ProfileKeys.RoutingNetworkKey))
-        Assert.Equal("Shrtname\RoutingTools\Walking", host.Document.Profile(ProfileKeys.RoutingTURNKey))
+        Assert.Equal("SIS", host.Document.Profile(ProfileKeys.Engine))
+        Assert.Equal("Shrtname\RoutingTools\Walking", host.Document.Profile(ProfileKeys.ExpressionName))
     End Sub
 
     <Fact>
