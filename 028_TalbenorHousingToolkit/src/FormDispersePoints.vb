@@ -566,13 +566,13 @@ Public Class FormDispersePoints
             ' The origin comes from the dispersion fields when the item has them, otherwise from
             ' the item's X and Y.
             Try
-                originX = _sisApp.GetFlt(0, 0, sisListDispersionDistance)
+                originX = _sisApp.GetFlt(0, 0, locusOriginX)
             Catch
                 originX = _sisApp.GetFlt(0, 0, "X")
             End Try
 
             Try
-                originY = _sisApp.GetFlt(0, 0, sisListDispersionDistancePosn)
+                originY = _sisApp.GetFlt(0, 0, locusOriginY)
             Catch
                 originY = _sisApp.GetFlt(0, 0, "Y")
             End Try

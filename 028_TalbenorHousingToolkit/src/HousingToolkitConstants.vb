@@ -29,8 +29,8 @@ Friend Module HousingToolkitConstants
     ''' <summary>The open item's id, read after Snap2D to tell whether it hit an item.</summary>
     Public Const GET_SNAP_HIT As String = "_id&"
     ''' <summary>A locus item's dispersal origin, when it has one.</summary>
-    Public Const sisListDispersionDistance As String = "_centroidx#"
-    Public Const sisListDispersionDistancePosn As String = "_centroidy#"
+    Public Const locusOriginX As String = "_centroidx#"
+    Public Const locusOriginY As String = "_centroidy#"
 
     ' The Type of the items on the toolkit's point schemas.
     Public Const pointType As String = "3"
