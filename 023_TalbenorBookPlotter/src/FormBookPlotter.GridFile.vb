@@ -249,7 +249,7 @@ Partial Public Class FormBookPlotter
 
         ' Reset first so that a missing, unreadable or unsupported file leaves no centres,
         ' references or stale flag from a previous load.
-        _hasMatrixSuffix = False
+        _isXmlGrid = False
 
         ' Clears the centres collection
         gvars.clearCentres(_gisDesktop)
@@ -424,7 +424,7 @@ Partial Public Class FormBookPlotter
             ElseIf gvars.gridFile.ToUpper.EndsWith(ResourceStrings.GetString(-268138582)) Then
                 ' Read the file to get the coordinates
 
-                _hasMatrixSuffix = True
+                _isXmlGrid = True
 
                 Dim firstTemplate As String = String.Empty
                 Dim bMultipleTemplates As Boolean = False

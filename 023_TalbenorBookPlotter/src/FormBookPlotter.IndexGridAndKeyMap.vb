@@ -151,7 +151,7 @@ Partial Public Class FormBookPlotter
     ''' <summary>
     ''' Later rules override earlier ones. First comes the page number. Then the cleaned alternative
     ''' reference for that page, or the current time if cleaning leaves nothing. Last, in grid
-    ''' reference mode without the matrix suffix, the matrix value or its raw alternative reference
+    ''' reference mode without an XML grid file, the matrix value or its raw alternative reference
     ''' wins.
     ''' </summary>
     Private Function BuildPageLabel(centre As CentrePoint, pageNumber As Integer, prefix As String, suffix As String) As String
@@ -165,9 +165,9 @@ Partial Public Class FormBookPlotter
             End If
             pageLabel = prefix & ResourceStrings.GetString(-268139916) & altRef & suffix
         End If
-        ' _hasMatrixSuffix is set in UpdateExtentOption. The matrix-based label applies only when
+        ' _isXmlGrid is set in UpdateExtentOption. The matrix-based label applies only when
         ' that flag is off.
-        If BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid And Not _hasMatrixSuffix Then
+        If BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid And Not _isXmlGrid Then
             If BookPlotter.gvars.altPageRef(centre.userMatrix) = String.Empty Then
                 pageLabel = prefix & ResourceStrings.GetString(-268139916) & CStr(centre.userMatrix) & suffix
             Else
@@ -616,9 +616,9 @@ Partial Public Class FormBookPlotter
     Private Sub UpdateExtentOption(sender As Object, e As WizardPageConfirmEventArgs) Handles ExtentPage.Commit
         ' The suffix check ignores case because the path is uppercased first.
         If UserGridOption.Checked And PathBox.Text.ToUpper.EndsWith(ResourceStrings.GetString(-268138582)) Then
-            _hasMatrixSuffix = True
+            _isXmlGrid = True
         Else
-            _hasMatrixSuffix = False
+            _isXmlGrid = False
         End If
         If BookPlotter.gvars.extentOption = ExtentOption.PagePerItem Then
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127437), CStr(BackgroundColourBox.Value))

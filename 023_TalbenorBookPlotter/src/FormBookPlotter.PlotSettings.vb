@@ -49,7 +49,7 @@ Partial Public Class FormBookPlotter
 
             ' Here template and overlap are shown read-only, but their hidden combos' text
             ' still gates Next below.
-            If _hasMatrixSuffix Then
+            If _isXmlGrid Then
                 Me.PrintTemplateCombo.Visible = False
                 Me.HeaderLabel.Visible = True
 

@@ -103,7 +103,7 @@ Partial Public Class FormBookPlotter
       _gisDesktop.SwdNew()
       _gisDesktop.SetViewPrj(ResourceStrings.GetString(-268136941))
 
-      If (BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid) And (_hasMatrixSuffix = False) Then
+      If (BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid) And (_isXmlGrid = False) Then
 
          'calculate the print scale from the proportions of the photo and the user grid cell
          Dim photoRatio As Double
@@ -251,9 +251,9 @@ Partial Public Class FormBookPlotter
                   Case ExtentOption.UserDefinedGrid
 
 
-                     ' A per-centre scale is applied only for matrix-suffixed grids with a
+                     ' A per-centre scale is applied only for XML grid files with a
                      ' positive scale. Otherwise the scale from template placement stands.
-                     If (_hasMatrixSuffix = True) AndAlso (centre.scale > 0) Then
+                     If (_isXmlGrid = True) AndAlso (centre.scale > 0) Then
 
                         _gisDesktop.SetFlt(0, 0, ResourceStrings.GetString(-268137388), centre.scale)
                         _gisDesktop.SetFlt(0, 0, ResourceStrings.GetString(-268137369), centre.scale)
@@ -263,7 +263,7 @@ Partial Public Class FormBookPlotter
 
                      SetSheetNumber(pageNumber, BookPlotter.gvars.numPagesCalculated(), BookPlotter.gvars.altPageRef(centre.userMatrix))
 
-                     If _hasMatrixSuffix = False Then
+                     If _isXmlGrid = False Then
 
                         LabelAdjacent(rowIndex, String.Empty)
 

@@ -69,7 +69,7 @@ Partial Public Class FormBookPlotter
     ''' Empty only until the constructor replaces it with a Guid string.
     ''' </summary>
     Private _defaultWindowName As String = String.Empty
-    Private _hasMatrixSuffix As Boolean = False
+    Private _isXmlGrid As Boolean = False
 
     Public Sub New(sisDesktop As Desktop, myparent As BookPlotter)
         InitializeComponent()
