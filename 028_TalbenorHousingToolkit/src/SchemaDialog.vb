@@ -70,14 +70,14 @@ Partial Public Class SchemaDialog
     ''' </summary>
     Public Shared Sub ShowAttributes()
         ' Get item from overlay
-        Dim cd1 As Integer = Loader.SIS.GetDataset()
-        Dim co1 As Integer = Loader.SIS.FindDatasetOverlay(cd1, -1, -1)
+        Dim datasetId As Integer = Loader.SIS.GetDataset()
+        Dim overlayIndex As Integer = Loader.SIS.FindDatasetOverlay(datasetId, -1, -1)
 
         Using dialog As New SchemaDialog
             Dim propFormula As String
             Dim propDescription As String
             Dim propValue As String
-            Call Loader.SIS.GetOverlaySchema(co1, "evaluationSchema")
+            Call Loader.SIS.GetOverlaySchema(overlayIndex, "evaluationSchema")
             Call Loader.SIS.LoadSchema("evaluationSchema")
 
             For i = 0 To (Loader.SIS.GetInt(11, 0, "items") - 1)
