@@ -23,46 +23,46 @@ Partial Class FormRouteDirections
   <System.Diagnostics.DebuggerStepThrough()> _
   Private Sub InitializeComponent()
     Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormRouteDirections))
-    Me.DirectionsTree = New System.Windows.Forms.TreeView()
+    Me.ExpressionTree = New System.Windows.Forms.TreeView()
     Me.MainTabs = New System.Windows.Forms.TabControl()
-    Me.DirectionsTab = New System.Windows.Forms.TabPage()
+    Me.ExpressionTab = New System.Windows.Forms.TabPage()
     Me.OverlayNameBox = New System.Windows.Forms.TextBox()
     Me.PickButton = New System.Windows.Forms.Button()
     Me.OverlayLabel = New System.Windows.Forms.Label()
-    Me.ExpressionLabel = New System.Windows.Forms.Label()
-    Me.ExpressionCombo = New System.Windows.Forms.ComboBox()
-    Me.OptionsTab = New System.Windows.Forms.TabPage()
-    Me.OptionList = New System.Windows.Forms.ListBox()
-    Me.OverlaysTab = New System.Windows.Forms.TabPage()
-    Me.OverlayList = New System.Windows.Forms.ListBox()
+    Me.SpatialFilterLabel = New System.Windows.Forms.Label()
+    Me.SpatialFilterCombo = New System.Windows.Forms.ComboBox()
+    Me.OsrmTab = New System.Windows.Forms.TabPage()
+    Me.OsrmList = New System.Windows.Forms.ListBox()
+    Me.ValhallaTab = New System.Windows.Forms.TabPage()
+    Me.ValhallaList = New System.Windows.Forms.ListBox()
     Me.CloseButton = New System.Windows.Forms.Button()
     Me.RouteButton = New System.Windows.Forms.Button()
     Me.MainTabs.SuspendLayout()
-    Me.DirectionsTab.SuspendLayout()
-    Me.OptionsTab.SuspendLayout()
-    Me.OverlaysTab.SuspendLayout()
+    Me.ExpressionTab.SuspendLayout()
+    Me.OsrmTab.SuspendLayout()
+    Me.ValhallaTab.SuspendLayout()
     Me.SuspendLayout()
     '
-    'DirectionsTree
+    'ExpressionTree
     '
-    Me.DirectionsTree.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+    Me.ExpressionTree.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                 Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.DirectionsTree.DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawAll
-    Me.DirectionsTree.HideSelection = False
-    Me.DirectionsTree.Location = New System.Drawing.Point(6, 6)
-    Me.DirectionsTree.Name = "DirectionsTree"
-    Me.DirectionsTree.Size = New System.Drawing.Size(312, 312)
-    Me.DirectionsTree.TabIndex = 0
+    Me.ExpressionTree.DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawAll
+    Me.ExpressionTree.HideSelection = False
+    Me.ExpressionTree.Location = New System.Drawing.Point(6, 6)
+    Me.ExpressionTree.Name = "ExpressionTree"
+    Me.ExpressionTree.Size = New System.Drawing.Size(312, 312)
+    Me.ExpressionTree.TabIndex = 0
     '
     'MainTabs
     '
     Me.MainTabs.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                 Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.MainTabs.Controls.Add(Me.DirectionsTab)
-    Me.MainTabs.Controls.Add(Me.OptionsTab)
-    Me.MainTabs.Controls.Add(Me.OverlaysTab)
+    Me.MainTabs.Controls.Add(Me.ExpressionTab)
+    Me.MainTabs.Controls.Add(Me.OsrmTab)
+    Me.MainTabs.Controls.Add(Me.ValhallaTab)
     Me.MainTabs.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
     Me.MainTabs.Location = New System.Drawing.Point(12, 12)
     Me.MainTabs.Name = "MainTabs"
@@ -70,22 +70,22 @@ Partial Class FormRouteDirections
     Me.MainTabs.Size = New System.Drawing.Size(334, 350)
     Me.MainTabs.TabIndex = 2
     '
-    'DirectionsTab
+    'ExpressionTab
     '
-    Me.DirectionsTab.Controls.Add(Me.OverlayNameBox)
-    Me.DirectionsTab.Controls.Add(Me.PickButton)
-    Me.DirectionsTab.Controls.Add(Me.OverlayLabel)
-    Me.DirectionsTab.Controls.Add(Me.ExpressionLabel)
-    Me.DirectionsTab.Controls.Add(Me.ExpressionCombo)
-    Me.DirectionsTab.Controls.Add(Me.DirectionsTree)
-    Me.DirectionsTab.Location = New System.Drawing.Point(4, 24)
-    Me.DirectionsTab.Name = "DirectionsTab"
-    Me.DirectionsTab.Padding = New System.Windows.Forms.Padding(3)
-    Me.DirectionsTab.Size = New System.Drawing.Size(326, 322)
-    Me.DirectionsTab.TabIndex = 0
-    Me.DirectionsTab.Tag = "SIS"
-    Me.DirectionsTab.Text = "RouteMode"
-    Me.DirectionsTab.UseVisualStyleBackColor = True
+    Me.ExpressionTab.Controls.Add(Me.OverlayNameBox)
+    Me.ExpressionTab.Controls.Add(Me.PickButton)
+    Me.ExpressionTab.Controls.Add(Me.OverlayLabel)
+    Me.ExpressionTab.Controls.Add(Me.SpatialFilterLabel)
+    Me.ExpressionTab.Controls.Add(Me.SpatialFilterCombo)
+    Me.ExpressionTab.Controls.Add(Me.ExpressionTree)
+    Me.ExpressionTab.Location = New System.Drawing.Point(4, 24)
+    Me.ExpressionTab.Name = "ExpressionTab"
+    Me.ExpressionTab.Padding = New System.Windows.Forms.Padding(3)
+    Me.ExpressionTab.Size = New System.Drawing.Size(326, 322)
+    Me.ExpressionTab.TabIndex = 0
+    Me.ExpressionTab.Tag = "SIS"
+    Me.ExpressionTab.Text = "RouteMode"
+    Me.ExpressionTab.UseVisualStyleBackColor = True
     '
     'OverlayNameBox
     '
@@ -115,73 +115,73 @@ Partial Class FormRouteDirections
     Me.OverlayLabel.TabIndex = 48
     Me.OverlayLabel.Text = "Overlap:"
     '
-    'ExpressionLabel
+    'SpatialFilterLabel
     '
-    Me.ExpressionLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-    Me.ExpressionLabel.AutoSize = True
-    Me.ExpressionLabel.Location = New System.Drawing.Point(6, 327)
-    Me.ExpressionLabel.Name = "ExpressionLabel"
-    Me.ExpressionLabel.Size = New System.Drawing.Size(67, 15)
-    Me.ExpressionLabel.TabIndex = 2
-    Me.ExpressionLabel.Text = "Route Via:"
+    Me.SpatialFilterLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+    Me.SpatialFilterLabel.AutoSize = True
+    Me.SpatialFilterLabel.Location = New System.Drawing.Point(6, 327)
+    Me.SpatialFilterLabel.Name = "SpatialFilterLabel"
+    Me.SpatialFilterLabel.Size = New System.Drawing.Size(67, 15)
+    Me.SpatialFilterLabel.TabIndex = 2
+    Me.SpatialFilterLabel.Text = "Route Via:"
     '
-    'ExpressionCombo
+    'SpatialFilterCombo
     '
-    Me.ExpressionCombo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-    Me.ExpressionCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-    Me.ExpressionCombo.FormattingEnabled = True
-    Me.ExpressionCombo.Location = New System.Drawing.Point(79, 324)
-    Me.ExpressionCombo.Name = "ExpressionCombo"
-    Me.ExpressionCombo.Size = New System.Drawing.Size(206, 23)
-    Me.ExpressionCombo.TabIndex = 1
+    Me.SpatialFilterCombo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+    Me.SpatialFilterCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+    Me.SpatialFilterCombo.FormattingEnabled = True
+    Me.SpatialFilterCombo.Location = New System.Drawing.Point(79, 324)
+    Me.SpatialFilterCombo.Name = "SpatialFilterCombo"
+    Me.SpatialFilterCombo.Size = New System.Drawing.Size(206, 23)
+    Me.SpatialFilterCombo.TabIndex = 1
     '
-    'OptionsTab
+    'OsrmTab
     '
-    Me.OptionsTab.Controls.Add(Me.OptionList)
-    Me.OptionsTab.Location = New System.Drawing.Point(4, 24)
-    Me.OptionsTab.Name = "OptionsTab"
-    Me.OptionsTab.Padding = New System.Windows.Forms.Padding(3)
-    Me.OptionsTab.Size = New System.Drawing.Size(326, 322)
-    Me.OptionsTab.TabIndex = 1
-    Me.OptionsTab.Tag = "OSRM"
-    Me.OptionsTab.Text = "Items"
-    Me.OptionsTab.UseVisualStyleBackColor = True
+    Me.OsrmTab.Controls.Add(Me.OsrmList)
+    Me.OsrmTab.Location = New System.Drawing.Point(4, 24)
+    Me.OsrmTab.Name = "OsrmTab"
+    Me.OsrmTab.Padding = New System.Windows.Forms.Padding(3)
+    Me.OsrmTab.Size = New System.Drawing.Size(326, 322)
+    Me.OsrmTab.TabIndex = 1
+    Me.OsrmTab.Tag = "OSRM"
+    Me.OsrmTab.Text = "Items"
+    Me.OsrmTab.UseVisualStyleBackColor = True
     '
-    'OptionList
+    'OsrmList
     '
-    Me.OptionList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+    Me.OsrmList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                 Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.OptionList.FormattingEnabled = True
-    Me.OptionList.ItemHeight = 15
-    Me.OptionList.Location = New System.Drawing.Point(6, 11)
-    Me.OptionList.Name = "lbOsrmExpression"
-    Me.OptionList.Size = New System.Drawing.Size(314, 304)
-    Me.OptionList.TabIndex = 0
+    Me.OsrmList.FormattingEnabled = True
+    Me.OsrmList.ItemHeight = 15
+    Me.OsrmList.Location = New System.Drawing.Point(6, 11)
+    Me.OsrmList.Name = "lbOsrmExpression"
+    Me.OsrmList.Size = New System.Drawing.Size(314, 304)
+    Me.OsrmList.TabIndex = 0
     '
-    'OverlaysTab
+    'ValhallaTab
     '
-    Me.OverlaysTab.Controls.Add(Me.OverlayList)
-    Me.OverlaysTab.Location = New System.Drawing.Point(4, 24)
-    Me.OverlaysTab.Name = "OverlaysTab"
-    Me.OverlaysTab.Padding = New System.Windows.Forms.Padding(3)
-    Me.OverlaysTab.Size = New System.Drawing.Size(326, 322)
-    Me.OverlaysTab.TabIndex = 2
-    Me.OverlaysTab.Tag = "VALHALLA"
-    Me.OverlaysTab.Text = "StartPoint"
-    Me.OverlaysTab.UseVisualStyleBackColor = True
+    Me.ValhallaTab.Controls.Add(Me.ValhallaList)
+    Me.ValhallaTab.Location = New System.Drawing.Point(4, 24)
+    Me.ValhallaTab.Name = "ValhallaTab"
+    Me.ValhallaTab.Padding = New System.Windows.Forms.Padding(3)
+    Me.ValhallaTab.Size = New System.Drawing.Size(326, 322)
+    Me.ValhallaTab.TabIndex = 2
+    Me.ValhallaTab.Tag = "VALHALLA"
+    Me.ValhallaTab.Text = "StartPoint"
+    Me.ValhallaTab.UseVisualStyleBackColor = True
     '
-    'OverlayList
+    'ValhallaList
     '
-    Me.OverlayList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+    Me.ValhallaList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                 Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.OverlayList.FormattingEnabled = True
-    Me.OverlayList.ItemHeight = 15
-    Me.OverlayList.Location = New System.Drawing.Point(6, 11)
-    Me.OverlayList.Name = "lbValhallaExpression"
-    Me.OverlayList.Size = New System.Drawing.Size(314, 304)
-    Me.OverlayList.TabIndex = 0
+    Me.ValhallaList.FormattingEnabled = True
+    Me.ValhallaList.ItemHeight = 15
+    Me.ValhallaList.Location = New System.Drawing.Point(6, 11)
+    Me.ValhallaList.Name = "lbValhallaExpression"
+    Me.ValhallaList.Size = New System.Drawing.Size(314, 304)
+    Me.ValhallaList.TabIndex = 0
     '
     'CloseButton
     '
@@ -216,24 +216,24 @@ Partial Class FormRouteDirections
     Me.Name = "FormRouteDirections"
     Me.Text = "Route Directions"
     Me.MainTabs.ResumeLayout(False)
-    Me.DirectionsTab.ResumeLayout(False)
-    Me.DirectionsTab.PerformLayout()
-    Me.OptionsTab.ResumeLayout(False)
-    Me.OverlaysTab.ResumeLayout(False)
+    Me.ExpressionTab.ResumeLayout(False)
+    Me.ExpressionTab.PerformLayout()
+    Me.OsrmTab.ResumeLayout(False)
+    Me.ValhallaTab.ResumeLayout(False)
     Me.ResumeLayout(False)
 
   End Sub
-  Friend WithEvents DirectionsTree As System.Windows.Forms.TreeView
+  Friend WithEvents ExpressionTree As System.Windows.Forms.TreeView
   Friend WithEvents MainTabs As System.Windows.Forms.TabControl
-  Friend WithEvents DirectionsTab As System.Windows.Forms.TabPage
-  Friend WithEvents OptionsTab As System.Windows.Forms.TabPage
-  Friend WithEvents OverlaysTab As System.Windows.Forms.TabPage
+  Friend WithEvents ExpressionTab As System.Windows.Forms.TabPage
+  Friend WithEvents OsrmTab As System.Windows.Forms.TabPage
+  Friend WithEvents ValhallaTab As System.Windows.Forms.TabPage
   Friend WithEvents CloseButton As System.Windows.Forms.Button
   Friend WithEvents RouteButton As System.Windows.Forms.Button
-  Friend WithEvents ExpressionLabel As System.Windows.Forms.Label
-  Friend WithEvents ExpressionCombo As System.Windows.Forms.ComboBox
-  Friend WithEvents OptionList As System.Windows.Forms.ListBox
-  Friend WithEvents OverlayList As System.Windows.Forms.ListBox
+  Friend WithEvents SpatialFilterLabel As System.Windows.Forms.Label
+  Friend WithEvents SpatialFilterCombo As System.Windows.Forms.ComboBox
+  Friend WithEvents OsrmList As System.Windows.Forms.ListBox
+  Friend WithEvents ValhallaList As System.Windows.Forms.ListBox
   Friend WithEvents OverlayNameBox As System.Windows.Forms.TextBox
   Friend WithEvents PickButton As System.Windows.Forms.Button
   Friend WithEvents OverlayLabel As System.Windows.Forms.Label

@@ -22,28 +22,28 @@ Public Class FormRouteDirections
   End Sub
   ' TreeView Code
   ' =============
-  Private Sub OnViewDirections_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub FormRouteDirections_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
     Call RoutingHelpers.InitialiseRoutingPanel(zw, RoutingCommand.RouteDirections, Me)
-  End Sub 'OnViewDirections_Load
-  Private Sub OnViewDirections_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
-    DirectionsTree.Focus()
-  End Sub 'OnViewDirections_Shown
-  Private Sub OnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
+  End Sub 'FormRouteDirections_Load
+  Private Sub FormRouteDirections_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    ExpressionTree.Focus()
+  End Sub 'FormRouteDirections_Shown
+  Private Sub CloseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
     Close()
-  End Sub 'OnClose_Click
-  Private Sub OnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RouteButton.Click
+  End Sub 'CloseButton_Click
+  Private Sub RouteButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RouteButton.Click
     Dim strRouteValue As String = String.Empty
     Dim strProfile As String = String.Empty
     Dim strCost As String = String.Empty
     Dim strCostUnits As String = String.Empty
     Dim strRouteExpression As String = String.Empty
     If RoutingExpressions.GetSelectedRoutingExpression(MainTabs, strRouteValue, strProfile, strCostUnits, strCost) Then
-      If Not RoutingHelpers.ValidateSpatialFilter(zw, ExpressionCombo, strRouteExpression) Then
+      If Not RoutingHelpers.ValidateSpatialFilter(zw, SpatialFilterCombo, strRouteExpression) Then
         Exit Sub
       End If
       ' In route mode a start point is required.
       If strRouteValue = "SIS" And RoutingHelpers.FindListIndexByName(zw, OverlayNameBox.Text) = -1 Then
-        ' strRouteValue is compared with the same "SIS" text used as the DirectionsTab tag.
+        ' strRouteValue is compared with the same "SIS" text used as the ExpressionTab tag.
         zw.ShowUI(DesktopWindow.Error, "Start point not set!")
         Exit Sub
       End If
@@ -132,33 +132,33 @@ Public Class FormRouteDirections
     zw.SetProfileStr(Loader.ProfileSelectedRoutingMode, strRouteValue)
     zw.SetProfileStr(Loader.ProfileLastRouteExpression, strProfile)
     Close()
-  End Sub 'OnOK_Click
+  End Sub 'RouteButton_Click
 
   ' Sets the focus on the treeview of items
-  Private Sub tabControl1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainTabs.SelectedIndexChanged
+  Private Sub MainTabs_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MainTabs.SelectedIndexChanged
     If MainTabs.SelectedTab.Tag = "SIS" Then
-      DirectionsTree.Focus()
+      ExpressionTree.Focus()
     End If
-  End Sub ' tabControl1_SelectedIndexChanged
+  End Sub ' MainTabs_SelectedIndexChanged
 
-  Private Sub OnComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExpressionCombo.SelectedIndexChanged
+  Private Sub SpatialFilterCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SpatialFilterCombo.SelectedIndexChanged
     Dim sRouteExpr As String = String.Empty
     ' Index 0 is treated as no expression, so an empty string is saved.
-    If ExpressionCombo.SelectedIndex > 0 Then
-      sRouteExpr = ExpressionCombo.SelectedItem.ToString
+    If SpatialFilterCombo.SelectedIndex > 0 Then
+      sRouteExpr = SpatialFilterCombo.SelectedItem.ToString
     End If
     zw.SetProfileStr(Loader.ProfileLastRouteExpression, sRouteExpr)
-  End Sub ' OnComboBox_SelectedIndexChanged
+  End Sub ' SpatialFilterCombo_SelectedIndexChanged
 
   ''' <summary>
   ''' Overridden drawing procedure to show a selected node in blue for routing icons
   ''' </summary>
   ''' <param name="sender"></param>
   ''' <param name="e"></param>
-  Private Sub treeRouteDirectioons_DrawNode(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawTreeNodeEventArgs) Handles DirectionsTree.DrawNode
+  Private Sub ExpressionTree_DrawNode(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawTreeNodeEventArgs) Handles ExpressionTree.DrawNode
     ' When the tree is not focused, the selected node is given a blue fore colour. All other
     ' states use default drawing.
-    If (e.State And TreeNodeStates.Selected) <> 0 And Not DirectionsTree.Focused Then
+    If (e.State And TreeNodeStates.Selected) <> 0 And Not ExpressionTree.Focused Then
       e.Node.ForeColor = Color.Blue
       e.DrawDefault = True
     Else
@@ -171,9 +171,9 @@ Public Class FormRouteDirections
   ''' </summary>
   ''' <param name="sender"></param>
   ''' <param name="e"></param>
-  Private Sub treeRouteDirectioons_nodeSelected(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles DirectionsTree.BeforeSelect
+  Private Sub ExpressionTree_BeforeSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles ExpressionTree.BeforeSelect
     ' The previous node is reset to black first, so only one node is blue at a time.
-    If Not IsNothing(DirectionsTree.SelectedNode) Then DirectionsTree.SelectedNode.ForeColor = Color.Black
+    If Not IsNothing(ExpressionTree.SelectedNode) Then ExpressionTree.SelectedNode.ForeColor = Color.Black
     e.Node.ForeColor = Color.Blue
   End Sub
 
@@ -182,7 +182,7 @@ Public Class FormRouteDirections
   ''' </summary>
   ''' <param name="sender"></param>
   ''' <param name="e"></param>
-  Private Sub btntxtRouteDirectionsOverlapState_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PickButton.Click
+  Private Sub PickButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PickButton.Click
     ' Any failure is swallowed and leaves the text box unchanged. This includes an unparseable
     ' response or a non-numeric PickedOverlay.
     Try
