@@ -7,21 +7,21 @@ Public Class AutoOutline
 
     Public Sub ApplyAutoOutline()
 
-        Dim newOverlay, schemaFeatureId As Integer
+        Dim temporaryOverlay, schemaOverlay As Integer
         Dim sisIndex As Integer
         Dim attributesToResetToDefaults() As String
 
 
         ' 1. Get or create a schema feature to attach to
-        schemaFeatureId = getSchemaFeatureId()
+        schemaOverlay = getSchemaOverlay()
 
 
         ' 2. Create a temporary overlay and place the source selection in it
-        newOverlay = Loader.SIS.GetInt(4, 0, StringDecoder.DecodeString(-2032972220))
+        temporaryOverlay = Loader.SIS.GetInt(4, 0, StringDecoder.DecodeString(-2032972220))
         ' Using the overlay count as the index appends the temporary overlay after all
         ' existing ones.
-        Loader.SIS.CreateInternalOverlay(StringDecoder.DecodeString(-2032972203), newOverlay)
-        Loader.SIS.SetInt(4, 0, StringDecoder.DecodeString(-2032972191), newOverlay)
+        Loader.SIS.CreateInternalOverlay(StringDecoder.DecodeString(-2032972203), temporaryOverlay)
+        Loader.SIS.SetInt(4, 0, StringDecoder.DecodeString(-2032972191), temporaryOverlay)
 
         ' Place the selected (source) objects in the list.
         Loader.SIS.CreateListFromSelection(StringDecoder.DecodeString(-2032972167))
@@ -55,7 +55,7 @@ Public Class AutoOutline
         Loader.SIS.UpdateItem()
 
         ' 4. Copy the items to the schema overlay and select them
-        Loader.SIS.SetInt(4, 0, StringDecoder.DecodeString(-2032972191), schemaFeatureId)
+        Loader.SIS.SetInt(4, 0, StringDecoder.DecodeString(-2032972191), schemaOverlay)
         ' If any step here fails, a warning names the schema overlay, and the cleanup below
         ' still runs.
         Try
@@ -69,12 +69,12 @@ Public Class AutoOutline
 
         Catch
 
-            Loader.topMostMsgBox(String.Format(StringDecoder.DecodeString(-2032971941), Loader.SIS.GetStr(5, schemaFeatureId, StringDecoder.DecodeString(-2032972026))), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
+            Loader.topMostMsgBox(String.Format(StringDecoder.DecodeString(-2032971941), Loader.SIS.GetStr(5, schemaOverlay, StringDecoder.DecodeString(-2032972026))), System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
 
         End Try
 
         ' 5. Delete the temporary overlay
-        Loader.SIS.RemoveOverlay(newOverlay)
+        Loader.SIS.RemoveOverlay(temporaryOverlay)
         ' necessary to restore the current list back to what
         ' it was prior to this function, otherwise the control 
         ' running this function might not be working with the item 
@@ -94,14 +94,14 @@ Public Class AutoOutline
     ''' current one if its type value is 3, else the first such overlay, else a newly created
     ''' one.
     ''' </summary>
-    Private Function getSchemaFeatureId() As Integer
+    Private Function getSchemaOverlay() As Integer
 
         Dim result As Integer = -1
-        Dim selectionCount As Integer = Loader.SIS.GetInt(4, 0, StringDecoder.DecodeString(-2032972191))
+        Dim currentOverlay As Integer = Loader.SIS.GetInt(4, 0, StringDecoder.DecodeString(-2032972191))
 
         ' check to see if the current overlay is a schema overlay
-        If selectionCount <> -1 Then
-            If Loader.SIS.GetInt(5, selectionCount, StringDecoder.DecodeString(-2032972013)) = 3 Then result = selectionCount
+        If currentOverlay <> -1 Then
+            If Loader.SIS.GetInt(5, currentOverlay, StringDecoder.DecodeString(-2032972013)) = 3 Then result = currentOverlay
         End If
 
         ' check to see if any other overlay is a schema overlay
