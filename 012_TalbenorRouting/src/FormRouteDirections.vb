@@ -6,7 +6,7 @@ Imports Newtonsoft.Json
 ''' </summary>
 ''' <remarks></remarks>
 Public Class FormRouteDirections
-  Private zw As Desktop
+  Private sisDesktop As Desktop
   ' Constructors
   ' ============
   Public Sub New(ByVal Sis As Desktop)
@@ -14,7 +14,7 @@ Public Class FormRouteDirections
     'Windows Form Designer
     InitializeComponent()
 
-    zw = Sis
+    sisDesktop = Sis
     'Normally, we would just set this in the sub that shows the form
     'because of the form load event is triggered first. 
     'But this sometimes causes the SetProfile function to throw an error.
@@ -23,7 +23,7 @@ Public Class FormRouteDirections
   ' TreeView Code
   ' =============
   Private Sub FormRouteDirections_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-    Call RoutingHelpers.InitialiseRoutingPanel(zw, RoutingCommand.RouteDirections, Me)
+    Call RoutingHelpers.InitialiseRoutingPanel(sisDesktop, RoutingCommand.RouteDirections, Me)
   End Sub 'FormRouteDirections_Load
   Private Sub FormRouteDirections_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
     ExpressionTree.Focus()
@@ -32,105 +32,105 @@ Public Class FormRouteDirections
     Close()
   End Sub 'CloseButton_Click
   Private Sub RouteButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RouteButton.Click
-    Dim strRouteValue As String = String.Empty
-    Dim strProfile As String = String.Empty
-    Dim strCost As String = String.Empty
-    Dim strCostUnits As String = String.Empty
-    Dim strRouteExpression As String = String.Empty
-    If RoutingExpressions.GetSelectedRoutingExpression(MainTabs, strRouteValue, strProfile, strCostUnits, strCost) Then
-      If Not RoutingHelpers.ValidateSpatialFilter(zw, SpatialFilterCombo, strRouteExpression) Then
+    Dim strEngine As String = String.Empty
+    Dim strExpressionName As String = String.Empty
+    Dim strUnits As String = String.Empty
+    Dim strExpression As String = String.Empty
+    Dim strSpatialFilter As String = String.Empty
+    If RoutingExpressions.GetSelectedRoutingExpression(MainTabs, strEngine, strExpressionName, strExpression, strUnits) Then
+      If Not RoutingHelpers.ValidateSpatialFilter(sisDesktop, SpatialFilterCombo, strSpatialFilter) Then
         Exit Sub
       End If
       ' In route mode a start point is required.
-      If strRouteValue = "SIS" And RoutingHelpers.FindListIndexByName(zw, OverlayNameBox.Text) = -1 Then
-        ' strRouteValue is compared with the same "SIS" text used as the ExpressionTab tag.
-        zw.ShowUI(DesktopWindow.Error, "Start point not set!")
+      If strEngine = "SIS" And RoutingHelpers.FindListIndexByName(sisDesktop, OverlayNameBox.Text) = -1 Then
+        ' strEngine is compared with the same "SIS" text used as the ExpressionTab tag.
+        sisDesktop.ShowUI(DesktopWindow.Error, "Start point not set!")
         Exit Sub
       End If
     Else
-      zw.ShowUI(DesktopWindow.Error, "Select Routing Mode from properties list")
+      sisDesktop.ShowUI(DesktopWindow.Error, "Select Routing Mode from properties list")
       Exit Sub
     End If
     ' The dialog is hidden so the user can click the map for both positions.
     Visible = False
     Dim pos As New RoutingOverlay.SetPos
     Dim intResult As Integer
-    zw.SetStr(2, 0, pos.Key, "Set Present Position")
-    zw.SetInt(2, 0, pos.Key_int, 0)
+    sisDesktop.SetStr(2, 0, pos.Key, "Set Present Position")
+    sisDesktop.SetInt(2, 0, pos.Key_int, 0)
     ' GetPosEx is polled until it returns 3, which accepts the point. A return of 0 cancels: the
     ' pending position keys are cleared and the dialog closes without creating an overlay or
     ' saving the profile. Any other value asks again.
     Do
-      intResult = zw.GetPosEx(pos.x, pos.y, pos.text)
+      intResult = sisDesktop.GetPosEx(pos.x, pos.y, pos.text)
       If intResult = 3 Then Exit Do
       If intResult = 0 Then
-        zw.SetStr(2, 0, pos.Key, String.Empty)
-        zw.SetInt(2, 0, pos.Key_int, 0)
+        sisDesktop.SetStr(2, 0, pos.Key, String.Empty)
+        sisDesktop.SetInt(2, 0, pos.Key_int, 0)
         Close()
         Exit Sub
       End If
     Loop
-    zw.SetStr(2, 0, pos.Key, pos.x & pos.Separator & pos.y & pos.Separator & pos.text)
-    zw.SetInt(2, 0, pos.Key_int, 1)
-    zw.SetStr(2, 0, pos.Key, pos.Described)
+    sisDesktop.SetStr(2, 0, pos.Key, pos.x & pos.Separator & pos.y & pos.Separator & pos.text)
+    sisDesktop.SetInt(2, 0, pos.Key_int, 1)
+    sisDesktop.SetStr(2, 0, pos.Key, pos.Described)
     Do
-      intResult = zw.GetPosEx(pos.x_last, pos.y_last, pos.text_last)
+      intResult = sisDesktop.GetPosEx(pos.x_last, pos.y_last, pos.text_last)
       If intResult = 3 Then Exit Do
       If intResult = 0 Then
-        zw.SetStr(2, 0, pos.Key, String.Empty)
-        zw.SetInt(2, 0, pos.Key_int, 0)
+        sisDesktop.SetStr(2, 0, pos.Key, String.Empty)
+        sisDesktop.SetInt(2, 0, pos.Key_int, 0)
         Close()
         Exit Sub
       End If
     Loop
     ' Both position keys are cleared after the end point is taken, so no pick prompt stays
     ' pending.
-    zw.SetStr(2, 0, pos.Key, String.Empty)
-    zw.SetInt(2, 0, pos.Key_int, 0)
+    sisDesktop.SetStr(2, 0, pos.Key, String.Empty)
+    sisDesktop.SetInt(2, 0, pos.Key_int, 0)
     Cursor = Cursors.WaitCursor
     ' CShort throws OverflowException for values outside -32768 to 32767. This happens before the
     ' Try block, so such a value is not caught here.
-    Dim routeRowid As Short = CShort(zw.GetInt(4, 0, Tables.RouteTable))
+    Dim routeRowid As Short = CShort(sisDesktop.GetInt(4, 0, Tables.RouteTable))
     ' The overlay is created before the Try block so that both the "No route found" path and the
     ' exception path can remove it through routeRowid.
-    zw.CreateInternalOverlay(RoutingOverlay.Name, routeRowid)
-    zw.SetInt(4, 0, OverlaySettingsKey.CurrentOverlay, routeRowid)
-    zw.SetInt(5, routeRowid, OverlaySettingsKey.IgnoreOnRead, 0)
-    zw.SetStr(5, routeRowid, OverlaySettingsKey.Tables, RoutingHelpers.DefaultProfileName)
+    sisDesktop.CreateInternalOverlay(RoutingOverlay.Name, routeRowid)
+    sisDesktop.SetInt(4, 0, OverlaySettingsKey.CurrentOverlay, routeRowid)
+    sisDesktop.SetInt(5, routeRowid, OverlaySettingsKey.IgnoreOnRead, 0)
+    sisDesktop.SetStr(5, routeRowid, OverlaySettingsKey.Tables, RoutingHelpers.DefaultProfileName)
     Try
       ' Call the geometry processor to plot the route path.
-      Dim mcsJSONReturned As String = zw.FindRoute(pos.x, pos.y, pos.text, pos.x_last, pos.y_last, pos.text_last, strCostUnits, RoutingHelpers.BuildSegmentLabel(strRouteValue, True, RoutingHelpers.FindListIndexByName(zw, OverlayNameBox.Text), strRouteExpression))
+      Dim routeReply As String = sisDesktop.FindRoute(pos.x, pos.y, pos.text, pos.x_last, pos.y_last, pos.text_last, strExpression, RoutingHelpers.BuildSegmentLabel(strEngine, True, RoutingHelpers.FindListIndexByName(sisDesktop, OverlayNameBox.Text), strSpatialFilter))
       ' If there is no error then we have data to use for visualising the route.
       Dim travelTime As Double
       Dim travelDistance As Double
-      If RoutingHelpers.TryReadRouteSummary(strRouteValue, mcsJSONReturned, travelTime, travelDistance) Then
+      If RoutingHelpers.TryReadRouteSummary(strEngine, routeReply, travelTime, travelDistance) Then
         ' travelTime has been bound to the ByRef variable
-        Loader.RouteCostMessage = RoutingHelpers.FormatMeasurement(zw, strCostUnits, strCost, travelTime, travelDistance)
-        zw.SetStr(0, 0, OverlaySettingsKey.Tables, RoutingHelpers.DefaultProfileName)
+        Loader.RouteCostMessage = RoutingHelpers.FormatMeasurement(sisDesktop, strExpression, strUnits, travelTime, travelDistance)
+        sisDesktop.SetStr(0, 0, OverlaySettingsKey.Tables, RoutingHelpers.DefaultProfileName)
         ' We set the route directions text
-        zw.SetStr(0, 0, OverlaySettingsKey.SetData, Loader.RouteCostMessage.Replace(Chr(9), vbCrLf))
-        zw.SetFlt(0, 0, OverlaySettingsKey.RouteEstimatedTravelTime, travelTime)
-        zw.SetFlt(0, 0, OverlaySettingsKey.RouteEstimatedTravelDistance, travelDistance)
-        zw.UpdateItem()
+        sisDesktop.SetStr(0, 0, OverlaySettingsKey.SetData, Loader.RouteCostMessage.Replace(Chr(9), vbCrLf))
+        sisDesktop.SetFlt(0, 0, OverlaySettingsKey.RouteEstimatedTravelTime, travelTime)
+        sisDesktop.SetFlt(0, 0, OverlaySettingsKey.RouteEstimatedTravelDistance, travelDistance)
+        sisDesktop.UpdateItem()
         ' Set the show directions boolean to true
         Loader.ShowDirections = True
-        zw.DeselectAll()
-        zw.SelectItem()
+        sisDesktop.DeselectAll()
+        sisDesktop.SelectItem()
       Else
         Cursor = Cursors.Default
-        zw.ShowUI(DesktopWindow.Error, "No route found")
-        zw.RemoveOverlay(routeRowid)
+        sisDesktop.ShowUI(DesktopWindow.Error, "No route found")
+        sisDesktop.RemoveOverlay(routeRowid)
       End If
     Catch ex As Exception
       Cursor = Cursors.Default
-      zw.ShowUI(DesktopWindow.Error, String.Format("Error calling geometry processor 6-1-0 using parameters, '{1}'", Chr(9), ex.Message.Replace(Chr(13) & Chr(10), "  ")))
-      zw.RemoveOverlay(routeRowid)
+      sisDesktop.ShowUI(DesktopWindow.Error, String.Format("Error calling geometry processor 6-1-0 using parameters, '{1}'", Chr(9), ex.Message.Replace(Chr(13) & Chr(10), "  ")))
+      sisDesktop.RemoveOverlay(routeRowid)
     End Try
     ' The mode and expression are saved after both success and failure. An early exit on
     ' validation or a cancelled pick skips this.
     Cursor = Cursors.Default
-    zw.SetProfileStr(Loader.ProfileSelectedRoutingMode, strRouteValue)
-    zw.SetProfileStr(Loader.ProfileLastRouteExpression, strProfile)
+    sisDesktop.SetProfileStr(Loader.ProfileSelectedRoutingMode, strEngine)
+    sisDesktop.SetProfileStr(Loader.ProfileLastRouteExpression, strExpressionName)
     Close()
   End Sub 'RouteButton_Click
 
@@ -142,12 +142,12 @@ Public Class FormRouteDirections
   End Sub ' MainTabs_SelectedIndexChanged
 
   Private Sub SpatialFilterCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SpatialFilterCombo.SelectedIndexChanged
-    Dim sRouteExpr As String = String.Empty
+    Dim sSpatialFilter As String = String.Empty
     ' Index 0 is treated as no expression, so an empty string is saved.
     If SpatialFilterCombo.SelectedIndex > 0 Then
-      sRouteExpr = SpatialFilterCombo.SelectedItem.ToString
+      sSpatialFilter = SpatialFilterCombo.SelectedItem.ToString
     End If
-    zw.SetProfileStr(Loader.ProfileLastRouteExpression, sRouteExpr)
+    sisDesktop.SetProfileStr(Loader.ProfileLastRouteExpression, sSpatialFilter)
   End Sub ' SpatialFilterCombo_SelectedIndexChanged
 
   ''' <summary>
@@ -186,17 +186,17 @@ Public Class FormRouteDirections
     ' Any failure is swallowed and leaves the text box unchanged. This includes an unparseable
     ' response or a non-numeric PickedOverlay.
     Try
-      Dim ItemID As Integer = RoutingHelpers.FindListIndexByName(zw, OverlayNameBox.Text)
+      Dim ItemID As Integer = RoutingHelpers.FindListIndexByName(sisDesktop, OverlayNameBox.Text)
       Dim prompt As String = "QUOTE(Select the location of the start of the route.)"
       ' A FindListIndexByName result of -1 means no item matches, so the plain prompt is kept.
       ' Otherwise the existing item is preselected.
       If ItemID <> -1 Then prompt = String.Format("SELECT({0})", ItemID)
-      Dim msg As String = zw.ShowUI(DesktopWindow.Pos, prompt)
+      Dim msg As String = sisDesktop.ShowUI(DesktopWindow.Pos, prompt)
       Dim pickedItems As RoutingHelpers.PickResponse = JsonConvert.DeserializeObject(Of RoutingHelpers.PickResponse)(msg)
       Dim TextRow As Integer = Convert.ToInt32(pickedItems.PickedOverlay)
-      OverlayNameBox.Text = zw.GetStr(5, TextRow, "Text")
+      OverlayNameBox.Text = sisDesktop.GetStr(5, TextRow, "Text")
       ' The start point is saved to the profile straight away, even if OK is never clicked.
-      zw.SetProfileStr(Loader.ProfileStartPoint, OverlayNameBox.Text)
+      sisDesktop.SetProfileStr(Loader.ProfileStartPoint, OverlayNameBox.Text)
     Catch
     End Try
   End Sub
