@@ -31,8 +31,8 @@ Partial Class NeighbourNotificationDialog
         Me.CancelButton = New System.Windows.Forms.Button()
         Me.SearchButton = New System.Windows.Forms.Button()
         Me.SearchOptionsGroup = New System.Windows.Forms.GroupBox()
-        Me.FeetRadioButton = New System.Windows.Forms.RadioButton()
         Me.MetresRadioButton = New System.Windows.Forms.RadioButton()
+        Me.FeetRadioButton = New System.Windows.Forms.RadioButton()
         Me.DistanceTextBox = New System.Windows.Forms.TextBox()
         Me.DistanceLabel = New System.Windows.Forms.Label()
         Me.ListLabel = New System.Windows.Forms.Label()
@@ -133,8 +133,8 @@ Partial Class NeighbourNotificationDialog
         '
         'SearchOptionsGroup
         '
-        Me.SearchOptionsGroup.Controls.Add(Me.FeetRadioButton)
         Me.SearchOptionsGroup.Controls.Add(Me.MetresRadioButton)
+        Me.SearchOptionsGroup.Controls.Add(Me.FeetRadioButton)
         Me.SearchOptionsGroup.Controls.Add(Me.DistanceTextBox)
         Me.SearchOptionsGroup.Controls.Add(Me.DistanceLabel)
         Me.SearchOptionsGroup.Controls.Add(Me.ListLabel)
@@ -146,27 +146,27 @@ Partial Class NeighbourNotificationDialog
         Me.SearchOptionsGroup.TabStop = False
         Me.SearchOptionsGroup.Text = "Display circle"
         '
-        'FeetRadioButton
-        '
-        Me.FeetRadioButton.AutoSize = True
-        Me.FeetRadioButton.Checked = True
-        Me.FeetRadioButton.Location = New System.Drawing.Point(128, 80)
-        Me.FeetRadioButton.Name = "rbnKilometres"
-        Me.FeetRadioButton.Size = New System.Drawing.Size(57, 17)
-        Me.FeetRadioButton.TabIndex = 5
-        Me.FeetRadioButton.TabStop = True
-        Me.FeetRadioButton.Text = "metres"
-        Me.FeetRadioButton.UseVisualStyleBackColor = True
-        '
         'MetresRadioButton
         '
         Me.MetresRadioButton.AutoSize = True
-        Me.MetresRadioButton.Location = New System.Drawing.Point(128, 104)
-        Me.MetresRadioButton.Name = "rbnFeet"
-        Me.MetresRadioButton.Size = New System.Drawing.Size(46, 17)
-        Me.MetresRadioButton.TabIndex = 4
-        Me.MetresRadioButton.Text = "feet"
+        Me.MetresRadioButton.Checked = True
+        Me.MetresRadioButton.Location = New System.Drawing.Point(128, 80)
+        Me.MetresRadioButton.Name = "rbnKilometres"
+        Me.MetresRadioButton.Size = New System.Drawing.Size(57, 17)
+        Me.MetresRadioButton.TabIndex = 5
+        Me.MetresRadioButton.TabStop = True
+        Me.MetresRadioButton.Text = "metres"
         Me.MetresRadioButton.UseVisualStyleBackColor = True
+        '
+        'FeetRadioButton
+        '
+        Me.FeetRadioButton.AutoSize = True
+        Me.FeetRadioButton.Location = New System.Drawing.Point(128, 104)
+        Me.FeetRadioButton.Name = "rbnFeet"
+        Me.FeetRadioButton.Size = New System.Drawing.Size(46, 17)
+        Me.FeetRadioButton.TabIndex = 4
+        Me.FeetRadioButton.Text = "feet"
+        Me.FeetRadioButton.UseVisualStyleBackColor = True
         '
         'DistanceTextBox
         '
@@ -280,8 +280,8 @@ Partial Class NeighbourNotificationDialog
     Friend WithEvents CancelButton As System.Windows.Forms.Button
     Friend WithEvents SearchButton As System.Windows.Forms.Button
     Friend WithEvents SearchOptionsGroup As System.Windows.Forms.GroupBox
-    Friend WithEvents FeetRadioButton As System.Windows.Forms.RadioButton
     Friend WithEvents MetresRadioButton As System.Windows.Forms.RadioButton
+    Friend WithEvents FeetRadioButton As System.Windows.Forms.RadioButton
     Friend WithEvents DistanceTextBox As System.Windows.Forms.TextBox
     Friend WithEvents DistanceLabel As System.Windows.Forms.Label
     Friend WithEvents ListLabel As System.Windows.Forms.Label

@@ -106,9 +106,8 @@ Public Class NeighbourNotificationDialog
 
                     'SEARCH/CIRCLE UNITS
                     Dim sSearchUnits As String = "m"
-                    If MetresRadioButton.Checked = True Then
-                        ' MetresRadioButton carries the "feet" caption. When it is checked, the
-                        ' typed value is taken as feet and converted to metres for the buffer,
+                    If FeetRadioButton.Checked = True Then
+                        ' The typed value is taken as feet and converted to metres for the buffer,
                         ' e.g. 100 becomes 30.48.
                         dSearchDistance = dSearchDistance * 0.3048
                         sSearchUnits = "ft"
