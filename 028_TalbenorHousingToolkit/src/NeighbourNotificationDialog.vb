@@ -272,7 +272,7 @@ Public Class NeighbourNotificationDialog
     ''' Draws only the item behind the given grid row. LIST_CURSOR is emptied first so exactly one
     ''' item is drawn.
     ''' </summary>
-    Private Sub DeleteFromList(ByVal iRow As Object)
+    Private Sub DrawRowItem(ByVal iRow As Object)
         Dim listIndex As Integer = ResultsGrid.Rows(iRow).Tag
         Loader.SIS.OpenList(LIST_CIRCLES, listIndex)
         Try
@@ -286,7 +286,7 @@ Public Class NeighbourNotificationDialog
     End Sub
 
     Private Sub dgvItems_RowEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ResultsGrid.RowEnter
-        DeleteFromList(e.RowIndex)
+        DrawRowItem(e.RowIndex)
     End Sub
 
     Private Sub btnValidateValue_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddItemButton.Click
@@ -328,7 +328,7 @@ Public Class NeighbourNotificationDialog
 
                                 ResultsGrid.ClearSelection()
                                 ResultsGrid.Rows(iRowIndex).Selected = True
-                                DeleteFromList(iRowIndex)
+                                DrawRowItem(iRowIndex)
                             Else
                                 'item already exists in list, select only the item
                                 'locate index of item
