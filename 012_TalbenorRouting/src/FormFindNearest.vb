@@ -29,7 +29,7 @@ Public Class FormFindNearest
 
         Dim str As String = _sis.GetProfileStr(KeyProFindNearestCostOverlayName, String.Empty)
         ' The saved overlay name is restored only if an overlay of that name still exists.
-        If Not RoutingHelpers.FindListIndexByName(_sis, str) = -1 Then
+        If Not RoutingHelpers.FindOverlayIndexByName(_sis, str) = -1 Then
             TextBoxName.Text = str
         End If
 
@@ -104,7 +104,7 @@ Public Class FormFindNearest
         Try
             ' A value of -1 means no overlay has that name, so the picker opens with the
             ' select-first option instead of a preselected overlay.
-            Dim overlayID As Integer = RoutingHelpers.FindListIndexByName(_sis, TextBoxNetworkOverlay.Text)
+            Dim overlayID As Integer = RoutingHelpers.FindOverlayIndexByName(_sis, TextBoxNetworkOverlay.Text)
 
             Dim extraInfos As String = P_EXTRA_INF_SELECT_FIRST
             If overlayID <> -1 Then
@@ -238,7 +238,7 @@ Public Class FormFindNearest
             'Create a list on the pending overlay.
             _sis.AddToList(ListFindNearestFromView)
 
-            Dim targetOverlayID As Integer = RoutingHelpers.FindListIndexByName(_sis, TextBoxName.Text)
+            Dim targetOverlayID As Integer = RoutingHelpers.FindOverlayIndexByName(_sis, TextBoxName.Text)
             _sis.CreateListFromOverlay(targetOverlayID, ListFindNearestToView)
 
             'Make a 'view only' overlay view.
@@ -261,7 +261,7 @@ Public Class FormFindNearest
                                                                             TextBoxRadius.Text,
                                                                             TextBoxTolerance.Text,
                                                                             CheckBoxOneWay.Checked,
-                                                                            RoutingHelpers.FindListIndexByName(_sis, TextBoxNetworkOverlay.Text),
+                                                                            RoutingHelpers.FindOverlayIndexByName(_sis, TextBoxNetworkOverlay.Text),
                                                                             spatialFilter, P_FIND_NEAREST, P_FIND_NEAREST,
                                                                             OverlayFindNearestResults))
 

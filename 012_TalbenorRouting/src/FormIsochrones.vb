@@ -100,7 +100,7 @@ Public Class FormIsochrones
 
         Try
 
-            Dim overlayID As Integer = RoutingHelpers.FindListIndexByName(sisDesktop, PickedOverlayTextBox.Text)
+            Dim overlayID As Integer = RoutingHelpers.FindOverlayIndexByName(sisDesktop, PickedOverlayTextBox.Text)
             Dim name As String = gsDefaultNoIndex
 
             ' -1 means the name matched no dataset, so the default is used.
@@ -165,7 +165,7 @@ Public Class FormIsochrones
             ' Overlap and halo processing replace the plain boundary merge only when the step is
             ' above 0.1.
             Dim buildOverlap As Boolean = distanceStep > 0.1
-            Dim impedance As Double = RoutingHelpers.ConvertToGroundDistance(sisDesktop, bufferDistance)
+            Dim impedance As Double = RoutingHelpers.ConvertMetresToMapUnits(sisDesktop, bufferDistance)
 
             ' Obstacle mode reaches CreateIsoRoute as a negative impedance, and only for point
             ' sources.
@@ -344,7 +344,7 @@ Public Class FormIsochrones
 
                         sisDesktop.AddToList(gsBuffer)
                         Try
-                            sisDesktop.CreateBufferFromItems(gsList, RoutingHelpers.ConvertToGroundDistance(sisDesktop, maxDistance), RoutingHelpers.ConvertToGroundDistance(sisDesktop, distanceStep))
+                            sisDesktop.CreateBufferFromItems(gsList, RoutingHelpers.ConvertMetresToMapUnits(sisDesktop, maxDistance), RoutingHelpers.ConvertMetresToMapUnits(sisDesktop, distanceStep))
 
                             SetAttributeValue(pattern, baseTftName)
                             If expressionName = gslEmptyString Or engine = RoutingExpressionSource.Osrm Then
@@ -1143,7 +1143,7 @@ Public Class FormIsochrones
         ' item's values.
         Dim halo As New IsochroneInputs(sisDesktop)
         ' The step is read straight from the text box, so non-numeric text throws here.
-        sisDesktop.CreateBufferFromItems(gslOverlapTemp, 0.0, RoutingHelpers.ConvertToGroundDistance(sisDesktop, CDbl(StepTextBox.Text)))
+        sisDesktop.CreateBufferFromItems(gslOverlapTemp, 0.0, RoutingHelpers.ConvertMetresToMapUnits(sisDesktop, CDbl(StepTextBox.Text)))
         sisDesktop.AddToList(gslRboth)
 
         halo.Apply()

@@ -138,7 +138,7 @@ Partial Public Class FormItinerary
                 String.Empty)
 
             'set it if the overlay exists
-            If RoutingHelpers.FindListIndexByName(_desktop, strOverlayName) <> -1 Then
+            If RoutingHelpers.FindOverlayIndexByName(_desktop, strOverlayName) <> -1 Then
 
                 'set the overlay name text
                 OverlayNameTextBox.Text = strOverlayName
@@ -146,7 +146,7 @@ Partial Public Class FormItinerary
                 'fill the name column list of the overlay
                 RoutingHelpers.PopulateSchemaFieldCombo(
                     _desktop,
-                    RoutingHelpers.FindListIndexByName(
+                    RoutingHelpers.FindOverlayIndexByName(
                     _desktop,
                     OverlayNameTextBox.Text),
                     comboWaypointAddresses,
@@ -801,7 +801,7 @@ Partial Public Class FormItinerary
 
         If Not IsNothing(sisDesktop) Then
 
-            iOverlayIndex = RoutingHelpers.FindListIndexByName(sisDesktop, OverlayNameTextBox.Text)
+            iOverlayIndex = RoutingHelpers.FindOverlayIndexByName(sisDesktop, OverlayNameTextBox.Text)
 
             If iOverlayIndex <> -1 Then
 
@@ -1142,7 +1142,7 @@ Partial Public Class FormItinerary
                     ' name is neither checked nor stored.
                     If _expressionType = ResourceStrings.fb(480911839) Then
 
-                        _activeStep = RoutingHelpers.FindListIndexByName(
+                        _activeStep = RoutingHelpers.FindOverlayIndexByName(
                             _desktop,
                             textBoxStartAddress.Text)
 

@@ -40,7 +40,7 @@ Partial Public Class FormItinerary
 
         Try
             ' -1 means no list of that name exists, so the generic pick prompt is kept.
-            Dim iListIndex As Integer = RoutingHelpers.FindListIndexByName(_desktop, textBoxStartAddress.Text)
+            Dim iListIndex As Integer = RoutingHelpers.FindOverlayIndexByName(_desktop, textBoxStartAddress.Text)
             Dim strPick As String = ResourceStrings.GetString(480912876)
 
             If Not (iListIndex = -1) Then

@@ -731,7 +731,7 @@ Partial Public Class FormItinerary
             ' Failures while picking, such as a cancelled pick, are ignored. Only a failure to
             ' take over the desktop is reported.
             Try
-                Dim Dataset As Integer = RoutingHelpers.FindListIndexByName(Gis, OverlayNameTextBox.Text)
+                Dim Dataset As Integer = RoutingHelpers.FindOverlayIndexByName(Gis, OverlayNameTextBox.Text)
                 Dim Expression As String = ResourceStrings.GetString(480907479)
 
                 ' -1 means no list with that name was found, and the default expression is kept.

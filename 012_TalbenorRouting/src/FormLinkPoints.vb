@@ -44,10 +44,10 @@ Public Class FormLinkPoints
         End If
 
         ' Restores the saved start item name only if it still resolves to a list index.
-        ' FindListIndexByName returns -1 otherwise.
+        ' FindOverlayIndexByName returns -1 otherwise.
         Dim s As String = gis.GetProfileStr(ResourceStrings.fb(480908283), String.Empty)
 
-        Dim intNo As Integer = RoutingHelpers.FindListIndexByName(gis, s)
+        Dim intNo As Integer = RoutingHelpers.FindOverlayIndexByName(gis, s)
         If Not intNo = -1 Then
             OverlayTextBox.Text = s
         End If
@@ -64,8 +64,8 @@ Public Class FormLinkPoints
 
     Private Sub OkButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OkButton.Click
 
-        Dim intIDIndex1 As Integer = RoutingHelpers.FindListIndexByName(gis, AttributeTextBox.Text)
-        Dim intIDIndex2 As Integer = RoutingHelpers.FindListIndexByName(gis, OverlayTextBox.Text)
+        Dim intIDIndex1 As Integer = RoutingHelpers.FindOverlayIndexByName(gis, AttributeTextBox.Text)
+        Dim intIDIndex2 As Integer = RoutingHelpers.FindOverlayIndexByName(gis, OverlayTextBox.Text)
         ' Both names must resolve before anything else is read or built.
         If intIDIndex1 = -1 Or intIDIndex2 = -1 Then
             gis.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480908067))
@@ -81,7 +81,7 @@ Public Class FormLinkPoints
         If RoutingExpressions.GetSelectedRoutingExpression(Me.MainTabs, routingEngine, routingMethod, routingExpression, routingUnits) Then
             If Not RoutingHelpers.ValidateSpatialFilter(gis, EngineCombo, noGoArea) Then Exit Sub
             ' The no-go name is only checked for this engine. Other engines run without it.
-            If routingEngine = "SIS" And RoutingHelpers.FindListIndexByName(gis, NoGoTextBox.Text) = -1 Then
+            If routingEngine = "SIS" And RoutingHelpers.FindOverlayIndexByName(gis, NoGoTextBox.Text) = -1 Then
                 gis.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480905566))
                 Exit Sub
             End If
@@ -201,8 +201,8 @@ Public Class FormLinkPoints
     Private Sub CheckForTextInTextBoxes()
         Dim itemValidation As Boolean = True
 
-        If RoutingHelpers.FindListIndexByName(gis, AttributeTextBox.Text) < 0 Then itemValidation = False
-        If RoutingHelpers.FindListIndexByName(gis, OverlayTextBox.Text) < 0 Then itemValidation = False
+        If RoutingHelpers.FindOverlayIndexByName(gis, AttributeTextBox.Text) < 0 Then itemValidation = False
+        If RoutingHelpers.FindOverlayIndexByName(gis, OverlayTextBox.Text) < 0 Then itemValidation = False
 
         OkButton.Enabled = itemValidation
     End Sub
@@ -409,7 +409,7 @@ Public Class FormLinkPoints
 
                         ' Pairs within one ground unit are skipped. They make no route and do not
                         ' advance the progress bar.
-                        If Not RoutingHelpers.IsWithinRadius(Point1X, Point1Y, Point2X, Point2Y, RoutingHelpers.ConvertToGroundDistance(gis, 1)) Then
+                        If Not RoutingHelpers.IsWithinRadius(Point1X, Point1Y, Point2X, Point2Y, RoutingHelpers.ConvertMetresToMapUnits(gis, 1)) Then
 
                             routesCreated += 1
 
@@ -424,7 +424,7 @@ Public Class FormLinkPoints
                                     Dim s As String = gis.FindRoute(Point1X, Point1Y, 0,
                                                                     Point2X,
                                                                     Point2Y,
-                                                                    0, RoutingExpression, RoutingHelpers.BuildSegmentLabel(RoutingEngine, True, RoutingHelpers.FindListIndexByName(gis, NoGoTextBox.Text), NoGoArea))
+                                                                    0, RoutingExpression, RoutingHelpers.BuildSegmentLabel(RoutingEngine, True, RoutingHelpers.FindOverlayIndexByName(gis, NoGoTextBox.Text), NoGoArea))
                                     Dim dblLength As Double
                                     Dim dblDurationOrTraffic As Double
 
@@ -448,7 +448,7 @@ Public Class FormLinkPoints
                                         ' get connector lines. Each connector runs in travel
                                         ' direction.
                                         RoutingHelpers.GetFirstAndLastPoints(gis, BeforeX, BeforeY, AfterX, AfterY)
-                                        If Not RoutingHelpers.IsWithinRadius(BeforeX, BeforeY, Point1X, Point1Y, RoutingHelpers.ConvertToGroundDistance(gis, 10)) Then
+                                        If Not RoutingHelpers.IsWithinRadius(BeforeX, BeforeY, Point1X, Point1Y, RoutingHelpers.ConvertMetresToMapUnits(gis, 10)) Then
                                             gis.MoveTo(Point1X, Point1Y, 0)
                                             gis.LineTo(BeforeX, BeforeY, 0)
                                             gis.StoreAsLine()
@@ -459,7 +459,7 @@ Public Class FormLinkPoints
                                             AddAttributesToCurrentItem(False)
                                             gis.UpdateItem()
                                         End If
-                                        If Not RoutingHelpers.IsWithinRadius(AfterX, AfterY, Point2X, Point2Y, RoutingHelpers.ConvertToGroundDistance(gis, 10)) Then
+                                        If Not RoutingHelpers.IsWithinRadius(AfterX, AfterY, Point2X, Point2Y, RoutingHelpers.ConvertMetresToMapUnits(gis, 10)) Then
                                             gis.MoveTo(AfterX, AfterY, 0)
                                             gis.LineTo(Point2X, Point2Y, 0)
                                             gis.StoreAsLine()
@@ -532,8 +532,8 @@ Public Class FormLinkPoints
 
     Private Sub AttributesButton_Click(sender As Object, e As EventArgs) Handles AttributesButton.Click
 
-        Dim intIDIndex1 As Integer = RoutingHelpers.FindListIndexByName(gis, AttributeTextBox.Text)
-        Dim intIDIndex2 As Integer = RoutingHelpers.FindListIndexByName(gis, OverlayTextBox.Text)
+        Dim intIDIndex1 As Integer = RoutingHelpers.FindOverlayIndexByName(gis, AttributeTextBox.Text)
+        Dim intIDIndex2 As Integer = RoutingHelpers.FindOverlayIndexByName(gis, OverlayTextBox.Text)
 
         If intIDIndex1 = -1 Or intIDIndex2 = -1 Then
             gis.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480908067))

@@ -49,7 +49,7 @@ Public Class FormMatchPoints
         Dim CurrentlayerFrom As String = Sis.GetProfileStr("routeMatchLayerFrom", String.Empty)
         ' An index of -1 means the stored layer name no longer resolves, so its field combo is
         ' left unfilled and Run stays disabled.
-        AttributeTypeIndexFrom = RoutingHelpers.FindListIndexByName(Sis, CurrentlayerFrom)
+        AttributeTypeIndexFrom = RoutingHelpers.FindOverlayIndexByName(Sis, CurrentlayerFrom)
         If AttributeTypeIndexFrom <> -1 Then
             FromLayerBox.Text = CurrentlayerFrom
             'Read profile
@@ -57,7 +57,7 @@ Public Class FormMatchPoints
         End If
 
         Dim Currentlayerto As String = Sis.GetProfileStr("routeMatchLayerTo", String.Empty)
-        AttributeTypeIndexTo = RoutingHelpers.FindListIndexByName(Sis, Currentlayerto)
+        AttributeTypeIndexTo = RoutingHelpers.FindOverlayIndexByName(Sis, Currentlayerto)
         If AttributeTypeIndexTo <> -1 Then
             ToLayerBox.Text = Currentlayerto
             'Read profile
@@ -78,8 +78,8 @@ Public Class FormMatchPoints
 
     Private Sub RunButton_Click(sender As Object, e As EventArgs) Handles RunButton.Click
 
-        AttributeTypeIndexFrom = RoutingHelpers.FindListIndexByName(Sis, FromLayerBox.Text)
-        AttributeTypeIndexTo = RoutingHelpers.FindListIndexByName(Sis, ToLayerBox.Text)
+        AttributeTypeIndexFrom = RoutingHelpers.FindOverlayIndexByName(Sis, FromLayerBox.Text)
+        AttributeTypeIndexTo = RoutingHelpers.FindOverlayIndexByName(Sis, ToLayerBox.Text)
 
         If AttributeTypeIndexFrom = -1 Or AttributeTypeIndexTo = -1 Then
             Sis.ShowUI("Error", "Check match layers have been selected correctly.")
@@ -102,7 +102,7 @@ Public Class FormMatchPoints
 
             ' The no-go layer has to resolve only when the expression came from the expression
             ' tab, whose Tag is "SIS".
-            If EngineName = "SIS" And RoutingHelpers.FindListIndexByName(Sis, NoGoBox.Text) = -1 Then
+            If EngineName = "SIS" And RoutingHelpers.FindOverlayIndexByName(Sis, NoGoBox.Text) = -1 Then
                 Sis.ShowUI("Error", "The no-go area layer could not be found.")
                 Exit Sub
             End If
@@ -545,7 +545,7 @@ Public Class FormMatchPoints
                     Sis.UpdateItem()
                 Else
                     Try
-                        Dim RouteReply As String = Sis.FindRoute(FromX, FromY, 0, ToX, ToY, 0, RoutingExpression, RoutingHelpers.BuildSegmentLabel(RoutingEngine, True, RoutingHelpers.FindListIndexByName(Sis, NoGoBox.Text), NoGoArea))
+                        Dim RouteReply As String = Sis.FindRoute(FromX, FromY, 0, ToX, ToY, 0, RoutingExpression, RoutingHelpers.BuildSegmentLabel(RoutingEngine, True, RoutingHelpers.FindOverlayIndexByName(Sis, NoGoBox.Text), NoGoArea))
                         Dim LineStringX As Double
                         Dim LineStringY As Double
                         If RoutingHelpers.TryReadRouteSummary(RoutingEngine, RouteReply, LineStringX, LineStringY) = True Then
@@ -580,7 +580,7 @@ Public Class FormMatchPoints
 
 
                                 '***** From
-                                If RoutingHelpers.IsWithinRadius(MatchPointFromEndX, MatchPointFromEndY, FromX, FromY, RoutingHelpers.ConvertToGroundDistance(Sis, 10)) = False Then
+                                If RoutingHelpers.IsWithinRadius(MatchPointFromEndX, MatchPointFromEndY, FromX, FromY, RoutingHelpers.ConvertMetresToMapUnits(Sis, 10)) = False Then
 
                                     ' Drawn from the match point to the route start, so the
                                     ' connector follows the direction of travel. It shares the
@@ -597,7 +597,7 @@ Public Class FormMatchPoints
                                 End If
 
                                 '***** To
-                                If RoutingHelpers.IsWithinRadius(MatchPointToEndX, MatchPointToEndY, ToX, ToY, RoutingHelpers.ConvertToGroundDistance(Sis, 10)) = False Then
+                                If RoutingHelpers.IsWithinRadius(MatchPointToEndX, MatchPointToEndY, ToX, ToY, RoutingHelpers.ConvertMetresToMapUnits(Sis, 10)) = False Then
                                     ' Drawn from the route end to the destination point, again in
                                     ' the direction of travel.
                                     Sis.MoveTo(MatchPointToEndX, MatchPointToEndY, 0)
@@ -670,8 +670,8 @@ Public Class FormMatchPoints
     End Sub
 
     Private Sub AttributesButton_Click(sender As Object, e As EventArgs) Handles AttributesButton.Click
-        Dim CurentFrom As Integer = RoutingHelpers.FindListIndexByName(Sis, FromLayerBox.Text)
-        Dim CurentTo As Integer = RoutingHelpers.FindListIndexByName(Sis, ToLayerBox.Text)
+        Dim CurentFrom As Integer = RoutingHelpers.FindOverlayIndexByName(Sis, FromLayerBox.Text)
+        Dim CurentTo As Integer = RoutingHelpers.FindOverlayIndexByName(Sis, ToLayerBox.Text)
 
         If CurentFrom = -1 Or CurentTo = -1 Then
             Sis.ShowUI("Error", "Check match layers have been selected correctly.")

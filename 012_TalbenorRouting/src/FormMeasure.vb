@@ -70,7 +70,7 @@ Public Class FormMeasure
 
         ' For the "Routing" tree, the overlay text must resolve to a list index. -1 means no
         ' match.
-        If strEngine = "SIS" And RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text) = -1 Then
+        If strEngine = "SIS" And RoutingHelpers.FindOverlayIndexByName(m_Sis, OverlayTextBox.Text) = -1 Then
             m_Sis.ShowUI("Error", "You can only specify a restriction expression for the Routing tree.")
             Exit Sub
         End If
@@ -142,7 +142,7 @@ Public Class FormMeasure
             Dim strResult As String = m_Sis.FindRoute(xs, ys, zs, xe, ye, ze, _
                                               strExpression, _
                                               RoutingHelpers.BuildSegmentLabel(strEngine, TemporaryOverlayCheck.Checked Or InternalOverlayCheck.Checked, _
-                                                                  RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text), strSpatialFilter))
+                                                                  RoutingHelpers.FindOverlayIndexByName(m_Sis, OverlayTextBox.Text), strSpatialFilter))
 
             If RoutingHelpers.TryReadRouteSummary(strEngine, strResult, dRouteMsmt, dCalibratedMsmt) Then
 
@@ -266,7 +266,7 @@ Public Class FormMeasure
         ' stored profile unchanged.
         Try
 
-            Dim iNetwork As Integer = RoutingHelpers.FindListIndexByName(m_Sis, OverlayTextBox.Text)
+            Dim iNetwork As Integer = RoutingHelpers.FindOverlayIndexByName(m_Sis, OverlayTextBox.Text)
 
             Dim strWhereClause As String = "Routing"
             ' When the text resolves to a network index, the pick is limited to that network.

@@ -42,7 +42,7 @@ Public Class FormRouteDirections
         Exit Sub
       End If
       ' In route mode a start point is required.
-      If strEngine = "SIS" And RoutingHelpers.FindListIndexByName(sisDesktop, OverlayNameBox.Text) = -1 Then
+      If strEngine = "SIS" And RoutingHelpers.FindOverlayIndexByName(sisDesktop, OverlayNameBox.Text) = -1 Then
         ' strEngine is compared with the same "SIS" text used as the ExpressionTab tag.
         sisDesktop.ShowUI(DesktopWindow.Error, "Start point not set!")
         Exit Sub
@@ -99,7 +99,7 @@ Public Class FormRouteDirections
     sisDesktop.SetStr(5, routeRowid, OverlaySettingsKey.Tables, RoutingHelpers.DefaultProfileName)
     Try
       ' Call the geometry processor to plot the route path.
-      Dim routeReply As String = sisDesktop.FindRoute(pos.x, pos.y, pos.text, pos.x_last, pos.y_last, pos.text_last, strExpression, RoutingHelpers.BuildSegmentLabel(strEngine, True, RoutingHelpers.FindListIndexByName(sisDesktop, OverlayNameBox.Text), strSpatialFilter))
+      Dim routeReply As String = sisDesktop.FindRoute(pos.x, pos.y, pos.text, pos.x_last, pos.y_last, pos.text_last, strExpression, RoutingHelpers.BuildSegmentLabel(strEngine, True, RoutingHelpers.FindOverlayIndexByName(sisDesktop, OverlayNameBox.Text), strSpatialFilter))
       ' If there is no error then we have data to use for visualising the route.
       Dim travelTime As Double
       Dim travelDistance As Double
@@ -186,9 +186,9 @@ Public Class FormRouteDirections
     ' Any failure is swallowed and leaves the text box unchanged. This includes an unparseable
     ' response or a non-numeric PickedOverlay.
     Try
-      Dim ItemID As Integer = RoutingHelpers.FindListIndexByName(sisDesktop, OverlayNameBox.Text)
+      Dim ItemID As Integer = RoutingHelpers.FindOverlayIndexByName(sisDesktop, OverlayNameBox.Text)
       Dim prompt As String = "QUOTE(Select the location of the start of the route.)"
-      ' A FindListIndexByName result of -1 means no item matches, so the plain prompt is kept.
+      ' A FindOverlayIndexByName result of -1 means no item matches, so the plain prompt is kept.
       ' Otherwise the existing item is preselected.
       If ItemID <> -1 Then prompt = String.Format("SELECT({0})", ItemID)
       Dim msg As String = sisDesktop.ShowUI(DesktopWindow.Pos, prompt)

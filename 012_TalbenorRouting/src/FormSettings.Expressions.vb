@@ -68,7 +68,7 @@ Partial Public Class FormSettings
 
     Private Sub LoadSettings()
         Dim overlayName As String = _gisDesktop.GetProfileStr(ResourceStrings.fb(480922165), String.Empty)
-        _selectedIndex = RoutingHelpers.FindListIndexByName(_gisDesktop, overlayName)
+        _selectedIndex = RoutingHelpers.FindOverlayIndexByName(_gisDesktop, overlayName)
         ' -1 means the stored overlay name was not found, and the name box and field list are
         ' then left as they were.
         If _selectedIndex > -1 Then

@@ -7,7 +7,7 @@ Module RoutingHelpers
     Public DefaultProfileName As String = ResourceStrings.fb(480923723)
     Private LabelOffset As Integer = -8
     ''' <summary>
-    ''' This flag switches ConvertToGroundDistance, MeasureDistanceBetween, the origin getters and
+    ''' This flag switches ConvertMetresToMapUnits, MeasureDistanceBetween, the origin getters and
     ''' the direction snap tolerance.
     ''' </summary>
     Public UseGreatCircle As Boolean = False
@@ -264,10 +264,10 @@ Module RoutingHelpers
 
     End Function
 
-    Public Function FindListIndexByName(ByVal appDesktop As Talbenor.SIS.GisLink.Library.Desktop,
+    Public Function FindOverlayIndexByName(ByVal appDesktop As Talbenor.SIS.GisLink.Library.Desktop,
                                         ByVal selectedName As String) As Integer
 
-        FindListIndexByName = -1 'Initialise
+        FindOverlayIndexByName = -1 'Initialise
 
         If Not String.IsNullOrWhiteSpace(selectedName) Then
             For DatasetIndex As Integer = 0 To (appDesktop.GetInt(4, 0, ResourceStrings.fb(480913010)) - 1)
@@ -275,7 +275,7 @@ Module RoutingHelpers
                 ' wins, and -1 means no match.
                 Try
                     If appDesktop.GetInt(5, DatasetIndex, ResourceStrings.fb(480914285)) > 0 AndAlso appDesktop.GetStr(5, DatasetIndex, ResourceStrings.fb(480912744)) = selectedName Then
-                        FindListIndexByName = DatasetIndex
+                        FindOverlayIndexByName = DatasetIndex
                         Exit For
                     End If
                 Catch
@@ -352,7 +352,7 @@ Module RoutingHelpers
 
     End Function
 
-    Public Function ConvertToGroundDistance(ByVal AppDesktop As Talbenor.SIS.GisLink.Library.Desktop,
+    Public Function ConvertMetresToMapUnits(ByVal AppDesktop As Talbenor.SIS.GisLink.Library.Desktop,
                                             ByVal Distance As Double) As Double
 
         Dim Result As Double
@@ -515,7 +515,7 @@ Module RoutingHelpers
         FoundPt = False
 
         '	Start searching quite close to create the circle and start the scan
-        SearchRadius = ConvertToGroundDistance(AppDesktop, 5)
+        SearchRadius = ConvertMetresToMapUnits(AppDesktop, 5)
 
         Dim DoCount As Integer
         Dim vx As Double
@@ -526,7 +526,7 @@ Module RoutingHelpers
         Dim ClosestItemY As Double
         ' MaxRadius goes through the same conversion as the start radius, so both are in the same
         ' units.
-        Dim MaxRadius As Double = ConvertToGroundDistance(AppDesktop, 1000000)
+        Dim MaxRadius As Double = ConvertMetresToMapUnits(AppDesktop, 1000000)
 
         DoCount = 1
         vx = 0
@@ -899,7 +899,7 @@ Module RoutingHelpers
             Request.AppendFormat(ResourceStrings.fb(480925558), PromptText)
 
             ' The default is offered only when it names a listed dataset.
-            If FindListIndexByName(appDesktop, DefaultName) <> -1 Then
+            If FindOverlayIndexByName(appDesktop, DefaultName) <> -1 Then
                 Request.AppendFormat(ResourceStrings.fb(480925515), DefaultName)
             End If
 
@@ -1346,8 +1346,8 @@ Module RoutingHelpers
 
         SnapDist = 0.1
         ' The 0.1 tolerance is in map units. With great-circle axes, 1.5 is passed through
-        ' ConvertToGroundDistance instead.
-        If UseGreatCircle Then SnapDist = ConvertToGroundDistance(appDesktop, 1.5) 'Use 1.5 metres as the tolerance
+        ' ConvertMetresToMapUnits instead.
+        If UseGreatCircle Then SnapDist = ConvertMetresToMapUnits(appDesktop, 1.5) 'Use 1.5 metres as the tolerance
 
         Dim StartX As Double
         Dim StartY As Double
