@@ -4,13 +4,13 @@ Imports Newtonsoft.Json
 
 Friend Module OverlayTools
 
-Public Function FindOverlayIndex(ByVal dxp As Desktop, ByVal sObjID As String, ByVal nOrder As Integer) As Integer
+Public Function FindOverlayIndex(ByVal dxp As Desktop, ByVal sOverlayName As String, ByVal nOrder As Integer) As Integer
     FindOverlayIndex = -1
 
-    If Not String.IsNullOrWhiteSpace(sObjID) Then
+    If Not String.IsNullOrWhiteSpace(sOverlayName) Then
         For i As Integer = 0 To dxp.GetInt(4, 0, ciFunctionCount) - 1
             Try
-                If dxp.GetInt(5, i, ciOvl_ObjectID) > 0 AndAlso dxp.GetStr(5, i, ciOvl_Name) = sObjID AndAlso dxp.GetInt(5, i, ciOvl_Order) >= nOrder Then
+                If dxp.GetInt(5, i, ciOvl_ObjectID) > 0 AndAlso dxp.GetStr(5, i, ciOvl_Name) = sOverlayName AndAlso dxp.GetInt(5, i, ciOvl_Order) >= nOrder Then
                     FindOverlayIndex = i
                     Exit For
                 End If
@@ -21,7 +21,7 @@ Public Function FindOverlayIndex(ByVal dxp As Desktop, ByVal sObjID As String, B
     End If
 End Function
 
-Public Function TryPickOverlay(ByVal dxp As Desktop, ByVal strObjectID As String, ByVal strCaption As String, ByVal intOrder As Integer, _
+Public Function TryPickOverlay(ByVal dxp As Desktop, ByVal strObjectID As String, ByVal strCurrentName As String, ByVal intOrder As Integer, _
                                  ByRef intOvlIndex As Integer, ByRef strNewName As String) As Boolean
 
     TryPickOverlay = False
@@ -31,8 +31,8 @@ Public Function TryPickOverlay(ByVal dxp As Desktop, ByVal strObjectID As String
         If Not String.IsNullOrWhiteSpace(strObjectID) Then strNOLObject = strObjectID
         Sb.AppendFormat(FNCL_JASONNOL_OBJ_ID & cPAIR_JSON_VALUE, strNOLObject)
 
-        If FindOverlayIndex(dxp, strCaption, 0) <> -1 Then
-            Sb.AppendFormat(FNCL_JASONNOL_NAME & cPAIR_JSON_VALUE, strCaption)
+        If FindOverlayIndex(dxp, strCurrentName, 0) <> -1 Then
+            Sb.AppendFormat(FNCL_JASONNOL_NAME & cPAIR_JSON_VALUE, strCurrentName)
         End If
 
         If intOrder > 0 And intOrder <= 3 Then
