@@ -270,7 +270,7 @@ Public Class FormFindNearest
                 If (Not String.IsNullOrWhiteSpace(json)) And (Not json = FEATURE_NOT_LICENSED) Then
 
                     ' A stored exception is reported, but the run continues.
-                    routeDB = New RouteCostDatabase(GetRouteDBPath)
+                    routeDB = New RouteCostDatabase(RouteCostDbName)
 
                     'Report any thrown exceptions.
                     If Not IsNothing(routeDB.LastException) Then Call _sis.ShowUI(P_ERROR_SID, P_ROUTE_DB_ERROR)

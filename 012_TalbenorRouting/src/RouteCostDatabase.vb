@@ -91,16 +91,16 @@ Public Class RouteCostDatabase
         Select Case _DbName
             Case "ROUTECOSTSDB"
                 ' Create the coordsincline table
-                If Not DoSQLComand("CREATE TABLE coordsincline (pointid TEXT PRIMARY KEY, x DOUBLE, y DOUBLE);", False, RecordsAffected) Then GoTo IsClose
-                DoSQLComand("", False, RecordsAffected)
-                DoSQLComand("", False, RecordsAffected)
-                DoSQLComand("", False, RecordsAffected)
-                DoSQLComand("", False, RecordsAffected)
-                DoSQLComand("", False, RecordsAffected)
+                If Not DoSqlCommand("CREATE TABLE coordsincline (pointid TEXT PRIMARY KEY, x DOUBLE, y DOUBLE);", False, RecordsAffected) Then GoTo IsClose
+                DoSqlCommand("", False, RecordsAffected)
+                DoSqlCommand("", False, RecordsAffected)
+                DoSqlCommand("", False, RecordsAffected)
+                DoSqlCommand("", False, RecordsAffected)
+                DoSqlCommand("", False, RecordsAffected)
             Case ""
             Case "SQLITE_DB"
-                If Not DoSQLComand("SELECT InitSpatialMetadataFull('POINT');", False, RecordsAffected) Then GoTo IsClose
-                DoSQLComand("", False, RecordsAffected)
+                If Not DoSqlCommand("SELECT InitSpatialMetadataFull('POINT');", False, RecordsAffected) Then GoTo IsClose
+                DoSqlCommand("", False, RecordsAffected)
             Case Else
                 Throw New Exception(String.Format("", DbName))
         End Select
@@ -215,17 +215,17 @@ IsClose:
         Else
             Tsql.AppendFormat(CultureInfo.InvariantCulture, "x BETWEEN {0} AND {1} AND y BETWEEN {2} AND {3}", ToX - ErrorMargin, ToX + ErrorMargin, ToY - ErrorMargin, ToY + ErrorMargin)
         End If
-        DoSQLComand(Tsql.ToString, True, Retval)
+        DoSqlCommand(Tsql.ToString, True, Retval)
         Return Retval
     End Function
 
     Public Sub AddCommentForUnableToRouteFrom(FromId As String)
         If Not _DbName = "ROUTECOSTSDB" Then Throw New Exception("This method is only applicable to dbSqlite for the routing costs and not " & _DbName & " database")
         Dim Retval As Integer = 0
-        DoSQLComand($"UPDATE coordsincline SET comment='Unable to route' WHERE pointid='{FromId.Replace("'", "''")}'", True, Retval)
+        DoSqlCommand($"UPDATE coordsincline SET comment='Unable to route' WHERE pointid='{FromId.Replace("'", "''")}'", True, Retval)
     End Sub
 
-    Private Function DoSQLComand(ByVal SqlCommand As String, ByVal DisplayMessage As Boolean, ByRef RecordsAffected As Integer) As Boolean
+    Private Function DoSqlCommand(ByVal SqlCommand As String, ByVal DisplayMessage As Boolean, ByRef RecordsAffected As Integer) As Boolean
 
         Dim RetVal As Boolean = False
         RecordsAffected = 0
@@ -275,7 +275,7 @@ IsClose:
     ''' <param name="DisplayMessage">True to displat any exceptions in a messagebox, false for silent operation.</param>
     ''' <returns>A value or null if no result.</returns>
     ''' <remarks></remarks>
-    Private Function DoSQLComand(ByVal SqlCommand As String, ByVal DisplayMessage As Boolean) As Object
+    Private Function DoSqlCommand(ByVal SqlCommand As String, ByVal DisplayMessage As Boolean) As Object
 
         Dim RetVal As Object = Nothing
         Dim Cm As SQLiteCommand = Nothing
@@ -617,8 +617,8 @@ IsClose:
         TSql.Append(");")
 
 
-        If DoSQLComand(TSql.ToString, False, rc) Then
-            DoSQLComand(String.Format("CREATE INDEX ix{0}pointid ON {0} (pointid)", TableName), False, rc)
+        If DoSqlCommand(TSql.ToString, False, rc) Then
+            DoSqlCommand(String.Format("CREATE INDEX ix{0}pointid ON {0} (pointid)", TableName), False, rc)
             TableFields = Fields.ToString
             RetVal = True
         Else
@@ -659,7 +659,7 @@ IsClose:
 
     Public Function Insert(TableName As String, FieldNames As String, Values As String) As Boolean
         Dim Rows As Integer
-        Return DoSQLComand(String.Format("INSERT INTO {0} ({1}) VALUES ({2})", TableName, FieldNames, Values), False, Rows)
+        Return DoSqlCommand(String.Format("INSERT INTO {0} ({1}) VALUES ({2})", TableName, FieldNames, Values), False, Rows)
     End Function
 
     Public Function InsertMatchPointsFromRecord(Values As String) As Boolean
@@ -675,7 +675,7 @@ IsClose:
     Public Function CountMatchPointRoutes() As Integer
         If Not _DbName = "" Then Throw New Exception("This method is only applicable to dbSqlite for the routing costs and not " & _DbName & " database")
         Dim Count As Integer
-        Dim Value As Object = DoSQLComand("select count(*) from pntfrom left outer join " &
+        Dim Value As Object = DoSqlCommand("select count(*) from pntfrom left outer join " &
                    "(select fromid,cost from routecost where toid in (SELECT pointid from pntto)) " &
                    "as fromcost on fromcost.fromid=pntfrom.pointid", False)
 

@@ -254,7 +254,7 @@ Module RoutingConstants
     ''' <summary>The reply GisRouteMatrix$ gives when routing is not licensed.</summary>
     Public Const FEATURE_NOT_LICENSED As String = "FEATURE_NOT_LICENSED"
     ''' <summary>The name of the route cost database (RouteCostDatabase's SQLite type).</summary>
-    Public Const GetRouteDBPath As String = "SQLite_DB"
+    Public Const RouteCostDbName As String = "SQLite_DB"
 #End Region
 
 #Region "Match points (FormMatchPoints)"
