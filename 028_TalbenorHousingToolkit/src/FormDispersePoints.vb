@@ -232,7 +232,7 @@ Public Class FormDispersePoints
 
     End Function
 
-    Private Sub btnSetOverlay(sender As Object, e As EventArgs) Handles OverlayBrowseButton.Click
+    Private Sub OverlayBrowseButton_Click(sender As Object, e As EventArgs) Handles OverlayBrowseButton.Click
 
         Dim profileString As String = String.Empty
         If OverlayTools.TryPickOverlay(_sisApp, "Point schema map", OverlayPathBox.Text, 2, _pointOverlayIndex, profileString) = True Then
@@ -246,7 +246,7 @@ Public Class FormDispersePoints
 
     End Sub
 
-    Private Sub btnSetOverlay2(sender As Object, e As EventArgs) Handles SelectionBrowseButton.Click
+    Private Sub SelectionBrowseButton_Click(sender As Object, e As EventArgs) Handles SelectionBrowseButton.Click
         Dim profileString As String = String.Empty
         If OverlayTools.TryPickOverlay(_sisApp, "Point schema map", SelectionPathBox.Text, 2, _locusOverlayIndex, profileString) = True Then
             SelectionPathBox.Text = profileString
