@@ -246,8 +246,6 @@ IsClose:
             ' Execute the SQL statement.
             RecordsAffected = Cm.ExecuteNonQuery()
 
-            Cm.Dispose()
-
             RetVal = True
 
         Catch ex As Exception
@@ -295,8 +293,6 @@ IsClose:
 
 
             If IsDBNull(RetVal) Then RetVal = Nothing
-
-            Cm.Dispose()
 
         Catch ex As Exception
             _LastException = ex.Message
