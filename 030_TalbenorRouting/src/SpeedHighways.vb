@@ -32,7 +32,7 @@ Public Class SpeedHighways
     Private _RouteHierarchy_LocalAccessRoad As String = Nothing
     Private _RouteHierarchy_RestrictedLocalAccessRoad As String = Nothing
     Private _RouteHierarchy_SecondaryAccessRoad As String = Nothing
-    Private _RouteHierarchy_ResttrictedSecondaryAccessRoad As String = Nothing
+    Private _RouteHierarchy_RestrictedSecondaryAccessRoad As String = Nothing
     ''' <summary>
     ''' Selected flag keys that get a WHEN line in the expression. Nothing until
     ''' ReadSpeedsFromOptionsDatabase runs.
@@ -116,7 +116,7 @@ Public Class SpeedHighways
                 SchemeSpeeds.Rows.Add("Local Access Road", _RouteHierarchy_LocalAccessRoad)
                 SchemeSpeeds.Rows.Add("Restricted Local Access Road", _RouteHierarchy_RestrictedLocalAccessRoad)
                 SchemeSpeeds.Rows.Add("Secondary Access Road", _RouteHierarchy_SecondaryAccessRoad)
-                SchemeSpeeds.Rows.Add("Restricted Secondary Access Road", _RouteHierarchy_ResttrictedSecondaryAccessRoad)
+                SchemeSpeeds.Rows.Add("Restricted Secondary Access Road", _RouteHierarchy_RestrictedSecondaryAccessRoad)
             Case "FormOfWay"
                 ' Rows follow this listing order, not the order used in the expression or the
                 ' profile.
@@ -159,7 +159,7 @@ Public Class SpeedHighways
         _RouteHierarchy_LocalAccessRoad = _sis.GetProfileStr("RoutingTools::Highways::RouteHierarchy::LocalAccessRoad$", "20")
         _RouteHierarchy_RestrictedLocalAccessRoad = _sis.GetProfileStr("RoutingTools::Highways::RouteHierarchy::RestrictedLocalAccessRoad$", "5")
         _RouteHierarchy_SecondaryAccessRoad = _sis.GetProfileStr("RoutingTools::Highways::RouteHierarchy::SecondaryAccessRoad$", "5")
-        _RouteHierarchy_ResttrictedSecondaryAccessRoad = _sis.GetProfileStr("RoutingTools::Highways::RouteHierarchy::RestrictedSecondaryAccessRoad$", "5")
+        _RouteHierarchy_RestrictedSecondaryAccessRoad = _sis.GetProfileStr("RoutingTools::Highways::RouteHierarchy::RestrictedSecondaryAccessRoad$", "5")
         Dim UsageFlags As String = _sis.GetProfileStr("RoutingTools::Highways::RouteHierarchy::UsageFlags$", "Motorway,ARoadPrimary,ARoad,BRoadPrimary,BRoad,MinorRoad,LocalRoad,LocalAccessRoad,RestrictedLocalAccessRoad,SecondaryAccessRoad,RestrictedSecondaryAccessRoad")
         ' An empty stored string gives a list with a single empty entry, not an empty list.
         _RouteHierarchyFlags = UsageFlags.Split(","c).Select(Function(val) val).ToList()
@@ -221,7 +221,7 @@ Public Class SpeedHighways
         _sis.SetProfileStr("RoutingTools::Highways::RouteHierarchy::LocalAccessRoad$", _RouteHierarchy_LocalAccessRoad)
         _sis.SetProfileStr("RoutingTools::Highways::RouteHierarchy::RestrictedLocalAccessRoad$", _RouteHierarchy_RestrictedLocalAccessRoad)
         _sis.SetProfileStr("RoutingTools::Highways::RouteHierarchy::SecondaryAccessRoad$", _RouteHierarchy_SecondaryAccessRoad)
-        _sis.SetProfileStr("RoutingTools::Highways::RouteHierarchy::RestrictedSecondaryAccessRoad$", _RouteHierarchy_ResttrictedSecondaryAccessRoad)
+        _sis.SetProfileStr("RoutingTools::Highways::RouteHierarchy::RestrictedSecondaryAccessRoad$", _RouteHierarchy_RestrictedSecondaryAccessRoad)
         Dim UsageFlags As String = ""
         If _RouteHierarchyFlags.Count > 0 Then
             UsageFlags = String.Join(",", _RouteHierarchyFlags.ToList())
@@ -353,7 +353,7 @@ Public Class SpeedHighways
                         Case "SecondaryAccessRoad"
                             _RouteHierarchy_SecondaryAccessRoad = Speed
                         Case "RestrictedSecondaryAccessRoad"
-                            _RouteHierarchy_ResttrictedSecondaryAccessRoad = Speed
+                            _RouteHierarchy_RestrictedSecondaryAccessRoad = Speed
                     End Select
 
                 Case "FormOfWay"
@@ -517,10 +517,10 @@ Public Class SpeedHighways
 
     Public Property RouteHierarchy_RestrictedSecondaryAccessRoad() As String
         Get
-            Return _RouteHierarchy_ResttrictedSecondaryAccessRoad
+            Return _RouteHierarchy_RestrictedSecondaryAccessRoad
         End Get
         Set(ByVal value As String)
-            _RouteHierarchy_ResttrictedSecondaryAccessRoad = value
+            _RouteHierarchy_RestrictedSecondaryAccessRoad = value
         End Set
     End Property
     Public Property RoadClassification_Motorway() As String
@@ -750,7 +750,7 @@ Public Class SpeedHighways
                     builder.AppendFormat("{1} WHEN RouteHierarchy$ ='Secondary Access Road' THEN {0}", _RouteHierarchy_SecondaryAccessRoad, vbNewLine)
                 End If
                 If _RouteHierarchyFlags.Contains("RestrictedSecondaryAccessRoad") Then
-                    builder.AppendFormat("{1} WHEN RouteHierarchy$ ='Restricted Secondary Access Road' THEN {0}", _RouteHierarchy_ResttrictedSecondaryAccessRoad, vbNewLine)
+                    builder.AppendFormat("{1} WHEN RouteHierarchy$ ='Restricted Secondary Access Road' THEN {0}", _RouteHierarchy_RestrictedSecondaryAccessRoad, vbNewLine)
                 End If
 
             Case "FormOfWay"
@@ -907,7 +907,7 @@ Public Class SpeedHighways
                     expression.Flags.Add(New FlagAndSpeed("SecondaryAccessRoad", _RouteHierarchy_SecondaryAccessRoad))
                 End If
                 If _RouteHierarchyFlags.Contains("RestrictedSecondaryAccessRoad") Then
-                    expression.Flags.Add(New FlagAndSpeed("RestrictedSecondaryAccessRoad", _RouteHierarchy_ResttrictedSecondaryAccessRoad))
+                    expression.Flags.Add(New FlagAndSpeed("RestrictedSecondaryAccessRoad", _RouteHierarchy_RestrictedSecondaryAccessRoad))
                 End If
             Case "FormOfWay"
                 If _FormOfWayFlags.Contains("SingleCarriageway") Then
@@ -1060,7 +1060,7 @@ Public Class SpeedHighways
                                 _RouteHierarchy_SecondaryAccessRoad = f.Speed
                             End If
                             If f.Flag = "RestrictedSecondaryAccessRoad" Then
-                                _RouteHierarchy_ResttrictedSecondaryAccessRoad = f.Speed
+                                _RouteHierarchy_RestrictedSecondaryAccessRoad = f.Speed
                             End If
                         Next
                     Case "FormOfWay"
