@@ -686,7 +686,6 @@ Public Class SpeedHighways
     Public Function GenerateRoutingExpression() As String
         ' This stays "" unless at least one category is selected.
         Dim expression As String = ""
-        Dim flagsClause As String = Nothing
         Dim flagsCount As Integer = 0
         ' The finished text is "( _length# / CASE ", then one WHEN line for each selected
         ' category, then " END ) * ( 60 / 1609.344)". Each speed is inserted as the stored text,

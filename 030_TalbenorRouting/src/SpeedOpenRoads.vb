@@ -536,7 +536,6 @@ Public Class SpeedOpenRoads
     Public Function GenerateRoutingExpression() As String
 
         Dim RetVal As String = ""
-        Dim categorisedText As String = Nothing
         Dim FlagCount As Integer = 0
         ' Each enabled flag adds one WHEN whose THEN value is the speed text, inserted verbatim.
         ' Every speed must therefore be a numeric literal in mph, because it becomes the divisor
