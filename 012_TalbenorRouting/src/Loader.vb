@@ -362,9 +362,9 @@ Public Class Loader
     ''' Make sure to dispose of the Desktop before setting SisApplication to nothing
     ''' </remarks>
     Private Sub RecreateRoute(ByVal sender As Object, ByVal e As SisClickArgs)
-        Dim RecreateFormYou = New FormRouteDirections(e.Desktop)
-        RecreateFormYou.StartPosition = FormStartPosition.CenterScreen
-        RecreateFormYou.ShowDialog()
+        Dim directionsDialog = New FormRouteDirections(e.Desktop)
+        directionsDialog.StartPosition = FormStartPosition.CenterScreen
+        directionsDialog.ShowDialog()
         ' The click desktop is disposed before a second desktop is taken over below for building
         ' the route.
         e.Desktop.Dispose()
