@@ -7,23 +7,23 @@ Partial Class FormSettings
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(FormSettings))
-        Me.ControlSlot = New System.Windows.Forms.SplitContainer()
+        Me.MainSplit = New System.Windows.Forms.SplitContainer()
         Me.ItemList = New System.Windows.Forms.ListBox()
         Me.TabHost = New System.Windows.Forms.TabControl()
-        Me.FirstTab = New System.Windows.Forms.TabPage()
-        Me.ButtonSlot11 = New System.Windows.Forms.Button()
-        Me.ButtonSlot2 = New System.Windows.Forms.Button()
-        Me.LabelSlot2 = New System.Windows.Forms.Label()
-        Me.TextSlot = New System.Windows.Forms.TextBox()
-        Me.ButtonSlot = New System.Windows.Forms.Button()
-        Me.LabelSlot = New System.Windows.Forms.Label()
-        Me.CheckSlot = New System.Windows.Forms.CheckBox()
-        Me.GridSlot = New System.Windows.Forms.DataGridView()
-        Me.ComboColumnSlot = New System.Windows.Forms.DataGridViewComboBoxColumn()
-        Me.ComboColumnSlot2 = New System.Windows.Forms.DataGridViewComboBoxColumn()
-        Me.TextColumnSlot = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DurationTab = New System.Windows.Forms.TabPage()
+        Me.LinkSaveButton = New System.Windows.Forms.Button()
+        Me.DurationCloseButton = New System.Windows.Forms.Button()
+        Me.LinkNameLabel = New System.Windows.Forms.Label()
+        Me.LinkNameTextBox = New System.Windows.Forms.TextBox()
+        Me.LinkViewButton = New System.Windows.Forms.Button()
+        Me.LinkNolLabel = New System.Windows.Forms.Label()
+        Me.LinkTollCheckBox = New System.Windows.Forms.CheckBox()
+        Me.LinkGrid = New System.Windows.Forms.DataGridView()
+        Me.LinkAttributeColumn = New System.Windows.Forms.DataGridViewComboBoxColumn()
+        Me.LinkEqualityColumn = New System.Windows.Forms.DataGridViewComboBoxColumn()
+        Me.LinkValueColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.comboBoxAttrName = New System.Windows.Forms.ComboBox()
-        Me.SecondSlot = New System.Windows.Forms.TabPage()
+        Me.DistanceTab = New System.Windows.Forms.TabPage()
         Me.checkBoxOsmDownloadMethod = New System.Windows.Forms.CheckBox()
         Me.buttonAccessAttr = New System.Windows.Forms.Button()
         Me.textBoxAccAttr = New System.Windows.Forms.Label()
@@ -35,59 +35,59 @@ Partial Class FormSettings
         Me.AttrNameColumnName = New System.Windows.Forms.DataGridViewComboBoxColumn()
         Me.FromLocationColumnName = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.comboBoxSearch = New System.Windows.Forms.ComboBox()
-        Me.ButtonSlot3 = New System.Windows.Forms.Button()
-        Me.ThirdSlot = New System.Windows.Forms.TabPage()
-        Me.ButtonSlot13 = New System.Windows.Forms.Button()
-        Me.LabelSlot10 = New System.Windows.Forms.Label()
-        Me.TextSlot4 = New System.Windows.Forms.TextBox()
+        Me.DistanceCloseButton = New System.Windows.Forms.Button()
+        Me.RoadTab = New System.Windows.Forms.TabPage()
+        Me.CostSaveButton = New System.Windows.Forms.Button()
+        Me.CostNameLabel = New System.Windows.Forms.Label()
+        Me.CostNameTextBox = New System.Windows.Forms.TextBox()
         Me.buttonLinestoCost = New System.Windows.Forms.Button()
         Me.comboBoxSpecialCostType = New System.Windows.Forms.ComboBox()
         Me.labelSpecialCosts = New System.Windows.Forms.Label()
-        Me.TextSlot5 = New System.Windows.Forms.TextBox()
-        Me.LabelSlot12 = New System.Windows.Forms.Label()
-        Me.GroupSlot3 = New System.Windows.Forms.GroupBox()
-        Me.GridSlot2 = New System.Windows.Forms.DataGridView()
-        Me.ComboColumnSlot3 = New System.Windows.Forms.DataGridViewComboBoxColumn()
-        Me.TextColumnSlot2 = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.GroupSlot4 = New System.Windows.Forms.GroupBox()
-        Me.RadioSlot = New System.Windows.Forms.RadioButton()
-        Me.RadioSlot2 = New System.Windows.Forms.RadioButton()
+        Me.CostLimitTextBox = New System.Windows.Forms.TextBox()
+        Me.CostLimitLabel = New System.Windows.Forms.Label()
+        Me.CostGridGroup = New System.Windows.Forms.GroupBox()
+        Me.CostGrid = New System.Windows.Forms.DataGridView()
+        Me.CostValueColumn = New System.Windows.Forms.DataGridViewComboBoxColumn()
+        Me.CostColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.CostLinesGroup = New System.Windows.Forms.GroupBox()
+        Me.GridModeRadio = New System.Windows.Forms.RadioButton()
+        Me.SimpleModeRadio = New System.Windows.Forms.RadioButton()
         Me.comboBoxCostLinesAttribute = New System.Windows.Forms.ComboBox()
-        Me.LabelSlot7 = New System.Windows.Forms.Label()
+        Me.CostLinesAttributeLabel = New System.Windows.Forms.Label()
         Me.textBoxCostLines = New System.Windows.Forms.TextBox()
-        Me.ButtonSlot12 = New System.Windows.Forms.Button()
-        Me.LabelSlot8 = New System.Windows.Forms.Label()
-        Me.LabelSlot9 = New System.Windows.Forms.Label()
-        Me.ComboSlot4 = New System.Windows.Forms.ComboBox()
-        Me.ButtonSlot4 = New System.Windows.Forms.Button()
-        Me.FourthSlot = New System.Windows.Forms.TabPage()
+        Me.CostLinesPickButton = New System.Windows.Forms.Button()
+        Me.CostLinesLabel = New System.Windows.Forms.Label()
+        Me.CostNolLabel = New System.Windows.Forms.Label()
+        Me.CostExpressionCombo = New System.Windows.Forms.ComboBox()
+        Me.RoadCloseButton = New System.Windows.Forms.Button()
+        Me.PromotionTab = New System.Windows.Forms.TabPage()
         Me.groupBoxTollerance = New System.Windows.Forms.GroupBox()
-        Me.LabelSlot3 = New System.Windows.Forms.Label()
-        Me.LabelSlot4 = New System.Windows.Forms.Label()
-        Me.ButtonSlot9 = New System.Windows.Forms.Button()
+        Me.LocusListLabel = New System.Windows.Forms.Label()
+        Me.LocusImportLabel = New System.Windows.Forms.Label()
+        Me.LocusImportButton = New System.Windows.Forms.Button()
         Me.comboBoxDefaultNetwork = New System.Windows.Forms.ComboBox()
         Me.GroupBoxNetworks = New System.Windows.Forms.GroupBox()
-        Me.LabelSlot5 = New System.Windows.Forms.Label()
-        Me.LabelSlot6 = New System.Windows.Forms.Label()
-        Me.TextSlot2 = New System.Windows.Forms.TextBox()
-        Me.ButtonSlot10 = New System.Windows.Forms.Button()
-        Me.ButtonSlot5 = New System.Windows.Forms.Button()
-        Me.FifthSlot = New System.Windows.Forms.TabPage()
+        Me.LocusExportLabel = New System.Windows.Forms.Label()
+        Me.LocusNameLabel = New System.Windows.Forms.Label()
+        Me.LocusNameTextBox = New System.Windows.Forms.TextBox()
+        Me.LocusExportButton = New System.Windows.Forms.Button()
+        Me.PromotionCloseButton = New System.Windows.Forms.Button()
+        Me.SpeedTab = New System.Windows.Forms.TabPage()
         Me.groupBoxRoadNetwork = New System.Windows.Forms.GroupBox()
         Me.buttonRoadngApply = New System.Windows.Forms.Button()
-        Me.GroupSlot5 = New System.Windows.Forms.GroupBox()
-        Me.ButtonSlot15 = New System.Windows.Forms.Button()
+        Me.ProfileNameGroup = New System.Windows.Forms.GroupBox()
+        Me.ProfileNameResetButton = New System.Windows.Forms.Button()
         Me.buttonBrowseOutputPath = New System.Windows.Forms.Button()
         Me.groupRadioButtonsAttributeSettings = New System.Windows.Forms.GroupBox()
-        Me.RadioSlot3 = New System.Windows.Forms.RadioButton()
+        Me.radioButtonImperial = New System.Windows.Forms.RadioButton()
         Me.radioButtonRoads = New System.Windows.Forms.RadioButton()
         Me.groupBoxRouteType = New System.Windows.Forms.GroupBox()
         Me.radioButtonFastestRoute = New System.Windows.Forms.RadioButton()
         Me.radioButtonShortestRoute = New System.Windows.Forms.RadioButton()
-        Me.ButtonSlot6 = New System.Windows.Forms.Button()
-        Me.SixthSlot = New System.Windows.Forms.TabPage()
-        Me.ButtonSlot7 = New System.Windows.Forms.Button()
-        Me.SeventhSlot = New System.Windows.Forms.TabPage()
+        Me.SpeedCloseButton = New System.Windows.Forms.Button()
+        Me.AccessTab = New System.Windows.Forms.TabPage()
+        Me.AccessCloseButton = New System.Windows.Forms.Button()
+        Me.ImpedanceTab = New System.Windows.Forms.TabPage()
         Me.groupBoxAttributeRemove = New System.Windows.Forms.GroupBox()
         Me.buttonAttributeRemove = New System.Windows.Forms.Button()
         Me.buttonAttributeClear = New System.Windows.Forms.Button()
@@ -98,54 +98,54 @@ Partial Class FormSettings
         Me.buttonCostAttrFromList = New System.Windows.Forms.Button()
         Me.buttonCostAttrSelect = New System.Windows.Forms.Button()
         Me.listBoxCostAttributes = New System.Windows.Forms.ListBox()
-        Me.ButtonSlot8 = New System.Windows.Forms.Button()
-        CType(Me.ControlSlot, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.ControlSlot.Panel1.SuspendLayout()
-        Me.ControlSlot.Panel2.SuspendLayout()
-        Me.ControlSlot.SuspendLayout()
+        Me.ImpedanceCloseButton = New System.Windows.Forms.Button()
+        CType(Me.MainSplit, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.MainSplit.Panel1.SuspendLayout()
+        Me.MainSplit.Panel2.SuspendLayout()
+        Me.MainSplit.SuspendLayout()
         Me.TabHost.SuspendLayout()
-        Me.FirstTab.SuspendLayout()
-        CType(Me.GridSlot, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.SecondSlot.SuspendLayout()
+        Me.DurationTab.SuspendLayout()
+        CType(Me.LinkGrid, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.DistanceTab.SuspendLayout()
         CType(Me.dataGridName, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.ThirdSlot.SuspendLayout()
-        Me.GroupSlot3.SuspendLayout()
-        CType(Me.GridSlot2, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.GroupSlot4.SuspendLayout()
-        Me.FourthSlot.SuspendLayout()
+        Me.RoadTab.SuspendLayout()
+        Me.CostGridGroup.SuspendLayout()
+        CType(Me.CostGrid, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.CostLinesGroup.SuspendLayout()
+        Me.PromotionTab.SuspendLayout()
         Me.groupBoxTollerance.SuspendLayout()
         Me.GroupBoxNetworks.SuspendLayout()
-        Me.FifthSlot.SuspendLayout()
+        Me.SpeedTab.SuspendLayout()
         Me.groupBoxRoadNetwork.SuspendLayout()
-        Me.GroupSlot5.SuspendLayout()
+        Me.ProfileNameGroup.SuspendLayout()
         Me.groupRadioButtonsAttributeSettings.SuspendLayout()
         Me.groupBoxRouteType.SuspendLayout()
-        Me.SixthSlot.SuspendLayout()
-        Me.SeventhSlot.SuspendLayout()
+        Me.AccessTab.SuspendLayout()
+        Me.ImpedanceTab.SuspendLayout()
         Me.groupBoxAttributeRemove.SuspendLayout()
         Me.groupBoxCostsAttributeRemove.SuspendLayout()
         Me.SuspendLayout()
         '
-        'ControlSlot
+        'MainSplit
         '
-        Me.ControlSlot.BackColor = System.Drawing.SystemColors.Window
-        Me.ControlSlot.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.ControlSlot.Location = New System.Drawing.Point(0, 0)
-        Me.ControlSlot.Margin = New System.Windows.Forms.Padding(4)
-        Me.ControlSlot.Name = "splitBases"
+        Me.MainSplit.BackColor = System.Drawing.SystemColors.Window
+        Me.MainSplit.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.MainSplit.Location = New System.Drawing.Point(0, 0)
+        Me.MainSplit.Margin = New System.Windows.Forms.Padding(4)
+        Me.MainSplit.Name = "splitBases"
         '
-        'ControlSlot.Panel1
+        'MainSplit.Panel1
         '
-        Me.ControlSlot.Panel1.BackColor = System.Drawing.SystemColors.Window
-        Me.ControlSlot.Panel1.Controls.Add(Me.ItemList)
+        Me.MainSplit.Panel1.BackColor = System.Drawing.SystemColors.Window
+        Me.MainSplit.Panel1.Controls.Add(Me.ItemList)
         '
-        'ControlSlot.Panel2
+        'MainSplit.Panel2
         '
-        Me.ControlSlot.Panel2.BackColor = System.Drawing.SystemColors.Window
-        Me.ControlSlot.Panel2.Controls.Add(Me.TabHost)
-        Me.ControlSlot.Size = New System.Drawing.Size(687, 480)
-        Me.ControlSlot.SplitterDistance = 172
-        Me.ControlSlot.TabIndex = 0
+        Me.MainSplit.Panel2.BackColor = System.Drawing.SystemColors.Window
+        Me.MainSplit.Panel2.Controls.Add(Me.TabHost)
+        Me.MainSplit.Size = New System.Drawing.Size(687, 480)
+        Me.MainSplit.SplitterDistance = 172
+        Me.MainSplit.TabIndex = 0
         '
         'ItemList
         '
@@ -162,13 +162,13 @@ Partial Class FormSettings
         '
         'TabHost
         '
-        Me.TabHost.Controls.Add(Me.FirstTab)
-        Me.TabHost.Controls.Add(Me.SecondSlot)
-        Me.TabHost.Controls.Add(Me.ThirdSlot)
-        Me.TabHost.Controls.Add(Me.FourthSlot)
-        Me.TabHost.Controls.Add(Me.FifthSlot)
-        Me.TabHost.Controls.Add(Me.SixthSlot)
-        Me.TabHost.Controls.Add(Me.SeventhSlot)
+        Me.TabHost.Controls.Add(Me.DurationTab)
+        Me.TabHost.Controls.Add(Me.DistanceTab)
+        Me.TabHost.Controls.Add(Me.RoadTab)
+        Me.TabHost.Controls.Add(Me.PromotionTab)
+        Me.TabHost.Controls.Add(Me.SpeedTab)
+        Me.TabHost.Controls.Add(Me.AccessTab)
+        Me.TabHost.Controls.Add(Me.ImpedanceTab)
         Me.TabHost.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TabHost.Location = New System.Drawing.Point(0, 0)
         Me.TabHost.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
@@ -177,131 +177,131 @@ Partial Class FormSettings
         Me.TabHost.Size = New System.Drawing.Size(511, 480)
         Me.TabHost.TabIndex = 0
         '
-        'FirstTab
+        'DurationTab
         '
-        Me.FirstTab.Controls.Add(Me.ButtonSlot11)
-        Me.FirstTab.Controls.Add(Me.ButtonSlot2)
-        Me.FirstTab.Controls.Add(Me.LabelSlot2)
-        Me.FirstTab.Controls.Add(Me.TextSlot)
-        Me.FirstTab.Controls.Add(Me.ButtonSlot)
-        Me.FirstTab.Controls.Add(Me.LabelSlot)
-        Me.FirstTab.Controls.Add(Me.CheckSlot)
-        Me.FirstTab.Controls.Add(Me.GridSlot)
-        Me.FirstTab.Controls.Add(Me.comboBoxAttrName)
-        Me.FirstTab.Location = New System.Drawing.Point(4, 24)
-        Me.FirstTab.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
-        Me.FirstTab.Name = "TabPageNetworks"
-        Me.FirstTab.Padding = New System.Windows.Forms.Padding(3, 2, 3, 2)
-        Me.FirstTab.Size = New System.Drawing.Size(503, 452)
-        Me.FirstTab.TabIndex = 0
-        Me.FirstTab.Tag = "$ROUTING_UNIT_SETTING_GROUP_DURATION$"
-        Me.FirstTab.Text = "Networks"
-        Me.FirstTab.UseVisualStyleBackColor = True
+        Me.DurationTab.Controls.Add(Me.LinkSaveButton)
+        Me.DurationTab.Controls.Add(Me.DurationCloseButton)
+        Me.DurationTab.Controls.Add(Me.LinkNameLabel)
+        Me.DurationTab.Controls.Add(Me.LinkNameTextBox)
+        Me.DurationTab.Controls.Add(Me.LinkViewButton)
+        Me.DurationTab.Controls.Add(Me.LinkNolLabel)
+        Me.DurationTab.Controls.Add(Me.LinkTollCheckBox)
+        Me.DurationTab.Controls.Add(Me.LinkGrid)
+        Me.DurationTab.Controls.Add(Me.comboBoxAttrName)
+        Me.DurationTab.Location = New System.Drawing.Point(4, 24)
+        Me.DurationTab.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
+        Me.DurationTab.Name = "TabPageNetworks"
+        Me.DurationTab.Padding = New System.Windows.Forms.Padding(3, 2, 3, 2)
+        Me.DurationTab.Size = New System.Drawing.Size(503, 452)
+        Me.DurationTab.TabIndex = 0
+        Me.DurationTab.Tag = "$ROUTING_UNIT_SETTING_GROUP_DURATION$"
+        Me.DurationTab.Text = "Networks"
+        Me.DurationTab.UseVisualStyleBackColor = True
         '
-        'ButtonSlot11
+        'LinkSaveButton
         '
-        Me.ButtonSlot11.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot11.Location = New System.Drawing.Point(341, 418)
-        Me.ButtonSlot11.Name = "buttonOsiDownloadGo"
-        Me.ButtonSlot11.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot11.TabIndex = 8
-        Me.ButtonSlot11.TabStop = False
-        Me.ButtonSlot11.Text = "Go"
-        Me.ButtonSlot11.UseVisualStyleBackColor = True
+        Me.LinkSaveButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.LinkSaveButton.Location = New System.Drawing.Point(341, 418)
+        Me.LinkSaveButton.Name = "buttonOsiDownloadGo"
+        Me.LinkSaveButton.Size = New System.Drawing.Size(75, 23)
+        Me.LinkSaveButton.TabIndex = 8
+        Me.LinkSaveButton.TabStop = False
+        Me.LinkSaveButton.Text = "Go"
+        Me.LinkSaveButton.UseVisualStyleBackColor = True
         '
-        'ButtonSlot2
+        'DurationCloseButton
         '
-        Me.ButtonSlot2.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot2.Location = New System.Drawing.Point(420, 418)
-        Me.ButtonSlot2.Name = "buttonUpdateFromIntdb"
-        Me.ButtonSlot2.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot2.TabIndex = 7
-        Me.ButtonSlot2.Text = "Update"
-        Me.ButtonSlot2.UseVisualStyleBackColor = True
+        Me.DurationCloseButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.DurationCloseButton.Location = New System.Drawing.Point(420, 418)
+        Me.DurationCloseButton.Name = "buttonUpdateFromIntdb"
+        Me.DurationCloseButton.Size = New System.Drawing.Size(75, 23)
+        Me.DurationCloseButton.TabIndex = 7
+        Me.DurationCloseButton.Text = "Update"
+        Me.DurationCloseButton.UseVisualStyleBackColor = True
         '
-        'LabelSlot2
+        'LinkNameLabel
         '
-        Me.LabelSlot2.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.LabelSlot2.AutoSize = True
-        Me.LabelSlot2.Location = New System.Drawing.Point(6, 422)
-        Me.LabelSlot2.Name = "checkBoxOsiUse"
-        Me.LabelSlot2.Size = New System.Drawing.Size(45, 15)
-        Me.LabelSlot2.TabIndex = 6
-        Me.LabelSlot2.Text = "Browse"
+        Me.LinkNameLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.LinkNameLabel.AutoSize = True
+        Me.LinkNameLabel.Location = New System.Drawing.Point(6, 422)
+        Me.LinkNameLabel.Name = "checkBoxOsiUse"
+        Me.LinkNameLabel.Size = New System.Drawing.Size(45, 15)
+        Me.LinkNameLabel.TabIndex = 6
+        Me.LinkNameLabel.Text = "Browse"
         '
-        'TextSlot
+        'LinkNameTextBox
         '
-        Me.TextSlot.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.LinkNameTextBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.TextSlot.Location = New System.Drawing.Point(57, 418)
-        Me.TextSlot.Name = "textBoxOsiDownload"
-        Me.TextSlot.Size = New System.Drawing.Size(197, 23)
-        Me.TextSlot.TabIndex = 5
+        Me.LinkNameTextBox.Location = New System.Drawing.Point(57, 418)
+        Me.LinkNameTextBox.Name = "textBoxOsiDownload"
+        Me.LinkNameTextBox.Size = New System.Drawing.Size(197, 23)
+        Me.LinkNameTextBox.TabIndex = 5
         '
-        'ButtonSlot
+        'LinkViewButton
         '
-        Me.ButtonSlot.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot.Location = New System.Drawing.Point(260, 418)
-        Me.ButtonSlot.Name = "buttonOsiAttributeBrowse"
-        Me.ButtonSlot.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot.TabIndex = 4
-        Me.ButtonSlot.Text = "Browse"
-        Me.ButtonSlot.UseVisualStyleBackColor = True
+        Me.LinkViewButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.LinkViewButton.Location = New System.Drawing.Point(260, 418)
+        Me.LinkViewButton.Name = "buttonOsiAttributeBrowse"
+        Me.LinkViewButton.Size = New System.Drawing.Size(75, 23)
+        Me.LinkViewButton.TabIndex = 4
+        Me.LinkViewButton.Text = "Browse"
+        Me.LinkViewButton.UseVisualStyleBackColor = True
         '
-        'LabelSlot
+        'LinkNolLabel
         '
-        Me.LabelSlot.AutoSize = True
-        Me.LabelSlot.ForeColor = System.Drawing.Color.Blue
-        Me.LabelSlot.Location = New System.Drawing.Point(324, 8)
-        Me.LabelSlot.Name = "checkBoxOsiDownload"
-        Me.LabelSlot.Size = New System.Drawing.Size(39, 15)
-        Me.LabelSlot.TabIndex = 3
-        Me.LabelSlot.Text = "Import"
-        Me.LabelSlot.Visible = False
+        Me.LinkNolLabel.AutoSize = True
+        Me.LinkNolLabel.ForeColor = System.Drawing.Color.Blue
+        Me.LinkNolLabel.Location = New System.Drawing.Point(324, 8)
+        Me.LinkNolLabel.Name = "checkBoxOsiDownload"
+        Me.LinkNolLabel.Size = New System.Drawing.Size(39, 15)
+        Me.LinkNolLabel.TabIndex = 3
+        Me.LinkNolLabel.Text = "Import"
+        Me.LinkNolLabel.Visible = False
         '
-        'CheckSlot
+        'LinkTollCheckBox
         '
-        Me.CheckSlot.AutoSize = True
-        Me.CheckSlot.Location = New System.Drawing.Point(6, 34)
-        Me.CheckSlot.Name = "checkBoxOsiAttribute"
-        Me.CheckSlot.Size = New System.Drawing.Size(166, 19)
-        Me.CheckSlot.TabIndex = 2
-        Me.CheckSlot.Text = "OSISC Road Attributes file"
-        Me.CheckSlot.UseVisualStyleBackColor = True
-        Me.CheckSlot.Visible = False
+        Me.LinkTollCheckBox.AutoSize = True
+        Me.LinkTollCheckBox.Location = New System.Drawing.Point(6, 34)
+        Me.LinkTollCheckBox.Name = "checkBoxOsiAttribute"
+        Me.LinkTollCheckBox.Size = New System.Drawing.Size(166, 19)
+        Me.LinkTollCheckBox.TabIndex = 2
+        Me.LinkTollCheckBox.Text = "OSISC Road Attributes file"
+        Me.LinkTollCheckBox.UseVisualStyleBackColor = True
+        Me.LinkTollCheckBox.Visible = False
         '
-        'GridSlot
+        'LinkGrid
         '
-        Me.GridSlot.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.LinkGrid.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.GridSlot.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.GridSlot.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ComboColumnSlot, Me.ComboColumnSlot2, Me.TextColumnSlot})
-        Me.GridSlot.Location = New System.Drawing.Point(6, 59)
-        Me.GridSlot.MultiSelect = False
-        Me.GridSlot.Name = "dataGridTurnMovement"
-        Me.GridSlot.Size = New System.Drawing.Size(489, 353)
-        Me.GridSlot.TabIndex = 1
+        Me.LinkGrid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.LinkGrid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.LinkAttributeColumn, Me.LinkEqualityColumn, Me.LinkValueColumn})
+        Me.LinkGrid.Location = New System.Drawing.Point(6, 59)
+        Me.LinkGrid.MultiSelect = False
+        Me.LinkGrid.Name = "dataGridTurnMovement"
+        Me.LinkGrid.Size = New System.Drawing.Size(489, 353)
+        Me.LinkGrid.TabIndex = 1
         '
-        'ComboColumnSlot
+        'LinkAttributeColumn
         '
-        Me.ComboColumnSlot.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.AllCells
-        Me.ComboColumnSlot.HeaderText = "Network"
-        Me.ComboColumnSlot.MinimumWidth = 100
-        Me.ComboColumnSlot.Name = "ToColumn"
-        Me.ComboColumnSlot.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic
+        Me.LinkAttributeColumn.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.AllCells
+        Me.LinkAttributeColumn.HeaderText = "Network"
+        Me.LinkAttributeColumn.MinimumWidth = 100
+        Me.LinkAttributeColumn.Name = "ToColumn"
+        Me.LinkAttributeColumn.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic
         '
-        'ComboColumnSlot2
+        'LinkEqualityColumn
         '
-        Me.ComboColumnSlot2.HeaderText = "Attribute"
-        Me.ComboColumnSlot2.Name = "FromColumn"
-        Me.ComboColumnSlot2.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic
-        Me.ComboColumnSlot2.Visible = False
+        Me.LinkEqualityColumn.HeaderText = "Attribute"
+        Me.LinkEqualityColumn.Name = "FromColumn"
+        Me.LinkEqualityColumn.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic
+        Me.LinkEqualityColumn.Visible = False
         '
-        'TextColumnSlot
+        'LinkValueColumn
         '
-        Me.TextColumnSlot.HeaderText = "Value"
-        Me.TextColumnSlot.Name = "WeightingColumn"
-        Me.TextColumnSlot.Width = 50
+        Me.LinkValueColumn.HeaderText = "Value"
+        Me.LinkValueColumn.Name = "WeightingColumn"
+        Me.LinkValueColumn.Width = 50
         '
         'comboBoxAttrName
         '
@@ -312,25 +312,25 @@ Partial Class FormSettings
         Me.comboBoxAttrName.Size = New System.Drawing.Size(303, 23)
         Me.comboBoxAttrName.TabIndex = 0
         '
-        'SecondSlot
+        'DistanceTab
         '
-        Me.SecondSlot.Controls.Add(Me.checkBoxOsmDownloadMethod)
-        Me.SecondSlot.Controls.Add(Me.buttonAccessAttr)
-        Me.SecondSlot.Controls.Add(Me.textBoxAccAttr)
-        Me.SecondSlot.Controls.Add(Me.textAttrName)
-        Me.SecondSlot.Controls.Add(Me.buttonTrafficWidthAttr)
-        Me.SecondSlot.Controls.Add(Me.labelQueryAttrSpec)
-        Me.SecondSlot.Controls.Add(Me.dataGridName)
-        Me.SecondSlot.Controls.Add(Me.comboBoxSearch)
-        Me.SecondSlot.Controls.Add(Me.ButtonSlot3)
-        Me.SecondSlot.Location = New System.Drawing.Point(4, 22)
-        Me.SecondSlot.Name = "TabPageAttributes"
-        Me.SecondSlot.Padding = New System.Windows.Forms.Padding(3)
-        Me.SecondSlot.Size = New System.Drawing.Size(503, 454)
-        Me.SecondSlot.TabIndex = 2
-        Me.SecondSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_DISTANCE$"
-        Me.SecondSlot.Text = "Attributes"
-        Me.SecondSlot.UseVisualStyleBackColor = True
+        Me.DistanceTab.Controls.Add(Me.checkBoxOsmDownloadMethod)
+        Me.DistanceTab.Controls.Add(Me.buttonAccessAttr)
+        Me.DistanceTab.Controls.Add(Me.textBoxAccAttr)
+        Me.DistanceTab.Controls.Add(Me.textAttrName)
+        Me.DistanceTab.Controls.Add(Me.buttonTrafficWidthAttr)
+        Me.DistanceTab.Controls.Add(Me.labelQueryAttrSpec)
+        Me.DistanceTab.Controls.Add(Me.dataGridName)
+        Me.DistanceTab.Controls.Add(Me.comboBoxSearch)
+        Me.DistanceTab.Controls.Add(Me.DistanceCloseButton)
+        Me.DistanceTab.Location = New System.Drawing.Point(4, 22)
+        Me.DistanceTab.Name = "TabPageAttributes"
+        Me.DistanceTab.Padding = New System.Windows.Forms.Padding(3)
+        Me.DistanceTab.Size = New System.Drawing.Size(503, 454)
+        Me.DistanceTab.TabIndex = 2
+        Me.DistanceTab.Tag = "$ROUTING_UNIT_SETTING_GROUP_DISTANCE$"
+        Me.DistanceTab.Text = "Attributes"
+        Me.DistanceTab.UseVisualStyleBackColor = True
         '
         'checkBoxOsmDownloadMethod
         '
@@ -436,68 +436,68 @@ Partial Class FormSettings
         Me.comboBoxSearch.Size = New System.Drawing.Size(303, 23)
         Me.comboBoxSearch.TabIndex = 0
         '
-        'ButtonSlot3
+        'DistanceCloseButton
         '
-        Me.ButtonSlot3.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot3.Location = New System.Drawing.Point(420, 418)
-        Me.ButtonSlot3.Name = "buttonSpeedExpressionAttr"
-        Me.ButtonSlot3.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot3.TabIndex = 8
-        Me.ButtonSlot3.Text = "Update"
-        Me.ButtonSlot3.UseVisualStyleBackColor = True
+        Me.DistanceCloseButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.DistanceCloseButton.Location = New System.Drawing.Point(420, 418)
+        Me.DistanceCloseButton.Name = "buttonSpeedExpressionAttr"
+        Me.DistanceCloseButton.Size = New System.Drawing.Size(75, 23)
+        Me.DistanceCloseButton.TabIndex = 8
+        Me.DistanceCloseButton.Text = "Update"
+        Me.DistanceCloseButton.UseVisualStyleBackColor = True
         '
-        'ThirdSlot
+        'RoadTab
         '
-        Me.ThirdSlot.Controls.Add(Me.ButtonSlot13)
-        Me.ThirdSlot.Controls.Add(Me.LabelSlot10)
-        Me.ThirdSlot.Controls.Add(Me.TextSlot4)
-        Me.ThirdSlot.Controls.Add(Me.buttonLinestoCost)
-        Me.ThirdSlot.Controls.Add(Me.comboBoxSpecialCostType)
-        Me.ThirdSlot.Controls.Add(Me.labelSpecialCosts)
-        Me.ThirdSlot.Controls.Add(Me.TextSlot5)
-        Me.ThirdSlot.Controls.Add(Me.LabelSlot12)
-        Me.ThirdSlot.Controls.Add(Me.GroupSlot3)
-        Me.ThirdSlot.Controls.Add(Me.GroupSlot4)
-        Me.ThirdSlot.Controls.Add(Me.LabelSlot9)
-        Me.ThirdSlot.Controls.Add(Me.ComboSlot4)
-        Me.ThirdSlot.Controls.Add(Me.ButtonSlot4)
-        Me.ThirdSlot.Location = New System.Drawing.Point(4, 22)
-        Me.ThirdSlot.Name = "TabPageCosts"
-        Me.ThirdSlot.Size = New System.Drawing.Size(503, 454)
-        Me.ThirdSlot.TabIndex = 4
-        Me.ThirdSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_ROAD$"
-        Me.ThirdSlot.Text = "Costs"
-        Me.ThirdSlot.UseVisualStyleBackColor = True
+        Me.RoadTab.Controls.Add(Me.CostSaveButton)
+        Me.RoadTab.Controls.Add(Me.CostNameLabel)
+        Me.RoadTab.Controls.Add(Me.CostNameTextBox)
+        Me.RoadTab.Controls.Add(Me.buttonLinestoCost)
+        Me.RoadTab.Controls.Add(Me.comboBoxSpecialCostType)
+        Me.RoadTab.Controls.Add(Me.labelSpecialCosts)
+        Me.RoadTab.Controls.Add(Me.CostLimitTextBox)
+        Me.RoadTab.Controls.Add(Me.CostLimitLabel)
+        Me.RoadTab.Controls.Add(Me.CostGridGroup)
+        Me.RoadTab.Controls.Add(Me.CostLinesGroup)
+        Me.RoadTab.Controls.Add(Me.CostNolLabel)
+        Me.RoadTab.Controls.Add(Me.CostExpressionCombo)
+        Me.RoadTab.Controls.Add(Me.RoadCloseButton)
+        Me.RoadTab.Location = New System.Drawing.Point(4, 22)
+        Me.RoadTab.Name = "TabPageCosts"
+        Me.RoadTab.Size = New System.Drawing.Size(503, 454)
+        Me.RoadTab.TabIndex = 4
+        Me.RoadTab.Tag = "$ROUTING_UNIT_SETTING_GROUP_ROAD$"
+        Me.RoadTab.Text = "Costs"
+        Me.RoadTab.UseVisualStyleBackColor = True
         '
-        'ButtonSlot13
+        'CostSaveButton
         '
-        Me.ButtonSlot13.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot13.Location = New System.Drawing.Point(340, 414)
-        Me.ButtonSlot13.Name = "buttonTurnCosts"
-        Me.ButtonSlot13.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot13.TabIndex = 70
-        Me.ButtonSlot13.TabStop = False
-        Me.ButtonSlot13.Text = "Go"
-        Me.ButtonSlot13.UseVisualStyleBackColor = True
+        Me.CostSaveButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CostSaveButton.Location = New System.Drawing.Point(340, 414)
+        Me.CostSaveButton.Name = "buttonTurnCosts"
+        Me.CostSaveButton.Size = New System.Drawing.Size(75, 23)
+        Me.CostSaveButton.TabIndex = 70
+        Me.CostSaveButton.TabStop = False
+        Me.CostSaveButton.Text = "Go"
+        Me.CostSaveButton.UseVisualStyleBackColor = True
         '
-        'LabelSlot10
+        'CostNameLabel
         '
-        Me.LabelSlot10.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.LabelSlot10.AutoSize = True
-        Me.LabelSlot10.Location = New System.Drawing.Point(5, 418)
-        Me.LabelSlot10.Name = "labelSpecialCostsSyntax"
-        Me.LabelSlot10.Size = New System.Drawing.Size(45, 15)
-        Me.LabelSlot10.TabIndex = 69
-        Me.LabelSlot10.Text = "Browse"
+        Me.CostNameLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.CostNameLabel.AutoSize = True
+        Me.CostNameLabel.Location = New System.Drawing.Point(5, 418)
+        Me.CostNameLabel.Name = "labelSpecialCostsSyntax"
+        Me.CostNameLabel.Size = New System.Drawing.Size(45, 15)
+        Me.CostNameLabel.TabIndex = 69
+        Me.CostNameLabel.Text = "Browse"
         '
-        'TextSlot4
+        'CostNameTextBox
         '
-        Me.TextSlot4.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.CostNameTextBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.TextSlot4.Location = New System.Drawing.Point(56, 414)
-        Me.TextSlot4.Name = "textCosts"
-        Me.TextSlot4.Size = New System.Drawing.Size(197, 23)
-        Me.TextSlot4.TabIndex = 68
+        Me.CostNameTextBox.Location = New System.Drawing.Point(56, 414)
+        Me.CostNameTextBox.Name = "textCosts"
+        Me.CostNameTextBox.Size = New System.Drawing.Size(197, 23)
+        Me.CostNameTextBox.TabIndex = 68
         '
         'buttonLinestoCost
         '
@@ -530,103 +530,103 @@ Partial Class FormSettings
         Me.labelSpecialCosts.TabIndex = 65
         Me.labelSpecialCosts.Text = "Special Cost"
         '
-        'TextSlot5
+        'CostLimitTextBox
         '
-        Me.TextSlot5.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.TextSlot5.Location = New System.Drawing.Point(98, 375)
-        Me.TextSlot5.Name = "TextSlot5"
-        Me.TextSlot5.Size = New System.Drawing.Size(71, 23)
-        Me.TextSlot5.TabIndex = 64
+        Me.CostLimitTextBox.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.CostLimitTextBox.Location = New System.Drawing.Point(98, 375)
+        Me.CostLimitTextBox.Name = "CostLimitTextBox"
+        Me.CostLimitTextBox.Size = New System.Drawing.Size(71, 23)
+        Me.CostLimitTextBox.TabIndex = 64
         '
-        'LabelSlot12
+        'CostLimitLabel
         '
-        Me.LabelSlot12.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.LabelSlot12.AutoSize = True
-        Me.LabelSlot12.Location = New System.Drawing.Point(13, 378)
-        Me.LabelSlot12.Name = "LabelSlot12"
-        Me.LabelSlot12.Size = New System.Drawing.Size(79, 15)
-        Me.LabelSlot12.TabIndex = 63
-        Me.LabelSlot12.Text = "Default Cost"
+        Me.CostLimitLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.CostLimitLabel.AutoSize = True
+        Me.CostLimitLabel.Location = New System.Drawing.Point(13, 378)
+        Me.CostLimitLabel.Name = "CostLimitLabel"
+        Me.CostLimitLabel.Size = New System.Drawing.Size(79, 15)
+        Me.CostLimitLabel.TabIndex = 63
+        Me.CostLimitLabel.Text = "Default Cost"
         '
-        'GroupSlot3
+        'CostGridGroup
         '
-        Me.GroupSlot3.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.CostGridGroup.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.GroupSlot3.Controls.Add(Me.GridSlot2)
-        Me.GroupSlot3.Location = New System.Drawing.Point(6, 131)
-        Me.GroupSlot3.Name = "dataGridCosts"
-        Me.GroupSlot3.Size = New System.Drawing.Size(489, 238)
-        Me.GroupSlot3.TabIndex = 62
-        Me.GroupSlot3.TabStop = False
-        Me.GroupSlot3.Text = "Specialist Costs"
+        Me.CostGridGroup.Controls.Add(Me.CostGrid)
+        Me.CostGridGroup.Location = New System.Drawing.Point(6, 131)
+        Me.CostGridGroup.Name = "dataGridCosts"
+        Me.CostGridGroup.Size = New System.Drawing.Size(489, 238)
+        Me.CostGridGroup.TabIndex = 62
+        Me.CostGridGroup.TabStop = False
+        Me.CostGridGroup.Text = "Specialist Costs"
         '
-        'GridSlot2
+        'CostGrid
         '
-        Me.GridSlot2.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.CostGrid.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.GridSlot2.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.GridSlot2.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ComboColumnSlot3, Me.TextColumnSlot2})
-        Me.GridSlot2.Location = New System.Drawing.Point(9, 22)
-        Me.GridSlot2.MultiSelect = False
-        Me.GridSlot2.Name = "FromLocationCosts"
-        Me.GridSlot2.Size = New System.Drawing.Size(474, 210)
-        Me.GridSlot2.TabIndex = 0
+        Me.CostGrid.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.CostGrid.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.CostValueColumn, Me.CostColumn})
+        Me.CostGrid.Location = New System.Drawing.Point(9, 22)
+        Me.CostGrid.MultiSelect = False
+        Me.CostGrid.Name = "FromLocationCosts"
+        Me.CostGrid.Size = New System.Drawing.Size(474, 210)
+        Me.CostGrid.TabIndex = 0
         '
-        'ComboColumnSlot3
+        'CostValueColumn
         '
-        Me.ComboColumnSlot3.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
-        Me.ComboColumnSlot3.HeaderText = "Restriction"
-        Me.ComboColumnSlot3.Name = "SpecialCostsColumnCosts"
-        Me.ComboColumnSlot3.Sorted = True
-        Me.ComboColumnSlot3.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic
+        Me.CostValueColumn.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.CostValueColumn.HeaderText = "Restriction"
+        Me.CostValueColumn.Name = "SpecialCostsColumnCosts"
+        Me.CostValueColumn.Sorted = True
+        Me.CostValueColumn.SortMode = System.Windows.Forms.DataGridViewColumnSortMode.Automatic
         '
-        'TextColumnSlot2
+        'CostColumn
         '
-        Me.TextColumnSlot2.HeaderText = "Cost"
-        Me.TextColumnSlot2.Name = "costsColumnCosts"
-        Me.TextColumnSlot2.Width = 80
+        Me.CostColumn.HeaderText = "Cost"
+        Me.CostColumn.Name = "costsColumnCosts"
+        Me.CostColumn.Width = 80
         '
-        'GroupSlot4
+        'CostLinesGroup
         '
-        Me.GroupSlot4.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.CostLinesGroup.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.GroupSlot4.Controls.Add(Me.RadioSlot)
-        Me.GroupSlot4.Controls.Add(Me.RadioSlot2)
-        Me.GroupSlot4.Controls.Add(Me.comboBoxCostLinesAttribute)
-        Me.GroupSlot4.Controls.Add(Me.LabelSlot7)
-        Me.GroupSlot4.Controls.Add(Me.textBoxCostLines)
-        Me.GroupSlot4.Controls.Add(Me.ButtonSlot12)
-        Me.GroupSlot4.Controls.Add(Me.LabelSlot8)
-        Me.GroupSlot4.Location = New System.Drawing.Point(6, 34)
-        Me.GroupSlot4.Name = "ComboBoxMethodSelect"
-        Me.GroupSlot4.Size = New System.Drawing.Size(489, 91)
-        Me.GroupSlot4.TabIndex = 61
-        Me.GroupSlot4.TabStop = False
-        Me.GroupSlot4.Text = "Cost Lines Method"
+        Me.CostLinesGroup.Controls.Add(Me.GridModeRadio)
+        Me.CostLinesGroup.Controls.Add(Me.SimpleModeRadio)
+        Me.CostLinesGroup.Controls.Add(Me.comboBoxCostLinesAttribute)
+        Me.CostLinesGroup.Controls.Add(Me.CostLinesAttributeLabel)
+        Me.CostLinesGroup.Controls.Add(Me.textBoxCostLines)
+        Me.CostLinesGroup.Controls.Add(Me.CostLinesPickButton)
+        Me.CostLinesGroup.Controls.Add(Me.CostLinesLabel)
+        Me.CostLinesGroup.Location = New System.Drawing.Point(6, 34)
+        Me.CostLinesGroup.Name = "ComboBoxMethodSelect"
+        Me.CostLinesGroup.Size = New System.Drawing.Size(489, 91)
+        Me.CostLinesGroup.TabIndex = 61
+        Me.CostLinesGroup.TabStop = False
+        Me.CostLinesGroup.Text = "Cost Lines Method"
         '
-        'RadioSlot
+        'GridModeRadio
         '
-        Me.RadioSlot.AutoSize = True
-        Me.RadioSlot.Location = New System.Drawing.Point(369, 58)
-        Me.RadioSlot.Name = "buttonNetworkClear"
-        Me.RadioSlot.Size = New System.Drawing.Size(88, 19)
-        Me.RadioSlot.TabIndex = 60
-        Me.RadioSlot.TabStop = True
-        Me.RadioSlot.Text = "Clear Choices"
-        Me.RadioSlot.UseVisualStyleBackColor = True
+        Me.GridModeRadio.AutoSize = True
+        Me.GridModeRadio.Location = New System.Drawing.Point(369, 58)
+        Me.GridModeRadio.Name = "buttonNetworkClear"
+        Me.GridModeRadio.Size = New System.Drawing.Size(88, 19)
+        Me.GridModeRadio.TabIndex = 60
+        Me.GridModeRadio.TabStop = True
+        Me.GridModeRadio.Text = "Clear Choices"
+        Me.GridModeRadio.UseVisualStyleBackColor = True
         '
-        'RadioSlot2
+        'SimpleModeRadio
         '
-        Me.RadioSlot2.AutoSize = True
-        Me.RadioSlot2.Location = New System.Drawing.Point(289, 58)
-        Me.RadioSlot2.Name = "labelLocationPointCap"
-        Me.RadioSlot2.Size = New System.Drawing.Size(67, 19)
-        Me.RadioSlot2.TabIndex = 59
-        Me.RadioSlot2.TabStop = True
-        Me.RadioSlot2.Text = "Location8"
-        Me.RadioSlot2.UseVisualStyleBackColor = True
+        Me.SimpleModeRadio.AutoSize = True
+        Me.SimpleModeRadio.Location = New System.Drawing.Point(289, 58)
+        Me.SimpleModeRadio.Name = "labelLocationPointCap"
+        Me.SimpleModeRadio.Size = New System.Drawing.Size(67, 19)
+        Me.SimpleModeRadio.TabIndex = 59
+        Me.SimpleModeRadio.TabStop = True
+        Me.SimpleModeRadio.Text = "Location8"
+        Me.SimpleModeRadio.UseVisualStyleBackColor = True
         '
         'comboBoxCostLinesAttribute
         '
@@ -638,15 +638,15 @@ Partial Class FormSettings
         Me.comboBoxCostLinesAttribute.Size = New System.Drawing.Size(206, 23)
         Me.comboBoxCostLinesAttribute.TabIndex = 58
         '
-        'LabelSlot7
+        'CostLinesAttributeLabel
         '
-        Me.LabelSlot7.AutoSize = True
-        Me.LabelSlot7.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.LabelSlot7.Location = New System.Drawing.Point(6, 60)
-        Me.LabelSlot7.Name = "LabelSlot7"
-        Me.LabelSlot7.Size = New System.Drawing.Size(57, 15)
-        Me.LabelSlot7.TabIndex = 57
-        Me.LabelSlot7.Text = "Attribute"
+        Me.CostLinesAttributeLabel.AutoSize = True
+        Me.CostLinesAttributeLabel.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CostLinesAttributeLabel.Location = New System.Drawing.Point(6, 60)
+        Me.CostLinesAttributeLabel.Name = "CostLinesAttributeLabel"
+        Me.CostLinesAttributeLabel.Size = New System.Drawing.Size(57, 15)
+        Me.CostLinesAttributeLabel.TabIndex = 57
+        Me.CostLinesAttributeLabel.Text = "Attribute"
         '
         'textBoxCostLines
         '
@@ -657,75 +657,75 @@ Partial Class FormSettings
         Me.textBoxCostLines.Size = New System.Drawing.Size(206, 23)
         Me.textBoxCostLines.TabIndex = 56
         '
-        'ButtonSlot12
+        'CostLinesPickButton
         '
-        Me.ButtonSlot12.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.ButtonSlot12.Location = New System.Drawing.Point(280, 19)
-        Me.ButtonSlot12.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.ButtonSlot12.Name = "ButtonSlot12"
-        Me.ButtonSlot12.Size = New System.Drawing.Size(27, 24)
-        Me.ButtonSlot12.TabIndex = 55
-        Me.ButtonSlot12.Text = "..."
-        Me.ButtonSlot12.UseVisualStyleBackColor = True
+        Me.CostLinesPickButton.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CostLinesPickButton.Location = New System.Drawing.Point(280, 19)
+        Me.CostLinesPickButton.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.CostLinesPickButton.Name = "CostLinesPickButton"
+        Me.CostLinesPickButton.Size = New System.Drawing.Size(27, 24)
+        Me.CostLinesPickButton.TabIndex = 55
+        Me.CostLinesPickButton.Text = "..."
+        Me.CostLinesPickButton.UseVisualStyleBackColor = True
         '
-        'LabelSlot8
+        'CostLinesLabel
         '
-        Me.LabelSlot8.AutoSize = True
-        Me.LabelSlot8.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.LabelSlot8.Location = New System.Drawing.Point(6, 24)
-        Me.LabelSlot8.Name = "LabelSlot8"
-        Me.LabelSlot8.Size = New System.Drawing.Size(50, 15)
-        Me.LabelSlot8.TabIndex = 54
-        Me.LabelSlot8.Text = "Lines"
+        Me.CostLinesLabel.AutoSize = True
+        Me.CostLinesLabel.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CostLinesLabel.Location = New System.Drawing.Point(6, 24)
+        Me.CostLinesLabel.Name = "CostLinesLabel"
+        Me.CostLinesLabel.Size = New System.Drawing.Size(50, 15)
+        Me.CostLinesLabel.TabIndex = 54
+        Me.CostLinesLabel.Text = "Lines"
         '
-        'LabelSlot9
+        'CostNolLabel
         '
-        Me.LabelSlot9.AutoSize = True
-        Me.LabelSlot9.ForeColor = System.Drawing.Color.Blue
-        Me.LabelSlot9.Location = New System.Drawing.Point(324, 8)
-        Me.LabelSlot9.Name = "LabelSlot9"
-        Me.LabelSlot9.Size = New System.Drawing.Size(39, 15)
-        Me.LabelSlot9.TabIndex = 60
-        Me.LabelSlot9.Text = "Import"
-        Me.LabelSlot9.Visible = False
+        Me.CostNolLabel.AutoSize = True
+        Me.CostNolLabel.ForeColor = System.Drawing.Color.Blue
+        Me.CostNolLabel.Location = New System.Drawing.Point(324, 8)
+        Me.CostNolLabel.Name = "CostNolLabel"
+        Me.CostNolLabel.Size = New System.Drawing.Size(39, 15)
+        Me.CostNolLabel.TabIndex = 60
+        Me.CostNolLabel.Text = "Import"
+        Me.CostNolLabel.Visible = False
         '
-        'ComboSlot4
+        'CostExpressionCombo
         '
-        Me.ComboSlot4.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboSlot4.FormattingEnabled = True
-        Me.ComboSlot4.Location = New System.Drawing.Point(6, 5)
-        Me.ComboSlot4.Name = "ComboSlot4"
-        Me.ComboSlot4.Size = New System.Drawing.Size(303, 23)
-        Me.ComboSlot4.TabIndex = 0
+        Me.CostExpressionCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.CostExpressionCombo.FormattingEnabled = True
+        Me.CostExpressionCombo.Location = New System.Drawing.Point(6, 5)
+        Me.CostExpressionCombo.Name = "CostExpressionCombo"
+        Me.CostExpressionCombo.Size = New System.Drawing.Size(303, 23)
+        Me.CostExpressionCombo.TabIndex = 0
         '
-        'ButtonSlot4
+        'RoadCloseButton
         '
-        Me.ButtonSlot4.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot4.Location = New System.Drawing.Point(420, 414)
-        Me.ButtonSlot4.Name = "buttonToleranceApply"
-        Me.ButtonSlot4.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot4.TabIndex = 8
-        Me.ButtonSlot4.Text = "Update"
-        Me.ButtonSlot4.UseVisualStyleBackColor = True
+        Me.RoadCloseButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.RoadCloseButton.Location = New System.Drawing.Point(420, 414)
+        Me.RoadCloseButton.Name = "buttonToleranceApply"
+        Me.RoadCloseButton.Size = New System.Drawing.Size(75, 23)
+        Me.RoadCloseButton.TabIndex = 8
+        Me.RoadCloseButton.Text = "Update"
+        Me.RoadCloseButton.UseVisualStyleBackColor = True
         '
-        'FourthSlot
+        'PromotionTab
         '
-        Me.FourthSlot.Controls.Add(Me.groupBoxTollerance)
-        Me.FourthSlot.Controls.Add(Me.GroupBoxNetworks)
-        Me.FourthSlot.Controls.Add(Me.ButtonSlot5)
-        Me.FourthSlot.Location = New System.Drawing.Point(4, 22)
-        Me.FourthSlot.Name = "TabPageIntersections"
-        Me.FourthSlot.Size = New System.Drawing.Size(503, 454)
-        Me.FourthSlot.TabIndex = 5
-        Me.FourthSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_PROMOTION$"
-        Me.FourthSlot.Text = "Add a starting or finishing location"
-        Me.FourthSlot.UseVisualStyleBackColor = True
+        Me.PromotionTab.Controls.Add(Me.groupBoxTollerance)
+        Me.PromotionTab.Controls.Add(Me.GroupBoxNetworks)
+        Me.PromotionTab.Controls.Add(Me.PromotionCloseButton)
+        Me.PromotionTab.Location = New System.Drawing.Point(4, 22)
+        Me.PromotionTab.Name = "TabPageIntersections"
+        Me.PromotionTab.Size = New System.Drawing.Size(503, 454)
+        Me.PromotionTab.TabIndex = 5
+        Me.PromotionTab.Tag = "$ROUTING_UNIT_SETTING_GROUP_PROMOTION$"
+        Me.PromotionTab.Text = "Add a starting or finishing location"
+        Me.PromotionTab.UseVisualStyleBackColor = True
         '
         'groupBoxTollerance
         '
-        Me.groupBoxTollerance.Controls.Add(Me.LabelSlot3)
-        Me.groupBoxTollerance.Controls.Add(Me.LabelSlot4)
-        Me.groupBoxTollerance.Controls.Add(Me.ButtonSlot9)
+        Me.groupBoxTollerance.Controls.Add(Me.LocusListLabel)
+        Me.groupBoxTollerance.Controls.Add(Me.LocusImportLabel)
+        Me.groupBoxTollerance.Controls.Add(Me.LocusImportButton)
         Me.groupBoxTollerance.Controls.Add(Me.comboBoxDefaultNetwork)
         Me.groupBoxTollerance.Location = New System.Drawing.Point(5, 103)
         Me.groupBoxTollerance.Name = "groupBoxTollerance"
@@ -734,33 +734,33 @@ Partial Class FormSettings
         Me.groupBoxTollerance.TabStop = False
         Me.groupBoxTollerance.Text = "Tolerance Method / Specify Networks with automatic Tolerance Calculations"
         '
-        'LabelSlot3
+        'LocusListLabel
         '
-        Me.LabelSlot3.AutoSize = True
-        Me.LabelSlot3.Location = New System.Drawing.Point(7, 44)
-        Me.LabelSlot3.Name = "checkBoxIntersectingNetworks"
-        Me.LabelSlot3.Size = New System.Drawing.Size(124, 15)
-        Me.LabelSlot3.TabIndex = 6
-        Me.LabelSlot3.Text = "Intersecting Networks"
+        Me.LocusListLabel.AutoSize = True
+        Me.LocusListLabel.Location = New System.Drawing.Point(7, 44)
+        Me.LocusListLabel.Name = "checkBoxIntersectingNetworks"
+        Me.LocusListLabel.Size = New System.Drawing.Size(124, 15)
+        Me.LocusListLabel.TabIndex = 6
+        Me.LocusListLabel.Text = "Intersecting Networks"
         '
-        'LabelSlot4
+        'LocusImportLabel
         '
-        Me.LabelSlot4.AutoSize = True
-        Me.LabelSlot4.Location = New System.Drawing.Point(7, 19)
-        Me.LabelSlot4.Name = "radioButtonSimpleLocate"
-        Me.LabelSlot4.Size = New System.Drawing.Size(312, 15)
-        Me.LabelSlot4.TabIndex = 10
-        Me.LabelSlot4.Text = "Simple Locate - Use nearest line on all open locations"
+        Me.LocusImportLabel.AutoSize = True
+        Me.LocusImportLabel.Location = New System.Drawing.Point(7, 19)
+        Me.LocusImportLabel.Name = "radioButtonSimpleLocate"
+        Me.LocusImportLabel.Size = New System.Drawing.Size(312, 15)
+        Me.LocusImportLabel.TabIndex = 10
+        Me.LocusImportLabel.Text = "Simple Locate - Use nearest line on all open locations"
         '
-        'ButtonSlot9
+        'LocusImportButton
         '
-        Me.ButtonSlot9.Location = New System.Drawing.Point(381, 40)
-        Me.ButtonSlot9.Name = "buttonRemoveNetwork"
-        Me.ButtonSlot9.Size = New System.Drawing.Size(93, 23)
-        Me.ButtonSlot9.TabIndex = 6
-        Me.ButtonSlot9.TabStop = False
-        Me.ButtonSlot9.Text = "Remove"
-        Me.ButtonSlot9.UseVisualStyleBackColor = True
+        Me.LocusImportButton.Location = New System.Drawing.Point(381, 40)
+        Me.LocusImportButton.Name = "buttonRemoveNetwork"
+        Me.LocusImportButton.Size = New System.Drawing.Size(93, 23)
+        Me.LocusImportButton.TabIndex = 6
+        Me.LocusImportButton.TabStop = False
+        Me.LocusImportButton.Text = "Remove"
+        Me.LocusImportButton.UseVisualStyleBackColor = True
         '
         'comboBoxDefaultNetwork
         '
@@ -775,10 +775,10 @@ Partial Class FormSettings
         '
         'GroupBoxNetworks
         '
-        Me.GroupBoxNetworks.Controls.Add(Me.LabelSlot5)
-        Me.GroupBoxNetworks.Controls.Add(Me.LabelSlot6)
-        Me.GroupBoxNetworks.Controls.Add(Me.TextSlot2)
-        Me.GroupBoxNetworks.Controls.Add(Me.ButtonSlot10)
+        Me.GroupBoxNetworks.Controls.Add(Me.LocusExportLabel)
+        Me.GroupBoxNetworks.Controls.Add(Me.LocusNameLabel)
+        Me.GroupBoxNetworks.Controls.Add(Me.LocusNameTextBox)
+        Me.GroupBoxNetworks.Controls.Add(Me.LocusExportButton)
         Me.GroupBoxNetworks.Location = New System.Drawing.Point(5, 13)
         Me.GroupBoxNetworks.Name = "GroupBoxNetworks"
         Me.GroupBoxNetworks.Size = New System.Drawing.Size(492, 75)
@@ -786,66 +786,66 @@ Partial Class FormSettings
         Me.GroupBoxNetworks.TabStop = False
         Me.GroupBoxNetworks.Text = "Construct Intersection Nodes"
         '
-        'LabelSlot5
+        'LocusExportLabel
         '
-        Me.LabelSlot5.AutoSize = True
-        Me.LabelSlot5.Location = New System.Drawing.Point(7, 19)
-        Me.LabelSlot5.Name = "labelIntersectingNetworks"
-        Me.LabelSlot5.Size = New System.Drawing.Size(272, 15)
-        Me.LabelSlot5.TabIndex = 9
-        Me.LabelSlot5.Text = "Networks included in Calculating Intersection Nodes"
+        Me.LocusExportLabel.AutoSize = True
+        Me.LocusExportLabel.Location = New System.Drawing.Point(7, 19)
+        Me.LocusExportLabel.Name = "labelIntersectingNetworks"
+        Me.LocusExportLabel.Size = New System.Drawing.Size(272, 15)
+        Me.LocusExportLabel.TabIndex = 9
+        Me.LocusExportLabel.Text = "Networks included in Calculating Intersection Nodes"
         '
-        'LabelSlot6
+        'LocusNameLabel
         '
-        Me.LabelSlot6.AutoSize = True
-        Me.LabelSlot6.Location = New System.Drawing.Point(7, 42)
-        Me.LabelSlot6.Name = "dataGridIntersectionsNetworks"
-        Me.LabelSlot6.Size = New System.Drawing.Size(95, 15)
-        Me.LabelSlot6.TabIndex = 8
-        Me.LabelSlot6.Text = "Outer Networks"
+        Me.LocusNameLabel.AutoSize = True
+        Me.LocusNameLabel.Location = New System.Drawing.Point(7, 42)
+        Me.LocusNameLabel.Name = "dataGridIntersectionsNetworks"
+        Me.LocusNameLabel.Size = New System.Drawing.Size(95, 15)
+        Me.LocusNameLabel.TabIndex = 8
+        Me.LocusNameLabel.Text = "Outer Networks"
         '
-        'TextSlot2
+        'LocusNameTextBox
         '
-        Me.TextSlot2.Location = New System.Drawing.Point(135, 42)
-        Me.TextSlot2.Name = "IncludedNetworks"
-        Me.TextSlot2.Size = New System.Drawing.Size(239, 23)
-        Me.TextSlot2.TabIndex = 7
-        Me.TextSlot2.TabStop = False
+        Me.LocusNameTextBox.Location = New System.Drawing.Point(135, 42)
+        Me.LocusNameTextBox.Name = "IncludedNetworks"
+        Me.LocusNameTextBox.Size = New System.Drawing.Size(239, 23)
+        Me.LocusNameTextBox.TabIndex = 7
+        Me.LocusNameTextBox.TabStop = False
         '
-        'ButtonSlot10
+        'LocusExportButton
         '
-        Me.ButtonSlot10.Location = New System.Drawing.Point(381, 41)
-        Me.ButtonSlot10.Name = "IncludedNetworksPath"
-        Me.ButtonSlot10.Size = New System.Drawing.Size(93, 23)
-        Me.ButtonSlot10.TabIndex = 6
-        Me.ButtonSlot10.TabStop = False
-        Me.ButtonSlot10.Text = "Select"
-        Me.ButtonSlot10.UseVisualStyleBackColor = True
+        Me.LocusExportButton.Location = New System.Drawing.Point(381, 41)
+        Me.LocusExportButton.Name = "IncludedNetworksPath"
+        Me.LocusExportButton.Size = New System.Drawing.Size(93, 23)
+        Me.LocusExportButton.TabIndex = 6
+        Me.LocusExportButton.TabStop = False
+        Me.LocusExportButton.Text = "Select"
+        Me.LocusExportButton.UseVisualStyleBackColor = True
         '
-        'ButtonSlot5
+        'PromotionCloseButton
         '
-        Me.ButtonSlot5.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot5.Location = New System.Drawing.Point(420, 418)
-        Me.ButtonSlot5.Name = "buttonToleranceClusterApply"
-        Me.ButtonSlot5.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot5.TabIndex = 8
-        Me.ButtonSlot5.Text = "Update"
-        Me.ButtonSlot5.UseVisualStyleBackColor = True
+        Me.PromotionCloseButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.PromotionCloseButton.Location = New System.Drawing.Point(420, 418)
+        Me.PromotionCloseButton.Name = "buttonToleranceClusterApply"
+        Me.PromotionCloseButton.Size = New System.Drawing.Size(75, 23)
+        Me.PromotionCloseButton.TabIndex = 8
+        Me.PromotionCloseButton.Text = "Update"
+        Me.PromotionCloseButton.UseVisualStyleBackColor = True
         '
-        'FifthSlot
+        'SpeedTab
         '
-        Me.FifthSlot.Controls.Add(Me.groupBoxRoadNetwork)
-        Me.FifthSlot.Controls.Add(Me.GroupSlot5)
-        Me.FifthSlot.Controls.Add(Me.groupRadioButtonsAttributeSettings)
-        Me.FifthSlot.Controls.Add(Me.groupBoxRouteType)
-        Me.FifthSlot.Controls.Add(Me.ButtonSlot6)
-        Me.FifthSlot.Location = New System.Drawing.Point(4, 24)
-        Me.FifthSlot.Name = "TabPageNetworkIllustration"
-        Me.FifthSlot.Size = New System.Drawing.Size(503, 452)
-        Me.FifthSlot.TabIndex = 6
-        Me.FifthSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_SPEED$"
-        Me.FifthSlot.Text = "Attribute Settings"
-        Me.FifthSlot.UseVisualStyleBackColor = True
+        Me.SpeedTab.Controls.Add(Me.groupBoxRoadNetwork)
+        Me.SpeedTab.Controls.Add(Me.ProfileNameGroup)
+        Me.SpeedTab.Controls.Add(Me.groupRadioButtonsAttributeSettings)
+        Me.SpeedTab.Controls.Add(Me.groupBoxRouteType)
+        Me.SpeedTab.Controls.Add(Me.SpeedCloseButton)
+        Me.SpeedTab.Location = New System.Drawing.Point(4, 24)
+        Me.SpeedTab.Name = "TabPageNetworkIllustration"
+        Me.SpeedTab.Size = New System.Drawing.Size(503, 452)
+        Me.SpeedTab.TabIndex = 6
+        Me.SpeedTab.Tag = "$ROUTING_UNIT_SETTING_GROUP_SPEED$"
+        Me.SpeedTab.Text = "Attribute Settings"
+        Me.SpeedTab.UseVisualStyleBackColor = True
         '
         'groupBoxRoadNetwork
         '
@@ -869,28 +869,28 @@ Partial Class FormSettings
         Me.buttonRoadngApply.Text = "Import"
         Me.buttonRoadngApply.UseVisualStyleBackColor = True
         '
-        'GroupSlot5
+        'ProfileNameGroup
         '
-        Me.GroupSlot5.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.ProfileNameGroup.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.GroupSlot5.Controls.Add(Me.ButtonSlot15)
-        Me.GroupSlot5.Controls.Add(Me.buttonBrowseOutputPath)
-        Me.GroupSlot5.Location = New System.Drawing.Point(3, 173)
-        Me.GroupSlot5.Name = "groupBoxOutputPath"
-        Me.GroupSlot5.Size = New System.Drawing.Size(492, 76)
-        Me.GroupSlot5.TabIndex = 11
-        Me.GroupSlot5.TabStop = False
-        Me.GroupSlot5.Text = "Directory Log and Settings will be stored in."
+        Me.ProfileNameGroup.Controls.Add(Me.ProfileNameResetButton)
+        Me.ProfileNameGroup.Controls.Add(Me.buttonBrowseOutputPath)
+        Me.ProfileNameGroup.Location = New System.Drawing.Point(3, 173)
+        Me.ProfileNameGroup.Name = "groupBoxOutputPath"
+        Me.ProfileNameGroup.Size = New System.Drawing.Size(492, 76)
+        Me.ProfileNameGroup.TabIndex = 11
+        Me.ProfileNameGroup.TabStop = False
+        Me.ProfileNameGroup.Text = "Directory Log and Settings will be stored in."
         '
-        'ButtonSlot15
+        'ProfileNameResetButton
         '
-        Me.ButtonSlot15.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot15.Location = New System.Drawing.Point(6, 47)
-        Me.ButtonSlot15.Name = "buttonOutputPathClose"
-        Me.ButtonSlot15.Size = New System.Drawing.Size(100, 23)
-        Me.ButtonSlot15.TabIndex = 10
-        Me.ButtonSlot15.Text = "Clear"
-        Me.ButtonSlot15.UseVisualStyleBackColor = True
+        Me.ProfileNameResetButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ProfileNameResetButton.Location = New System.Drawing.Point(6, 47)
+        Me.ProfileNameResetButton.Name = "buttonOutputPathClose"
+        Me.ProfileNameResetButton.Size = New System.Drawing.Size(100, 23)
+        Me.ProfileNameResetButton.TabIndex = 10
+        Me.ProfileNameResetButton.Text = "Clear"
+        Me.ProfileNameResetButton.UseVisualStyleBackColor = True
         '
         'buttonBrowseOutputPath
         '
@@ -906,7 +906,7 @@ Partial Class FormSettings
         '
         Me.groupRadioButtonsAttributeSettings.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.groupRadioButtonsAttributeSettings.Controls.Add(Me.RadioSlot3)
+        Me.groupRadioButtonsAttributeSettings.Controls.Add(Me.radioButtonImperial)
         Me.groupRadioButtonsAttributeSettings.Controls.Add(Me.radioButtonRoads)
         Me.groupRadioButtonsAttributeSettings.Location = New System.Drawing.Point(3, 91)
         Me.groupRadioButtonsAttributeSettings.Name = "groupRadioButtonsAttributeSettings"
@@ -915,16 +915,16 @@ Partial Class FormSettings
         Me.groupRadioButtonsAttributeSettings.TabStop = False
         Me.groupRadioButtonsAttributeSettings.Text = "Networks Present"
         '
-        'RadioSlot3
+        'radioButtonImperial
         '
-        Me.RadioSlot3.AutoSize = True
-        Me.RadioSlot3.Location = New System.Drawing.Point(6, 47)
-        Me.RadioSlot3.Name = "radioButtonCosts"
-        Me.RadioSlot3.Size = New System.Drawing.Size(53, 19)
-        Me.RadioSlot3.TabIndex = 1
-        Me.RadioSlot3.TabStop = True
-        Me.RadioSlot3.Text = "Cost"
-        Me.RadioSlot3.UseVisualStyleBackColor = True
+        Me.radioButtonImperial.AutoSize = True
+        Me.radioButtonImperial.Location = New System.Drawing.Point(6, 47)
+        Me.radioButtonImperial.Name = "radioButtonCosts"
+        Me.radioButtonImperial.Size = New System.Drawing.Size(53, 19)
+        Me.radioButtonImperial.TabIndex = 1
+        Me.radioButtonImperial.TabStop = True
+        Me.radioButtonImperial.Text = "Cost"
+        Me.radioButtonImperial.UseVisualStyleBackColor = True
         '
         'radioButtonRoads
         '
@@ -972,49 +972,49 @@ Partial Class FormSettings
         Me.radioButtonShortestRoute.Text = "Shortest Route"
         Me.radioButtonShortestRoute.UseVisualStyleBackColor = True
         '
-        'ButtonSlot6
+        'SpeedCloseButton
         '
-        Me.ButtonSlot6.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot6.Location = New System.Drawing.Point(420, 414)
-        Me.ButtonSlot6.Name = "buttonDirectionApply"
-        Me.ButtonSlot6.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot6.TabIndex = 8
-        Me.ButtonSlot6.Text = "Update"
-        Me.ButtonSlot6.UseVisualStyleBackColor = True
+        Me.SpeedCloseButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.SpeedCloseButton.Location = New System.Drawing.Point(420, 414)
+        Me.SpeedCloseButton.Name = "buttonDirectionApply"
+        Me.SpeedCloseButton.Size = New System.Drawing.Size(75, 23)
+        Me.SpeedCloseButton.TabIndex = 8
+        Me.SpeedCloseButton.Text = "Update"
+        Me.SpeedCloseButton.UseVisualStyleBackColor = True
         '
-        'SixthSlot
+        'AccessTab
         '
-        Me.SixthSlot.Controls.Add(Me.ButtonSlot7)
-        Me.SixthSlot.Location = New System.Drawing.Point(4, 22)
-        Me.SixthSlot.Name = "TabPageAddLocationsForRouting"
-        Me.SixthSlot.Size = New System.Drawing.Size(503, 454)
-        Me.SixthSlot.TabIndex = 7
-        Me.SixthSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_ACCESS$"
-        Me.SixthSlot.Text = "Manage Networks"
-        Me.SixthSlot.UseVisualStyleBackColor = True
+        Me.AccessTab.Controls.Add(Me.AccessCloseButton)
+        Me.AccessTab.Location = New System.Drawing.Point(4, 22)
+        Me.AccessTab.Name = "TabPageAddLocationsForRouting"
+        Me.AccessTab.Size = New System.Drawing.Size(503, 454)
+        Me.AccessTab.TabIndex = 7
+        Me.AccessTab.Tag = "$ROUTING_UNIT_SETTING_GROUP_ACCESS$"
+        Me.AccessTab.Text = "Manage Networks"
+        Me.AccessTab.UseVisualStyleBackColor = True
         '
-        'ButtonSlot7
+        'AccessCloseButton
         '
-        Me.ButtonSlot7.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot7.Location = New System.Drawing.Point(420, 418)
-        Me.ButtonSlot7.Name = "buttonStartFinishLocationsApply"
-        Me.ButtonSlot7.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot7.TabIndex = 8
-        Me.ButtonSlot7.Text = "Update"
-        Me.ButtonSlot7.UseVisualStyleBackColor = True
+        Me.AccessCloseButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.AccessCloseButton.Location = New System.Drawing.Point(420, 418)
+        Me.AccessCloseButton.Name = "buttonStartFinishLocationsApply"
+        Me.AccessCloseButton.Size = New System.Drawing.Size(75, 23)
+        Me.AccessCloseButton.TabIndex = 8
+        Me.AccessCloseButton.Text = "Update"
+        Me.AccessCloseButton.UseVisualStyleBackColor = True
         '
-        'SeventhSlot
+        'ImpedanceTab
         '
-        Me.SeventhSlot.Controls.Add(Me.groupBoxAttributeRemove)
-        Me.SeventhSlot.Controls.Add(Me.groupBoxCostsAttributeRemove)
-        Me.SeventhSlot.Controls.Add(Me.ButtonSlot8)
-        Me.SeventhSlot.Location = New System.Drawing.Point(4, 22)
-        Me.SeventhSlot.Name = "TabPageAttributeSettings"
-        Me.SeventhSlot.Size = New System.Drawing.Size(503, 454)
-        Me.SeventhSlot.TabIndex = 8
-        Me.SeventhSlot.Tag = "$ROUTING_UNIT_SETTING_GROUP_IMPEDANCE$"
-        Me.SeventhSlot.Text = "Selected Networks..."
-        Me.SeventhSlot.UseVisualStyleBackColor = True
+        Me.ImpedanceTab.Controls.Add(Me.groupBoxAttributeRemove)
+        Me.ImpedanceTab.Controls.Add(Me.groupBoxCostsAttributeRemove)
+        Me.ImpedanceTab.Controls.Add(Me.ImpedanceCloseButton)
+        Me.ImpedanceTab.Location = New System.Drawing.Point(4, 22)
+        Me.ImpedanceTab.Name = "TabPageAttributeSettings"
+        Me.ImpedanceTab.Size = New System.Drawing.Size(503, 454)
+        Me.ImpedanceTab.TabIndex = 8
+        Me.ImpedanceTab.Tag = "$ROUTING_UNIT_SETTING_GROUP_IMPEDANCE$"
+        Me.ImpedanceTab.Text = "Selected Networks..."
+        Me.ImpedanceTab.UseVisualStyleBackColor = True
         '
         'groupBoxAttributeRemove
         '
@@ -1130,81 +1130,81 @@ Partial Class FormSettings
         Me.listBoxCostAttributes.Size = New System.Drawing.Size(479, 139)
         Me.listBoxCostAttributes.TabIndex = 0
         '
-        'ButtonSlot8
+        'ImpedanceCloseButton
         '
-        Me.ButtonSlot8.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonSlot8.Location = New System.Drawing.Point(420, 410)
-        Me.ButtonSlot8.Name = "buttonAppliedAttributeRemove"
-        Me.ButtonSlot8.Size = New System.Drawing.Size(75, 23)
-        Me.ButtonSlot8.TabIndex = 8
-        Me.ButtonSlot8.Text = "Update"
-        Me.ButtonSlot8.UseVisualStyleBackColor = True
+        Me.ImpedanceCloseButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.ImpedanceCloseButton.Location = New System.Drawing.Point(420, 410)
+        Me.ImpedanceCloseButton.Name = "buttonAppliedAttributeRemove"
+        Me.ImpedanceCloseButton.Size = New System.Drawing.Size(75, 23)
+        Me.ImpedanceCloseButton.TabIndex = 8
+        Me.ImpedanceCloseButton.Text = "Update"
+        Me.ImpedanceCloseButton.UseVisualStyleBackColor = True
         '
         'FormSettings
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 15.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(687, 480)
-        Me.Controls.Add(Me.ControlSlot)
+        Me.Controls.Add(Me.MainSplit)
         Me.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Margin = New System.Windows.Forms.Padding(4)
         Me.Name = "FormSettings"
         Me.Text = "Routing Setting Form"
-        Me.ControlSlot.Panel1.ResumeLayout(False)
-        Me.ControlSlot.Panel2.ResumeLayout(False)
-        CType(Me.ControlSlot, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.ControlSlot.ResumeLayout(False)
+        Me.MainSplit.Panel1.ResumeLayout(False)
+        Me.MainSplit.Panel2.ResumeLayout(False)
+        CType(Me.MainSplit, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.MainSplit.ResumeLayout(False)
         Me.TabHost.ResumeLayout(False)
-        Me.FirstTab.ResumeLayout(False)
-        Me.FirstTab.PerformLayout()
-        CType(Me.GridSlot, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.SecondSlot.ResumeLayout(False)
-        Me.SecondSlot.PerformLayout()
+        Me.DurationTab.ResumeLayout(False)
+        Me.DurationTab.PerformLayout()
+        CType(Me.LinkGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.DistanceTab.ResumeLayout(False)
+        Me.DistanceTab.PerformLayout()
         CType(Me.dataGridName, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.ThirdSlot.ResumeLayout(False)
-        Me.ThirdSlot.PerformLayout()
-        Me.GroupSlot3.ResumeLayout(False)
-        CType(Me.GridSlot2, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.GroupSlot4.ResumeLayout(False)
-        Me.GroupSlot4.PerformLayout()
-        Me.FourthSlot.ResumeLayout(False)
+        Me.RoadTab.ResumeLayout(False)
+        Me.RoadTab.PerformLayout()
+        Me.CostGridGroup.ResumeLayout(False)
+        CType(Me.CostGrid, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.CostLinesGroup.ResumeLayout(False)
+        Me.CostLinesGroup.PerformLayout()
+        Me.PromotionTab.ResumeLayout(False)
         Me.groupBoxTollerance.ResumeLayout(False)
         Me.groupBoxTollerance.PerformLayout()
         Me.GroupBoxNetworks.ResumeLayout(False)
         Me.GroupBoxNetworks.PerformLayout()
-        Me.FifthSlot.ResumeLayout(False)
+        Me.SpeedTab.ResumeLayout(False)
         Me.groupBoxRoadNetwork.ResumeLayout(False)
-        Me.GroupSlot5.ResumeLayout(False)
+        Me.ProfileNameGroup.ResumeLayout(False)
         Me.groupRadioButtonsAttributeSettings.ResumeLayout(False)
         Me.groupRadioButtonsAttributeSettings.PerformLayout()
         Me.groupBoxRouteType.ResumeLayout(False)
         Me.groupBoxRouteType.PerformLayout()
-        Me.SixthSlot.ResumeLayout(False)
-        Me.SeventhSlot.ResumeLayout(False)
+        Me.AccessTab.ResumeLayout(False)
+        Me.ImpedanceTab.ResumeLayout(False)
         Me.groupBoxAttributeRemove.ResumeLayout(False)
         Me.groupBoxCostsAttributeRemove.ResumeLayout(False)
         Me.ResumeLayout(False)
 
     End Sub
 
-    Friend WithEvents ControlSlot As System.Windows.Forms.SplitContainer
+    Friend WithEvents MainSplit As System.Windows.Forms.SplitContainer
     Friend WithEvents ItemList As System.Windows.Forms.ListBox
     Friend WithEvents TabHost As System.Windows.Forms.TabControl
-    Friend WithEvents FirstTab As System.Windows.Forms.TabPage
-    Friend WithEvents ButtonSlot11 As System.Windows.Forms.Button
-    Friend WithEvents ButtonSlot2 As System.Windows.Forms.Button
-    Friend WithEvents LabelSlot2 As System.Windows.Forms.Label
-    Friend WithEvents TextSlot As System.Windows.Forms.TextBox
-    Friend WithEvents ButtonSlot As System.Windows.Forms.Button
-    Friend WithEvents LabelSlot As System.Windows.Forms.Label
-    Friend WithEvents CheckSlot As System.Windows.Forms.CheckBox
-    Friend WithEvents GridSlot As System.Windows.Forms.DataGridView
-    Friend WithEvents ComboColumnSlot As System.Windows.Forms.DataGridViewComboBoxColumn
-    Friend WithEvents ComboColumnSlot2 As System.Windows.Forms.DataGridViewComboBoxColumn
-    Friend WithEvents TextColumnSlot As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DurationTab As System.Windows.Forms.TabPage
+    Friend WithEvents LinkSaveButton As System.Windows.Forms.Button
+    Friend WithEvents DurationCloseButton As System.Windows.Forms.Button
+    Friend WithEvents LinkNameLabel As System.Windows.Forms.Label
+    Friend WithEvents LinkNameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents LinkViewButton As System.Windows.Forms.Button
+    Friend WithEvents LinkNolLabel As System.Windows.Forms.Label
+    Friend WithEvents LinkTollCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents LinkGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents LinkAttributeColumn As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents LinkEqualityColumn As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents LinkValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents comboBoxAttrName As System.Windows.Forms.ComboBox
-    Friend WithEvents SecondSlot As System.Windows.Forms.TabPage
+    Friend WithEvents DistanceTab As System.Windows.Forms.TabPage
     Friend WithEvents checkBoxOsmDownloadMethod As System.Windows.Forms.CheckBox
     Friend WithEvents buttonAccessAttr As System.Windows.Forms.Button
     Friend WithEvents textBoxAccAttr As System.Windows.Forms.Label
@@ -1216,59 +1216,59 @@ Partial Class FormSettings
     Friend WithEvents AttrNameColumnName As System.Windows.Forms.DataGridViewComboBoxColumn
     Friend WithEvents FromLocationColumnName As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents comboBoxSearch As System.Windows.Forms.ComboBox
-    Friend WithEvents ButtonSlot3 As System.Windows.Forms.Button
-    Friend WithEvents ThirdSlot As System.Windows.Forms.TabPage
-    Friend WithEvents ButtonSlot13 As System.Windows.Forms.Button
-    Friend WithEvents LabelSlot10 As System.Windows.Forms.Label
-    Friend WithEvents TextSlot4 As System.Windows.Forms.TextBox
+    Friend WithEvents DistanceCloseButton As System.Windows.Forms.Button
+    Friend WithEvents RoadTab As System.Windows.Forms.TabPage
+    Friend WithEvents CostSaveButton As System.Windows.Forms.Button
+    Friend WithEvents CostNameLabel As System.Windows.Forms.Label
+    Friend WithEvents CostNameTextBox As System.Windows.Forms.TextBox
     Friend WithEvents buttonLinestoCost As System.Windows.Forms.Button
     Friend WithEvents comboBoxSpecialCostType As System.Windows.Forms.ComboBox
     Friend WithEvents labelSpecialCosts As System.Windows.Forms.Label
-    Friend WithEvents TextSlot5 As System.Windows.Forms.TextBox
-    Friend WithEvents LabelSlot12 As System.Windows.Forms.Label
-    Friend WithEvents GroupSlot3 As System.Windows.Forms.GroupBox
-    Friend WithEvents GridSlot2 As System.Windows.Forms.DataGridView
-    Friend WithEvents ComboColumnSlot3 As System.Windows.Forms.DataGridViewComboBoxColumn
-    Friend WithEvents TextColumnSlot2 As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents GroupSlot4 As System.Windows.Forms.GroupBox
-    Friend WithEvents RadioSlot As System.Windows.Forms.RadioButton
-    Friend WithEvents RadioSlot2 As System.Windows.Forms.RadioButton
+    Friend WithEvents CostLimitTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents CostLimitLabel As System.Windows.Forms.Label
+    Friend WithEvents CostGridGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents CostGrid As System.Windows.Forms.DataGridView
+    Friend WithEvents CostValueColumn As System.Windows.Forms.DataGridViewComboBoxColumn
+    Friend WithEvents CostColumn As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents CostLinesGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents GridModeRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents SimpleModeRadio As System.Windows.Forms.RadioButton
     Friend WithEvents comboBoxCostLinesAttribute As System.Windows.Forms.ComboBox
-    Friend WithEvents LabelSlot7 As System.Windows.Forms.Label
+    Friend WithEvents CostLinesAttributeLabel As System.Windows.Forms.Label
     Friend WithEvents textBoxCostLines As System.Windows.Forms.TextBox
-    Friend WithEvents ButtonSlot12 As System.Windows.Forms.Button
-    Friend WithEvents LabelSlot8 As System.Windows.Forms.Label
-    Friend WithEvents LabelSlot9 As System.Windows.Forms.Label
-    Friend WithEvents ComboSlot4 As System.Windows.Forms.ComboBox
-    Friend WithEvents ButtonSlot4 As System.Windows.Forms.Button
-    Friend WithEvents FourthSlot As System.Windows.Forms.TabPage
+    Friend WithEvents CostLinesPickButton As System.Windows.Forms.Button
+    Friend WithEvents CostLinesLabel As System.Windows.Forms.Label
+    Friend WithEvents CostNolLabel As System.Windows.Forms.Label
+    Friend WithEvents CostExpressionCombo As System.Windows.Forms.ComboBox
+    Friend WithEvents RoadCloseButton As System.Windows.Forms.Button
+    Friend WithEvents PromotionTab As System.Windows.Forms.TabPage
     Friend WithEvents groupBoxTollerance As System.Windows.Forms.GroupBox
-    Friend WithEvents LabelSlot3 As System.Windows.Forms.Label
-    Friend WithEvents LabelSlot4 As System.Windows.Forms.Label
-    Friend WithEvents ButtonSlot9 As System.Windows.Forms.Button
+    Friend WithEvents LocusListLabel As System.Windows.Forms.Label
+    Friend WithEvents LocusImportLabel As System.Windows.Forms.Label
+    Friend WithEvents LocusImportButton As System.Windows.Forms.Button
     Friend WithEvents comboBoxDefaultNetwork As System.Windows.Forms.ComboBox
     Friend WithEvents GroupBoxNetworks As System.Windows.Forms.GroupBox
-    Friend WithEvents LabelSlot5 As System.Windows.Forms.Label
-    Friend WithEvents LabelSlot6 As System.Windows.Forms.Label
-    Friend WithEvents TextSlot2 As System.Windows.Forms.TextBox
-    Friend WithEvents ButtonSlot10 As System.Windows.Forms.Button
-    Friend WithEvents ButtonSlot5 As System.Windows.Forms.Button
-    Friend WithEvents FifthSlot As System.Windows.Forms.TabPage
+    Friend WithEvents LocusExportLabel As System.Windows.Forms.Label
+    Friend WithEvents LocusNameLabel As System.Windows.Forms.Label
+    Friend WithEvents LocusNameTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents LocusExportButton As System.Windows.Forms.Button
+    Friend WithEvents PromotionCloseButton As System.Windows.Forms.Button
+    Friend WithEvents SpeedTab As System.Windows.Forms.TabPage
     Friend WithEvents groupBoxRoadNetwork As System.Windows.Forms.GroupBox
     Friend WithEvents buttonRoadngApply As System.Windows.Forms.Button
-    Friend WithEvents GroupSlot5 As System.Windows.Forms.GroupBox
-    Friend WithEvents ButtonSlot15 As System.Windows.Forms.Button
+    Friend WithEvents ProfileNameGroup As System.Windows.Forms.GroupBox
+    Friend WithEvents ProfileNameResetButton As System.Windows.Forms.Button
     Friend WithEvents buttonBrowseOutputPath As System.Windows.Forms.Button
     Friend WithEvents groupRadioButtonsAttributeSettings As System.Windows.Forms.GroupBox
-    Friend WithEvents RadioSlot3 As System.Windows.Forms.RadioButton
+    Friend WithEvents radioButtonImperial As System.Windows.Forms.RadioButton
     Friend WithEvents radioButtonRoads As System.Windows.Forms.RadioButton
     Friend WithEvents groupBoxRouteType As System.Windows.Forms.GroupBox
     Friend WithEvents radioButtonFastestRoute As System.Windows.Forms.RadioButton
     Friend WithEvents radioButtonShortestRoute As System.Windows.Forms.RadioButton
-    Friend WithEvents ButtonSlot6 As System.Windows.Forms.Button
-    Friend WithEvents SixthSlot As System.Windows.Forms.TabPage
-    Friend WithEvents ButtonSlot7 As System.Windows.Forms.Button
-    Friend WithEvents SeventhSlot As System.Windows.Forms.TabPage
+    Friend WithEvents SpeedCloseButton As System.Windows.Forms.Button
+    Friend WithEvents AccessTab As System.Windows.Forms.TabPage
+    Friend WithEvents AccessCloseButton As System.Windows.Forms.Button
+    Friend WithEvents ImpedanceTab As System.Windows.Forms.TabPage
     Friend WithEvents groupBoxAttributeRemove As System.Windows.Forms.GroupBox
     Friend WithEvents buttonAttributeRemove As System.Windows.Forms.Button
     Friend WithEvents buttonAttributeClear As System.Windows.Forms.Button
@@ -1279,6 +1279,6 @@ Partial Class FormSettings
     Friend WithEvents buttonCostAttrFromList As System.Windows.Forms.Button
     Friend WithEvents buttonCostAttrSelect As System.Windows.Forms.Button
     Friend WithEvents listBoxCostAttributes As System.Windows.Forms.ListBox
-    Friend WithEvents ButtonSlot8 As System.Windows.Forms.Button
+    Friend WithEvents ImpedanceCloseButton As System.Windows.Forms.Button
 
 End Class

@@ -9,17 +9,17 @@ Partial Public Class FormSettings
 
 #Region "Form Events"
 
-    Private Sub OnSaveClick(sender As Object, e As EventArgs) Handles ButtonSlot11.Click
+    Private Sub OnSaveClick(sender As Object, e As EventArgs) Handles LinkSaveButton.Click
         ' IsValidName shows its own message, so a failed check just ends here.
-        If IsValidName(TextSlot) Then
+        If IsValidName(LinkNameTextBox) Then
             ' Save writes to the local file, so the file is created first when missing.
             If Not File.Exists(Loader.LocalRoutingNol) Then
                 Loader.SetUpLocalNol(_gisDesktop)
             End If
             Dim expression As RoutingExpression = CType(comboBoxAttrName.SelectedItem, RoutingExpression)
             If expression IsNot Nothing Then
-                expression.Expression = BuildExpressionFromGrid(GridSlot)
-                expression.ExpressionName = TextSlot.Text
+                expression.Expression = BuildExpressionFromGrid(LinkGrid)
+                expression.ExpressionName = LinkNameTextBox.Text
                 expression.Units = ResourceStrings.fb(480906394)
                 expression.Save(_gisDesktop, Loader.LocalRoutingNol)
                 ' The profile records the saved expression's FullName so it can be selected
@@ -53,10 +53,10 @@ Partial Public Class FormSettings
     ''' With a handler attached, the grid skips its default DataError dialog and the error is
     ''' ignored.
     ''' </summary>
-    Private Sub OnGridDataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles GridSlot.DataError
+    Private Sub OnGridDataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles LinkGrid.DataError
     End Sub
 
-    Private Sub OnCloseClick(sender As Object, e As EventArgs) Handles ButtonSlot2.Click, ButtonSlot3.Click, ButtonSlot4.Click, ButtonSlot5.Click, ButtonSlot6.Click, ButtonSlot7.Click, ButtonSlot8.Click
+    Private Sub OnCloseClick(sender As Object, e As EventArgs) Handles DurationCloseButton.Click, DistanceCloseButton.Click, RoadCloseButton.Click, PromotionCloseButton.Click, SpeedCloseButton.Click, AccessCloseButton.Click, ImpedanceCloseButton.Click
         Close()
     End Sub
 
@@ -76,21 +76,21 @@ Partial Public Class FormSettings
             RoutingHelpers.SelectSchemaField(_gisDesktop, comboBoxCostLinesAttribute, _selectedIndex, _gisDesktop.GetProfileStr(ResourceStrings.fb(480922220), String.Empty))
         End If
         ' The default equals the compared value, so a missing profile entry selects
-        ' RadioSlot2.
+        ' SimpleModeRadio.
         If _gisDesktop.GetProfileStr(ResourceStrings.fb(480922540), ResourceStrings.fb(480935395)) = ResourceStrings.fb(480935395) Then
-            RadioSlot2.Checked = True
+            SimpleModeRadio.Checked = True
         Else
-            RadioSlot.Checked = True
+            GridModeRadio.Checked = True
         End If
-        TextSlot5.Text = _gisDesktop.GetProfileStr(ResourceStrings.fb(480922607), String.Empty)
+        CostLimitTextBox.Text = _gisDesktop.GetProfileStr(ResourceStrings.fb(480922607), String.Empty)
         ' The stored text must be an integer that is a valid comboBoxSpecialCostType index; otherwise
         ' Convert.ToInt32 or SelectedIndex throws.
         comboBoxSpecialCostType.SelectedIndex = Convert.ToInt32(_gisDesktop.GetProfileStr(ResourceStrings.fb(480922411), ResourceStrings.fb(480912789)))
         LoadMatrixSettings()
     End Sub
 
-    Private Sub OnExportClick(sender As Object, e As EventArgs) Handles ButtonSlot10.Click
-        If TextSlot2.Text = String.Empty Then
+    Private Sub OnExportClick(sender As Object, e As EventArgs) Handles LocusExportButton.Click
+        If LocusNameTextBox.Text = String.Empty Then
             _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922474))
             Return
         End If
@@ -110,7 +110,7 @@ Partial Public Class FormSettings
                 ' set back.
                 Dim nolIndex As Integer = RoutingHelpers.FindOrCreateLocalNol(_gisDesktop)
                 _gisDesktop.SetStr(2, 0, ResourceStrings.fb(480922769), Loader.LocalRoutingNol)
-                _gisDesktop.CreateLocusFromItem(TextSlot2.Text, 4, 2)
+                _gisDesktop.CreateLocusFromItem(LocusNameTextBox.Text, 4, 2)
                 _gisDesktop.NolSave(nolIndex)
                 _gisDesktop.SetStr(2, 0, ResourceStrings.fb(480922769), previousNol)
                 ' Refilling the combo makes the new entry available to import straight away.
@@ -129,7 +129,7 @@ Partial Public Class FormSettings
         _gisDesktop.SetInt(4, 0, ResourceStrings.fb(480912979), previousOverlay)
     End Sub
 
-    Private Sub OnImportClick(sender As Object, e As EventArgs) Handles ButtonSlot9.Click
+    Private Sub OnImportClick(sender As Object, e As EventArgs) Handles LocusImportButton.Click
         Dim locusName As String = CStr(comboBoxDefaultNetwork.SelectedItem)
         ' CStr of no selection gives Nothing, and Nothing = String.Empty is True in Visual
         ' Basic, so an empty combo also shows this message.
@@ -161,12 +161,12 @@ Partial Public Class FormSettings
         Return valid
     End Function
 
-    Private Sub OnViewExpressionClick(sender As Object, e As EventArgs) Handles ButtonSlot.Click
+    Private Sub OnViewExpressionClick(sender As Object, e As EventArgs) Handles LinkViewButton.Click
         If comboBoxAttrName.SelectedIndex = -1 Then
             _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922978))
             Return
         End If
-        Dim expressionText As String = BuildExpressionFromGrid(GridSlot)
+        Dim expressionText As String = BuildExpressionFromGrid(LinkGrid)
         ' Nothing is shown when the grid yields no expression.
         If expressionText <> String.Empty Then
             Dim dialog As New FormExpression(expressionText) With {.StartPosition = FormStartPosition.CenterParent, .TopMost = True}
@@ -174,7 +174,7 @@ Partial Public Class FormSettings
         End If
     End Sub
 
-    Private Sub OnEditPrefixClick(sender As Object, e As EventArgs) Handles ButtonSlot12.Click
+    Private Sub OnEditPrefixClick(sender As Object, e As EventArgs) Handles CostLinesPickButton.Click
         Dim overlayName As String = String.Empty
         ' The stored field name is reapplied to the schema of the newly picked overlay.
         If RoutingHelpers.TryGetPickedOverlay(_gisDesktop, ResourceStrings.fb(480908443), textBoxCostLines.Text, 0, _selectedIndex, overlayName) Then
@@ -194,19 +194,19 @@ Partial Public Class FormSettings
     End Sub
 
     ''' <summary>
-    ''' RadioSlot2 is the simple mode, with the grid and its group disabled. The other mode
+    ''' SimpleModeRadio is the simple mode, with the grid and its group disabled. The other mode
     ''' re-enables them and reloads the column items.
     ''' </summary>
-    Private Sub OnModeChecked(sender As Object, e As EventArgs) Handles RadioSlot.CheckedChanged, RadioSlot2.CheckedChanged
-        If RadioSlot2.Checked Then
+    Private Sub OnModeChecked(sender As Object, e As EventArgs) Handles GridModeRadio.CheckedChanged, SimpleModeRadio.CheckedChanged
+        If SimpleModeRadio.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480922540), ResourceStrings.fb(480935395))
-            GroupSlot3.Enabled = False
-            RoutingHelpers.SetGridEnabled(GridSlot2, False)
+            CostGridGroup.Enabled = False
+            RoutingHelpers.SetGridEnabled(CostGrid, False)
             Return
         End If
         _gisDesktop.SetProfileStr(ResourceStrings.fb(480922540), ResourceStrings.fb(480922968))
-        GroupSlot3.Enabled = True
-        RoutingHelpers.SetGridEnabled(GridSlot2, True)
+        CostGridGroup.Enabled = True
+        RoutingHelpers.SetGridEnabled(CostGrid, True)
         RebuildColumnItems()
     End Sub
 
@@ -216,15 +216,15 @@ Partial Public Class FormSettings
         Dim matches As MatchCollection
         ' Runs only with a found overlay, a picked field and the grid mode selected; otherwise
         ' the column items stay unchanged.
-        If Not (_selectedIndex = -1) And Not (comboBoxCostLinesAttribute.SelectedIndex = -1) And RadioSlot.Checked Then
+        If Not (_selectedIndex = -1) And Not (comboBoxCostLinesAttribute.SelectedIndex = -1) And GridModeRadio.Checked Then
             result = _gisDesktop.Execute(String.Format(ResourceStrings.fb(480923300), comboBoxCostLinesAttribute.SelectedItem.ToString(), textBoxCostLines.Text))
             ' An empty result keeps the previous items in the list.
             If Not String.IsNullOrWhiteSpace(result) Then
-                GridSlot2.Columns(0).HeaderText = comboBoxCostLinesAttribute.SelectedItem.ToString()
+                CostGrid.Columns(0).HeaderText = comboBoxCostLinesAttribute.SelectedItem.ToString()
                 ' Column 0 is renamed to the field name first, so the lookup by that name on
                 ' the next line finds it.
-                GridSlot2.Columns(0).Name = comboBoxCostLinesAttribute.SelectedItem.ToString()
-                column = CType(GridSlot2.Columns(comboBoxCostLinesAttribute.SelectedItem.ToString()), DataGridViewComboBoxColumn)
+                CostGrid.Columns(0).Name = comboBoxCostLinesAttribute.SelectedItem.ToString()
+                column = CType(CostGrid.Columns(comboBoxCostLinesAttribute.SelectedItem.ToString()), DataGridViewComboBoxColumn)
                 column.Items.Clear()
                 matches = Regex.Matches(result, String.Format(ResourceStrings.fb(480923365), comboBoxCostLinesAttribute.SelectedItem.ToString()))
                 For Each found As Match In matches
@@ -234,29 +234,29 @@ Partial Public Class FormSettings
         End If
     End Sub
 
-    Private Sub OnEditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles GridSlot2.EditingControlShowing
+    Private Sub OnEditingControlShowing(sender As Object, e As DataGridViewEditingControlShowingEventArgs) Handles CostGrid.EditingControlShowing
     End Sub
 
-    Private Sub OnCellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs) Handles GridSlot2.CellValidating
+    Private Sub OnCellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs) Handles CostGrid.CellValidating
         If e.ColumnIndex = 0 Then
-            Dim column As DataGridViewComboBoxColumn = CType(GridSlot2.Columns(0), DataGridViewComboBoxColumn)
+            Dim column As DataGridViewComboBoxColumn = CType(CostGrid.Columns(0), DataGridViewComboBoxColumn)
             ' A combo cell's value has to be one of its column's Items. A typed value not yet
             ' listed is therefore added before it is stored; otherwise the grid would raise
             ' DataError.
             If column.Items.Contains(e.FormattedValue) Then
-                GridSlot2.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = e.FormattedValue
+                CostGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = e.FormattedValue
                 Return
             End If
             column.Items.Add(e.FormattedValue)
-            GridSlot2.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = e.FormattedValue
+            CostGrid.Rows(e.RowIndex).Cells(e.ColumnIndex).Value = e.FormattedValue
         End If
     End Sub
 
-    Private Sub OnGridDataErrorHandled(sender As Object, e As DataGridViewDataErrorEventArgs) Handles GridSlot2.DataError
+    Private Sub OnGridDataErrorHandled(sender As Object, e As DataGridViewDataErrorEventArgs) Handles CostGrid.DataError
     End Sub
 
-    Private Sub OnAddExpressionClick(sender As Object, e As EventArgs) Handles ButtonSlot13.Click
-        If IsValidName(TextSlot4) Then
+    Private Sub OnAddExpressionClick(sender As Object, e As EventArgs) Handles CostSaveButton.Click
+        If IsValidName(CostNameTextBox) Then
             If Not File.Exists(Loader.LocalRoutingNol) Then
                 Loader.SetUpLocalNol(_gisDesktop)
             End If
@@ -265,7 +265,7 @@ Partial Public Class FormSettings
                 Dim expression As New RoutingExpression()
                 expression.Expression = expressionText
                 expression.NodeName = ResourceStrings.fb(480920873)
-                expression.ExpressionName = TextSlot4.Text
+                expression.ExpressionName = CostNameTextBox.Text
                 expression.Units = ResourceStrings.fb(480906394)
                 expression.Save(_gisDesktop, Loader.LocalRoutingNol)
                 ' Same profile key that OnSavedExpressionSelected writes, so the new
@@ -277,8 +277,8 @@ Partial Public Class FormSettings
     End Sub
 
     ''' <summary>
-    ''' Builds the routing cost expression from the form. Simple mode (RadioSlot2) uses the
-    ''' field and limit; the other mode uses the GridSlot2 rows. After showing a message, it
+    ''' Builds the routing cost expression from the form. Simple mode (SimpleModeRadio) uses the
+    ''' field and limit; the other mode uses the CostGrid rows. After showing a message, it
     ''' returns an empty string when the limit or field is invalid, and callers treat empty as
     ''' nothing to save or show.
     ''' </summary>
@@ -292,9 +292,9 @@ Partial Public Class FormSettings
         ' into it.
         limit = -1
         Dim fieldName As String
-        If TextSlot5.Text <> String.Empty Then
+        If CostLimitTextBox.Text <> String.Empty Then
             Dim valid As Boolean = True
-            If Not Double.TryParse(TextSlot5.Text, limit) Then
+            If Not Double.TryParse(CostLimitTextBox.Text, limit) Then
                 valid = False
             ElseIf limit <= 0 Then
                 valid = False
@@ -310,7 +310,7 @@ Partial Public Class FormSettings
             Return result
         End If
         builder = New StringBuilder()
-        If RadioSlot2.Checked Then
+        If SimpleModeRadio.Checked Then
             builder.Append(ResourceStrings.fb(480923218))
             If limit < 0 Then
                 builder.AppendFormat(ResourceStrings.fb(480923559), fieldName)
@@ -327,9 +327,9 @@ Partial Public Class FormSettings
             builder.AppendFormat(ResourceStrings.fb(480923590), ResourceStrings.fb(480916221), ResourceStrings.fb(480908307))
             ' The upper bound Count - 2 leaves out the trailing new-row placeholder. Rows
             ' where either cell is empty are skipped, so a half-filled row adds nothing.
-            For rowIndex = 0 To GridSlot2.Rows.Count - 2
-                If Not IsNothing(GridSlot2.Rows(rowIndex).Cells(0).Value) And Not IsNothing(GridSlot2.Rows(rowIndex).Cells(1).Value) Then
-                    builder.AppendFormat(ResourceStrings.fb(480923430), ResourceStrings.fb(480916221), ResourceStrings.fb(480908307), GridSlot2.Columns(0).HeaderText, GridSlot2.Rows(rowIndex).Cells(0).Value, GridSlot2.Rows(rowIndex).Cells(1).Value)
+            For rowIndex = 0 To CostGrid.Rows.Count - 2
+                If Not IsNothing(CostGrid.Rows(rowIndex).Cells(0).Value) And Not IsNothing(CostGrid.Rows(rowIndex).Cells(1).Value) Then
+                    builder.AppendFormat(ResourceStrings.fb(480923430), ResourceStrings.fb(480916221), ResourceStrings.fb(480908307), CostGrid.Columns(0).HeaderText, CostGrid.Rows(rowIndex).Cells(0).Value, CostGrid.Rows(rowIndex).Cells(1).Value)
                 End If
             Next
             If limit > -1 Then
@@ -368,23 +368,23 @@ Partial Public Class FormSettings
         End If
     End Sub
 
-    Private Sub OnSavedExpressionSelected(sender As Object, e As EventArgs) Handles ComboSlot4.SelectedIndexChanged
+    Private Sub OnSavedExpressionSelected(sender As Object, e As EventArgs) Handles CostExpressionCombo.SelectedIndexChanged
         ' FillGridFromExpression only adds rows, so the grid is cleared first to avoid
         ' appending to the previous expression's rows.
-        GridSlot2.Rows.Clear()
-        LabelSlot9.Visible = False
-        If ComboSlot4.SelectedIndex <> -1 Then
-            Dim expression As RoutingExpression = CType(ComboSlot4.SelectedItem, RoutingExpression)
+        CostGrid.Rows.Clear()
+        CostNolLabel.Visible = False
+        If CostExpressionCombo.SelectedIndex <> -1 Then
+            Dim expression As RoutingExpression = CType(CostExpressionCombo.SelectedItem, RoutingExpression)
             If Not IsNothing(expression) Then
                 LoadExpression(expression)
             End If
-            ShowExpressionName(LabelSlot9, expression)
+            ShowExpressionName(CostNolLabel, expression)
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480921071), expression.FullName)
         End If
     End Sub
 
     Private Function LoadExpression(expression As RoutingExpression) As Boolean
-        TextSlot4.Text = expression.ExpressionName
+        CostNameTextBox.Text = expression.ExpressionName
         Dim loaded As Boolean
         Dim leadingValue As String = ExtractLeadingValue(expression.Expression)
         If leadingValue = String.Empty Then
@@ -396,14 +396,14 @@ Partial Public Class FormSettings
             ' selection.
             comboBoxCostLinesAttribute.SelectedIndex = comboBoxCostLinesAttribute.FindStringExact(leadingValue.Substring(0, leadingValue.Length - 1))
             If Regex.IsMatch(expression.Expression, ResourceStrings.fb(480923508), RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
-                RadioSlot.Checked = True
-                ' An empty result leaves TextSlot5 blank, which BuildExpression reads back as
+                GridModeRadio.Checked = True
+                ' An empty result leaves CostLimitTextBox blank, which BuildExpression reads back as
                 ' no limit.
-                TextSlot5.Text = ExtractValue(expression.Expression, False)
-                FillGridFromExpression(GridSlot2, expression.Expression)
+                CostLimitTextBox.Text = ExtractValue(expression.Expression, False)
+                FillGridFromExpression(CostGrid, expression.Expression)
             Else
-                RadioSlot2.Checked = True
-                TextSlot5.Text = ExtractValue(expression.Expression, True)
+                SimpleModeRadio.Checked = True
+                CostLimitTextBox.Text = ExtractValue(expression.Expression, True)
             End If
             ' Index 1 mirrors BuildExpression, which appends a different ending when
             ' comboBoxSpecialCostType index is 1.
@@ -474,7 +474,7 @@ Partial Public Class FormSettings
         End Try
     End Sub
 
-    Private Sub OnResetPrefixClick(sender As Object, e As EventArgs) Handles ButtonSlot15.Click
+    Private Sub OnResetPrefixClick(sender As Object, e As EventArgs) Handles ProfileNameResetButton.Click
         ' Uses the same profile key as the browse button.
         _gisDesktop.SetProfileStr(ResourceStrings.fb(480923753), ResourceStrings.fb(480923723))
         RoutingHelpers.DefaultProfileName = ResourceStrings.fb(480923723)
@@ -487,9 +487,9 @@ Partial Public Class FormSettings
         Else
             radioButtonFastestRoute.Checked = True
         End If
-        ' 0 selects RadioSlot3; every other value selects radioButtonRoads.
+        ' 0 selects radioButtonImperial; every other value selects radioButtonRoads.
         If RoutingHelpers.DistanceUnitMode = 0 Then
-            RadioSlot3.Checked = True
+            radioButtonImperial.Checked = True
             Return
         End If
         radioButtonRoads.Checked = True
@@ -510,13 +510,13 @@ Partial Public Class FormSettings
         End If
     End Sub
 
-    Private Sub OnPrecisionChanged(sender As Object, e As EventArgs) Handles radioButtonRoads.CheckedChanged, RadioSlot3.CheckedChanged
+    Private Sub OnPrecisionChanged(sender As Object, e As EventArgs) Handles radioButtonRoads.CheckedChanged, radioButtonImperial.CheckedChanged
         If radioButtonRoads.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480906682), (1).ToString())
             RoutingHelpers.DistanceUnitMode = 1
             Return
         End If
-        If RadioSlot3.Checked Then
+        If radioButtonImperial.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480906682), (0).ToString())
             RoutingHelpers.DistanceUnitMode = 0
         End If
@@ -545,7 +545,7 @@ Partial Public Class FormSettings
 
     Private Sub OnExpressionChanged(sender As Object, e As EventArgs) Handles comboBoxSearch.SelectedIndexChanged
         dataGridName.Rows.Clear()
-        LabelSlot.Visible = False
+        LinkNolLabel.Visible = False
         If comboBoxSearch.SelectedIndex <> -1 Then
             Dim expression As RoutingExpression = CType(comboBoxSearch.SelectedItem, RoutingExpression)
             textAttrName.Text = expression.ExpressionName

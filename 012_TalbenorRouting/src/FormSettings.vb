@@ -56,7 +56,7 @@ Partial Public Class FormSettings
     ''' form is on screen.
     ''' </summary>
     Private Sub OnFormShown(sender As Object, e As EventArgs) Handles Me.Shown
-        LabelSlot.Visible = True
+        LinkNolLabel.Visible = True
     End Sub
     Private Sub OnFormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         _gisDesktop.SetProfileStr("r_FRMSETTING", ItemList.SelectedIndex.ToString())
@@ -165,22 +165,22 @@ Partial Public Class FormSettings
 
         _expressionStore = New RoutingExpressions(_gisDesktop)
 
-        ComboSlot4.Items.Clear()
+        CostExpressionCombo.Items.Clear()
         Dim strName As String = _gisDesktop.GetProfileStr("r_EXPNAME_MATRIX_START_NODES", String.Empty)
         Dim ncomboindex As Integer = -1
         For Each prmExpression As RoutingExpression In _expressionStore.Expressions
             If prmExpression.NodeName = "RoutingUnitSettingMatrixStartNode" Then
-                ComboSlot4.Items.Add(prmExpression)
+                CostExpressionCombo.Items.Add(prmExpression)
 
                 If strName = prmExpression.FullName Then
-                    ncomboindex = ComboSlot4.Items.Count - 1
+                    ncomboindex = CostExpressionCombo.Items.Count - 1
                 End If
 
             End If
 
         Next prmExpression
         If ncomboindex <> -1 Then
-            ComboSlot4.SelectedIndex = ncomboindex
+            CostExpressionCombo.SelectedIndex = ncomboindex
         End If
 
     End Sub
@@ -189,73 +189,73 @@ Partial Public Class FormSettings
 
         ' Rows are cleared even when nothing is selected, so an empty selection leaves an empty
         ' grid and a hidden label.
-        GridSlot.Rows.Clear()
-        LabelSlot.Visible = False
+        LinkGrid.Rows.Clear()
+        LinkNolLabel.Visible = False
 
         If comboBoxAttrName.SelectedIndex <> -1 Then
 
             Dim prmExpression As RoutingExpression = DirectCast(comboBoxAttrName.SelectedItem, RoutingExpression)
 
-            TextSlot.Text = prmExpression.ExpressionName
+            LinkNameTextBox.Text = prmExpression.ExpressionName
             _initialized = True
 
             ' LoadIntoDataGrid finds cells by column name, so the names set here and in the
             ' branches below decide where a parsed attribute lands.
-            GridSlot.Columns(0).Name = "dgvLinkExpressions_Attribute"
-            GridSlot.Columns(1).Name = "dgvLinkExpressions_Equality"
+            LinkGrid.Columns(0).Name = "dgvLinkExpressions_Attribute"
+            LinkGrid.Columns(1).Name = "dgvLinkExpressions_Equality"
             ' The checks run in this order. An expression with both a link marker and $TOLL$ takes
             ' the link branch, and the $TOLL$ branch is reached only when neither link marker is
             ' present.
             If prmExpression.Expression.Contains("$LINK_TOLL_EXPRESSION$") Then
 
-                GridSlot.Columns(0).HeaderText = "Toll Type"
-                Dim oColumn As DataGridViewComboBoxColumn = DirectCast(GridSlot.Columns(0), DataGridViewComboBoxColumn)
+                LinkGrid.Columns(0).HeaderText = "Toll Type"
+                Dim oColumn As DataGridViewComboBoxColumn = DirectCast(LinkGrid.Columns(0), DataGridViewComboBoxColumn)
                 oColumn.Items.Clear()
                 oColumn.Items.AddRange("Is any type of Toll", "Is not any kind of Time dependent toll.", "Is a Rail based toll", "Is a Rail based toll from A to B.", "Is a Rail based toll from B to A.", "Is a Road based toll", "Is a Road based toll from A to B.", "Is a Road based toll from B to A.")
-                GridSlot.Columns(0).Name = "Toll Type"
-                GridSlot.Columns(1).Name = "Cost Band"
+                LinkGrid.Columns(0).Name = "Toll Type"
+                LinkGrid.Columns(1).Name = "Cost Band"
 
-                CheckSlot.Visible = True
+                LinkTollCheckBox.Visible = True
                 ' The checkbox mirrors whether the expression holds $TOLL$. Its handler uses it to
                 ' show the second column.
-                CheckSlot.Checked = prmExpression.Expression.Contains("$TOLL$")
+                LinkTollCheckBox.Checked = prmExpression.Expression.Contains("$TOLL$")
 
             ElseIf prmExpression.Expression.Contains("$LINK_ROAD$") Then
 
-                GridSlot.Columns(0).HeaderText = "Road Feature"
-                Dim oColumn As DataGridViewComboBoxColumn = DirectCast(GridSlot.Columns(0), DataGridViewComboBoxColumn)
+                LinkGrid.Columns(0).HeaderText = "Road Feature"
+                Dim oColumn As DataGridViewComboBoxColumn = DirectCast(LinkGrid.Columns(0), DataGridViewComboBoxColumn)
                 oColumn.Items.Clear()
                 oColumn.Items.AddRange("Is any type of Toll", "Is a closure push through based on time", "Is not any kind of Time dependent toll.", "Is a road closure", "Is a Rail based toll", "Is a road closure to all vehicles", "Is a road closure to vehicles", "Is a time based preferred route", "Is a preferred route", "Is a preferred route for pedestrians", "Is a preferred route for all vehicles", "Is a Road based toll from B to A.")
-                GridSlot.Columns(0).Name = "Road Feature"
-                GridSlot.Columns(1).Name = "Cost Band"
-                CheckSlot.Visible = True
-                CheckSlot.Checked = prmExpression.Expression.Contains("$TOLL$")
+                LinkGrid.Columns(0).Name = "Road Feature"
+                LinkGrid.Columns(1).Name = "Cost Band"
+                LinkTollCheckBox.Visible = True
+                LinkTollCheckBox.Checked = prmExpression.Expression.Contains("$TOLL$")
 
             ElseIf prmExpression.Expression.Contains("$TOLL$") Then
-                GridSlot.Columns(0).HeaderText = "Cost Band"
-                Dim oColumn As DataGridViewComboBoxColumn = DirectCast(GridSlot.Columns(0), DataGridViewComboBoxColumn)
+                LinkGrid.Columns(0).HeaderText = "Cost Band"
+                Dim oColumn As DataGridViewComboBoxColumn = DirectCast(LinkGrid.Columns(0), DataGridViewComboBoxColumn)
                 oColumn.Items.Clear()
                 oColumn.Items.AddRange("Is a time based road closure", "Is a time based preferred route", "Is time based roadworks", "Is nighttime 45", "Is nighttime 46", "Is nighttime 47", "Is nighttime 48", "Is nighttime 55", "Is nighttime 56", "Is a time based lane closure", "Is a road closure due to weather conditions", "Is a Road based toll from B to A.")
-                GridSlot.Columns(0).Name = "Cost Band"
-                GridSlot.Columns(1).Name = "dgvLinkExpressions_Equality"
+                LinkGrid.Columns(0).Name = "Cost Band"
+                LinkGrid.Columns(1).Name = "dgvLinkExpressions_Equality"
 
-                CheckSlot.Visible = False
-                CheckSlot.Checked = False
+                LinkTollCheckBox.Visible = False
+                LinkTollCheckBox.Checked = False
 
             Else
-                CheckSlot.Visible = False
+                LinkTollCheckBox.Visible = False
 
             End If
 
             ' Column 1 gets the same header and items whichever branch ran, replacing anything set
             ' above.
-            GridSlot.Columns(1).HeaderText = "Cost Band"
-            Dim oColumn_1 As DataGridViewComboBoxColumn = DirectCast(GridSlot.Columns(1), DataGridViewComboBoxColumn)
+            LinkGrid.Columns(1).HeaderText = "Cost Band"
+            Dim oColumn_1 As DataGridViewComboBoxColumn = DirectCast(LinkGrid.Columns(1), DataGridViewComboBoxColumn)
             oColumn_1.Items.Clear()
             oColumn_1.Items.AddRange("Is a time based road closure", "Is a time based preferred route", "Is time based roadworks", "Is nighttime 45", "Is nighttime 46", "Is nighttime 47", "Is nighttime 48", "Is nighttime 55", "Is nighttime 56", "Is a time based lane closure", "Is a road closure due to weather conditions")
 
-            ShowExpressionName(LabelSlot, prmExpression)
-            LoadIntoDataGrid(GridSlot, prmExpression.Expression)
+            ShowExpressionName(LinkNolLabel, prmExpression)
+            LoadIntoDataGrid(LinkGrid, prmExpression.Expression)
 
             ' The choice is stored on every selection, so the next LoadExpressions reselects it.
             _gisDesktop.SetProfileStr("r_EXPNAME", prmExpression.FullName)
@@ -269,9 +269,9 @@ Partial Public Class FormSettings
 
     End Sub
 
-    Private Sub OnCheckSlotCheckedChanged(sender As Object, e As EventArgs) Handles CheckSlot.CheckedChanged
+    Private Sub OnLinkTollCheckedChanged(sender As Object, e As EventArgs) Handles LinkTollCheckBox.CheckedChanged
         ' Column 1 stays hidden while the checkbox is hidden, even if it is still checked.
-        GridSlot.Columns(1).Visible = CheckSlot.Checked And CheckSlot.Visible
+        LinkGrid.Columns(1).Visible = LinkTollCheckBox.Checked And LinkTollCheckBox.Visible
     End Sub
 
     ''' <summary>

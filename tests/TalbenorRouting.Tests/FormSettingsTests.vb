@@ -80,10 +80,10 @@ Public Class FormSettingsTests
         Dim pages As String = Nothing, rows As String = Nothing, costPage As String = Nothing
         OpenSettings(host, Sub(form)
                                pages = String.Join(",", form.TabHost.TabPages.Cast(Of TabPage)().Select(Function(p) CStr(p.Tag)))
-                               rows = String.Join(",", form.GridSlot.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(0).Value & "=" & r.Cells(2).Value))
-                               form.GridSlot.Rows(0).Cells(2).Value = "9"
-                               form.TextSlot.Text = "Tolls weekday"
-                               form.ButtonSlot11.PerformClick()
+                               rows = String.Join(",", form.LinkGrid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(0).Value & "=" & r.Cells(2).Value))
+                               form.LinkGrid.Rows(0).Cells(2).Value = "9"
+                               form.LinkNameTextBox.Text = "Tolls weekday"
+                               form.LinkSaveButton.PerformClick()
                                form.ItemList.SelectedIndex = 2
                                costPage = String.Join(",", form.TabHost.TabPages.Cast(Of TabPage)().Select(Function(p) CStr(p.Tag)))
                            End Sub)
@@ -108,8 +108,8 @@ Public Class FormSettingsTests
         Dim before As Integer = host.Document.Nols(0).Objects.Count
 
         OpenSettings(host, Sub(form)
-                               form.TextSlot.Text = "  "
-                               form.ButtonSlot11.PerformClick()
+                               form.LinkNameTextBox.Text = "  "
+                               form.LinkSaveButton.PerformClick()
                            End Sub)
 
         Assert.Contains(host.Calls, Function(c) c = "Request GisShowUI$(""480913058"", ""480923020"") = """"")
@@ -124,7 +124,7 @@ Public Class FormSettingsTests
         OpenSettings(host, Sub(form)
                                loaded = {form.radioButtonShortestRoute.Checked, form.radioButtonRoads.Checked}
                                form.radioButtonFastestRoute.Checked = True
-                               form.RadioSlot3.Checked = True
+                               form.radioButtonImperial.Checked = True
                            End Sub)
 
         Assert.Equal({True, True}, loaded)
