@@ -78,12 +78,12 @@ Partial Class FormSettings
         Me.ProfileNameGroup = New System.Windows.Forms.GroupBox()
         Me.ProfileNameResetButton = New System.Windows.Forms.Button()
         Me.buttonBrowseOutputPath = New System.Windows.Forms.Button()
-        Me.groupRadioButtonsAttributeSettings = New System.Windows.Forms.GroupBox()
+        Me.groupBoxDistanceUnits = New System.Windows.Forms.GroupBox()
         Me.radioButtonImperial = New System.Windows.Forms.RadioButton()
-        Me.radioButtonRoads = New System.Windows.Forms.RadioButton()
-        Me.groupBoxRouteType = New System.Windows.Forms.GroupBox()
-        Me.radioButtonFastestRoute = New System.Windows.Forms.RadioButton()
-        Me.radioButtonShortestRoute = New System.Windows.Forms.RadioButton()
+        Me.radioButtonMetric = New System.Windows.Forms.RadioButton()
+        Me.groupBoxTimeFormat = New System.Windows.Forms.GroupBox()
+        Me.radioButtonMinutes = New System.Windows.Forms.RadioButton()
+        Me.radioButtonDuration = New System.Windows.Forms.RadioButton()
         Me.SpeedCloseButton = New System.Windows.Forms.Button()
         Me.AccessTab = New System.Windows.Forms.TabPage()
         Me.AccessCloseButton = New System.Windows.Forms.Button()
@@ -118,8 +118,8 @@ Partial Class FormSettings
         Me.SpeedTab.SuspendLayout()
         Me.groupBoxRoadNetwork.SuspendLayout()
         Me.ProfileNameGroup.SuspendLayout()
-        Me.groupRadioButtonsAttributeSettings.SuspendLayout()
-        Me.groupBoxRouteType.SuspendLayout()
+        Me.groupBoxDistanceUnits.SuspendLayout()
+        Me.groupBoxTimeFormat.SuspendLayout()
         Me.AccessTab.SuspendLayout()
         Me.ImpedanceTab.SuspendLayout()
         Me.groupBoxAttributeRemove.SuspendLayout()
@@ -836,8 +836,8 @@ Partial Class FormSettings
         '
         Me.SpeedTab.Controls.Add(Me.groupBoxRoadNetwork)
         Me.SpeedTab.Controls.Add(Me.ProfileNameGroup)
-        Me.SpeedTab.Controls.Add(Me.groupRadioButtonsAttributeSettings)
-        Me.SpeedTab.Controls.Add(Me.groupBoxRouteType)
+        Me.SpeedTab.Controls.Add(Me.groupBoxDistanceUnits)
+        Me.SpeedTab.Controls.Add(Me.groupBoxTimeFormat)
         Me.SpeedTab.Controls.Add(Me.SpeedCloseButton)
         Me.SpeedTab.Location = New System.Drawing.Point(4, 24)
         Me.SpeedTab.Name = "TabPageNetworkIllustration"
@@ -902,18 +902,18 @@ Partial Class FormSettings
         Me.buttonBrowseOutputPath.Text = "Browse"
         Me.buttonBrowseOutputPath.UseVisualStyleBackColor = True
         '
-        'groupRadioButtonsAttributeSettings
+        'groupBoxDistanceUnits
         '
-        Me.groupRadioButtonsAttributeSettings.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.groupBoxDistanceUnits.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.groupRadioButtonsAttributeSettings.Controls.Add(Me.radioButtonImperial)
-        Me.groupRadioButtonsAttributeSettings.Controls.Add(Me.radioButtonRoads)
-        Me.groupRadioButtonsAttributeSettings.Location = New System.Drawing.Point(3, 91)
-        Me.groupRadioButtonsAttributeSettings.Name = "groupRadioButtonsAttributeSettings"
-        Me.groupRadioButtonsAttributeSettings.Size = New System.Drawing.Size(492, 76)
-        Me.groupRadioButtonsAttributeSettings.TabIndex = 10
-        Me.groupRadioButtonsAttributeSettings.TabStop = False
-        Me.groupRadioButtonsAttributeSettings.Text = "Networks Present"
+        Me.groupBoxDistanceUnits.Controls.Add(Me.radioButtonImperial)
+        Me.groupBoxDistanceUnits.Controls.Add(Me.radioButtonMetric)
+        Me.groupBoxDistanceUnits.Location = New System.Drawing.Point(3, 91)
+        Me.groupBoxDistanceUnits.Name = "groupBoxDistanceUnits"
+        Me.groupBoxDistanceUnits.Size = New System.Drawing.Size(492, 76)
+        Me.groupBoxDistanceUnits.TabIndex = 10
+        Me.groupBoxDistanceUnits.TabStop = False
+        Me.groupBoxDistanceUnits.Text = "Networks Present"
         '
         'radioButtonImperial
         '
@@ -926,51 +926,51 @@ Partial Class FormSettings
         Me.radioButtonImperial.Text = "Cost"
         Me.radioButtonImperial.UseVisualStyleBackColor = True
         '
-        'radioButtonRoads
+        'radioButtonMetric
         '
-        Me.radioButtonRoads.AutoSize = True
-        Me.radioButtonRoads.Location = New System.Drawing.Point(6, 22)
-        Me.radioButtonRoads.Name = "radioButtonRoads"
-        Me.radioButtonRoads.Size = New System.Drawing.Size(43, 19)
-        Me.radioButtonRoads.TabIndex = 0
-        Me.radioButtonRoads.TabStop = True
-        Me.radioButtonRoads.Text = "Road"
-        Me.radioButtonRoads.UseVisualStyleBackColor = True
+        Me.radioButtonMetric.AutoSize = True
+        Me.radioButtonMetric.Location = New System.Drawing.Point(6, 22)
+        Me.radioButtonMetric.Name = "radioButtonMetric"
+        Me.radioButtonMetric.Size = New System.Drawing.Size(43, 19)
+        Me.radioButtonMetric.TabIndex = 0
+        Me.radioButtonMetric.TabStop = True
+        Me.radioButtonMetric.Text = "Road"
+        Me.radioButtonMetric.UseVisualStyleBackColor = True
         '
-        'groupBoxRouteType
+        'groupBoxTimeFormat
         '
-        Me.groupBoxRouteType.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.groupBoxTimeFormat.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.groupBoxRouteType.Controls.Add(Me.radioButtonFastestRoute)
-        Me.groupBoxRouteType.Controls.Add(Me.radioButtonShortestRoute)
-        Me.groupBoxRouteType.Location = New System.Drawing.Point(3, 9)
-        Me.groupBoxRouteType.Name = "groupBoxRouteType"
-        Me.groupBoxRouteType.Size = New System.Drawing.Size(492, 76)
-        Me.groupBoxRouteType.TabIndex = 9
-        Me.groupBoxRouteType.TabStop = False
-        Me.groupBoxRouteType.Text = "Route Type"
+        Me.groupBoxTimeFormat.Controls.Add(Me.radioButtonMinutes)
+        Me.groupBoxTimeFormat.Controls.Add(Me.radioButtonDuration)
+        Me.groupBoxTimeFormat.Location = New System.Drawing.Point(3, 9)
+        Me.groupBoxTimeFormat.Name = "groupBoxTimeFormat"
+        Me.groupBoxTimeFormat.Size = New System.Drawing.Size(492, 76)
+        Me.groupBoxTimeFormat.TabIndex = 9
+        Me.groupBoxTimeFormat.TabStop = False
+        Me.groupBoxTimeFormat.Text = "Route Type"
         '
-        'radioButtonFastestRoute
+        'radioButtonMinutes
         '
-        Me.radioButtonFastestRoute.AutoSize = True
-        Me.radioButtonFastestRoute.Location = New System.Drawing.Point(6, 47)
-        Me.radioButtonFastestRoute.Name = "radioButtonFastestRoute"
-        Me.radioButtonFastestRoute.Size = New System.Drawing.Size(114, 19)
-        Me.radioButtonFastestRoute.TabIndex = 1
-        Me.radioButtonFastestRoute.TabStop = True
-        Me.radioButtonFastestRoute.Text = "Fastest Route"
-        Me.radioButtonFastestRoute.UseVisualStyleBackColor = True
+        Me.radioButtonMinutes.AutoSize = True
+        Me.radioButtonMinutes.Location = New System.Drawing.Point(6, 47)
+        Me.radioButtonMinutes.Name = "radioButtonMinutes"
+        Me.radioButtonMinutes.Size = New System.Drawing.Size(114, 19)
+        Me.radioButtonMinutes.TabIndex = 1
+        Me.radioButtonMinutes.TabStop = True
+        Me.radioButtonMinutes.Text = "Fastest Route"
+        Me.radioButtonMinutes.UseVisualStyleBackColor = True
         '
-        'radioButtonShortestRoute
+        'radioButtonDuration
         '
-        Me.radioButtonShortestRoute.AutoSize = True
-        Me.radioButtonShortestRoute.Location = New System.Drawing.Point(6, 22)
-        Me.radioButtonShortestRoute.Name = "radioButtonShortestRoute"
-        Me.radioButtonShortestRoute.Size = New System.Drawing.Size(128, 19)
-        Me.radioButtonShortestRoute.TabIndex = 0
-        Me.radioButtonShortestRoute.TabStop = True
-        Me.radioButtonShortestRoute.Text = "Shortest Route"
-        Me.radioButtonShortestRoute.UseVisualStyleBackColor = True
+        Me.radioButtonDuration.AutoSize = True
+        Me.radioButtonDuration.Location = New System.Drawing.Point(6, 22)
+        Me.radioButtonDuration.Name = "radioButtonDuration"
+        Me.radioButtonDuration.Size = New System.Drawing.Size(128, 19)
+        Me.radioButtonDuration.TabIndex = 0
+        Me.radioButtonDuration.TabStop = True
+        Me.radioButtonDuration.Text = "Shortest Route"
+        Me.radioButtonDuration.UseVisualStyleBackColor = True
         '
         'SpeedCloseButton
         '
@@ -1176,10 +1176,10 @@ Partial Class FormSettings
         Me.SpeedTab.ResumeLayout(False)
         Me.groupBoxRoadNetwork.ResumeLayout(False)
         Me.ProfileNameGroup.ResumeLayout(False)
-        Me.groupRadioButtonsAttributeSettings.ResumeLayout(False)
-        Me.groupRadioButtonsAttributeSettings.PerformLayout()
-        Me.groupBoxRouteType.ResumeLayout(False)
-        Me.groupBoxRouteType.PerformLayout()
+        Me.groupBoxDistanceUnits.ResumeLayout(False)
+        Me.groupBoxDistanceUnits.PerformLayout()
+        Me.groupBoxTimeFormat.ResumeLayout(False)
+        Me.groupBoxTimeFormat.PerformLayout()
         Me.AccessTab.ResumeLayout(False)
         Me.ImpedanceTab.ResumeLayout(False)
         Me.groupBoxAttributeRemove.ResumeLayout(False)
@@ -1259,12 +1259,12 @@ Partial Class FormSettings
     Friend WithEvents ProfileNameGroup As System.Windows.Forms.GroupBox
     Friend WithEvents ProfileNameResetButton As System.Windows.Forms.Button
     Friend WithEvents buttonBrowseOutputPath As System.Windows.Forms.Button
-    Friend WithEvents groupRadioButtonsAttributeSettings As System.Windows.Forms.GroupBox
+    Friend WithEvents groupBoxDistanceUnits As System.Windows.Forms.GroupBox
     Friend WithEvents radioButtonImperial As System.Windows.Forms.RadioButton
-    Friend WithEvents radioButtonRoads As System.Windows.Forms.RadioButton
-    Friend WithEvents groupBoxRouteType As System.Windows.Forms.GroupBox
-    Friend WithEvents radioButtonFastestRoute As System.Windows.Forms.RadioButton
-    Friend WithEvents radioButtonShortestRoute As System.Windows.Forms.RadioButton
+    Friend WithEvents radioButtonMetric As System.Windows.Forms.RadioButton
+    Friend WithEvents groupBoxTimeFormat As System.Windows.Forms.GroupBox
+    Friend WithEvents radioButtonMinutes As System.Windows.Forms.RadioButton
+    Friend WithEvents radioButtonDuration As System.Windows.Forms.RadioButton
     Friend WithEvents SpeedCloseButton As System.Windows.Forms.Button
     Friend WithEvents AccessTab As System.Windows.Forms.TabPage
     Friend WithEvents AccessCloseButton As System.Windows.Forms.Button

@@ -483,35 +483,35 @@ Partial Public Class FormSettings
     Private Sub LoadUnitOptions()
         ' 1 selects the format radio; every other value selects the default.
         If RoutingHelpers.TimeFormatMode = 1 Then
-            radioButtonShortestRoute.Checked = True
+            radioButtonDuration.Checked = True
         Else
-            radioButtonFastestRoute.Checked = True
+            radioButtonMinutes.Checked = True
         End If
-        ' 0 selects radioButtonImperial; every other value selects radioButtonRoads.
+        ' 0 selects radioButtonImperial; every other value selects radioButtonMetric.
         If RoutingHelpers.DistanceUnitMode = 0 Then
             radioButtonImperial.Checked = True
             Return
         End If
-        radioButtonRoads.Checked = True
+        radioButtonMetric.Checked = True
     End Sub
 
     ''' <summary>
     ''' Writes "1" or "0"; when neither radio is checked nothing is written.
     ''' </summary>
-    Private Sub OnUnitChanged(sender As Object, e As EventArgs) Handles radioButtonShortestRoute.CheckedChanged, radioButtonFastestRoute.CheckedChanged
-        If radioButtonShortestRoute.Checked Then
+    Private Sub OnTimeFormatChanged(sender As Object, e As EventArgs) Handles radioButtonDuration.CheckedChanged, radioButtonMinutes.CheckedChanged
+        If radioButtonDuration.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480924068), (1).ToString())
             RoutingHelpers.TimeFormatMode = 1
             Return
         End If
-        If radioButtonFastestRoute.Checked Then
+        If radioButtonMinutes.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480924068), (0).ToString())
             RoutingHelpers.TimeFormatMode = 0
         End If
     End Sub
 
-    Private Sub OnPrecisionChanged(sender As Object, e As EventArgs) Handles radioButtonRoads.CheckedChanged, radioButtonImperial.CheckedChanged
-        If radioButtonRoads.Checked Then
+    Private Sub OnDistanceUnitChanged(sender As Object, e As EventArgs) Handles radioButtonMetric.CheckedChanged, radioButtonImperial.CheckedChanged
+        If radioButtonMetric.Checked Then
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480906682), (1).ToString())
             RoutingHelpers.DistanceUnitMode = 1
             Return

@@ -122,8 +122,8 @@ Public Class FormSettingsTests
 
         Dim loaded As Boolean() = Nothing
         OpenSettings(host, Sub(form)
-                               loaded = {form.radioButtonShortestRoute.Checked, form.radioButtonRoads.Checked}
-                               form.radioButtonFastestRoute.Checked = True
+                               loaded = {form.radioButtonDuration.Checked, form.radioButtonMetric.Checked}
+                               form.radioButtonMinutes.Checked = True
                                form.radioButtonImperial.Checked = True
                            End Sub)
 
