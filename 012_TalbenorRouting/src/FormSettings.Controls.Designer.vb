@@ -22,25 +22,25 @@ Partial Class FormSettings
         Me.LinkAttributeColumn = New System.Windows.Forms.DataGridViewComboBoxColumn()
         Me.LinkEqualityColumn = New System.Windows.Forms.DataGridViewComboBoxColumn()
         Me.LinkValueColumn = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.comboBoxAttrName = New System.Windows.Forms.ComboBox()
+        Me.comboBoxLinkExpression = New System.Windows.Forms.ComboBox()
         Me.DistanceTab = New System.Windows.Forms.TabPage()
-        Me.checkBoxOsmDownloadMethod = New System.Windows.Forms.CheckBox()
+        Me.checkBoxDistanceToll = New System.Windows.Forms.CheckBox()
         Me.buttonAccessAttr = New System.Windows.Forms.Button()
         Me.textBoxAccAttr = New System.Windows.Forms.Label()
-        Me.textAttrName = New System.Windows.Forms.TextBox()
+        Me.textDistanceName = New System.Windows.Forms.TextBox()
         Me.buttonTrafficWidthAttr = New System.Windows.Forms.Button()
-        Me.labelQueryAttrSpec = New System.Windows.Forms.Label()
-        Me.dataGridName = New System.Windows.Forms.DataGridView()
+        Me.labelDistanceNol = New System.Windows.Forms.Label()
+        Me.dataGridDistance = New System.Windows.Forms.DataGridView()
         Me.NameColumnName = New System.Windows.Forms.DataGridViewComboBoxColumn()
         Me.AttrNameColumnName = New System.Windows.Forms.DataGridViewComboBoxColumn()
         Me.FromLocationColumnName = New System.Windows.Forms.DataGridViewTextBoxColumn()
-        Me.comboBoxSearch = New System.Windows.Forms.ComboBox()
+        Me.comboBoxDistanceExpression = New System.Windows.Forms.ComboBox()
         Me.DistanceCloseButton = New System.Windows.Forms.Button()
         Me.RoadTab = New System.Windows.Forms.TabPage()
         Me.CostSaveButton = New System.Windows.Forms.Button()
         Me.CostNameLabel = New System.Windows.Forms.Label()
         Me.CostNameTextBox = New System.Windows.Forms.TextBox()
-        Me.buttonLinestoCost = New System.Windows.Forms.Button()
+        Me.buttonCostView = New System.Windows.Forms.Button()
         Me.comboBoxSpecialCostType = New System.Windows.Forms.ComboBox()
         Me.labelSpecialCosts = New System.Windows.Forms.Label()
         Me.CostLimitTextBox = New System.Windows.Forms.TextBox()
@@ -61,12 +61,12 @@ Partial Class FormSettings
         Me.CostExpressionCombo = New System.Windows.Forms.ComboBox()
         Me.RoadCloseButton = New System.Windows.Forms.Button()
         Me.PromotionTab = New System.Windows.Forms.TabPage()
-        Me.groupBoxTollerance = New System.Windows.Forms.GroupBox()
+        Me.groupBoxLocusImport = New System.Windows.Forms.GroupBox()
         Me.LocusListLabel = New System.Windows.Forms.Label()
         Me.LocusImportLabel = New System.Windows.Forms.Label()
         Me.LocusImportButton = New System.Windows.Forms.Button()
-        Me.comboBoxDefaultNetwork = New System.Windows.Forms.ComboBox()
-        Me.GroupBoxNetworks = New System.Windows.Forms.GroupBox()
+        Me.comboBoxLocus = New System.Windows.Forms.ComboBox()
+        Me.groupBoxLocusExport = New System.Windows.Forms.GroupBox()
         Me.LocusExportLabel = New System.Windows.Forms.Label()
         Me.LocusNameLabel = New System.Windows.Forms.Label()
         Me.LocusNameTextBox = New System.Windows.Forms.TextBox()
@@ -77,7 +77,7 @@ Partial Class FormSettings
         Me.buttonRoadngApply = New System.Windows.Forms.Button()
         Me.ProfileNameGroup = New System.Windows.Forms.GroupBox()
         Me.ProfileNameResetButton = New System.Windows.Forms.Button()
-        Me.buttonBrowseOutputPath = New System.Windows.Forms.Button()
+        Me.buttonProfileNameBrowse = New System.Windows.Forms.Button()
         Me.groupBoxDistanceUnits = New System.Windows.Forms.GroupBox()
         Me.radioButtonImperial = New System.Windows.Forms.RadioButton()
         Me.radioButtonMetric = New System.Windows.Forms.RadioButton()
@@ -107,14 +107,14 @@ Partial Class FormSettings
         Me.DurationTab.SuspendLayout()
         CType(Me.LinkGrid, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.DistanceTab.SuspendLayout()
-        CType(Me.dataGridName, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.dataGridDistance, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.RoadTab.SuspendLayout()
         Me.CostGridGroup.SuspendLayout()
         CType(Me.CostGrid, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.CostLinesGroup.SuspendLayout()
         Me.PromotionTab.SuspendLayout()
-        Me.groupBoxTollerance.SuspendLayout()
-        Me.GroupBoxNetworks.SuspendLayout()
+        Me.groupBoxLocusImport.SuspendLayout()
+        Me.groupBoxLocusExport.SuspendLayout()
         Me.SpeedTab.SuspendLayout()
         Me.groupBoxRoadNetwork.SuspendLayout()
         Me.ProfileNameGroup.SuspendLayout()
@@ -187,7 +187,7 @@ Partial Class FormSettings
         Me.DurationTab.Controls.Add(Me.LinkNolLabel)
         Me.DurationTab.Controls.Add(Me.LinkTollCheckBox)
         Me.DurationTab.Controls.Add(Me.LinkGrid)
-        Me.DurationTab.Controls.Add(Me.comboBoxAttrName)
+        Me.DurationTab.Controls.Add(Me.comboBoxLinkExpression)
         Me.DurationTab.Location = New System.Drawing.Point(4, 24)
         Me.DurationTab.Margin = New System.Windows.Forms.Padding(3, 2, 3, 2)
         Me.DurationTab.Name = "TabPageNetworks"
@@ -303,25 +303,25 @@ Partial Class FormSettings
         Me.LinkValueColumn.Name = "WeightingColumn"
         Me.LinkValueColumn.Width = 50
         '
-        'comboBoxAttrName
+        'comboBoxLinkExpression
         '
-        Me.comboBoxAttrName.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.comboBoxAttrName.FormattingEnabled = True
-        Me.comboBoxAttrName.Location = New System.Drawing.Point(6, 5)
-        Me.comboBoxAttrName.Name = "comboBoxAttrName"
-        Me.comboBoxAttrName.Size = New System.Drawing.Size(303, 23)
-        Me.comboBoxAttrName.TabIndex = 0
+        Me.comboBoxLinkExpression.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.comboBoxLinkExpression.FormattingEnabled = True
+        Me.comboBoxLinkExpression.Location = New System.Drawing.Point(6, 5)
+        Me.comboBoxLinkExpression.Name = "comboBoxLinkExpression"
+        Me.comboBoxLinkExpression.Size = New System.Drawing.Size(303, 23)
+        Me.comboBoxLinkExpression.TabIndex = 0
         '
         'DistanceTab
         '
-        Me.DistanceTab.Controls.Add(Me.checkBoxOsmDownloadMethod)
+        Me.DistanceTab.Controls.Add(Me.checkBoxDistanceToll)
         Me.DistanceTab.Controls.Add(Me.buttonAccessAttr)
         Me.DistanceTab.Controls.Add(Me.textBoxAccAttr)
-        Me.DistanceTab.Controls.Add(Me.textAttrName)
+        Me.DistanceTab.Controls.Add(Me.textDistanceName)
         Me.DistanceTab.Controls.Add(Me.buttonTrafficWidthAttr)
-        Me.DistanceTab.Controls.Add(Me.labelQueryAttrSpec)
-        Me.DistanceTab.Controls.Add(Me.dataGridName)
-        Me.DistanceTab.Controls.Add(Me.comboBoxSearch)
+        Me.DistanceTab.Controls.Add(Me.labelDistanceNol)
+        Me.DistanceTab.Controls.Add(Me.dataGridDistance)
+        Me.DistanceTab.Controls.Add(Me.comboBoxDistanceExpression)
         Me.DistanceTab.Controls.Add(Me.DistanceCloseButton)
         Me.DistanceTab.Location = New System.Drawing.Point(4, 22)
         Me.DistanceTab.Name = "TabPageAttributes"
@@ -332,16 +332,16 @@ Partial Class FormSettings
         Me.DistanceTab.Text = "Attributes"
         Me.DistanceTab.UseVisualStyleBackColor = True
         '
-        'checkBoxOsmDownloadMethod
+        'checkBoxDistanceToll
         '
-        Me.checkBoxOsmDownloadMethod.AutoSize = True
-        Me.checkBoxOsmDownloadMethod.Location = New System.Drawing.Point(6, 34)
-        Me.checkBoxOsmDownloadMethod.Name = "checkBoxOsmDownloadMethod"
-        Me.checkBoxOsmDownloadMethod.Size = New System.Drawing.Size(166, 19)
-        Me.checkBoxOsmDownloadMethod.TabIndex = 16
-        Me.checkBoxOsmDownloadMethod.Text = "OSISC Road Attributes file"
-        Me.checkBoxOsmDownloadMethod.UseVisualStyleBackColor = True
-        Me.checkBoxOsmDownloadMethod.Visible = False
+        Me.checkBoxDistanceToll.AutoSize = True
+        Me.checkBoxDistanceToll.Location = New System.Drawing.Point(6, 34)
+        Me.checkBoxDistanceToll.Name = "checkBoxDistanceToll"
+        Me.checkBoxDistanceToll.Size = New System.Drawing.Size(166, 19)
+        Me.checkBoxDistanceToll.TabIndex = 16
+        Me.checkBoxDistanceToll.Text = "OSISC Road Attributes file"
+        Me.checkBoxDistanceToll.UseVisualStyleBackColor = True
+        Me.checkBoxDistanceToll.Visible = False
         '
         'buttonAccessAttr
         '
@@ -364,14 +364,14 @@ Partial Class FormSettings
         Me.textBoxAccAttr.TabIndex = 14
         Me.textBoxAccAttr.Text = "Browse"
         '
-        'textAttrName
+        'textDistanceName
         '
-        Me.textAttrName.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.textDistanceName.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.textAttrName.Location = New System.Drawing.Point(58, 418)
-        Me.textAttrName.Name = "textAttrName"
-        Me.textAttrName.Size = New System.Drawing.Size(197, 23)
-        Me.textAttrName.TabIndex = 13
+        Me.textDistanceName.Location = New System.Drawing.Point(58, 418)
+        Me.textDistanceName.Name = "textDistanceName"
+        Me.textDistanceName.Size = New System.Drawing.Size(197, 23)
+        Me.textDistanceName.TabIndex = 13
         '
         'buttonTrafficWidthAttr
         '
@@ -383,28 +383,28 @@ Partial Class FormSettings
         Me.buttonTrafficWidthAttr.Text = "Browse"
         Me.buttonTrafficWidthAttr.UseVisualStyleBackColor = True
         '
-        'labelQueryAttrSpec
+        'labelDistanceNol
         '
-        Me.labelQueryAttrSpec.AutoSize = True
-        Me.labelQueryAttrSpec.ForeColor = System.Drawing.Color.Blue
-        Me.labelQueryAttrSpec.Location = New System.Drawing.Point(324, 8)
-        Me.labelQueryAttrSpec.Name = "labelQueryAttrSpec"
-        Me.labelQueryAttrSpec.Size = New System.Drawing.Size(39, 15)
-        Me.labelQueryAttrSpec.TabIndex = 11
-        Me.labelQueryAttrSpec.Text = "Import"
-        Me.labelQueryAttrSpec.Visible = False
+        Me.labelDistanceNol.AutoSize = True
+        Me.labelDistanceNol.ForeColor = System.Drawing.Color.Blue
+        Me.labelDistanceNol.Location = New System.Drawing.Point(324, 8)
+        Me.labelDistanceNol.Name = "labelDistanceNol"
+        Me.labelDistanceNol.Size = New System.Drawing.Size(39, 15)
+        Me.labelDistanceNol.TabIndex = 11
+        Me.labelDistanceNol.Text = "Import"
+        Me.labelDistanceNol.Visible = False
         '
-        'dataGridName
+        'dataGridDistance
         '
-        Me.dataGridName.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.dataGridDistance.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.dataGridName.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.dataGridName.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.NameColumnName, Me.AttrNameColumnName, Me.FromLocationColumnName})
-        Me.dataGridName.Location = New System.Drawing.Point(6, 59)
-        Me.dataGridName.MultiSelect = False
-        Me.dataGridName.Name = "dataGridName"
-        Me.dataGridName.Size = New System.Drawing.Size(489, 353)
-        Me.dataGridName.TabIndex = 10
+        Me.dataGridDistance.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.dataGridDistance.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.NameColumnName, Me.AttrNameColumnName, Me.FromLocationColumnName})
+        Me.dataGridDistance.Location = New System.Drawing.Point(6, 59)
+        Me.dataGridDistance.MultiSelect = False
+        Me.dataGridDistance.Name = "dataGridDistance"
+        Me.dataGridDistance.Size = New System.Drawing.Size(489, 353)
+        Me.dataGridDistance.TabIndex = 10
         '
         'NameColumnName
         '
@@ -427,14 +427,14 @@ Partial Class FormSettings
         Me.FromLocationColumnName.Name = "FromLocationColumnName"
         Me.FromLocationColumnName.Width = 50
         '
-        'comboBoxSearch
+        'comboBoxDistanceExpression
         '
-        Me.comboBoxSearch.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.comboBoxSearch.FormattingEnabled = True
-        Me.comboBoxSearch.Location = New System.Drawing.Point(6, 5)
-        Me.comboBoxSearch.Name = "comboBoxSearch"
-        Me.comboBoxSearch.Size = New System.Drawing.Size(303, 23)
-        Me.comboBoxSearch.TabIndex = 0
+        Me.comboBoxDistanceExpression.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.comboBoxDistanceExpression.FormattingEnabled = True
+        Me.comboBoxDistanceExpression.Location = New System.Drawing.Point(6, 5)
+        Me.comboBoxDistanceExpression.Name = "comboBoxDistanceExpression"
+        Me.comboBoxDistanceExpression.Size = New System.Drawing.Size(303, 23)
+        Me.comboBoxDistanceExpression.TabIndex = 0
         '
         'DistanceCloseButton
         '
@@ -451,7 +451,7 @@ Partial Class FormSettings
         Me.RoadTab.Controls.Add(Me.CostSaveButton)
         Me.RoadTab.Controls.Add(Me.CostNameLabel)
         Me.RoadTab.Controls.Add(Me.CostNameTextBox)
-        Me.RoadTab.Controls.Add(Me.buttonLinestoCost)
+        Me.RoadTab.Controls.Add(Me.buttonCostView)
         Me.RoadTab.Controls.Add(Me.comboBoxSpecialCostType)
         Me.RoadTab.Controls.Add(Me.labelSpecialCosts)
         Me.RoadTab.Controls.Add(Me.CostLimitTextBox)
@@ -499,15 +499,15 @@ Partial Class FormSettings
         Me.CostNameTextBox.Size = New System.Drawing.Size(197, 23)
         Me.CostNameTextBox.TabIndex = 68
         '
-        'buttonLinestoCost
+        'buttonCostView
         '
-        Me.buttonLinestoCost.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.buttonLinestoCost.Location = New System.Drawing.Point(259, 414)
-        Me.buttonLinestoCost.Name = "buttonLinestoCost"
-        Me.buttonLinestoCost.Size = New System.Drawing.Size(75, 23)
-        Me.buttonLinestoCost.TabIndex = 67
-        Me.buttonLinestoCost.Text = "Browse"
-        Me.buttonLinestoCost.UseVisualStyleBackColor = True
+        Me.buttonCostView.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.buttonCostView.Location = New System.Drawing.Point(259, 414)
+        Me.buttonCostView.Name = "buttonCostView"
+        Me.buttonCostView.Size = New System.Drawing.Size(75, 23)
+        Me.buttonCostView.TabIndex = 67
+        Me.buttonCostView.Text = "Browse"
+        Me.buttonCostView.UseVisualStyleBackColor = True
         '
         'comboBoxSpecialCostType
         '
@@ -710,8 +710,8 @@ Partial Class FormSettings
         '
         'PromotionTab
         '
-        Me.PromotionTab.Controls.Add(Me.groupBoxTollerance)
-        Me.PromotionTab.Controls.Add(Me.GroupBoxNetworks)
+        Me.PromotionTab.Controls.Add(Me.groupBoxLocusImport)
+        Me.PromotionTab.Controls.Add(Me.groupBoxLocusExport)
         Me.PromotionTab.Controls.Add(Me.PromotionCloseButton)
         Me.PromotionTab.Location = New System.Drawing.Point(4, 22)
         Me.PromotionTab.Name = "TabPageIntersections"
@@ -721,18 +721,18 @@ Partial Class FormSettings
         Me.PromotionTab.Text = "Add a starting or finishing location"
         Me.PromotionTab.UseVisualStyleBackColor = True
         '
-        'groupBoxTollerance
+        'groupBoxLocusImport
         '
-        Me.groupBoxTollerance.Controls.Add(Me.LocusListLabel)
-        Me.groupBoxTollerance.Controls.Add(Me.LocusImportLabel)
-        Me.groupBoxTollerance.Controls.Add(Me.LocusImportButton)
-        Me.groupBoxTollerance.Controls.Add(Me.comboBoxDefaultNetwork)
-        Me.groupBoxTollerance.Location = New System.Drawing.Point(5, 103)
-        Me.groupBoxTollerance.Name = "groupBoxTollerance"
-        Me.groupBoxTollerance.Size = New System.Drawing.Size(491, 75)
-        Me.groupBoxTollerance.TabIndex = 11
-        Me.groupBoxTollerance.TabStop = False
-        Me.groupBoxTollerance.Text = "Tolerance Method / Specify Networks with automatic Tolerance Calculations"
+        Me.groupBoxLocusImport.Controls.Add(Me.LocusListLabel)
+        Me.groupBoxLocusImport.Controls.Add(Me.LocusImportLabel)
+        Me.groupBoxLocusImport.Controls.Add(Me.LocusImportButton)
+        Me.groupBoxLocusImport.Controls.Add(Me.comboBoxLocus)
+        Me.groupBoxLocusImport.Location = New System.Drawing.Point(5, 103)
+        Me.groupBoxLocusImport.Name = "groupBoxLocusImport"
+        Me.groupBoxLocusImport.Size = New System.Drawing.Size(491, 75)
+        Me.groupBoxLocusImport.TabIndex = 11
+        Me.groupBoxLocusImport.TabStop = False
+        Me.groupBoxLocusImport.Text = "Tolerance Method / Specify Networks with automatic Tolerance Calculations"
         '
         'LocusListLabel
         '
@@ -762,29 +762,29 @@ Partial Class FormSettings
         Me.LocusImportButton.Text = "Remove"
         Me.LocusImportButton.UseVisualStyleBackColor = True
         '
-        'comboBoxDefaultNetwork
+        'comboBoxLocus
         '
-        Me.comboBoxDefaultNetwork.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.comboBoxDefaultNetwork.FormattingEnabled = True
-        Me.comboBoxDefaultNetwork.Location = New System.Drawing.Point(135, 40)
-        Me.comboBoxDefaultNetwork.Name = "comboBoxDefaultNetwork"
-        Me.comboBoxDefaultNetwork.Size = New System.Drawing.Size(240, 23)
-        Me.comboBoxDefaultNetwork.Sorted = True
-        Me.comboBoxDefaultNetwork.TabIndex = 6
-        Me.comboBoxDefaultNetwork.TabStop = False
+        Me.comboBoxLocus.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.comboBoxLocus.FormattingEnabled = True
+        Me.comboBoxLocus.Location = New System.Drawing.Point(135, 40)
+        Me.comboBoxLocus.Name = "comboBoxLocus"
+        Me.comboBoxLocus.Size = New System.Drawing.Size(240, 23)
+        Me.comboBoxLocus.Sorted = True
+        Me.comboBoxLocus.TabIndex = 6
+        Me.comboBoxLocus.TabStop = False
         '
-        'GroupBoxNetworks
+        'groupBoxLocusExport
         '
-        Me.GroupBoxNetworks.Controls.Add(Me.LocusExportLabel)
-        Me.GroupBoxNetworks.Controls.Add(Me.LocusNameLabel)
-        Me.GroupBoxNetworks.Controls.Add(Me.LocusNameTextBox)
-        Me.GroupBoxNetworks.Controls.Add(Me.LocusExportButton)
-        Me.GroupBoxNetworks.Location = New System.Drawing.Point(5, 13)
-        Me.GroupBoxNetworks.Name = "GroupBoxNetworks"
-        Me.GroupBoxNetworks.Size = New System.Drawing.Size(492, 75)
-        Me.GroupBoxNetworks.TabIndex = 10
-        Me.GroupBoxNetworks.TabStop = False
-        Me.GroupBoxNetworks.Text = "Construct Intersection Nodes"
+        Me.groupBoxLocusExport.Controls.Add(Me.LocusExportLabel)
+        Me.groupBoxLocusExport.Controls.Add(Me.LocusNameLabel)
+        Me.groupBoxLocusExport.Controls.Add(Me.LocusNameTextBox)
+        Me.groupBoxLocusExport.Controls.Add(Me.LocusExportButton)
+        Me.groupBoxLocusExport.Location = New System.Drawing.Point(5, 13)
+        Me.groupBoxLocusExport.Name = "groupBoxLocusExport"
+        Me.groupBoxLocusExport.Size = New System.Drawing.Size(492, 75)
+        Me.groupBoxLocusExport.TabIndex = 10
+        Me.groupBoxLocusExport.TabStop = False
+        Me.groupBoxLocusExport.Text = "Construct Intersection Nodes"
         '
         'LocusExportLabel
         '
@@ -874,7 +874,7 @@ Partial Class FormSettings
         Me.ProfileNameGroup.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.ProfileNameGroup.Controls.Add(Me.ProfileNameResetButton)
-        Me.ProfileNameGroup.Controls.Add(Me.buttonBrowseOutputPath)
+        Me.ProfileNameGroup.Controls.Add(Me.buttonProfileNameBrowse)
         Me.ProfileNameGroup.Location = New System.Drawing.Point(3, 173)
         Me.ProfileNameGroup.Name = "groupBoxOutputPath"
         Me.ProfileNameGroup.Size = New System.Drawing.Size(492, 76)
@@ -892,15 +892,15 @@ Partial Class FormSettings
         Me.ProfileNameResetButton.Text = "Clear"
         Me.ProfileNameResetButton.UseVisualStyleBackColor = True
         '
-        'buttonBrowseOutputPath
+        'buttonProfileNameBrowse
         '
-        Me.buttonBrowseOutputPath.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.buttonBrowseOutputPath.Location = New System.Drawing.Point(6, 19)
-        Me.buttonBrowseOutputPath.Name = "buttonBrowseOutputPath"
-        Me.buttonBrowseOutputPath.Size = New System.Drawing.Size(100, 23)
-        Me.buttonBrowseOutputPath.TabIndex = 9
-        Me.buttonBrowseOutputPath.Text = "Browse"
-        Me.buttonBrowseOutputPath.UseVisualStyleBackColor = True
+        Me.buttonProfileNameBrowse.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.buttonProfileNameBrowse.Location = New System.Drawing.Point(6, 19)
+        Me.buttonProfileNameBrowse.Name = "buttonProfileNameBrowse"
+        Me.buttonProfileNameBrowse.Size = New System.Drawing.Size(100, 23)
+        Me.buttonProfileNameBrowse.TabIndex = 9
+        Me.buttonProfileNameBrowse.Text = "Browse"
+        Me.buttonProfileNameBrowse.UseVisualStyleBackColor = True
         '
         'groupBoxDistanceUnits
         '
@@ -1161,7 +1161,7 @@ Partial Class FormSettings
         CType(Me.LinkGrid, System.ComponentModel.ISupportInitialize).EndInit()
         Me.DistanceTab.ResumeLayout(False)
         Me.DistanceTab.PerformLayout()
-        CType(Me.dataGridName, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.dataGridDistance, System.ComponentModel.ISupportInitialize).EndInit()
         Me.RoadTab.ResumeLayout(False)
         Me.RoadTab.PerformLayout()
         Me.CostGridGroup.ResumeLayout(False)
@@ -1169,10 +1169,10 @@ Partial Class FormSettings
         Me.CostLinesGroup.ResumeLayout(False)
         Me.CostLinesGroup.PerformLayout()
         Me.PromotionTab.ResumeLayout(False)
-        Me.groupBoxTollerance.ResumeLayout(False)
-        Me.groupBoxTollerance.PerformLayout()
-        Me.GroupBoxNetworks.ResumeLayout(False)
-        Me.GroupBoxNetworks.PerformLayout()
+        Me.groupBoxLocusImport.ResumeLayout(False)
+        Me.groupBoxLocusImport.PerformLayout()
+        Me.groupBoxLocusExport.ResumeLayout(False)
+        Me.groupBoxLocusExport.PerformLayout()
         Me.SpeedTab.ResumeLayout(False)
         Me.groupBoxRoadNetwork.ResumeLayout(False)
         Me.ProfileNameGroup.ResumeLayout(False)
@@ -1203,25 +1203,25 @@ Partial Class FormSettings
     Friend WithEvents LinkAttributeColumn As System.Windows.Forms.DataGridViewComboBoxColumn
     Friend WithEvents LinkEqualityColumn As System.Windows.Forms.DataGridViewComboBoxColumn
     Friend WithEvents LinkValueColumn As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents comboBoxAttrName As System.Windows.Forms.ComboBox
+    Friend WithEvents comboBoxLinkExpression As System.Windows.Forms.ComboBox
     Friend WithEvents DistanceTab As System.Windows.Forms.TabPage
-    Friend WithEvents checkBoxOsmDownloadMethod As System.Windows.Forms.CheckBox
+    Friend WithEvents checkBoxDistanceToll As System.Windows.Forms.CheckBox
     Friend WithEvents buttonAccessAttr As System.Windows.Forms.Button
     Friend WithEvents textBoxAccAttr As System.Windows.Forms.Label
-    Friend WithEvents textAttrName As System.Windows.Forms.TextBox
+    Friend WithEvents textDistanceName As System.Windows.Forms.TextBox
     Friend WithEvents buttonTrafficWidthAttr As System.Windows.Forms.Button
-    Friend WithEvents labelQueryAttrSpec As System.Windows.Forms.Label
-    Friend WithEvents dataGridName As System.Windows.Forms.DataGridView
+    Friend WithEvents labelDistanceNol As System.Windows.Forms.Label
+    Friend WithEvents dataGridDistance As System.Windows.Forms.DataGridView
     Friend WithEvents NameColumnName As System.Windows.Forms.DataGridViewComboBoxColumn
     Friend WithEvents AttrNameColumnName As System.Windows.Forms.DataGridViewComboBoxColumn
     Friend WithEvents FromLocationColumnName As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents comboBoxSearch As System.Windows.Forms.ComboBox
+    Friend WithEvents comboBoxDistanceExpression As System.Windows.Forms.ComboBox
     Friend WithEvents DistanceCloseButton As System.Windows.Forms.Button
     Friend WithEvents RoadTab As System.Windows.Forms.TabPage
     Friend WithEvents CostSaveButton As System.Windows.Forms.Button
     Friend WithEvents CostNameLabel As System.Windows.Forms.Label
     Friend WithEvents CostNameTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents buttonLinestoCost As System.Windows.Forms.Button
+    Friend WithEvents buttonCostView As System.Windows.Forms.Button
     Friend WithEvents comboBoxSpecialCostType As System.Windows.Forms.ComboBox
     Friend WithEvents labelSpecialCosts As System.Windows.Forms.Label
     Friend WithEvents CostLimitTextBox As System.Windows.Forms.TextBox
@@ -1242,12 +1242,12 @@ Partial Class FormSettings
     Friend WithEvents CostExpressionCombo As System.Windows.Forms.ComboBox
     Friend WithEvents RoadCloseButton As System.Windows.Forms.Button
     Friend WithEvents PromotionTab As System.Windows.Forms.TabPage
-    Friend WithEvents groupBoxTollerance As System.Windows.Forms.GroupBox
+    Friend WithEvents groupBoxLocusImport As System.Windows.Forms.GroupBox
     Friend WithEvents LocusListLabel As System.Windows.Forms.Label
     Friend WithEvents LocusImportLabel As System.Windows.Forms.Label
     Friend WithEvents LocusImportButton As System.Windows.Forms.Button
-    Friend WithEvents comboBoxDefaultNetwork As System.Windows.Forms.ComboBox
-    Friend WithEvents GroupBoxNetworks As System.Windows.Forms.GroupBox
+    Friend WithEvents comboBoxLocus As System.Windows.Forms.ComboBox
+    Friend WithEvents groupBoxLocusExport As System.Windows.Forms.GroupBox
     Friend WithEvents LocusExportLabel As System.Windows.Forms.Label
     Friend WithEvents LocusNameLabel As System.Windows.Forms.Label
     Friend WithEvents LocusNameTextBox As System.Windows.Forms.TextBox
@@ -1258,7 +1258,7 @@ Partial Class FormSettings
     Friend WithEvents buttonRoadngApply As System.Windows.Forms.Button
     Friend WithEvents ProfileNameGroup As System.Windows.Forms.GroupBox
     Friend WithEvents ProfileNameResetButton As System.Windows.Forms.Button
-    Friend WithEvents buttonBrowseOutputPath As System.Windows.Forms.Button
+    Friend WithEvents buttonProfileNameBrowse As System.Windows.Forms.Button
     Friend WithEvents groupBoxDistanceUnits As System.Windows.Forms.GroupBox
     Friend WithEvents radioButtonImperial As System.Windows.Forms.RadioButton
     Friend WithEvents radioButtonMetric As System.Windows.Forms.RadioButton

@@ -16,7 +16,7 @@ Partial Public Class FormSettings
             If Not File.Exists(Loader.LocalRoutingNol) Then
                 Loader.SetUpLocalNol(_gisDesktop)
             End If
-            Dim expression As RoutingExpression = CType(comboBoxAttrName.SelectedItem, RoutingExpression)
+            Dim expression As RoutingExpression = CType(comboBoxLinkExpression.SelectedItem, RoutingExpression)
             If expression IsNot Nothing Then
                 expression.Expression = BuildExpressionFromGrid(LinkGrid)
                 expression.ExpressionName = LinkNameTextBox.Text
@@ -28,7 +28,7 @@ Partial Public Class FormSettings
                 LoadExpressions()
                 Return
             End If
-            ' Reached only when no expression is picked in comboBoxAttrName.
+            ' Reached only when no expression is picked in comboBoxLinkExpression.
             _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922354))
         End If
     End Sub
@@ -63,7 +63,7 @@ Partial Public Class FormSettings
 #End Region
 
     Private Sub LoadExpressionNames()
-        RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, comboBoxDefaultNetwork, False, String.Empty)
+        RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, comboBoxLocus, False, String.Empty)
     End Sub
 
     Private Sub LoadSettings()
@@ -114,7 +114,7 @@ Partial Public Class FormSettings
                 _gisDesktop.NolSave(nolIndex)
                 _gisDesktop.SetStr(2, 0, ResourceStrings.fb(480922769), previousNol)
                 ' Refilling the combo makes the new entry available to import straight away.
-                RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, comboBoxDefaultNetwork, False, String.Empty)
+                RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, comboBoxLocus, False, String.Empty)
                 _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922852))
             Catch ex As Exception
                 _gisDesktop.SetStr(2, 0, ResourceStrings.fb(480922769), previousNol)
@@ -130,7 +130,7 @@ Partial Public Class FormSettings
     End Sub
 
     Private Sub OnImportClick(sender As Object, e As EventArgs) Handles LocusImportButton.Click
-        Dim locusName As String = CStr(comboBoxDefaultNetwork.SelectedItem)
+        Dim locusName As String = CStr(comboBoxLocus.SelectedItem)
         ' CStr of no selection gives Nothing, and Nothing = String.Empty is True in Visual
         ' Basic, so an empty combo also shows this message.
         If locusName = String.Empty Then
@@ -162,7 +162,7 @@ Partial Public Class FormSettings
     End Function
 
     Private Sub OnViewExpressionClick(sender As Object, e As EventArgs) Handles LinkViewButton.Click
-        If comboBoxAttrName.SelectedIndex = -1 Then
+        If comboBoxLinkExpression.SelectedIndex = -1 Then
             _gisDesktop.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480922978))
             Return
         End If
@@ -360,7 +360,7 @@ Partial Public Class FormSettings
         Return String.Join(" ", terms)
     End Function
 
-    Private Sub OnViewBuiltExpressionClick(sender As Object, e As EventArgs) Handles buttonLinestoCost.Click
+    Private Sub OnViewBuiltExpressionClick(sender As Object, e As EventArgs) Handles buttonCostView.Click
         Dim expressionText As String = BuildExpression()
         If expressionText <> String.Empty Then
             Dim dialog As New FormExpression(expressionText) With {.StartPosition = FormStartPosition.CenterParent, .TopMost = True}
@@ -463,7 +463,7 @@ Partial Public Class FormSettings
         Return filled
     End Function
 
-    Private Sub OnBrowsePrefixClick(sender As Object, e As EventArgs) Handles buttonBrowseOutputPath.Click
+    Private Sub OnBrowsePrefixClick(sender As Object, e As EventArgs) Handles buttonProfileNameBrowse.Click
         ' Any exception is swallowed. Since ShowUI runs first, a failure leaves the profile
         ' and DefaultProfileName unchanged.
         Try
@@ -524,75 +524,75 @@ Partial Public Class FormSettings
 
     Private Sub LoadExpressionList()
         _expressionStore = New RoutingExpressions(_gisDesktop)
-        comboBoxSearch.Items.Clear()
+        comboBoxDistanceExpression.Items.Clear()
         Dim selectedName As String = _gisDesktop.GetProfileStr(ResourceStrings.fb(480924036), String.Empty)
         Dim selected As Integer = -1
         ' Only expressions with this NodeName are listed. If the stored name matches none,
         ' nothing is selected.
         For Each expression As RoutingExpression In _expressionStore.Expressions
             If expression.NodeName = ResourceStrings.fb(480924157) Then
-                comboBoxSearch.Items.Add(expression)
+                comboBoxDistanceExpression.Items.Add(expression)
                 ' When several entries share a FullName, the last one listed is selected.
                 If selectedName = expression.FullName Then
-                    selected = comboBoxSearch.Items.Count - 1
+                    selected = comboBoxDistanceExpression.Items.Count - 1
                 End If
             End If
         Next
         If selected <> -1 Then
-            comboBoxSearch.SelectedIndex = selected
+            comboBoxDistanceExpression.SelectedIndex = selected
         End If
     End Sub
 
-    Private Sub OnExpressionChanged(sender As Object, e As EventArgs) Handles comboBoxSearch.SelectedIndexChanged
-        dataGridName.Rows.Clear()
+    Private Sub OnExpressionChanged(sender As Object, e As EventArgs) Handles comboBoxDistanceExpression.SelectedIndexChanged
+        dataGridDistance.Rows.Clear()
         LinkNolLabel.Visible = False
-        If comboBoxSearch.SelectedIndex <> -1 Then
-            Dim expression As RoutingExpression = CType(comboBoxSearch.SelectedItem, RoutingExpression)
-            textAttrName.Text = expression.ExpressionName
+        If comboBoxDistanceExpression.SelectedIndex <> -1 Then
+            Dim expression As RoutingExpression = CType(comboBoxDistanceExpression.SelectedItem, RoutingExpression)
+            textDistanceName.Text = expression.ExpressionName
             _initialized = True
-            dataGridName.Columns(0).Name = ResourceStrings.fb(480920835)
-            dataGridName.Columns(1).Name = ResourceStrings.fb(480920846)
+            dataGridDistance.Columns(0).Name = ResourceStrings.fb(480920835)
+            dataGridDistance.Columns(1).Name = ResourceStrings.fb(480920846)
             ' The checks run in this order and the first match wins, so an expression
             ' containing several of these markers gets the earlier layout.
             If expression.Expression.Contains(ResourceStrings.fb(480920853)) Then
-                dataGridName.Columns(0).HeaderText = ResourceStrings.fb(480920947)
-                Dim firstColumn As DataGridViewComboBoxColumn = CType(dataGridName.Columns(0), DataGridViewComboBoxColumn)
+                dataGridDistance.Columns(0).HeaderText = ResourceStrings.fb(480920947)
+                Dim firstColumn As DataGridViewComboBoxColumn = CType(dataGridDistance.Columns(0), DataGridViewComboBoxColumn)
                 firstColumn.Items.Clear()
                 firstColumn.Items.AddRange(New Object() {ResourceStrings.fb(480920904), ResourceStrings.fb(480920923), ResourceStrings.fb(480921252), ResourceStrings.fb(480921265), ResourceStrings.fb(480921229), ResourceStrings.fb(480921312), ResourceStrings.fb(480921333), ResourceStrings.fb(480921287)})
-                dataGridName.Columns(0).Name = ResourceStrings.fb(480920947)
-                dataGridName.Columns(1).Name = ResourceStrings.fb(480921298)
-                checkBoxOsmDownloadMethod.Visible = True
-                checkBoxOsmDownloadMethod.Checked = expression.Expression.Contains(ResourceStrings.fb(480921122))
+                dataGridDistance.Columns(0).Name = ResourceStrings.fb(480920947)
+                dataGridDistance.Columns(1).Name = ResourceStrings.fb(480921298)
+                checkBoxDistanceToll.Visible = True
+                checkBoxDistanceToll.Checked = expression.Expression.Contains(ResourceStrings.fb(480921122))
             ElseIf expression.Expression.Contains(ResourceStrings.fb(480924122)) Then
-                dataGridName.Columns(0).HeaderText = ResourceStrings.fb(480923950)
-                Dim firstColumn As DataGridViewComboBoxColumn = CType(dataGridName.Columns(0), DataGridViewComboBoxColumn)
+                dataGridDistance.Columns(0).HeaderText = ResourceStrings.fb(480923950)
+                Dim firstColumn As DataGridViewComboBoxColumn = CType(dataGridDistance.Columns(0), DataGridViewComboBoxColumn)
                 firstColumn.Items.Clear()
                 firstColumn.Items.AddRange(New Object() {ResourceStrings.fb(480920904), ResourceStrings.fb(480920923), ResourceStrings.fb(480921252), ResourceStrings.fb(480921156), ResourceStrings.fb(480921173), ResourceStrings.fb(480921514), ResourceStrings.fb(480921474), ResourceStrings.fb(480921569), ResourceStrings.fb(480921287)})
-                dataGridName.Columns(0).Name = ResourceStrings.fb(480923950)
-                dataGridName.Columns(1).Name = ResourceStrings.fb(480921298)
-                checkBoxOsmDownloadMethod.Visible = True
-                checkBoxOsmDownloadMethod.Checked = expression.Expression.Contains(ResourceStrings.fb(480921122))
+                dataGridDistance.Columns(0).Name = ResourceStrings.fb(480923950)
+                dataGridDistance.Columns(1).Name = ResourceStrings.fb(480921298)
+                checkBoxDistanceToll.Visible = True
+                checkBoxDistanceToll.Checked = expression.Expression.Contains(ResourceStrings.fb(480921122))
             ElseIf expression.Expression.Contains(ResourceStrings.fb(480921122)) Then
-                dataGridName.Columns(0).HeaderText = ResourceStrings.fb(480921298)
-                Dim firstColumn As DataGridViewComboBoxColumn = CType(dataGridName.Columns(0), DataGridViewComboBoxColumn)
+                dataGridDistance.Columns(0).HeaderText = ResourceStrings.fb(480921298)
+                Dim firstColumn As DataGridViewComboBoxColumn = CType(dataGridDistance.Columns(0), DataGridViewComboBoxColumn)
                 firstColumn.Items.Clear()
                 firstColumn.Items.AddRange(New Object() {ResourceStrings.fb(480921380), ResourceStrings.fb(480921407), ResourceStrings.fb(480921364), ResourceStrings.fb(480921445), ResourceStrings.fb(480921829), ResourceStrings.fb(480921849), ResourceStrings.fb(480923965), ResourceStrings.fb(480921287)})
-                dataGridName.Columns(0).Name = ResourceStrings.fb(480921298)
-                dataGridName.Columns(1).Name = ResourceStrings.fb(480920846)
-                checkBoxOsmDownloadMethod.Visible = False
-                checkBoxOsmDownloadMethod.Checked = False
+                dataGridDistance.Columns(0).Name = ResourceStrings.fb(480921298)
+                dataGridDistance.Columns(1).Name = ResourceStrings.fb(480920846)
+                checkBoxDistanceToll.Visible = False
+                checkBoxDistanceToll.Checked = False
             Else
-                checkBoxOsmDownloadMethod.Visible = False
+                checkBoxDistanceToll.Visible = False
             End If
             ' Column 1 gets the same header and value list whichever branch ran above.
-            dataGridName.Columns(1).HeaderText = ResourceStrings.fb(480921298)
+            dataGridDistance.Columns(1).HeaderText = ResourceStrings.fb(480921298)
             ' Both lists are refilled before LoadIntoDataGrid runs, since a combo cell's value
             ' has to be among its column's Items.
-            Dim valueColumn As DataGridViewComboBoxColumn = CType(dataGridName.Columns(1), DataGridViewComboBoxColumn)
+            Dim valueColumn As DataGridViewComboBoxColumn = CType(dataGridDistance.Columns(1), DataGridViewComboBoxColumn)
             valueColumn.Items.Clear()
             valueColumn.Items.AddRange(New Object() {ResourceStrings.fb(480921380), ResourceStrings.fb(480921407), ResourceStrings.fb(480921364), ResourceStrings.fb(480921445), ResourceStrings.fb(480921829), ResourceStrings.fb(480921849), ResourceStrings.fb(480923965)})
-            ShowExpressionName(labelQueryAttrSpec, expression)
-            LoadIntoDataGrid(dataGridName, expression.Expression)
+            ShowExpressionName(labelDistanceNol, expression)
+            LoadIntoDataGrid(dataGridDistance, expression.Expression)
             _gisDesktop.SetProfileStr(ResourceStrings.fb(480924036), expression.FullName)
             ' This only warns; the expression stays loaded and remembered.
             If Not expression.Expression.Contains(ResourceStrings.fb(480906318)) Then

@@ -137,22 +137,22 @@ Partial Public Class FormSettings
 
         _expressionStore = New RoutingExpressions(_gisDesktop)
 
-        comboBoxAttrName.Items.Clear()
+        comboBoxLinkExpression.Items.Clear()
         Dim strName As String = _gisDesktop.GetProfileStr("r_EXPNAME", String.Empty)
         Dim ncomboindex As Integer = -1
         For Each prmExpression As RoutingExpression In _expressionStore.Expressions
             If prmExpression.NodeName = "RoutingUnitSettingLink" Then
-                comboBoxAttrName.Items.Add(prmExpression)
+                comboBoxLinkExpression.Items.Add(prmExpression)
 
                 If strName = prmExpression.FullName Then
-                    ncomboindex = comboBoxAttrName.Items.Count - 1
+                    ncomboindex = comboBoxLinkExpression.Items.Count - 1
                 End If
 
             End If
 
         Next prmExpression
         If ncomboindex <> -1 Then
-            comboBoxAttrName.SelectedIndex = ncomboindex
+            comboBoxLinkExpression.SelectedIndex = ncomboindex
         End If
 
     End Sub
@@ -185,16 +185,16 @@ Partial Public Class FormSettings
 
     End Sub
 
-    Private Sub OnLinkExpressionChanged(sender As Object, e As EventArgs) Handles comboBoxAttrName.SelectedIndexChanged
+    Private Sub OnLinkExpressionChanged(sender As Object, e As EventArgs) Handles comboBoxLinkExpression.SelectedIndexChanged
 
         ' Rows are cleared even when nothing is selected, so an empty selection leaves an empty
         ' grid and a hidden label.
         LinkGrid.Rows.Clear()
         LinkNolLabel.Visible = False
 
-        If comboBoxAttrName.SelectedIndex <> -1 Then
+        If comboBoxLinkExpression.SelectedIndex <> -1 Then
 
-            Dim prmExpression As RoutingExpression = DirectCast(comboBoxAttrName.SelectedItem, RoutingExpression)
+            Dim prmExpression As RoutingExpression = DirectCast(comboBoxLinkExpression.SelectedItem, RoutingExpression)
 
             LinkNameTextBox.Text = prmExpression.ExpressionName
             _initialized = True
