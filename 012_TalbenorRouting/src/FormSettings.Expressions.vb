@@ -62,7 +62,7 @@ Partial Public Class FormSettings
 
 #End Region
 
-    Private Sub LoadExpressionNames()
+    Private Sub LoadLocusNames()
         RoutingHelpers.PopulateComboFromCatalog(_gisDesktop, comboBoxLocus, False, String.Empty)
     End Sub
 
@@ -174,7 +174,7 @@ Partial Public Class FormSettings
         End If
     End Sub
 
-    Private Sub OnEditPrefixClick(sender As Object, e As EventArgs) Handles CostLinesPickButton.Click
+    Private Sub OnPickCostLinesClick(sender As Object, e As EventArgs) Handles CostLinesPickButton.Click
         Dim overlayName As String = String.Empty
         ' The stored field name is reapplied to the schema of the newly picked overlay.
         If RoutingHelpers.TryGetPickedOverlay(_gisDesktop, ResourceStrings.fb(480908443), textBoxCostLines.Text, 0, _selectedIndex, overlayName) Then

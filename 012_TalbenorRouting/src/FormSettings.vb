@@ -46,7 +46,7 @@ Partial Public Class FormSettings
         Call LoadExpressions()
         Call LoadExpressionList()
         Call LoadSettings()
-        Call LoadExpressionNames()
+        Call LoadLocusNames()
         Call LoadUnitOptions()
         Call LoadMatrixSettings()
 
