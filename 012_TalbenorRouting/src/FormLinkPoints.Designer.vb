@@ -29,12 +29,12 @@ Partial Class FormLinkPoints
         Me.NoGoTextBox = New System.Windows.Forms.TextBox()
         Me.NoGoBrowseButton = New System.Windows.Forms.Button()
         Me.NoGoLabel = New System.Windows.Forms.Label()
-        Me.ExpressionLabel = New System.Windows.Forms.Label()
-        Me.EngineCombo = New System.Windows.Forms.ComboBox()
-        Me.ListTab = New System.Windows.Forms.TabPage()
-        Me.CursorList = New System.Windows.Forms.ListBox()
-        Me.SecondListTab = New System.Windows.Forms.TabPage()
-        Me.OverlayList = New System.Windows.Forms.ListBox()
+        Me.SpatialFilterLabel = New System.Windows.Forms.Label()
+        Me.SpatialFilterCombo = New System.Windows.Forms.ComboBox()
+        Me.OsrmTab = New System.Windows.Forms.TabPage()
+        Me.OsrmList = New System.Windows.Forms.ListBox()
+        Me.ValhallaTab = New System.Windows.Forms.TabPage()
+        Me.ValhallaList = New System.Windows.Forms.ListBox()
         Me.CancelButton = New System.Windows.Forms.Button()
         Me.OkButton = New System.Windows.Forms.Button()
         Me.HintLabel = New System.Windows.Forms.Label()
@@ -50,8 +50,8 @@ Partial Class FormLinkPoints
         Me.FromSelectionCheckBox = New System.Windows.Forms.CheckBox()
         Me.MainTabs.SuspendLayout()
         Me.TreeTab.SuspendLayout()
-        Me.ListTab.SuspendLayout()
-        Me.SecondListTab.SuspendLayout()
+        Me.OsrmTab.SuspendLayout()
+        Me.ValhallaTab.SuspendLayout()
         Me.OverlayGroup.SuspendLayout()
         Me.AttributeGroup.SuspendLayout()
         Me.SuspendLayout()
@@ -73,8 +73,8 @@ Partial Class FormLinkPoints
         Me.MainTabs.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.MainTabs.Controls.Add(Me.TreeTab)
-        Me.MainTabs.Controls.Add(Me.ListTab)
-        Me.MainTabs.Controls.Add(Me.SecondListTab)
+        Me.MainTabs.Controls.Add(Me.OsrmTab)
+        Me.MainTabs.Controls.Add(Me.ValhallaTab)
         Me.MainTabs.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
         Me.MainTabs.Location = New System.Drawing.Point(12, 12)
         Me.MainTabs.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
@@ -88,8 +88,8 @@ Partial Class FormLinkPoints
         Me.TreeTab.Controls.Add(Me.NoGoTextBox)
         Me.TreeTab.Controls.Add(Me.NoGoBrowseButton)
         Me.TreeTab.Controls.Add(Me.NoGoLabel)
-        Me.TreeTab.Controls.Add(Me.ExpressionLabel)
-        Me.TreeTab.Controls.Add(Me.EngineCombo)
+        Me.TreeTab.Controls.Add(Me.SpatialFilterLabel)
+        Me.TreeTab.Controls.Add(Me.SpatialFilterCombo)
         Me.TreeTab.Controls.Add(Me.tvItems)
         Me.TreeTab.Location = New System.Drawing.Point(4, 24)
         Me.TreeTab.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
@@ -131,78 +131,78 @@ Partial Class FormLinkPoints
         Me.NoGoLabel.TabIndex = 48
         Me.NoGoLabel.Text = "LP Note:"
         '
-        'ExpressionLabel
+        'SpatialFilterLabel
         '
-        Me.ExpressionLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.ExpressionLabel.AutoSize = True
-        Me.ExpressionLabel.Location = New System.Drawing.Point(6, 243)
-        Me.ExpressionLabel.Name = "ExpressionLabel"
-        Me.ExpressionLabel.Size = New System.Drawing.Size(67, 15)
-        Me.ExpressionLabel.TabIndex = 2
-        Me.ExpressionLabel.Text = "LP Method:"
+        Me.SpatialFilterLabel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.SpatialFilterLabel.AutoSize = True
+        Me.SpatialFilterLabel.Location = New System.Drawing.Point(6, 243)
+        Me.SpatialFilterLabel.Name = "SpatialFilterLabel"
+        Me.SpatialFilterLabel.Size = New System.Drawing.Size(67, 15)
+        Me.SpatialFilterLabel.TabIndex = 2
+        Me.SpatialFilterLabel.Text = "LP Method:"
         '
-        'EngineCombo
+        'SpatialFilterCombo
         '
-        Me.EngineCombo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.EngineCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.EngineCombo.FormattingEnabled = True
-        Me.EngineCombo.Location = New System.Drawing.Point(79, 241)
-        Me.EngineCombo.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.EngineCombo.Name = "EngineCombo"
-        Me.EngineCombo.Size = New System.Drawing.Size(206, 23)
-        Me.EngineCombo.TabIndex = 1
+        Me.SpatialFilterCombo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.SpatialFilterCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.SpatialFilterCombo.FormattingEnabled = True
+        Me.SpatialFilterCombo.Location = New System.Drawing.Point(79, 241)
+        Me.SpatialFilterCombo.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.SpatialFilterCombo.Name = "SpatialFilterCombo"
+        Me.SpatialFilterCombo.Size = New System.Drawing.Size(206, 23)
+        Me.SpatialFilterCombo.TabIndex = 1
         '
-        'ListTab
+        'OsrmTab
         '
-        Me.ListTab.Controls.Add(Me.CursorList)
-        Me.ListTab.Location = New System.Drawing.Point(4, 24)
-        Me.ListTab.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.ListTab.Name = "ListTab"
-        Me.ListTab.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.ListTab.Size = New System.Drawing.Size(326, 303)
-        Me.ListTab.TabIndex = 1
-        Me.ListTab.Tag = "OSRM"
-        Me.ListTab.Text = "OverlayCursor"
-        Me.ListTab.UseVisualStyleBackColor = True
+        Me.OsrmTab.Controls.Add(Me.OsrmList)
+        Me.OsrmTab.Location = New System.Drawing.Point(4, 24)
+        Me.OsrmTab.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.OsrmTab.Name = "OsrmTab"
+        Me.OsrmTab.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.OsrmTab.Size = New System.Drawing.Size(326, 303)
+        Me.OsrmTab.TabIndex = 1
+        Me.OsrmTab.Tag = "OSRM"
+        Me.OsrmTab.Text = "OverlayCursor"
+        Me.OsrmTab.UseVisualStyleBackColor = True
         '
-        'CursorList
+        'OsrmList
         '
-        Me.CursorList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.OsrmList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.CursorList.FormattingEnabled = True
-        Me.CursorList.ItemHeight = 15
-        Me.CursorList.Location = New System.Drawing.Point(6, 11)
-        Me.CursorList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.CursorList.Name = "lbOsrmExpression"
-        Me.CursorList.Size = New System.Drawing.Size(314, 274)
-        Me.CursorList.TabIndex = 0
+        Me.OsrmList.FormattingEnabled = True
+        Me.OsrmList.ItemHeight = 15
+        Me.OsrmList.Location = New System.Drawing.Point(6, 11)
+        Me.OsrmList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.OsrmList.Name = "lbOsrmExpression"
+        Me.OsrmList.Size = New System.Drawing.Size(314, 274)
+        Me.OsrmList.TabIndex = 0
         '
-        'SecondListTab
+        'ValhallaTab
         '
-        Me.SecondListTab.Controls.Add(Me.OverlayList)
-        Me.SecondListTab.Location = New System.Drawing.Point(4, 24)
-        Me.SecondListTab.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.SecondListTab.Name = "SecondListTab"
-        Me.SecondListTab.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.SecondListTab.Size = New System.Drawing.Size(326, 303)
-        Me.SecondListTab.TabIndex = 2
-        Me.SecondListTab.Tag = "VALHALLA"
-        Me.SecondListTab.Text = "List"
-        Me.SecondListTab.UseVisualStyleBackColor = True
+        Me.ValhallaTab.Controls.Add(Me.ValhallaList)
+        Me.ValhallaTab.Location = New System.Drawing.Point(4, 24)
+        Me.ValhallaTab.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ValhallaTab.Name = "ValhallaTab"
+        Me.ValhallaTab.Padding = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ValhallaTab.Size = New System.Drawing.Size(326, 303)
+        Me.ValhallaTab.TabIndex = 2
+        Me.ValhallaTab.Tag = "VALHALLA"
+        Me.ValhallaTab.Text = "List"
+        Me.ValhallaTab.UseVisualStyleBackColor = True
         '
-        'OverlayList
+        'ValhallaList
         '
-        Me.OverlayList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.ValhallaList.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.OverlayList.FormattingEnabled = True
-        Me.OverlayList.ItemHeight = 15
-        Me.OverlayList.Location = New System.Drawing.Point(6, 11)
-        Me.OverlayList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.OverlayList.Name = "lbValhallaExpression"
-        Me.OverlayList.Size = New System.Drawing.Size(314, 274)
-        Me.OverlayList.TabIndex = 0
+        Me.ValhallaList.FormattingEnabled = True
+        Me.ValhallaList.ItemHeight = 15
+        Me.ValhallaList.Location = New System.Drawing.Point(6, 11)
+        Me.ValhallaList.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
+        Me.ValhallaList.Name = "lbValhallaExpression"
+        Me.ValhallaList.Size = New System.Drawing.Size(314, 274)
+        Me.ValhallaList.TabIndex = 0
         '
         'CancelButton
         '
@@ -379,8 +379,8 @@ Partial Class FormLinkPoints
         Me.MainTabs.ResumeLayout(False)
         Me.TreeTab.ResumeLayout(False)
         Me.TreeTab.PerformLayout()
-        Me.ListTab.ResumeLayout(False)
-        Me.SecondListTab.ResumeLayout(False)
+        Me.OsrmTab.ResumeLayout(False)
+        Me.ValhallaTab.ResumeLayout(False)
         Me.OverlayGroup.ResumeLayout(False)
         Me.OverlayGroup.PerformLayout()
         Me.AttributeGroup.ResumeLayout(False)
@@ -392,14 +392,14 @@ Partial Class FormLinkPoints
     Friend WithEvents tvItems As TreeView
     Friend WithEvents MainTabs As TabControl
     Friend WithEvents TreeTab As TabPage
-    Friend WithEvents ListTab As TabPage
-    Friend WithEvents SecondListTab As TabPage
+    Friend WithEvents OsrmTab As TabPage
+    Friend WithEvents ValhallaTab As TabPage
     Friend WithEvents CancelButton As Button
     Friend WithEvents OkButton As Button
-    Friend WithEvents ExpressionLabel As Label
-    Friend WithEvents EngineCombo As ComboBox
-    Friend WithEvents CursorList As ListBox
-    Friend WithEvents OverlayList As ListBox
+    Friend WithEvents SpatialFilterLabel As Label
+    Friend WithEvents SpatialFilterCombo As ComboBox
+    Friend WithEvents OsrmList As ListBox
+    Friend WithEvents ValhallaList As ListBox
     Friend WithEvents NoGoTextBox As TextBox
     Friend WithEvents NoGoBrowseButton As Button
     Friend WithEvents NoGoLabel As Label

@@ -29,7 +29,7 @@ Public Class FormLinkPoints
         Loader.RouteCostMessage = String.Empty
     End Sub
 
-    Private Sub FormThisAsDialogue_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormLinkPoints_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         RoutingHelpers.InitialiseRoutingPanel(gis, RoutingCommand.LinkPoiints, Me)
 
@@ -54,7 +54,7 @@ Public Class FormLinkPoints
 
     End Sub
 
-    Private Sub FormThisAsDialogue_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    Private Sub FormLinkPoints_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         Me.tvItems.Focus()
     End Sub
 
@@ -79,7 +79,7 @@ Public Class FormLinkPoints
         Dim noGoArea As String = String.Empty
 
         If RoutingExpressions.GetSelectedRoutingExpression(Me.MainTabs, routingEngine, routingMethod, routingExpression, routingUnits) Then
-            If Not RoutingHelpers.ValidateSpatialFilter(gis, EngineCombo, noGoArea) Then Exit Sub
+            If Not RoutingHelpers.ValidateSpatialFilter(gis, SpatialFilterCombo, noGoArea) Then Exit Sub
             ' The no-go name is only checked for this engine. Other engines run without it.
             If routingEngine = "SIS" And RoutingHelpers.FindOverlayIndexByName(gis, NoGoTextBox.Text) = -1 Then
                 gis.ShowUI(ResourceStrings.fb(480913058), ResourceStrings.fb(480905566))
@@ -147,10 +147,10 @@ Public Class FormLinkPoints
         End If
     End Sub
 
-    Private Sub EngineCombo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EngineCombo.SelectedIndexChanged
+    Private Sub SpatialFilterCombo_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpatialFilterCombo.SelectedIndexChanged
         Dim strOutput As String = String.Empty
         ' Index 0 is stored as an empty string, so the first entry counts as no choice.
-        If EngineCombo.SelectedIndex > 0 Then strOutput = EngineCombo.SelectedItem.ToString
+        If SpatialFilterCombo.SelectedIndex > 0 Then strOutput = SpatialFilterCombo.SelectedItem.ToString
         gis.SetProfileStr(ResourceStrings.fb(480914367), strOutput)
     End Sub
 
