@@ -243,7 +243,7 @@ Partial Public Class FormItinerary
                 Handles Me.Shown
 
         'set the focus to the list of items
-        treeStartAddresses.Focus()
+        treeExpressions.Focus()
 
     End Sub
 
@@ -294,10 +294,10 @@ Partial Public Class FormItinerary
     ''' Draws the selected node in blue while the tree view is not focused.
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub OnDrawTreeNode(sender As Object, e As DrawTreeNodeEventArgs) Handles treeStartAddresses.DrawNode
+    Private Sub OnDrawTreeNode(sender As Object, e As DrawTreeNodeEventArgs) Handles treeExpressions.DrawNode
 
         'colour the selected node if the tree view is not focused
-        If (e.State And TreeNodeStates.Selected) <> 0 And Not treeStartAddresses.Focused Then
+        If (e.State And TreeNodeStates.Selected) <> 0 And Not treeExpressions.Focused Then
 
             e.Node.ForeColor = Color.Blue
             e.DrawDefault = True
@@ -315,14 +315,14 @@ Partial Public Class FormItinerary
     ''' <summary>
     ''' Handles the behaviour of the user clicking on an item in the Treeview.
     ''' </summary>
-    Private Sub OnTreeViewSelecting(sender As Object, e As TreeViewCancelEventArgs) Handles treeStartAddresses.BeforeSelect
+    Private Sub OnTreeViewSelecting(sender As Object, e As TreeViewCancelEventArgs) Handles treeExpressions.BeforeSelect
 
         'clear previous selection
-        If IsNothing(treeStartAddresses.SelectedNode) = False Then
+        If IsNothing(treeExpressions.SelectedNode) = False Then
 
             ' BeforeSelect runs while SelectedNode is still the old node, so its colour is reset
             ' here before the new node is coloured.
-            treeStartAddresses.SelectedNode.ForeColor = Color.Black
+            treeExpressions.SelectedNode.ForeColor = Color.Black
 
         End If
 
@@ -1135,7 +1135,7 @@ Partial Public Class FormItinerary
 
                 If RoutingHelpers.ValidateSpatialFilter(
                     _desktop,
-                    comboStartAddresses,
+                    comboSpatialFilter,
                     _exportPath) Then
 
                     ' Only this expression type needs an existing list. For other types the list

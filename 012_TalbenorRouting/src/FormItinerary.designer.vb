@@ -11,20 +11,20 @@ Partial Class FormItinerary
 		Me.PageRoute = New AeroWizard.WizardPage()
 		Me.CheckBoxContinueToNextLeg = New System.Windows.Forms.CheckBox()
 		Me.tabControlStart = New System.Windows.Forms.TabControl()
-		Me.tabPageAddress = New System.Windows.Forms.TabPage()
+		Me.tabPageExpressions = New System.Windows.Forms.TabPage()
 		Me.textBoxStartAddress = New System.Windows.Forms.TextBox()
 		Me.buttonFindStartAddress = New System.Windows.Forms.Button()
 		Me.labelStartAddresses = New System.Windows.Forms.Label()
 		Me.labelCandidateStartAddress = New System.Windows.Forms.Label()
-		Me.comboStartAddresses = New System.Windows.Forms.ComboBox()
-		Me.treeStartAddresses = New System.Windows.Forms.TreeView()
+		Me.comboSpatialFilter = New System.Windows.Forms.ComboBox()
+		Me.treeExpressions = New System.Windows.Forms.TreeView()
 		Me.checkBoxExcludeStartGeocodeToNearestTenUnits = New System.Windows.Forms.CheckBox()
 		Me.textBoxStartNearestTenUnits = New System.Windows.Forms.TextBox()
 		Me.labelStartNearestTenUnits = New System.Windows.Forms.Label()
-		Me.tabPageNearbyAddress = New System.Windows.Forms.TabPage()
-		Me.listBoxStartNearby = New System.Windows.Forms.ListBox()
-		Me.tabPageBusinessName = New System.Windows.Forms.TabPage()
-		Me.listBoxStartBusinessName = New System.Windows.Forms.ListBox()
+		Me.tabPageOsrm = New System.Windows.Forms.TabPage()
+		Me.listBoxOsrm = New System.Windows.Forms.ListBox()
+		Me.tabPageValhalla = New System.Windows.Forms.TabPage()
+		Me.listBoxValhalla = New System.Windows.Forms.ListBox()
 		Me.WizardPageStops = New AeroWizard.WizardPage()
 		Me.CheckBoxContinueToNextStop = New System.Windows.Forms.CheckBox()
 		Me.GroupBoxStop = New System.Windows.Forms.GroupBox()
@@ -84,9 +84,9 @@ Partial Class FormItinerary
 		CType(Me.WizardControl, System.ComponentModel.ISupportInitialize).BeginInit()
 		Me.PageRoute.SuspendLayout()
 		Me.tabControlStart.SuspendLayout()
-		Me.tabPageAddress.SuspendLayout()
-		Me.tabPageNearbyAddress.SuspendLayout()
-		Me.tabPageBusinessName.SuspendLayout()
+		Me.tabPageExpressions.SuspendLayout()
+		Me.tabPageOsrm.SuspendLayout()
+		Me.tabPageValhalla.SuspendLayout()
 		Me.WizardPageStops.SuspendLayout()
 		Me.GroupBoxStop.SuspendLayout()
 		Me.GroupBoxWaypointExclude.SuspendLayout()
@@ -132,34 +132,34 @@ Partial Class FormItinerary
 		'
 		'tabControlStart
 		'
-		Me.tabControlStart.Controls.Add(Me.tabPageAddress)
-		Me.tabControlStart.Controls.Add(Me.tabPageNearbyAddress)
-		Me.tabControlStart.Controls.Add(Me.tabPageBusinessName)
+		Me.tabControlStart.Controls.Add(Me.tabPageExpressions)
+		Me.tabControlStart.Controls.Add(Me.tabPageOsrm)
+		Me.tabControlStart.Controls.Add(Me.tabPageValhalla)
 		Me.tabControlStart.Location = New System.Drawing.Point(12, 12)
 		Me.tabControlStart.Name = "tabControlStart"
 		Me.tabControlStart.SelectedIndex = 0
 		Me.tabControlStart.Size = New System.Drawing.Size(355, 350)
 		Me.tabControlStart.TabIndex = 58
 		'
-		'tabPageAddress
+		'tabPageExpressions
 		'
-		Me.tabPageAddress.Controls.Add(Me.textBoxStartAddress)
-		Me.tabPageAddress.Controls.Add(Me.buttonFindStartAddress)
-		Me.tabPageAddress.Controls.Add(Me.labelStartAddresses)
-		Me.tabPageAddress.Controls.Add(Me.labelCandidateStartAddress)
-		Me.tabPageAddress.Controls.Add(Me.comboStartAddresses)
-		Me.tabPageAddress.Controls.Add(Me.treeStartAddresses)
-		Me.tabPageAddress.Controls.Add(Me.checkBoxExcludeStartGeocodeToNearestTenUnits)
-		Me.tabPageAddress.Controls.Add(Me.textBoxStartNearestTenUnits)
-		Me.tabPageAddress.Controls.Add(Me.labelStartNearestTenUnits)
-		Me.tabPageAddress.Location = New System.Drawing.Point(4, 24)
-		Me.tabPageAddress.Name = "tabPageAddress"
-		Me.tabPageAddress.Padding = New System.Windows.Forms.Padding(3)
-		Me.tabPageAddress.Size = New System.Drawing.Size(347, 322)
-		Me.tabPageAddress.TabIndex = 0
-		Me.tabPageAddress.Tag = "SIS"
-		Me.tabPageAddress.Text = "ItineraryStartText"
-		Me.tabPageAddress.UseVisualStyleBackColor = True
+		Me.tabPageExpressions.Controls.Add(Me.textBoxStartAddress)
+		Me.tabPageExpressions.Controls.Add(Me.buttonFindStartAddress)
+		Me.tabPageExpressions.Controls.Add(Me.labelStartAddresses)
+		Me.tabPageExpressions.Controls.Add(Me.labelCandidateStartAddress)
+		Me.tabPageExpressions.Controls.Add(Me.comboSpatialFilter)
+		Me.tabPageExpressions.Controls.Add(Me.treeExpressions)
+		Me.tabPageExpressions.Controls.Add(Me.checkBoxExcludeStartGeocodeToNearestTenUnits)
+		Me.tabPageExpressions.Controls.Add(Me.textBoxStartNearestTenUnits)
+		Me.tabPageExpressions.Controls.Add(Me.labelStartNearestTenUnits)
+		Me.tabPageExpressions.Location = New System.Drawing.Point(4, 24)
+		Me.tabPageExpressions.Name = "tabPageExpressions"
+		Me.tabPageExpressions.Padding = New System.Windows.Forms.Padding(3)
+		Me.tabPageExpressions.Size = New System.Drawing.Size(347, 322)
+		Me.tabPageExpressions.TabIndex = 0
+		Me.tabPageExpressions.Tag = "SIS"
+		Me.tabPageExpressions.Text = "ItineraryStartText"
+		Me.tabPageExpressions.UseVisualStyleBackColor = True
 		'
 		'textBoxStartAddress
 		'
@@ -203,26 +203,26 @@ Partial Class FormItinerary
 		Me.labelCandidateStartAddress.TabIndex = 2
 		Me.labelCandidateStartAddress.Text = "Addresses"
 		'
-		'comboStartAddresses
+		'comboSpatialFilter
 		'
-		Me.comboStartAddresses.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-		Me.comboStartAddresses.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
-		Me.comboStartAddresses.FormattingEnabled = True
-		Me.comboStartAddresses.Location = New System.Drawing.Point(79, 239)
-		Me.comboStartAddresses.Name = "comboStartAddresses"
-		Me.comboStartAddresses.Size = New System.Drawing.Size(227, 23)
-		Me.comboStartAddresses.TabIndex = 1
+		Me.comboSpatialFilter.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+		Me.comboSpatialFilter.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.World, CType(0, Byte))
+		Me.comboSpatialFilter.FormattingEnabled = True
+		Me.comboSpatialFilter.Location = New System.Drawing.Point(79, 239)
+		Me.comboSpatialFilter.Name = "comboSpatialFilter"
+		Me.comboSpatialFilter.Size = New System.Drawing.Size(227, 23)
+		Me.comboSpatialFilter.TabIndex = 1
 		'
-		'treeStartAddresses
+		'treeExpressions
 		'
-		Me.treeStartAddresses.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+		Me.treeExpressions.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
 			Or System.Windows.Forms.AnchorStyles.Left) _
 			Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-		Me.treeStartAddresses.DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawAll
-		Me.treeStartAddresses.Location = New System.Drawing.Point(6, 6)
-		Me.treeStartAddresses.Name = "treeStartAddresses"
-		Me.treeStartAddresses.Size = New System.Drawing.Size(333, 225)
-		Me.treeStartAddresses.TabIndex = 0
+		Me.treeExpressions.DrawMode = System.Windows.Forms.TreeViewDrawMode.OwnerDrawAll
+		Me.treeExpressions.Location = New System.Drawing.Point(6, 6)
+		Me.treeExpressions.Name = "treeExpressions"
+		Me.treeExpressions.Size = New System.Drawing.Size(333, 225)
+		Me.treeExpressions.TabIndex = 0
 		'
 		'checkBoxExcludeStartGeocodeToNearestTenUnits
 		'
@@ -255,53 +255,53 @@ Partial Class FormItinerary
 		Me.labelStartNearestTenUnits.TabIndex = 38
 		Me.labelStartNearestTenUnits.Text = "Within +/-"
 		'
-		'tabPageNearbyAddress
+		'tabPageOsrm
 		'
-		Me.tabPageNearbyAddress.Controls.Add(Me.listBoxStartNearby)
-		Me.tabPageNearbyAddress.Location = New System.Drawing.Point(4, 24)
-		Me.tabPageNearbyAddress.Name = "tabPageNearbyAddress"
-		Me.tabPageNearbyAddress.Padding = New System.Windows.Forms.Padding(3)
-		Me.tabPageNearbyAddress.Size = New System.Drawing.Size(347, 322)
-		Me.tabPageNearbyAddress.TabIndex = 1
-		Me.tabPageNearbyAddress.Tag = "OSRM"
-		Me.tabPageNearbyAddress.Text = "ItineraryStartSelectNearby"
-		Me.tabPageNearbyAddress.UseVisualStyleBackColor = True
+		Me.tabPageOsrm.Controls.Add(Me.listBoxOsrm)
+		Me.tabPageOsrm.Location = New System.Drawing.Point(4, 24)
+		Me.tabPageOsrm.Name = "tabPageOsrm"
+		Me.tabPageOsrm.Padding = New System.Windows.Forms.Padding(3)
+		Me.tabPageOsrm.Size = New System.Drawing.Size(347, 322)
+		Me.tabPageOsrm.TabIndex = 1
+		Me.tabPageOsrm.Tag = "OSRM"
+		Me.tabPageOsrm.Text = "ItineraryStartSelectNearby"
+		Me.tabPageOsrm.UseVisualStyleBackColor = True
 		'
-		'listBoxStartNearby
+		'listBoxOsrm
 		'
-		Me.listBoxStartNearby.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+		Me.listBoxOsrm.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
 			Or System.Windows.Forms.AnchorStyles.Left) _
 			Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-		Me.listBoxStartNearby.FormattingEnabled = True
-		Me.listBoxStartNearby.ItemHeight = 15
-		Me.listBoxStartNearby.Location = New System.Drawing.Point(6, 6)
-		Me.listBoxStartNearby.Name = "lbOsrmExpression"
-		Me.listBoxStartNearby.Size = New System.Drawing.Size(314, 274)
-		Me.listBoxStartNearby.TabIndex = 1
+		Me.listBoxOsrm.FormattingEnabled = True
+		Me.listBoxOsrm.ItemHeight = 15
+		Me.listBoxOsrm.Location = New System.Drawing.Point(6, 6)
+		Me.listBoxOsrm.Name = "lbOsrmExpression"
+		Me.listBoxOsrm.Size = New System.Drawing.Size(314, 274)
+		Me.listBoxOsrm.TabIndex = 1
 		'
-		'tabPageBusinessName
+		'tabPageValhalla
 		'
-		Me.tabPageBusinessName.Controls.Add(Me.listBoxStartBusinessName)
-		Me.tabPageBusinessName.Location = New System.Drawing.Point(4, 24)
-		Me.tabPageBusinessName.Name = "tabPageBusinessName"
-		Me.tabPageBusinessName.Padding = New System.Windows.Forms.Padding(3)
-		Me.tabPageBusinessName.Size = New System.Drawing.Size(347, 322)
-		Me.tabPageBusinessName.TabIndex = 2
-		Me.tabPageBusinessName.Tag = "VALHALLA"
-		Me.tabPageBusinessName.Text = "Select Business Name"
-		Me.tabPageBusinessName.UseVisualStyleBackColor = True
+		Me.tabPageValhalla.Controls.Add(Me.listBoxValhalla)
+		Me.tabPageValhalla.Location = New System.Drawing.Point(4, 24)
+		Me.tabPageValhalla.Name = "tabPageValhalla"
+		Me.tabPageValhalla.Padding = New System.Windows.Forms.Padding(3)
+		Me.tabPageValhalla.Size = New System.Drawing.Size(347, 322)
+		Me.tabPageValhalla.TabIndex = 2
+		Me.tabPageValhalla.Tag = "VALHALLA"
+		Me.tabPageValhalla.Text = "Select Business Name"
+		Me.tabPageValhalla.UseVisualStyleBackColor = True
 		'
-		'listBoxStartBusinessName
+		'listBoxValhalla
 		'
-		Me.listBoxStartBusinessName.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+		Me.listBoxValhalla.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
 			Or System.Windows.Forms.AnchorStyles.Left) _
 			Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-		Me.listBoxStartBusinessName.FormattingEnabled = True
-		Me.listBoxStartBusinessName.ItemHeight = 15
-		Me.listBoxStartBusinessName.Location = New System.Drawing.Point(6, 6)
-		Me.listBoxStartBusinessName.Name = "lbValhallaExpression"
-		Me.listBoxStartBusinessName.Size = New System.Drawing.Size(314, 289)
-		Me.listBoxStartBusinessName.TabIndex = 1
+		Me.listBoxValhalla.FormattingEnabled = True
+		Me.listBoxValhalla.ItemHeight = 15
+		Me.listBoxValhalla.Location = New System.Drawing.Point(6, 6)
+		Me.listBoxValhalla.Name = "lbValhallaExpression"
+		Me.listBoxValhalla.Size = New System.Drawing.Size(314, 289)
+		Me.listBoxValhalla.TabIndex = 1
 		'
 		'WizardPageStops
 		'
@@ -913,10 +913,10 @@ Partial Class FormItinerary
 		Me.PageRoute.ResumeLayout(False)
 		Me.PageRoute.PerformLayout()
 		Me.tabControlStart.ResumeLayout(False)
-		Me.tabPageAddress.ResumeLayout(False)
-		Me.tabPageAddress.PerformLayout()
-		Me.tabPageNearbyAddress.ResumeLayout(False)
-		Me.tabPageBusinessName.ResumeLayout(False)
+		Me.tabPageExpressions.ResumeLayout(False)
+		Me.tabPageExpressions.PerformLayout()
+		Me.tabPageOsrm.ResumeLayout(False)
+		Me.tabPageValhalla.ResumeLayout(False)
 		Me.WizardPageStops.ResumeLayout(False)
 		Me.WizardPageStops.PerformLayout()
 		Me.GroupBoxStop.ResumeLayout(False)
@@ -938,20 +938,20 @@ Partial Class FormItinerary
 	Friend WithEvents PageRoute As AeroWizard.WizardPage
 	Friend WithEvents CheckBoxContinueToNextLeg As System.Windows.Forms.CheckBox
 	Friend WithEvents tabControlStart As System.Windows.Forms.TabControl
-	Friend WithEvents tabPageAddress As System.Windows.Forms.TabPage
+	Friend WithEvents tabPageExpressions As System.Windows.Forms.TabPage
 	Friend WithEvents textBoxStartAddress As System.Windows.Forms.TextBox
 	Friend WithEvents buttonFindStartAddress As System.Windows.Forms.Button
 	Friend WithEvents labelStartAddresses As System.Windows.Forms.Label
 	Friend WithEvents labelCandidateStartAddress As System.Windows.Forms.Label
-	Friend WithEvents comboStartAddresses As System.Windows.Forms.ComboBox
-	Friend WithEvents treeStartAddresses As System.Windows.Forms.TreeView
+	Friend WithEvents comboSpatialFilter As System.Windows.Forms.ComboBox
+	Friend WithEvents treeExpressions As System.Windows.Forms.TreeView
 	Friend WithEvents checkBoxExcludeStartGeocodeToNearestTenUnits As System.Windows.Forms.CheckBox
 	Friend WithEvents textBoxStartNearestTenUnits As System.Windows.Forms.TextBox
 	Friend WithEvents labelStartNearestTenUnits As System.Windows.Forms.Label
-	Friend WithEvents tabPageNearbyAddress As System.Windows.Forms.TabPage
-	Friend WithEvents listBoxStartNearby As System.Windows.Forms.ListBox
-	Friend WithEvents tabPageBusinessName As System.Windows.Forms.TabPage
-	Friend WithEvents listBoxStartBusinessName As System.Windows.Forms.ListBox
+	Friend WithEvents tabPageOsrm As System.Windows.Forms.TabPage
+	Friend WithEvents listBoxOsrm As System.Windows.Forms.ListBox
+	Friend WithEvents tabPageValhalla As System.Windows.Forms.TabPage
+	Friend WithEvents listBoxValhalla As System.Windows.Forms.ListBox
 	Friend WithEvents WizardPageStops As AeroWizard.WizardPage
 	Friend WithEvents CheckBoxContinueToNextStop As System.Windows.Forms.CheckBox
 	Friend WithEvents GroupBoxStop As System.Windows.Forms.GroupBox

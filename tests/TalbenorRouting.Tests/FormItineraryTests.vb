@@ -48,7 +48,7 @@ Public Class FormItineraryTests
         host.Click("Itinerary")
         Dim form As FormItinerary = Application.OpenForms.OfType(Of FormItinerary)().Last()
         ' Start: the fastest route of the SIS engine.
-        form.treeStartAddresses.SelectedNode = form.treeStartAddresses.Nodes(0)
+        form.treeExpressions.SelectedNode = form.treeExpressions.Nodes(0)
         form.WizardControl.NextPage()
         ' Stops picked by hand, from a start picked on the map.
         form.radioButtonWaypointBusinessName.Checked = True
@@ -67,7 +67,7 @@ Public Class FormItineraryTests
         host.Document.Selection.AddRange(host.Document.Overlays(0).Items)
         host.Click("Itinerary")
         Dim form As FormItinerary = Application.OpenForms.OfType(Of FormItinerary)().Last()
-        form.treeStartAddresses.SelectedNode = form.treeStartAddresses.Nodes(0)
+        form.treeExpressions.SelectedNode = form.treeExpressions.Nodes(0)
         form.WizardControl.NextPage()
         form.radioButtonWaypointNearbyAddress.Checked = True
         form.radioButtonExculdeWaypointNearbyAddress.Checked = True
