@@ -649,7 +649,7 @@ Partial Public Class FormItinerary
 
         Dim bLocationFound As Boolean = False
 
-        If _expressionType = ResourceStrings.fb(480911839) Then
+        If _routingEngine = ResourceStrings.fb(480911839) Then
 
             'create a locus with a radius that covers the route network
             sisDesktop.CreateCircleLocus(
@@ -1128,19 +1128,19 @@ Partial Public Class FormItinerary
 
             If RoutingExpressions.GetSelectedRoutingExpression(
                 tabControlStart,
-                _expressionType,
-                _expressionCategory,
-                _expressionSubtype,
-                _destinationName) Then
+                _routingEngine,
+                _expressionName,
+                _expression,
+                _units) Then
 
                 If RoutingHelpers.ValidateSpatialFilter(
                     _desktop,
                     comboSpatialFilter,
-                    _exportPath) Then
+                    _spatialFilter) Then
 
                     ' Only this expression type needs an existing list. For other types the list
                     ' name is neither checked nor stored.
-                    If _expressionType = ResourceStrings.fb(480911839) Then
+                    If _routingEngine = ResourceStrings.fb(480911839) Then
 
                         _activeStep = RoutingHelpers.FindOverlayIndexByName(
                             _desktop,

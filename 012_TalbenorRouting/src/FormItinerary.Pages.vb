@@ -645,9 +645,9 @@ Partial Public Class FormItinerary
             sbExportHeader.Append(ResourceStrings.GetString(480906426))
         End If
 
-        If (_destinationName = ResourceStrings.GetString(480906394)) Or (_expressionType = ResourceStrings.GetString(480911889)) Then
+        If (_units = ResourceStrings.GetString(480906394)) Or (_routingEngine = ResourceStrings.GetString(480911889)) Then
             sbExportHeader.Append(ResourceStrings.GetString(480906465))
-        ElseIf _destinationName = ResourceStrings.GetString(480906491) Then
+        ElseIf _units = ResourceStrings.GetString(480906491) Then
             sbExportHeader.Append(ResourceStrings.GetString(480906442))
         Else
             sbExportHeader.Append(ResourceStrings.GetString(480906275))
@@ -688,7 +688,7 @@ Partial Public Class FormItinerary
         Try
             ' The route item from MeasureRoute is the current item, and its distance property is
             ' read right after.
-            duration = desktop.MeasureRoute(fromEasting, fromNorthing, 0, toEasting, toNorthing, 0, _expressionSubtype, ResourceStrings.GetString(480915558), _exportPath, -1)
+            duration = desktop.MeasureRoute(fromEasting, fromNorthing, 0, toEasting, toNorthing, 0, _expression, ResourceStrings.GetString(480915558), _spatialFilter, -1)
             distance = desktop.GetFlt(0, 0, ResourceStrings.GetString(480906318))
 
             If AvoidTollsCheck.Checked Then

@@ -251,7 +251,7 @@ Partial Public Class FormItinerary
         ' because a location is never measured to itself.
         ReDim _distanceMatrix(_locationPoints.Count - 1, _locationPoints.Count - 1)        'set the dimensions of the inter-location distance array
 
-        If _expressionType = ResourceStrings.GetString(480911889) Then
+        If _routingEngine = ResourceStrings.GetString(480911889) Then
             'we are using the locations as the intermediate waypoints in the route
 
             'set the logo image to be the animation
@@ -276,7 +276,7 @@ Partial Public Class FormItinerary
                         Try
                             ' Measured in one direction only, from iLocation2 to iLocation3. So
                             ' (a, b) and (b, a) are separate entries and may differ.
-                            dDistance = Gis.MeasureRoute(_locationPoints(iLocation2).locationX, _locationPoints(iLocation2).locationY, 0.0, _locationPoints(iLocation3).locationX, _locationPoints(iLocation3).locationY, 0.0, _expressionSubtype, String.Empty, String.Empty, 0)
+                            dDistance = Gis.MeasureRoute(_locationPoints(iLocation2).locationX, _locationPoints(iLocation2).locationY, 0.0, _locationPoints(iLocation3).locationX, _locationPoints(iLocation3).locationY, 0.0, _expression, String.Empty, String.Empty, 0)
                         Catch
                             'an error occured while attempting to compute the route
                         End Try
@@ -334,7 +334,7 @@ Partial Public Class FormItinerary
 
                 'compute the routes from the location to every other specified location
                 Gis.CombineLists(ResourceStrings.GetString(480906797), ResourceStrings.GetString(480907007), ResourceStrings.GetString(480907007), 1)
-                sMs = Gis.MultiRoute(ResourceStrings.GetString(480906797), iLocation1, _locationPoints.Count, 99999999.0, _routeLength, _expressionSubtype, ResourceStrings.GetString(480915558), _exportPath)
+                sMs = Gis.MultiRoute(ResourceStrings.GetString(480906797), iLocation1, _locationPoints.Count, 99999999.0, _routeLength, _expression, ResourceStrings.GetString(480915558), _spatialFilter)
 
                 Gis.EmptyList(ResourceStrings.GetString(480906797))
 
@@ -382,8 +382,8 @@ Partial Public Class FormItinerary
         If bOK Then
 
             ' Profile settings are saved only after all distances were computed.
-            Gis.SetProfileStr(ResourceStrings.GetString(480914378), _expressionType)
-            Gis.SetProfileStr(ResourceStrings.GetString(480914217), _expressionCategory)
+            Gis.SetProfileStr(ResourceStrings.GetString(480914378), _routingEngine)
+            Gis.SetProfileStr(ResourceStrings.GetString(480914217), _expressionName)
 
             'now optimise the itinerary to minimise the overall distance
 

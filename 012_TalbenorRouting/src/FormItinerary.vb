@@ -155,11 +155,11 @@ Partial Public Class FormItinerary
     Dim _permutationCount As Long = 0
     Dim _nextId As Long = 1
 
-    Dim _expressionType As String = String.Empty
-    Dim _expressionCategory As String = String.Empty
-    Dim _expressionSubtype As String = String.Empty
-    Dim _destinationName As String = String.Empty
-    Dim _exportPath As String = String.Empty
+    Dim _routingEngine As String = String.Empty
+    Dim _expressionName As String = String.Empty
+    Dim _expression As String = String.Empty
+    Dim _units As String = String.Empty
+    Dim _spatialFilter As String = String.Empty
 
     ''' <summary>
     ''' -1 lies outside every zero-based row index, so it never matches a real row.
