@@ -670,17 +670,17 @@ Public Class FormMatchPoints
     End Sub
 
     Private Sub AttributesButton_Click(sender As Object, e As EventArgs) Handles AttributesButton.Click
-        Dim CurentFrom As Integer = RoutingHelpers.FindOverlayIndexByName(Sis, FromLayerBox.Text)
-        Dim CurentTo As Integer = RoutingHelpers.FindOverlayIndexByName(Sis, ToLayerBox.Text)
+        Dim CurrentFrom As Integer = RoutingHelpers.FindOverlayIndexByName(Sis, FromLayerBox.Text)
+        Dim CurrentTo As Integer = RoutingHelpers.FindOverlayIndexByName(Sis, ToLayerBox.Text)
 
-        If CurentFrom = -1 Or CurentTo = -1 Then
+        If CurrentFrom = -1 Or CurrentTo = -1 Then
             Sis.ShowUI("Error", "Check match layers have been selected correctly.")
             Exit Sub
         End If
 
         Dim frmLines As FormLineAttributes
         ' The dialog is modeless, so this form stays usable while it is open.
-        frmLines = New FormLineAttributes(Sis, CurentFrom, CurentTo, FromOverlaySchema, ToOverlaySchema)
+        frmLines = New FormLineAttributes(Sis, CurrentFrom, CurrentTo, FromOverlaySchema, ToOverlaySchema)
 
         frmLines.StartPosition = FormStartPosition.CenterScreen
 
