@@ -13,8 +13,8 @@ Public Class FormMatchPoints
     Dim ToOverlaySchema As ArrayList = New ArrayList
     Dim FromPropertiesSchema As ArrayList = New ArrayList
     Dim ToPropertiesSchema As ArrayList = New ArrayList
-    Dim AttributeTypeIndexTo As Integer = -1
-    Dim AttributeTypeIndexFrom As Integer = -1
+    Dim ToOverlayIndex As Integer = -1
+    Dim FromOverlayIndex As Integer = -1
     Dim MatchProgress As FormProgress
 
 
@@ -49,19 +49,19 @@ Public Class FormMatchPoints
         Dim CurrentlayerFrom As String = Sis.GetProfileStr("routeMatchLayerFrom", String.Empty)
         ' An index of -1 means the stored layer name no longer resolves, so its field combo is
         ' left unfilled and Run stays disabled.
-        AttributeTypeIndexFrom = RoutingHelpers.FindOverlayIndexByName(Sis, CurrentlayerFrom)
-        If AttributeTypeIndexFrom <> -1 Then
+        FromOverlayIndex = RoutingHelpers.FindOverlayIndexByName(Sis, CurrentlayerFrom)
+        If FromOverlayIndex <> -1 Then
             FromLayerBox.Text = CurrentlayerFrom
             'Read profile
-            RoutingHelpers.SelectSchemaField(Sis, FromFieldBox, AttributeTypeIndexFrom, Sis.GetProfileStr("routeMatchAttributeTypeFrom", String.Empty))
+            RoutingHelpers.SelectSchemaField(Sis, FromFieldBox, FromOverlayIndex, Sis.GetProfileStr("routeMatchAttributeTypeFrom", String.Empty))
         End If
 
         Dim Currentlayerto As String = Sis.GetProfileStr("routeMatchLayerTo", String.Empty)
-        AttributeTypeIndexTo = RoutingHelpers.FindOverlayIndexByName(Sis, Currentlayerto)
-        If AttributeTypeIndexTo <> -1 Then
+        ToOverlayIndex = RoutingHelpers.FindOverlayIndexByName(Sis, Currentlayerto)
+        If ToOverlayIndex <> -1 Then
             ToLayerBox.Text = Currentlayerto
             'Read profile
-            RoutingHelpers.SelectSchemaField(Sis, ToFieldBox, AttributeTypeIndexTo, Sis.GetProfileStr("routeMatchAttributeTypeTo", String.Empty))
+            RoutingHelpers.SelectSchemaField(Sis, ToFieldBox, ToOverlayIndex, Sis.GetProfileStr("routeMatchAttributeTypeTo", String.Empty))
         End If
 
         ' Both layers and both field combos must be set before Run is enabled.
@@ -78,10 +78,10 @@ Public Class FormMatchPoints
 
     Private Sub RunButton_Click(sender As Object, e As EventArgs) Handles RunButton.Click
 
-        AttributeTypeIndexFrom = RoutingHelpers.FindOverlayIndexByName(Sis, FromLayerBox.Text)
-        AttributeTypeIndexTo = RoutingHelpers.FindOverlayIndexByName(Sis, ToLayerBox.Text)
+        FromOverlayIndex = RoutingHelpers.FindOverlayIndexByName(Sis, FromLayerBox.Text)
+        ToOverlayIndex = RoutingHelpers.FindOverlayIndexByName(Sis, ToLayerBox.Text)
 
-        If AttributeTypeIndexFrom = -1 Or AttributeTypeIndexTo = -1 Then
+        If FromOverlayIndex = -1 Or ToOverlayIndex = -1 Then
             Sis.ShowUI("Error", "Check match layers have been selected correctly.")
             Exit Sub
         End If
@@ -114,8 +114,8 @@ Public Class FormMatchPoints
 
         ' These map the displayed field names to real schema names; an unknown name gives an empty
         ' string, not an error.
-        Dim FromSchemaField As String = ReadOverlaySchema(Sis, AttributeTypeIndexFrom, FromFieldBox.Text)
-        Dim ToSchemaField As String = ReadOverlaySchema(Sis, AttributeTypeIndexTo, ToFieldBox.Text)
+        Dim FromSchemaField As String = ReadOverlaySchema(Sis, FromOverlayIndex, FromFieldBox.Text)
+        Dim ToSchemaField As String = ReadOverlaySchema(Sis, ToOverlayIndex, ToFieldBox.Text)
 
         Button_OK.Enabled = False
         RunButton.Enabled = False
@@ -124,23 +124,23 @@ Public Class FormMatchPoints
             'Create list of objects required (it's ok if the list is empty)
             Sis.CreateListFromSelection(ListMatch)
             'Open the cursor using the list of objects above
-            Dim CursorWhere As String = ReturnAttributes(AttributeTypeIndexFrom, FromSchemaField, FromOverlaySchema)
+            Dim CursorWhere As String = ReturnAttributes(FromOverlayIndex, FromSchemaField, FromOverlaySchema)
             Sis.OpenListCursor(CursorMatchFrom, ListMatch, CursorWhere)
             'Empty the list of objects
             RoutingHelpers.ClearListSafely(Sis, ListMatch)
         Else
-            Dim CursorWhere As String = ReturnAttributes(AttributeTypeIndexFrom, FromSchemaField, FromOverlaySchema)
-            Sis.OpenOverlayCursor(CursorMatchFrom, AttributeTypeIndexFrom, CursorWhere, 0)
+            Dim CursorWhere As String = ReturnAttributes(FromOverlayIndex, FromSchemaField, FromOverlaySchema)
+            Sis.OpenOverlayCursor(CursorMatchFrom, FromOverlayIndex, CursorWhere, 0)
         End If
 
         'Open cursor for To items
-        Dim CursorWhereTo As String = ReturnAttributes(AttributeTypeIndexTo, ToSchemaField, ToOverlaySchema)
-        Sis.OpenOverlayCursor(CursorMatchTo, AttributeTypeIndexTo, CursorWhereTo, 0)
+        Dim CursorWhereTo As String = ReturnAttributes(ToOverlayIndex, ToSchemaField, ToOverlaySchema)
+        Sis.OpenOverlayCursor(CursorMatchTo, ToOverlayIndex, CursorWhereTo, 0)
 
         ' Both scans share ListMatchScan and are only used as progress denominators, so the list
         ' is emptied straight after.
-        Dim CountMatchPointFrom As Integer = Sis.ScanOverlay(ListMatchScan, CShort(AttributeTypeIndexFrom), String.Empty, String.Empty)
-        Dim CountMatchPointTo As Integer = Sis.ScanOverlay(ListMatchScan, CShort(AttributeTypeIndexTo), String.Empty, String.Empty)
+        Dim CountMatchPointFrom As Integer = Sis.ScanOverlay(ListMatchScan, CShort(FromOverlayIndex), String.Empty, String.Empty)
+        Dim CountMatchPointTo As Integer = Sis.ScanOverlay(ListMatchScan, CShort(ToOverlayIndex), String.Empty, String.Empty)
         RoutingHelpers.ClearListSafely(Sis, ListMatchScan)
 
         Dim db As RouteCostDatabase = Nothing
@@ -160,7 +160,7 @@ Public Class FormMatchPoints
 
         ' The table layout comes from the same ReturnAttributes string that the cursors and
         ' InsertMatchPointRecords use, so all three keep one column order.
-        If db.CreateMatchPointsFromTable(ReturnAttributes(AttributeTypeIndexFrom, FromSchemaField, FromOverlaySchema)) = False Or db.CreateMatchPointsToTable(ReturnAttributes(AttributeTypeIndexTo, ToSchemaField, ToOverlaySchema)) = False Then
+        If db.CreateMatchPointsFromTable(ReturnAttributes(FromOverlayIndex, FromSchemaField, FromOverlaySchema)) = False Or db.CreateMatchPointsToTable(ReturnAttributes(ToOverlayIndex, ToSchemaField, ToOverlaySchema)) = False Then
             Sis.ShowUI("Error", String.Format("Error creating match point tables: {0}", db.LastException))
             db.CloseDb()
             Sis.CloseCursor(CursorMatchFrom)
@@ -188,18 +188,18 @@ Public Class FormMatchPoints
 
         ' These fill the lists that AddAttributesToCurrentItem walks, so they must run before
         ' CreateRoutes.
-        ReadAttributesForMatchPoints(Sis, AttributeTypeIndexFrom, FromOverlaySchema, FromPropertiesSchema)
-        ReadAttributesForMatchPoints(Sis, AttributeTypeIndexTo, ToOverlaySchema, ToPropertiesSchema)
+        ReadAttributesForMatchPoints(Sis, FromOverlayIndex, FromOverlaySchema, FromPropertiesSchema)
+        ReadAttributesForMatchPoints(Sis, ToOverlayIndex, ToOverlaySchema, ToPropertiesSchema)
 
         ' The To layer is read only if Cancel was not pressed while the From layer was written.
-        InsertMatchPointRecords(db, MatchFrom, ReturnAttributes(AttributeTypeIndexFrom, FromSchemaField, FromOverlaySchema), CountMatchPointFrom)
+        InsertMatchPointRecords(db, MatchFrom, ReturnAttributes(FromOverlayIndex, FromSchemaField, FromOverlaySchema), CountMatchPointFrom)
         If frmProgress.CancelClicked = True Then
             'cancel state is true
             CancelState = True
         End If
 
         If CancelState = False Then
-            InsertMatchPointRecords(db, MatchTo, ReturnAttributes(AttributeTypeIndexTo, ToSchemaField, ToOverlaySchema), CountMatchPointTo)
+            InsertMatchPointRecords(db, MatchTo, ReturnAttributes(ToOverlayIndex, ToSchemaField, ToOverlaySchema), CountMatchPointTo)
         End If
 
         If frmProgress.CancelClicked = True Then
@@ -307,13 +307,13 @@ Public Class FormMatchPoints
         Dim StringLayerName As String = String.Empty
 
         'Launch dialog box, if a feature was chosen
-        If RoutingHelpers.TryGetPickedOverlay(Sis, "Return value", FromLayerBox.Text, 2, AttributeTypeIndexFrom, StringLayerName) = True Then
+        If RoutingHelpers.TryGetPickedOverlay(Sis, "Return value", FromLayerBox.Text, 2, FromOverlayIndex, StringLayerName) = True Then
             'update text box
             FromLayerBox.Text = StringLayerName
             'profile
             Sis.SetProfileStr("routeMatchLayerFrom", StringLayerName)
             'check current profile
-            RoutingHelpers.SelectSchemaField(Sis, FromFieldBox, AttributeTypeIndexFrom, Sis.GetProfileStr("routeMatchAttributeTypeFrom", String.Empty))
+            RoutingHelpers.SelectSchemaField(Sis, FromFieldBox, FromOverlayIndex, Sis.GetProfileStr("routeMatchAttributeTypeFrom", String.Empty))
         End If
 
         SetOKButtonState()
@@ -321,7 +321,7 @@ Public Class FormMatchPoints
 
     Private Sub SetOKButtonState()
         Dim OKButNew As Boolean = True
-        If AttributeTypeIndexFrom = -1 Or AttributeTypeIndexTo = -1 _
+        If FromOverlayIndex = -1 Or ToOverlayIndex = -1 _
       Or FromFieldBox.SelectedIndex = -1 Or FromFieldBox.SelectedIndex = -1 _
       Or ToFieldBox.SelectedIndex = -1 Or ToFieldBox.SelectedIndex = -1 Then
             OKButNew = False
@@ -332,12 +332,12 @@ Public Class FormMatchPoints
     Private Sub ToLayerBrowseButton_Click(sender As Object, e As EventArgs) Handles ToLayerBrowseButton.Click
         Dim StringLayerName As String = String.Empty
 
-        If RoutingHelpers.TryGetPickedOverlay(Sis, "Optional route filter", ToLayerBox.Text, 2, AttributeTypeIndexTo, StringLayerName) = True Then
+        If RoutingHelpers.TryGetPickedOverlay(Sis, "Optional route filter", ToLayerBox.Text, 2, ToOverlayIndex, StringLayerName) = True Then
             'update text box
             ToLayerBox.Text = StringLayerName
             'profile
             Sis.SetProfileStr("routeMatchLayerTo", StringLayerName)
-            RoutingHelpers.SelectSchemaField(Sis, ToFieldBox, AttributeTypeIndexTo, Sis.GetProfileStr("routeMatchAttributeTypeTo", String.Empty))
+            RoutingHelpers.SelectSchemaField(Sis, ToFieldBox, ToOverlayIndex, Sis.GetProfileStr("routeMatchAttributeTypeTo", String.Empty))
         End If
 
         SetOKButtonState()
