@@ -42,7 +42,7 @@ Public Class FormIsochrones
         ClosePolygonsCheckBox.Checked = If(sisDesktop.GetProfileStr(gdProfileEntry.RoutingClosePolygons, gsNo) = gsYes, True, False)
 
         'initialise commands
-        sisDesktop.CreateListFromSelection(gslTab)
+        sisDesktop.CreateListFromSelection(gslSelectionList)
 
         ' Must follow CreateListFromSelection, because the combo reads the selected items.
         FillImpedanceCombo(ImpedanceComboBox)
@@ -59,7 +59,7 @@ Public Class FormIsochrones
     End Sub
 
     Private Sub FormIsochrones_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        RoutingHelpers.ClearListSafely(sisDesktop, gslTab)
+        RoutingHelpers.ClearListSafely(sisDesktop, gslSelectionList)
         ' OkButton_Click turns display off. Closing turns it back on, whichever path that handler
         ' took.
         RoutingHelpers.SetDisplayFlag(sisDesktop, True)
@@ -111,7 +111,7 @@ Public Class FormIsochrones
             ' The text box and profile are updated only after the pick result parses.
             Dim pickedOverlay As Integer = Convert.ToInt32(JsonConvert.DeserializeObject(Of RoutingHelpers.PickResponse)(sisDesktop.ShowUI(TabGuid, name)).PickedOverlay)
 
-            PickedOverlayTextBox.Text = sisDesktop.GetStr(5, pickedOverlay, gslTag)
+            PickedOverlayTextBox.Text = sisDesktop.GetStr(5, pickedOverlay, gslName)
             sisDesktop.SetProfileStr(gdProfileEntry.RoutingCostPointDataset, Me.PickedOverlayTextBox.Text)
 
         Catch
@@ -175,7 +175,7 @@ Public Class FormIsochrones
 
             ' Save the current draw-list group here and restore it after the run, because the
             ' CreateInternalOverlay calls below redirect it.
-            Dim savedDrawListGroup As Integer = sisDesktop.GetInt(4, 0, gslDrawListGroup)
+            Dim savedDrawListGroup As Integer = sisDesktop.GetInt(4, 0, gslDefaultOverlay)
             RoutingHelpers.SetDisplayFlag(sisDesktop, False)
 
             Dim stepCount As Integer = 0
@@ -211,11 +211,11 @@ Public Class FormIsochrones
             RoutingHelpers.ClearListSafely(sisDesktop, gslIsochroneList)
 
             ' The next draw-list number must fit in a Short.
-            Dim index As Short = CShort(sisDesktop.GetInt(4, 0, gslNextDrawList))
+            Dim index As Short = CShort(sisDesktop.GetInt(4, 0, gslOverlayCount))
 
             sisDesktop.CreateInternalOverlay(gsIsochronesTitle, index)
 
-            sisDesktop.SetInt(4, 0, gslDrawListGroup, index)
+            sisDesktop.SetInt(4, 0, gslDefaultOverlay, index)
             Dim i, num_routes As Integer
 
             For i = 0 To num_sel - 1
@@ -234,14 +234,14 @@ Public Class FormIsochrones
 
                 If RoutingHelpers.UseGreatCircle Then
 
-                    x0 = sisDesktop.GetListItemFlt(gslTab, i, gsNetco)
-                    y0 = sisDesktop.GetListItemFlt(gslTab, i, gslYNodec)
+                    x0 = sisDesktop.GetListItemFlt(gslSelectionList, i, gslLongitude)
+                    y0 = sisDesktop.GetListItemFlt(gslSelectionList, i, gslLatitude)
 
                 Else
 
-                    x0 = sisDesktop.GetListItemFlt(gslTab, i, gslXCoordinate)
-                    y0 = sisDesktop.GetListItemFlt(gslTab, i, gslYCoordinate)
-                    angle = sisDesktop.GetListItemFlt(gslTab, i, gslAngle)
+                    x0 = sisDesktop.GetListItemFlt(gslSelectionList, i, gslXCoordinate)
+                    y0 = sisDesktop.GetListItemFlt(gslSelectionList, i, gslYCoordinate)
+                    angle = sisDesktop.GetListItemFlt(gslSelectionList, i, gslAngle)
 
                 End If
 
@@ -296,8 +296,8 @@ Public Class FormIsochrones
 
                         End If
 
-                        RoutingHelpers.DeleteSafely(sisDesktop, gsBuffer)
-                        sisDesktop.SetInt(4, 0, gslDrawListGroup, savedDrawListGroup)
+                        RoutingHelpers.DeleteSafely(sisDesktop, gsBufferList)
+                        sisDesktop.SetInt(4, 0, gslDefaultOverlay, savedDrawListGroup)
                         progress.Close()
                         sisDesktop.ShowUI(gsErrorTitle, String.Format(gsErrorMessage, gsIsochrone, ex.Message.Replace(csCrLf, csSpace)))
                         Return
@@ -327,24 +327,24 @@ Public Class FormIsochrones
                         End If
 
                         SetAttributeValue(gsIsochroneValue, x_str)
-                        SetAttributeValue(gslBooleanValue, gslStateCreated)
+                        SetAttributeValue(gslIsochroneState, gslStateCreated)
                         SetAttributeValue(gslXOrigin, CStr(x0))
                         SetAttributeValue(gslYOrigin, CStr(y0))
                         SetAttributeValue(gslIndex, CStr(num_routes))
 
                         sisDesktop.UpdateItem()
                         sisDesktop.AddToList(gslFindIsochrones)
-                        sisDesktop.EmptyList(gsList)
+                        sisDesktop.EmptyList(gsRouteList)
 
                     Else
 
-                        ' The route goes into both lists. gsList is buffered and deleted after
-                        ' this interval. gsBuffer is deleted after all intervals of the origin.
-                        sisDesktop.AddToList(gsList)
+                        ' The route goes into both lists. gsRouteList is buffered and deleted after
+                        ' this interval. gsBufferList is deleted after all intervals of the origin.
+                        sisDesktop.AddToList(gsRouteList)
 
-                        sisDesktop.AddToList(gsBuffer)
+                        sisDesktop.AddToList(gsBufferList)
                         Try
-                            sisDesktop.CreateBufferFromItems(gsList, RoutingHelpers.ConvertMetresToMapUnits(sisDesktop, maxDistance), RoutingHelpers.ConvertMetresToMapUnits(sisDesktop, distanceStep))
+                            sisDesktop.CreateBufferFromItems(gsRouteList, RoutingHelpers.ConvertMetresToMapUnits(sisDesktop, maxDistance), RoutingHelpers.ConvertMetresToMapUnits(sisDesktop, distanceStep))
 
                             SetAttributeValue(pattern, baseTftName)
                             If expressionName = gslEmptyString Or engine = RoutingExpressionSource.Osrm Then
@@ -362,7 +362,7 @@ Public Class FormIsochrones
                             End If
 
                             SetAttributeValue(gsIsochroneValue, x_str)
-                            SetAttributeValue(gslBooleanValue, gslStateCreated)
+                            SetAttributeValue(gslIsochroneState, gslStateCreated)
                             SetAttributeValue(gslXOrigin, CStr(x0))
                             SetAttributeValue(gslYOrigin, CStr(y0))
                             SetAttributeValue(gslIndex, CStr(num_routes))
@@ -414,7 +414,7 @@ Public Class FormIsochrones
                             sisDesktop.ShowUI(gsErrorTitle, String.Format(gsBufferErrorMessage, gsErrorSettingProperty, ex.Message.Replace(csCrLf, csSpace)))
 
                         End Try
-                        sisDesktop.Delete(gsList)
+                        sisDesktop.Delete(gsRouteList)
 
                     End If
 
@@ -422,7 +422,7 @@ Public Class FormIsochrones
 
                     Try
 
-                        sisDesktop.DrawList(0, gslFindIsochrones, sisDesktop.GetStr(5, index, gsLabelText), sisDesktop.GetStr(5, index, gsBdfText), String.Empty, String.Empty)
+                        sisDesktop.DrawList(0, gslFindIsochrones, sisDesktop.GetStr(5, index, gsPen), sisDesktop.GetStr(5, index, gsBrush), String.Empty, String.Empty)
 
                     Catch
 
@@ -434,7 +434,7 @@ Public Class FormIsochrones
 
                 Next
 
-                RoutingHelpers.DeleteSafely(sisDesktop, gsBuffer)
+                RoutingHelpers.DeleteSafely(sisDesktop, gsBufferList)
                 RoutingHelpers.ClearListSafely(sisDesktop, gslFindIsochrones)
 
                 If progress.CancelClicked Then
@@ -463,7 +463,7 @@ Public Class FormIsochrones
 
                         Try
                             sisDesktop.CreateBoolean(gslISmerged2, 4)
-                            SetAttributeValue(gslBooleanValue, gpsLSMergeVal)
+                            SetAttributeValue(gslIsochroneState, gslStateMerged)
                             sisDesktop.UpdateItem()
 
                             If close_polys Then
@@ -517,8 +517,8 @@ Public Class FormIsochrones
 
                     End If
 
-                    sisDesktop.CreatePropertyFilter(gslLayerList, String.Format(gslISbasename, isochroneValues.Item(j)))
-                    sisDesktop.ScanList(gslSearchList, gslIsochroneList, gslLayerList, String.Empty)
+                    sisDesktop.CreatePropertyFilter(gslValueFilter, String.Format(gslISbasename, isochroneValues.Item(j)))
+                    sisDesktop.ScanList(gslSearchList, gslIsochroneList, gslValueFilter, String.Empty)
 
                     If sisDesktop.GetListSize(gslSearchList) > 1 Then
 
@@ -532,7 +532,7 @@ Public Class FormIsochrones
                             Else
                                 sisDesktop.RemoveAtt(pattern)
                             End If
-                            SetAttributeValue(gslBooleanValue, gslBooleanNO1)
+                            SetAttributeValue(gslIsochroneState, gslStateCombined)
                             sisDesktop.UpdateItem()
 
                         Catch
@@ -572,10 +572,10 @@ Public Class FormIsochrones
 
             End If
 
-            sisDesktop.SetInt(4, 0, gslDrawListGroup, savedDrawListGroup)
+            sisDesktop.SetInt(4, 0, gslDefaultOverlay, savedDrawListGroup)
 
             sisDesktop.DeselectAll()
-            sisDesktop.SelectList(gslTab)
+            sisDesktop.SelectList(gslSelectionList)
 
 
             Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -650,11 +650,11 @@ Public Class FormIsochrones
         Dim fieldNames() As String
 
         ' Collect the distinct space-separated names across every selected item.
-        For listIndex = 0 To sisDesktop.GetListSize(gslTab) - 1
+        For listIndex = 0 To sisDesktop.GetListSize(gslSelectionList) - 1
 
-            sisDesktop.OpenList(gslTab, listIndex)
+            sisDesktop.OpenList(gslSelectionList, listIndex)
 
-            fieldNames = sisDesktop.GetStr(0, 0, gslImpedanceList).Split(" "c)
+            fieldNames = sisDesktop.GetStr(0, 0, gslFieldNames).Split(" "c)
 
             For i = 0 To fieldNames.Length - 1
 
@@ -917,13 +917,13 @@ Public Class FormIsochrones
         Select Case secimp
 
             Case gslIntIndicator
-                txt = CStr(sisDesktop.GetListItemInt(gslTab, CInt(index), value))
+                txt = CStr(sisDesktop.GetListItemInt(gslSelectionList, CInt(index), value))
 
             Case gslFloatIndicator
-                txt = CStr(sisDesktop.GetListItemFlt(gslTab, CInt(index), value))
+                txt = CStr(sisDesktop.GetListItemFlt(gslSelectionList, CInt(index), value))
 
             Case gslStringIndicator
-                txt = sisDesktop.GetListItemStr(gslTab, CInt(index), value)
+                txt = sisDesktop.GetListItemStr(gslSelectionList, CInt(index), value)
 
         End Select
 
@@ -976,7 +976,7 @@ Public Class FormIsochrones
     Private Sub CreateOverlap()
         ' Save the current draw-list group. It is set back before the overlap results are copied
         ' in.
-        Dim index As Integer = sisDesktop.GetInt(4, 0, gslDrawListGroup)
+        Dim index As Integer = sisDesktop.GetInt(4, 0, gslDefaultOverlay)
 
         Dim folder As String = Loader.AppDataLocalFolder
         ' The interval index of the current item, carried over onto the overlap items.
@@ -986,9 +986,9 @@ Public Class FormIsochrones
         sisDesktop.AddToList(gsGroupList)
         ' do overlap sweep on this overlay
 
-        Dim holdIndex As Integer = sisDesktop.GetInt(4, 0, gslNextDrawList)
+        Dim holdIndex As Integer = sisDesktop.GetInt(4, 0, gslOverlayCount)
         sisDesktop.CreateInternalOverlay(gslLoading, holdIndex)
-        sisDesktop.SetInt(4, 0, gslDrawListGroup, holdIndex)
+        sisDesktop.SetInt(4, 0, gslDefaultOverlay, holdIndex)
 
         sisDesktop.CopyListItems(gsLayerList)
 
@@ -1020,7 +1020,7 @@ Public Class FormIsochrones
                 sisDesktop.SetListStr(gslOverlap, gslOverlapThematicAttributeValue, String.Empty)
 
                 sisDesktop.SetListInt(gslOverlap, gslIndex, intervalIndex)
-                sisDesktop.SetInt(4, 0, gslDrawListGroup, index)
+                sisDesktop.SetInt(4, 0, gslDefaultOverlay, index)
                 sisDesktop.CopyListItems(gslOverlap)
                 sisDesktop.OpenList(gslOverlap, 0)
                 sisDesktop.SelectItem()
@@ -1032,7 +1032,7 @@ Public Class FormIsochrones
 
         Catch
             'restore the draw-list group and drop the temporary overlay if cant draw arcs
-            sisDesktop.SetInt(4, 0, gslDrawListGroup, index)
+            sisDesktop.SetInt(4, 0, gslDefaultOverlay, index)
             Try
                 sisDesktop.RemoveOverlay(holdIndex)
             Catch
@@ -1144,11 +1144,11 @@ Public Class FormIsochrones
         Dim halo As New IsochroneInputs(sisDesktop)
         ' The step is read straight from the text box, so non-numeric text throws here.
         sisDesktop.CreateBufferFromItems(gslOverlapTemp, 0.0, RoutingHelpers.ConvertMetresToMapUnits(sisDesktop, CDbl(StepTextBox.Text)))
-        sisDesktop.AddToList(gslRboth)
+        sisDesktop.AddToList(gslHaloList)
 
         halo.Apply()
         sisDesktop.Delete(gslOverlapTemp)
-        sisDesktop.EmptyList(gslRboth)
+        sisDesktop.EmptyList(gslHaloList)
 
     End Sub
 
@@ -1257,8 +1257,8 @@ Public Class FormIsochrones
 
                     End If
 
-                    sisDesktop.SetStr(14, i, gsBdfText, String.Format(gslImpColor, i0, i1, i2))
-                    sisDesktop.SetStr(14, i, gsLabelText, String.Format(gslImpLabelColor, i0, i1, i2))
+                    sisDesktop.SetStr(14, i, gsBrush, String.Format(gslImpColor, i0, i1, i2))
+                    sisDesktop.SetStr(14, i, gsPen, String.Format(gslImpLabelColor, i0, i1, i2))
 
                     If Regex.IsMatch(items(i), gsTimeFormatPattern) = False Then
 
@@ -1282,9 +1282,9 @@ Public Class FormIsochrones
                 sisDesktop.InsertOverlayTheme(index, gwTheme, 0)
                 sisDesktop.EnableOverlayTheme(index, 0, -1)
 
-                sisDesktop.SetInt(5, index, gslShow, 3)
-                sisDesktop.SetStr(5, index, gsLabelText, gslLabeltxt)
-                sisDesktop.SetStr(5, index, gsBdfText, gslLabeltxt)
+                sisDesktop.SetInt(5, index, gslStatus, 3)
+                sisDesktop.SetStr(5, index, gsPen, gslLabeltxt)
+                sisDesktop.SetStr(5, index, gsBrush, gslLabeltxt)
 
             End If
 
@@ -1359,7 +1359,7 @@ Public Class FormIsochrones
                                 End If
                                 sisDesktop.CreatePropertyFilter(gslFilterList, String.Format(gswValueFilter, dataset_name, filterValue))
                                 MergeTheme(index, String.Format(gswValueName, value))
-                                sisDesktop.SetInt(5, index, gslShow, 3)
+                                sisDesktop.SetInt(5, index, gslStatus, 3)
                             Next
 
                             ' Items that match none of the values go into one last overlay.
@@ -1396,11 +1396,11 @@ Public Class FormIsochrones
     Private Sub MergeTheme(index As Integer, name As String)
         If sisDesktop.ScanOverlay(gslTheme, index, gslFilterList, String.Empty) > 0 Then
 
-            Dim overlayIndex As Short = CShort(sisDesktop.GetInt(4, 0, gslNextDrawList))
+            Dim overlayIndex As Short = CShort(sisDesktop.GetInt(4, 0, gslOverlayCount))
             sisDesktop.CreateInternalOverlay(name, overlayIndex)
 
             ' Making the new overlay the current draw-list group is what sends the copies into it.
-            sisDesktop.SetInt(4, 0, gslDrawListGroup, overlayIndex)
+            sisDesktop.SetInt(4, 0, gslDefaultOverlay, overlayIndex)
 
             sisDesktop.CombineLists(gslMergeBoundaries, gslTheme, gslTheme, 1)
             sisDesktop.CopyListItems(gslMergeBoundaries)
@@ -1411,8 +1411,8 @@ Public Class FormIsochrones
             ' why the same check applies here.
             If DisplayAsRnetCheckBox.Checked Then
 
-                sisDesktop.SetStr(5, overlayIndex, gsLabelText, gslLabeltxt)
-                sisDesktop.SetStr(5, overlayIndex, gsBdfText, gslLabeltxt)
+                sisDesktop.SetStr(5, overlayIndex, gsPen, gslLabeltxt)
+                sisDesktop.SetStr(5, overlayIndex, gsBrush, gslLabeltxt)
                 sisDesktop.InsertOverlayTheme(overlayIndex, gwTheme, 0)
                 sisDesktop.EnableOverlayTheme(overlayIndex, 0, -1)
 
@@ -1527,7 +1527,7 @@ Public Class FormIsochrones
         Public Sub New(ByVal sis As Desktop)
             sisDesktop = sis
 
-            Dim names() As String = sisDesktop.GetStr(0, 0, gslImpedanceList).Split(" "c)
+            Dim names() As String = sisDesktop.GetStr(0, 0, gslFieldNames).Split(" "c)
             For Each attName As String In names
                 If attName <> String.Empty Then
                     attributeNames.Add(attName)

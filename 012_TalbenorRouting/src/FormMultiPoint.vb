@@ -68,9 +68,9 @@ Public Class FormMultiPoint
         Next
         RoutingHelpers.ClearListSafely(m_sis, ListJoin)
 
-        Dim overlay As Integer = m_sis.GetInt(4, 0, gslNextDrawList)
+        Dim overlay As Integer = m_sis.GetInt(4, 0, gslOverlayCount)
         m_sis.CreateInternalOverlay(OverlayJoin, overlay)
-        m_sis.SetInt(4, 0, gslDrawListGroup, overlay)
+        m_sis.SetInt(4, 0, gslDefaultOverlay, overlay)
         Try
             If expression = Desktop.GIS_TYPE_LINE Then
                 m_sis.MoveTo(xs(0), ys(0), 0)
