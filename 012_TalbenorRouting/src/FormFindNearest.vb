@@ -206,7 +206,7 @@ Public Class FormFindNearest
             End If
 
             'Create a view on the temp overlay to locate objects to find nearest matrix from.
-            Dim createOverlayID As Integer = _sis.GetInt(4, 0, KeyDatNumItems)
+            Dim createOverlayID As Integer = _sis.GetInt(4, 0, KeyDatOverlayCount)
 
             ' createOverlayID is the overlay count read just before, so the new overlay takes
             ' the next index. The same index is used to make it current and to remove it after
@@ -214,7 +214,7 @@ Public Class FormFindNearest
             _sis.CreateInternalOverlay(OverlayFindNearestFromView, createOverlayID)
 
             ' Making the new overlay current puts the point created below into it.
-            _sis.SetInt(4, 0, KeyDatID, createOverlayID)
+            _sis.SetInt(4, 0, KeyDatDefaultOverlay, createOverlayID)
 
             If CheckBoxUseSelection.Checked Then
 
@@ -242,11 +242,11 @@ Public Class FormFindNearest
             _sis.CreateListFromOverlay(targetOverlayID, ListFindNearestToView)
 
             'Make a 'view only' overlay view.
-            Dim createOverlayView As Integer = _sis.GetInt(4, 0, KeyDatNumItems)
+            Dim createOverlayView As Integer = _sis.GetInt(4, 0, KeyDatOverlayCount)
             ' The results overlay index is read after the start-point overlay was added, so it
             ' is one higher than createOverlayID.
             _sis.CreateInternalOverlay(OverlayFindNearestResults, createOverlayView)
-            _sis.SetInt(4, 0, KeyDatID, createOverlayView)
+            _sis.SetInt(4, 0, KeyDatDefaultOverlay, createOverlayView)
 
             Dim json As String = String.Empty
             Dim routeDB As RouteCostDatabase = Nothing
@@ -585,8 +585,8 @@ Public Class FormFindNearest
 
     ''' <summary>
     ''' When checked, the first entry of the scratch list is split on ':' into overlay id and
-    ''' item id. The first overlay whose type is not 14, whose NetworkCostTag is at least 2 and
-    ''' whose SystemCostTag equals that overlay id is used as the output overlay, and manual
+    ''' item id. The first overlay whose type is not 14, whose KeyDatStatus is at least 2 and
+    ''' whose KeyDatDataset equals that overlay id is used as the output overlay, and manual
     ''' picking is disabled. If no overlay matches, the name box is left as it was.
     ''' </summary>
     Private Sub CheckBoxUseSelection_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxUseSelection.CheckedChanged
@@ -603,12 +603,12 @@ Public Class FormFindNearest
             Dim overlayId As Integer = CInt(items(0))
             Dim itemId As Integer = CInt(items(1))
 
-            Dim count As Integer = _sis.GetInt(4, 0, KeyDatNumItems)
+            Dim count As Integer = _sis.GetInt(4, 0, KeyDatOverlayCount)
 
             For i = 0 To count - 1
 
-                If _sis.GetInt(5, i, KeyDatOverlayType) <> 14 AndAlso _sis.GetInt(5, i, NetworkCostTag) >= 2 _
-                        AndAlso _sis.GetInt(5, i, SystemCostTag) = overlayId Then
+                If _sis.GetInt(5, i, KeyDatOverlayType) <> 14 AndAlso _sis.GetInt(5, i, KeyDatStatus) >= 2 _
+                        AndAlso _sis.GetInt(5, i, KeyDatDataset) = overlayId Then
 
                     ButtonPick.Enabled = False
 
@@ -640,7 +640,7 @@ Public Class FormFindNearest
         Dim overlayName As String = String.Empty
 
         ' The name box and profile change only when a pick succeeds.
-        If RoutingHelpers.TryGetPickedOverlay(_sis, KeySketchInsertFile, TextBoxName.Text, 2, createOverlayID, overlayName) Then
+        If RoutingHelpers.TryGetPickedOverlay(_sis, P_PICK_OVERLAY_PROMPT, TextBoxName.Text, 2, createOverlayID, overlayName) Then
 
             TextBoxName.Text = overlayName
             _sis.SetProfileStr(KeyProFindNearestPickedOverlay, overlayName)
