@@ -90,13 +90,13 @@ Public Class FormRouteDirections
     Cursor = Cursors.WaitCursor
     ' CShort throws OverflowException for values outside -32768 to 32767. This happens before the
     ' Try block, so such a value is not caught here.
-    Dim routeRowid As Short = CShort(sisDesktop.GetInt(4, 0, Tables.RouteTable))
+    Dim routeOverlay As Short = CShort(sisDesktop.GetInt(4, 0, Tables.OverlayCount))
     ' The overlay is created before the Try block so that both the "No route found" path and the
-    ' exception path can remove it through routeRowid.
-    sisDesktop.CreateInternalOverlay(RoutingOverlay.Name, routeRowid)
-    sisDesktop.SetInt(4, 0, OverlaySettingsKey.CurrentOverlay, routeRowid)
-    sisDesktop.SetInt(5, routeRowid, OverlaySettingsKey.IgnoreOnRead, 0)
-    sisDesktop.SetStr(5, routeRowid, OverlaySettingsKey.Tables, RoutingHelpers.DefaultProfileName)
+    ' exception path can remove it through routeOverlay.
+    sisDesktop.CreateInternalOverlay(RoutingOverlay.Name, routeOverlay)
+    sisDesktop.SetInt(4, 0, OverlaySettingsKey.CurrentOverlay, routeOverlay)
+    sisDesktop.SetInt(5, routeOverlay, OverlaySettingsKey.IgnoreOnRead, 0)
+    sisDesktop.SetStr(5, routeOverlay, OverlaySettingsKey.Tables, RoutingHelpers.DefaultProfileName)
     Try
       ' Call the geometry processor to plot the route path.
       Dim routeReply As String = sisDesktop.FindRoute(pos.x, pos.y, pos.text, pos.x_last, pos.y_last, pos.text_last, strExpression, RoutingHelpers.BuildSegmentLabel(strEngine, True, RoutingHelpers.FindOverlayIndexByName(sisDesktop, OverlayNameBox.Text), strSpatialFilter))
@@ -119,12 +119,12 @@ Public Class FormRouteDirections
       Else
         Cursor = Cursors.Default
         sisDesktop.ShowUI(DesktopWindow.Error, "No route found")
-        sisDesktop.RemoveOverlay(routeRowid)
+        sisDesktop.RemoveOverlay(routeOverlay)
       End If
     Catch ex As Exception
       Cursor = Cursors.Default
       sisDesktop.ShowUI(DesktopWindow.Error, String.Format("Error calling geometry processor 6-1-0 using parameters, '{1}'", Chr(9), ex.Message.Replace(Chr(13) & Chr(10), "  ")))
-      sisDesktop.RemoveOverlay(routeRowid)
+      sisDesktop.RemoveOverlay(routeOverlay)
     End Try
     ' The mode and expression are saved after both success and failure. An early exit on
     ' validation or a cancelled pick skips this.
@@ -191,7 +191,7 @@ Public Class FormRouteDirections
       ' A FindOverlayIndexByName result of -1 means no item matches, so the plain prompt is kept.
       ' Otherwise the existing item is preselected.
       If ItemID <> -1 Then prompt = String.Format("SELECT({0})", ItemID)
-      Dim msg As String = sisDesktop.ShowUI(DesktopWindow.Pos, prompt)
+      Dim msg As String = sisDesktop.ShowUI(DesktopWindow.PickOverlay, prompt)
       Dim pickedItems As RoutingHelpers.PickResponse = JsonConvert.DeserializeObject(Of RoutingHelpers.PickResponse)(msg)
       Dim TextRow As Integer = Convert.ToInt32(pickedItems.PickedOverlay)
       OverlayNameBox.Text = sisDesktop.GetStr(5, TextRow, "Text")

@@ -306,11 +306,11 @@ Module RoutingConstants
 #Region "Route directions (FormRouteDirections)"
     Public NotInheritable Class DesktopWindow
         Public Const [Error] As String = "Error"
-        Public Const Pos As String = "OverlayPickCommand"
+        Public Const PickOverlay As String = "OverlayPickCommand"
     End Class
 
     Public NotInheritable Class Tables
-        Public Const RouteTable As String = "_nOverlay&"
+        Public Const OverlayCount As String = "_nOverlay&"
     End Class
 
     ''' <summary>The properties FormMeasure names literally, for the route overlay and its item.</summary>
