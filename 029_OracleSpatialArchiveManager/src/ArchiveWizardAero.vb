@@ -475,13 +475,7 @@ Public Class ArchiveWizardAero
         Cursor.Current = Cursors.WaitCursor
         Me.Refresh()
 
-        Dim result As Boolean
-        Try
-            result = CreateManagementUser()
-        Catch ex As Exception
-            Log(ex.Message)
-            result = False
-        End Try
+        Dim result As Boolean = RunTask(AddressOf CreateManagementUser)
         ' When the management user existed on entry, page 5 already connected _archiveManager.
         ' Otherwise the connection is made here, after CreateManagementUser has run.
         If result AndAlso _archiveManager Is Nothing Then
@@ -520,12 +514,7 @@ Public Class ArchiveWizardAero
         ' Each step runs only if every earlier step succeeded. anyTaskFailed becomes True on the
         ' first failure.
         If Not anyTaskFailed Then
-            Try
-                result = CreateArchiveUser()
-            Catch ex As Exception
-                Log(ex.Message)
-                result = False
-            End Try
+            result = RunTask(AddressOf CreateArchiveUser)
             If result Then
                 PictureBoxCreateArchiveUserFail.Visible = False
                 PictureBoxCreateArchiveUserPass.Visible = True
@@ -538,12 +527,7 @@ Public Class ArchiveWizardAero
         Me.Refresh()
 
         If Not anyTaskFailed Then
-            Try
-                result = CreateMetaDataTable()
-            Catch ex As Exception
-                Log(ex.Message)
-                result = False
-            End Try
+            result = RunTask(AddressOf CreateMetaDataTable)
             If result Then
                 PictureBoxCreateMetadataFail.Visible = False
                 PictureBoxCreateMetadataPass.Visible = True
@@ -655,6 +639,18 @@ Public Class ArchiveWizardAero
     Private Sub Oracle_Log(Message As String) Handles _oracle.Log, _archiveManager.Log
         Log(Message)
     End Sub
+
+    ''' <summary>
+    ''' Runs one step of the tasks page. A step that throws is logged and counts as failed.
+    ''' </summary>
+    Private Function RunTask(task As Func(Of Boolean)) As Boolean
+        Try
+            Return task()
+        Catch ex As Exception
+            Log(ex.Message)
+            Return False
+        End Try
+    End Function
 
     Public Sub Log(Message As String)
         ' Integer division gives the number of whole visible lines. For example, height 94 and
