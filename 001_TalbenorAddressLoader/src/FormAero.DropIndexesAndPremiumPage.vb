@@ -163,9 +163,7 @@ Partial Public Class FormAero
                                     }
                                         cmd.ExecuteNonQuery()
                                         _log.WriteWithTime(indexName & " index dropped")
-                                        cmd.Dispose()
                                     End Using
-                                    conn.Close()
                                 End Using
                             Catch ex As Exception
                                 'do nothing as the query may error as the index may not exist
@@ -667,9 +665,7 @@ Partial Public Class FormAero
                             }
                                 cmd.ExecuteNonQuery()
                                 _log.WriteWithTime(table.name.ToLower & " dropped")
-                                cmd.Dispose()
                             End Using
-                            conn.Close()
                         End Using
                     Catch ex As Exception
                         'do nothing

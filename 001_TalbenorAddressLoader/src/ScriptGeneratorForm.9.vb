@@ -21,9 +21,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                             Using accessCmd As New OleDbCommand With {.Connection = accessConnection, .CommandText = sAccessSQL}
                                 accessCmd.ExecuteNonQuery()
                                 Dialogs.Log.WriteToLog(tbl.GetName().ToLower & ResourceStrings.GetString(1018780737))
-                                accessCmd.Dispose()
                             End Using
-                            accessConnection.Close()
                         End Using
                     Catch ex As Exception
                     End Try
