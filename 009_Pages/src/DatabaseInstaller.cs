@@ -296,7 +296,7 @@ public sealed partial class DatabaseInstaller
 			result = false;
 		}
 
-		if (!((bool)ExecuteScalar(string.Format(StringResolver.LookupString(778003714), archiveSchema, archiveTable))))
+		if (!(ExecuteScalar(string.Format(StringResolver.LookupString(778003714), archiveSchema, archiveTable)) is true))
 		{
 			if (logger is not null)
 			{
