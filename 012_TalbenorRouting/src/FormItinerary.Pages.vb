@@ -495,8 +495,8 @@ Partial Public Class FormItinerary
 
             If MeasureSegment(desktop, _selectedX, _selectedY, dStartEasting, dStartNorthing, dRouteDurationToAdd,
                               dRouteLengthToAdd) Then
-                dRouteLength = dRouteLength + dRouteDurationToAdd
-                dRouteDuration = dRouteDuration + dRouteLengthToAdd
+                dRouteLength = dRouteLength + dRouteLengthToAdd
+                dRouteDuration = dRouteDuration + dRouteDurationToAdd
                 WriteReportRow(reportFile, 1, CStr(dataGridViewStops.Rows(0).Cells(ResourceStrings.GetString(480903208)).Value),
                                dStartEasting, dStartNorthing, dRouteDuration, dRouteLength)
             Else
@@ -525,8 +525,8 @@ Partial Public Class FormItinerary
                               Double.Parse(CStr(dataGridViewStops.Rows(iIndex).Cells(ResourceStrings.GetString(480903182)).Value)),
                               Double.Parse(CStr(dataGridViewStops.Rows(iIndex).Cells(ResourceStrings.GetString(480903274)).Value)),
                               dNextStartEasting, dNextStartNorthing, dRouteDurationToAdd, dRouteLengthToAdd) Then
-                dRouteLength = dRouteLength + dRouteDurationToAdd
-                dRouteDuration = dRouteDuration + dRouteLengthToAdd
+                dRouteLength = dRouteLength + dRouteLengthToAdd
+                dRouteDuration = dRouteDuration + dRouteDurationToAdd
 
                 ' Report numbers run 0 for the start point, then 1 for the first grid row, so the
                 ' destination of leg iIndex is numbered iIndex + 2. For example, leg 0 ends at
@@ -546,8 +546,8 @@ Partial Public Class FormItinerary
             If MeasureSegment(desktop, Double.Parse(CStr(dataGridViewStops.Rows(iEndPoint).Cells(ResourceStrings.GetString(480903182)).Value)),
                               Double.Parse(CStr(dataGridViewStops.Rows(iEndPoint).Cells(ResourceStrings.GetString(480903274)).Value)),
                               _selectedX, _selectedY, dRouteDurationToAdd, dRouteLengthToAdd) Then
-                dRouteLength = dRouteLength + dRouteDurationToAdd
-                dRouteDuration = dRouteDuration + dRouteLengthToAdd
+                dRouteLength = dRouteLength + dRouteLengthToAdd
+                dRouteDuration = dRouteDuration + dRouteDurationToAdd
 
                 Dim sLocationType As String = ResourceStrings.GetString(480905936)
 
