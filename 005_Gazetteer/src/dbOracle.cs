@@ -107,7 +107,7 @@ namespace Gazetteer
           string searchOption,
           bool forceUpperCaseInDatabase)
         {
-            if (string.Equals(searchOption, "EXAC", StringComparison.OrdinalIgnoreCase))
+            if (searchOption != null && searchOption.StartsWith("EXAC", StringComparison.OrdinalIgnoreCase))
             {
                 this.InitialiseOnlineProcessing();
             }

@@ -94,6 +94,8 @@ public class SearchTests : IDisposable
         Assert.Equal(new[] { "1 High Street" }, Find(Criteria(("street", "Street")), null, "Terminates with"));
         Assert.Equal(new[] { "2 High Road" }, Find(Criteria(("street", "High Road")), null, "Exact"));
         Assert.Empty(Find(Criteria(("street", "High")), null, "Exact"));
+        // Oracle looks up its text-indexed columns first; with no server here there are none.
+        Assert.Equal("(street = 'High Road'", new dbOracle("nowhere", "user", "pw").GetWhereClause(gaz, Criteria(("street", "High Road")), null, "Exact", false));
         Assert.Equal(new[] { "3 Mill Lane" }, Find(Criteria(("street", "ill")), null, "Partial"));
         // The value goes to the database as written, quote included.
         Assert.Equal(new[] { "4 O'Neil Close" }, Find(Criteria(("street", "O'Neil")), null, "Starts with"));
