@@ -26,6 +26,7 @@ namespace Talbenor.WorkloadModeller.UserInterface
         public PageRcdAction()
         {
             InitializeComponent();
+            this.ActiveWindowHandle = GetActiveWindow();
 
             // Runs before anything else, so the missing-executable warning shows whatever the user
             // picks.
