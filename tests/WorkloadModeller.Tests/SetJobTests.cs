@@ -66,4 +66,22 @@ public class SetJobTests
         }
         Assert.DoesNotContain(database.Calls, call => call.StartsWith("Delete"));
     }
+
+    /// <summary>An edited named period is saved from its grid in the same way.</summary>
+    [Fact]
+    public void EditedNamedPeriodIsKeptWhenItsGridDoesNotLoad()
+    {
+        var database = new GivenDatabase();
+        using (new UserErrors())
+        using (new Windows())
+        using (var period = new FormNamedPeriod("Summer", "June to August"))
+        {
+            ModellerUtilities.Database = database;
+            // As Load shows the period being edited.
+            Reach.Get<TextBox>(period, "NameTextBox").Text = "Summer";
+            // Its rows are read by a column name that is a hidden string, so no grid loads here.
+            Assert.IsType<ArgumentException>(Record.Exception(() => Reach.Call(period, "OnButtonOKClick", null, EventArgs.Empty)));
+        }
+        Assert.DoesNotContain(database.Calls, call => call.StartsWith("Delete"));
+    }
 }

@@ -139,14 +139,12 @@ namespace WorkloadModeller
                 namedPeriod np = new namedPeriod(string.Empty, null);
                 np.Name = NameTextBox.Text;
                 np.Comment = CommentTextBox.Text;
-                // The stored period is deleted before the grid is read and inserted again; if
-                // loadFromGrid or InsertIntoDatabase returns false, the form stays open and the
-                // delete has already run.
-                ModellerUtilities.Database.Delete(Talbenor.WorkloadModeller.Database.Delete.NamedPeriod, np.Name, null);
-
-
+                // The stored period is deleted once the grid is read, and inserted again; if
+                // InsertIntoDatabase returns false, the form stays open and the delete has already
+                // run.
                 if (np.loadFromGrid(dgNamedTime))
                 {
+                    ModellerUtilities.Database.Delete(Talbenor.WorkloadModeller.Database.Delete.NamedPeriod, np.Name, null);
                     if (np.InsertIntoDatabase())
                         Close();
 
