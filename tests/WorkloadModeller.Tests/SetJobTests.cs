@@ -1,5 +1,6 @@
 using System;
 using System.Data.SqlClient;
+using System.Linq;
 using System.Windows.Forms;
 using SisHost;
 using WorkloadModeller;
@@ -83,5 +84,35 @@ public class SetJobTests
             Assert.IsType<ArgumentException>(Record.Exception(() => Reach.Call(period, "OnButtonOKClick", null, EventArgs.Empty)));
         }
         Assert.DoesNotContain(database.Calls, call => call.StartsWith("Delete"));
+    }
+
+    /// <summary>
+    /// A day's periods copied onto a group of days replace that group's periods and leave the
+    /// other days' alone.
+    /// </summary>
+    [Theory]
+    [InlineData("Weekday (Mon-friday)", "Friday 08:00:00,Monday 08:00:00,Saturday 10:00:00,Sunday 10:00:00,Thursday 08:00:00,Tuesday 08:00:00,Wednesday 08:00:00")]
+    [InlineData("Weekend (Sat-Sun)", "Friday 09:00:00,Monday 08:00:00,Saturday 08:00:00,Sunday 08:00:00")]
+    public void DayCopiedOntoAGroupReplacesTheDaysItNames(string group, string expected)
+    {
+        using (new UserErrors())
+        using (var shift = new FormShift())
+        {
+            ModellerUtilities.Database = new GivenDatabase();
+            shift.Show();
+            var grid = Reach.Get<DataGridView>(shift, "gridActivities");
+            grid.Rows.Add("Monday", "08:00:00", "18:00:00", 2, 100);
+            grid.Rows.Add("Friday", "09:00:00", "17:00:00", 1, 100);
+            grid.Rows.Add("Saturday", "10:00:00", "12:00:00", 1, 100);
+            grid.Rows.Add("Sunday", "10:00:00", "12:00:00", 1, 100);
+            Reach.Get<ComboBox>(shift, "DayTypeComboBox").SelectedItem = group;
+            var from = Reach.Get<ComboBox>(shift, "cboNaming");
+            Reach.Call(shift, "cboNaming_Click", null, EventArgs.Empty);
+            from.SelectedItem = "Monday";
+            Reach.Call(shift, "ctlDuplicate_Click", null, EventArgs.Empty);
+            var days = grid.Rows.Cast<DataGridViewRow>().Where(r => !r.IsNewRow)
+                .Select(r => r.Cells["dayPeriod"].Value + " " + r.Cells["StartTime"].Value).OrderBy(d => d, StringComparer.Ordinal);
+            Assert.Equal(expected, string.Join(",", days));
+        }
     }
 }

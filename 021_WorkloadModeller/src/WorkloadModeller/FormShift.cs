@@ -286,8 +286,6 @@ namespace WorkloadModeller
             }
             else if (CultureInfo.CurrentCulture.CompareInfo.Compare(lowerfrom, "Weekday (Mon-friday)", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
             {
-                if (CultureInfo.CurrentCulture.CompareInfo.Compare(cboNaming.Text, "Sunday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
-                    RemoveAllRows("Sunday");
                 if (CultureInfo.CurrentCulture.CompareInfo.Compare(cboNaming.Text, "Monday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
                     RemoveAllRows("Monday");
                 if (CultureInfo.CurrentCulture.CompareInfo.Compare(cboNaming.Text, "Tuesday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
@@ -296,12 +294,14 @@ namespace WorkloadModeller
                     RemoveAllRows("Wednesday");
                 if (CultureInfo.CurrentCulture.CompareInfo.Compare(cboNaming.Text, "Thursday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
                     RemoveAllRows("Thursday");
+                if (CultureInfo.CurrentCulture.CompareInfo.Compare(cboNaming.Text, "Friday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
+                    RemoveAllRows("Friday");
 
             }
             else if (CultureInfo.CurrentCulture.CompareInfo.Compare(lowerfrom, "Weekend (Sat-Sun)", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
             {
-                if (CultureInfo.CurrentCulture.CompareInfo.Compare(cboNaming.Text, "Friday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
-                    RemoveAllRows("Friday");
+                if (CultureInfo.CurrentCulture.CompareInfo.Compare(cboNaming.Text, "Sunday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
+                    RemoveAllRows("Sunday");
                 if (CultureInfo.CurrentCulture.CompareInfo.Compare(cboNaming.Text, "Saturday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
                     RemoveAllRows("Saturday");
 
@@ -426,8 +426,6 @@ namespace WorkloadModeller
                 }
                 else if (CultureInfo.CurrentCulture.CompareInfo.Compare(s, "Weekday (Mon-friday)", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
                 {
-                    if (CultureInfo.CurrentCulture.CompareInfo.Compare(dest, "Sunday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
-                        Duplicated("Sunday", lstRows);
                     if (CultureInfo.CurrentCulture.CompareInfo.Compare(dest, "Monday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
                         Duplicated("Monday", lstRows);
                     if (CultureInfo.CurrentCulture.CompareInfo.Compare(dest, "Tuesday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
@@ -436,12 +434,14 @@ namespace WorkloadModeller
                         Duplicated("Wednesday", lstRows);
                     if (CultureInfo.CurrentCulture.CompareInfo.Compare(dest, "Thursday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
                         Duplicated("Thursday", lstRows);
+                    if (CultureInfo.CurrentCulture.CompareInfo.Compare(dest, "Friday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
+                        Duplicated("Friday", lstRows);
                 }
                             
                 else if (CultureInfo.CurrentCulture.CompareInfo.Compare(s, "Weekend (Sat-Sun)", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0)
                 {
-                    if (CultureInfo.CurrentCulture.CompareInfo.Compare(dest, "Friday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
-                        Duplicated("Friday", lstRows);
+                    if (CultureInfo.CurrentCulture.CompareInfo.Compare(dest, "Sunday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
+                        Duplicated("Sunday", lstRows);
                     if (CultureInfo.CurrentCulture.CompareInfo.Compare(dest, "Saturday", CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) != 0)
                         Duplicated("Saturday", lstRows);
                 }
