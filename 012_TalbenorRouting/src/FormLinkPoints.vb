@@ -477,6 +477,7 @@ Public Class FormLinkPoints
                                     DrawRouteLineAndFillAttributes(Point1X, Point1Y, Point2X, Point2Y)
                                     AddAttributesToCurrentItem(True)
                                     AddAttributesToCurrentItem(False)
+                                    gis.UpdateItem()
                                 End Try
                             End If
                             ' Clamped because skipped pairs make the count differ from ProgBarLen.

@@ -288,6 +288,55 @@ Public Class RoutingToolsTests
     End Sub
 
     <Fact>
+    Public Sub LinkDataPointsCommitsTheChosenAttributesOnTheLineOfARouteThatFails()
+        Dim host As Host = Start()
+        ' The schema offers two numeric columns (the type test is a hidden pattern, read as its id).
+        host.Document.Properties("11/0/FieldCount") = 2
+        host.Document.Properties("11/0/480907938") = 2
+        Dim columns As String() = {"Pupils", "Staff"}
+        For n As Integer = 0 To 1
+            host.Document.Properties("12/" & n & "/FieldType") = "480925085"
+            host.Document.Properties("12/" & n & "/FieldName") = columns(n)
+            host.Document.Properties("12/" & n & "/480907907") = columns(n)
+            host.Document.Properties("12/" & n & "/480907955") = columns(n) & "#"
+        Next
+        ' The cursors' position field is a hidden id; in SIS it is two fields, x and y, so here the
+        ' first chosen column stands in for y and the second is the one copied.
+        For Each item As Item In host.Document.Overlays.SelectMany(Function(o) o.Items)
+            item.Props("480908329") = item.Points(0)(0) & ";" & item.Points(0)(1)
+            item.Props("Staff#") = 7.0
+        Next
+        host.Answers("GisGetCursorFieldFormula$") = Function(a) "480908329;Pupils#;Staff#"
+        host.Document.Lists("480908132") = New List(Of Item) From {host.Document.Overlays(0).Items(0)}
+        host.Answers("GisShowUI$") = Function(a) "{""PickedOverlay"":""1""}"
+        Using w As New Windows(Sub(f)
+                                   If TypeOf f Is FormLinkPoints Then
+                                       SelectExpression(f, "Shortest")
+                                       CType(f, FormLinkPoints).NoGoTextBox.Text = "Homes"
+                                       CType(f, FormLinkPoints).AttributeTextBox.Text = "Schools"
+                                       CType(f, FormLinkPoints).OverlayBrowseButton.PerformClick()
+                                       CType(f, FormLinkPoints).AttributesButton.PerformClick()
+                                   ElseIf TypeOf f Is FormLineAttributes Then
+                                       Dim a As FormLineAttributes = CType(f, FormLineAttributes)
+                                       For i As Integer = 0 To 1
+                                           a.lbFromNodeAttributes.SetItemChecked(i, True)
+                                           a.lbToNodeAttributes.SetItemChecked(i, True)
+                                       Next
+                                       a.btnCancel.PerformClick()
+                                       Application.OpenForms.OfType(Of FormLinkPoints)().Single().OkButton.PerformClick()
+                                   End If
+                               End Sub)
+            host.Click("Link data points")
+        End Using
+
+        ' The route options come from the hidden strings, so the route fails and a straight line is
+        ' stored; the attributes copied onto it after that are committed too.
+        Dim lastAttribute As Integer = host.Calls.FindLastIndex(Function(c) c.StartsWith("Execute GisSetFlt(0, 0, ""480908345Staff#"", 7)"))
+        Assert.True(lastAttribute > 0)
+        Assert.Contains(host.Calls.Skip(lastAttribute), Function(c) c = "Execute GisUpdateItem()")
+    End Sub
+
+    <Fact>
     Public Sub MatchPointsKeepsItsPointsInASQLiteDatabase()
         Dim host As Host = Start()
         host.Document.Profile("routeMatchLayerFrom") = "Schools"
