@@ -192,7 +192,7 @@ namespace Gazetteer
                                         {
                                             if (hasSpecialCharacters)
                                             {
-                                                stringBuilder.AppendFormat("{0} = '{1}' OR ", searchCriterion.Field.Name, searchText.ToUpper());
+                                                stringBuilder.AppendFormat("({0} = '{1}' OR ", searchCriterion.Field.Name, searchText.ToUpper());
                                             }
                                             stringBuilder.AppendFormat("{0} LIKE '%{1}%'", searchCriterion.Field.Name, searchText);
                                             if (hasSpecialCharacters)
@@ -213,7 +213,7 @@ namespace Gazetteer
                                     {
                                         if (hasSpecialCharacters)
                                         {
-                                            stringBuilder.AppendFormat("{0} = '{1}' OR ", searchCriterion.Field.Name, searchText.ToUpper());
+                                            stringBuilder.AppendFormat("({0} = '{1}' OR ", searchCriterion.Field.Name, searchText.ToUpper());
                                         }
                                         stringBuilder.AppendFormat("{0} = '{1}'", searchCriterion.Field.Name, searchText);
                                         if (hasSpecialCharacters)
@@ -232,7 +232,7 @@ namespace Gazetteer
                                     {
                                         if (hasSpecialCharacters)
                                         {
-                                            stringBuilder.AppendFormat("{0} LIKE '{1}%' OR ", searchCriterion.Field.Name, searchText.ToUpper());
+                                            stringBuilder.AppendFormat("({0} LIKE '{1}%' OR ", searchCriterion.Field.Name, searchText.ToUpper());
                                         }
                                         stringBuilder.AppendFormat("{0} LIKE '{1}%'", searchCriterion.Field.Name, searchText);
                                         if (hasSpecialCharacters)
@@ -250,7 +250,7 @@ namespace Gazetteer
                             {
                                 if (hasSpecialCharacters)
                                 {
-                                    stringBuilder.AppendFormat("{0} LIKE '%{1}' OR ", searchCriterion.Field.Name, searchText.ToUpper());
+                                    stringBuilder.AppendFormat("({0} LIKE '%{1}' OR ", searchCriterion.Field.Name, searchText.ToUpper());
                                 }
                                 stringBuilder.AppendFormat("{0} LIKE '%{1}'", searchCriterion.Field.Name, searchText);
                                 if (hasSpecialCharacters)
@@ -284,7 +284,7 @@ namespace Gazetteer
             }
             if (stringBuilder.ToString() != "(")
             {
-                whereClause = stringBuilder.ToString();
+                whereClause = stringBuilder.ToString() + ")";
             }
             return whereClause;
         }

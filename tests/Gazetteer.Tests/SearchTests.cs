@@ -95,7 +95,7 @@ public class SearchTests : IDisposable
         Assert.Equal(new[] { "2 High Road" }, Find(Criteria(("street", "High Road")), null, "Exact"));
         Assert.Empty(Find(Criteria(("street", "High")), null, "Exact"));
         // Oracle looks up its text-indexed columns first; with no server here there are none.
-        Assert.Equal("(street = 'High Road'", new dbOracle("nowhere", "user", "pw").GetWhereClause(gaz, Criteria(("street", "High Road")), null, "Exact", false));
+        Assert.Equal("(street = 'High Road')", new dbOracle("nowhere", "user", "pw").GetWhereClause(gaz, Criteria(("street", "High Road")), null, "Exact", false));
         Assert.Equal(new[] { "3 Mill Lane" }, Find(Criteria(("street", "ill")), null, "Partial"));
         // The value goes to the database as written, quote included.
         Assert.Equal(new[] { "4 O'Neil Close" }, Find(Criteria(("street", "O'Neil")), null, "Starts with"));
@@ -114,6 +114,14 @@ public class SearchTests : IDisposable
         Assert.Equal(new[] { "1 High Street", "2 High Road" }, Find(Criteria(), "High", "Starts with"));
         // Forced upper case: the value is searched for in capitals.
         Assert.Empty(Find(Criteria(("street", "high")), null, "Starts with", true));
+    }
+
+    [Fact]
+    public void OracleAndAccessWhereClausesAreWholeConditions()
+    {
+        var oracle = new dbOracle("nowhere", "user", "pw");
+        // Text with a special character is also looked for in capitals: the two are one condition.
+        Assert.Equal("((street = 'SMITH-JONES' OR street = 'Smith-Jones'))", oracle.GetWhereClause(gaz, Criteria(("street", "Smith-Jones")), null, "Exact", false));
     }
 
     [Fact]
