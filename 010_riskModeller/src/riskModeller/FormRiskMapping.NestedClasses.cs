@@ -197,8 +197,10 @@ namespace riskModeller {
 				if (fixedWidth && w > 0) {
 					w = -w;
 				}
-				// Throws on fallback pens such as "Black", whose length is below two; on longer
-				// non-JSON text the result is not JSON.
+				// A fallback pen such as "Black" is a named style, not JSON, and is kept as it is.
+				if (!pen.StartsWith("{")) {
+					return pen;
+				}
 				return string.Format("{0},\"Width\":{1}}}}}", pen.Substring(0, pen.Length - 2), w);
 			}
 
