@@ -224,7 +224,7 @@ namespace Gazetteer
                         {
                             if (searchCriterion.Field.Name == postcodeField)
                             {
-                                stringBuilder.AppendFormat("{0}", this.BuildPostCodeCondition(postcodeField, searchText, false));
+                                stringBuilder.AppendFormat("({0} OR ", this.BuildPostCodeCondition(postcodeField, searchText, false));
                                 postcodeConditionAdded = true;
                             }
                             string option = searchOption.ToUpper().Substring(0, 4);

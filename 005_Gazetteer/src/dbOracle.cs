@@ -170,7 +170,7 @@ namespace Gazetteer
                             bool hasSpecialCharacters = Regex.IsMatch(searchText, "[-%_\\?\\[\\]\\#\\']");
                             if (searchCriterion.Field.Name == postcodeField)
                             {
-                                stringBuilder.AppendFormat("{0}", this.BuildPostCodeCondition(postcodeField, searchText, forceUpperCaseInDatabase));
+                                stringBuilder.AppendFormat("({0} OR ", this.BuildPostCodeCondition(postcodeField, searchText, forceUpperCaseInDatabase));
                                 postcodeConditionAdded = true;
                             }
                             string option = searchOption.ToUpper().Substring(0, 4);

@@ -122,6 +122,11 @@ public class SearchTests : IDisposable
         var oracle = new dbOracle("nowhere", "user", "pw");
         // Text with a special character is also looked for in capitals: the two are one condition.
         Assert.Equal("((street = 'SMITH-JONES' OR street = 'Smith-Jones'))", oracle.GetWhereClause(gaz, Criteria(("street", "Smith-Jones")), null, "Exact", false));
+        foreach (Database db in new Database[] { oracle, new dbAccess() })
+        {
+            // A postcode field is matched as a postcode or by the search option.
+            Assert.Equal("((postcode LIKE 'AB1 2CD' OR postcode LIKE 'AB1 2CD%'))", db.GetWhereClause(gaz, Criteria(("postcode", "AB1 2CD")), null, "Starts with", false));
+        }
     }
 
     [Fact]
