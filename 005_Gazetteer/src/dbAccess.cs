@@ -270,10 +270,6 @@ namespace Gazetteer
             {
                 if (conditionCount > 0)
                 {
-                    stringBuilder.Append(" AND ");
-                }
-                else
-                {
                     stringBuilder.Append(" OR ");
                 }
                 stringBuilder.Append(this.BuildPostCodeCondition(postcodeField, searchAllText, false));

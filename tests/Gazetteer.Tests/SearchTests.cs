@@ -126,6 +126,9 @@ public class SearchTests : IDisposable
         {
             // A postcode field is matched as a postcode or by the search option.
             Assert.Equal("((postcode LIKE 'AB1 2CD' OR postcode LIKE 'AB1 2CD%'))", db.GetWhereClause(gaz, Criteria(("postcode", "AB1 2CD")), null, "Starts with", false));
+            // Search all also looks in a postcode that is no search field, as one more alternative.
+            Assert.Equal("(street LIKE 'High%' OR postcode LIKE 'High')", db.GetWhereClause(gaz, Criteria().Where(c => c.Field.Name == "street").ToList(), "High", "Starts with", false));
+            Assert.Equal("(postcode LIKE 'High')", db.GetWhereClause(gaz, Criteria().Where(c => c.Field.IsInteger()).ToList(), "High", "Starts with", false));
         }
     }
 
