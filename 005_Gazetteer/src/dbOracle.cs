@@ -186,7 +186,7 @@ namespace Gazetteer
                                         }
                                         if (forceUpperCaseInDatabase)
                                         {
-                                            stringBuilder.AppendFormat("{0} LIKE '%{1}%' ESCAPE '{2}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
+                                            stringBuilder.AppendFormat("{2}({0}) LIKE '%{1}%'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
                                         }
                                         else
                                         {
@@ -207,7 +207,7 @@ namespace Gazetteer
                                     }
                                     else if (forceUpperCaseInDatabase)
                                     {
-                                        stringBuilder.AppendFormat("{0} = '{1}' ESCAPE '{2}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
+                                        stringBuilder.AppendFormat("{2}({0}) = '{1}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
                                     }
                                     else
                                     {
@@ -226,7 +226,7 @@ namespace Gazetteer
                                 {
                                     if (forceUpperCaseInDatabase)
                                     {
-                                        stringBuilder.AppendFormat("{0} LIKE '{1}%' ESCAPE '{2}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
+                                        stringBuilder.AppendFormat("{2}({0}) LIKE '{1}%'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
                                     }
                                     else
                                     {
@@ -244,7 +244,7 @@ namespace Gazetteer
                             }
                             else if (forceUpperCaseInDatabase)
                             {
-                                stringBuilder.AppendFormat("{0} LIKE '%{1}' ESCAPE '{2}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
+                                stringBuilder.AppendFormat("{2}({0}) LIKE '%{1}'", searchCriterion.Field.Name, searchText.ToUpper(), this.databaseFunctionUpper);
                             }
                             else
                             {
@@ -364,7 +364,7 @@ namespace Gazetteer
             {
                 if (UpCaseSearchTerm)
                 {
-                    condition = string.Format("REPLACE(UPPER({0}), ' ', '{2}') = '{1}'", defaultPostcodeField, searchFor, this.databaseFunctionUpper);
+                    condition = string.Format("REPLACE(UPPER({0}), ' ', '') = '{1}'", defaultPostcodeField, input, this.databaseFunctionUpper);
                 }
                 else
                 {

@@ -122,6 +122,8 @@ public class SearchTests : IDisposable
         var oracle = new dbOracle("nowhere", "user", "pw");
         // Text with a special character is also looked for in capitals: the two are one condition.
         Assert.Equal("((street = 'SMITH-JONES' OR street = 'Smith-Jones'))", oracle.GetWhereClause(gaz, Criteria(("street", "Smith-Jones")), null, "Exact", false));
+        // Forced upper case: the postcode and the column are compared in capitals, spaces left out of the postcode.
+        Assert.Equal("((REPLACE(UPPER(postcode), ' ', '') = 'AB12CD' OR Upper(postcode) = 'AB1 2CD'))", oracle.GetWhereClause(gaz, Criteria(("postcode", "ab1 2cd")), null, "Exact", true));
         foreach (Database db in new Database[] { oracle, new dbAccess() })
         {
             // A postcode field is matched as a postcode or by the search option.
