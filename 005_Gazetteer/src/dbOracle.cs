@@ -364,7 +364,7 @@ namespace Gazetteer
             {
                 if (UpCaseSearchTerm)
                 {
-                    condition = string.Format("REPLACE(UPPER({0}), ' ', '') = '{1}'", defaultPostcodeField, input, this.databaseFunctionUpper);
+                    condition = string.Format("REPLACE(UPPER({0}), ' ', '') = '{1}'", defaultPostcodeField, input);
                 }
                 else
                 {
