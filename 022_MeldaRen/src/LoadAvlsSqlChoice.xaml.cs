@@ -26,7 +26,7 @@ namespace MeldaRen
             // was built.
             hWnd = GetActiveWindow();
             this.Db = Db;
-            mapExplorer = (Desktop)Application.Current.Properties["OnlyDesktop"];
+            mapExplorer = (Desktop)Application.Current.Properties["SIS_object"];
 
             // Profile value "FALSE", or no stored value, selects the table option; any other
             // stored text selects custom SQL.

@@ -30,7 +30,7 @@ namespace MeldaRen
             // Columns are read once here; every combo shares this same list, so selected indexes
             // all refer to one ordering.
             this.Columns = this.Db.TableColumns();
-            this.mapExplorer = (Desktop)Application.Current.Properties["OnlyDesktop"];
+            this.mapExplorer = (Desktop)Application.Current.Properties["SIS_object"];
 
             this.callsignComboBox.ItemsSource = this.Columns;
             this.xComboBox.ItemsSource = this.Columns;

@@ -25,7 +25,7 @@ namespace MeldaRen
             InitializeComponent();
             hWnd = GetActiveWindow();
             this.Db = Db;
-            this.mapExplorer = (Desktop)Application.Current.Properties["OnlyDesktop"];
+            this.mapExplorer = (Desktop)Application.Current.Properties["SIS_object"];
 
             // The profile keys say "Statues"; they must stay spelled this way to read values saved
             // earlier. "TRUE" means filtering by checked statuses.

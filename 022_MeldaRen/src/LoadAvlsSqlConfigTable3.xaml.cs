@@ -25,7 +25,7 @@ namespace MeldaRen
             InitializeComponent();
             hWnd = GetActiveWindow();
             this.Db = Db;
-            this.mapExplorer = (Desktop)Application.Current.Properties["OnlyDesktop"];
+            this.mapExplorer = (Desktop)Application.Current.Properties["SIS_object"];
             this.SetDefaults();
         }
         private void Button_Back_Click(object sender, RoutedEventArgs e)
