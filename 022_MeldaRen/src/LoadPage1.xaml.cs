@@ -30,7 +30,7 @@ namespace MeldaRen
                 ConfigListDatabases cb = new ConfigListDatabases();
                 DatabaseListBox.ItemsSource = cb;
 
-                TheSis = (Desktop)Application.Current.Properties["TheSis"];
+                TheSis = (Desktop)Application.Current.Properties["SIS_object"];
             }
 
         [DllImport("user32.dll", CharSet = CharSet.Auto, ExactSpelling = true)]
