@@ -450,6 +450,7 @@ namespace Talbenor.WorkloadModeller.Database
                 {
                     // Failed to import
                     lastError = GenerateExceptionMessage(SqlCommand.CommandText, Ex);
+                    OnRaiseWmDbEvent(new ProgressChangedEventArgs(-1, lastError));
                     SqlTransaction.Rollback();
                     Commit = false;
                 }

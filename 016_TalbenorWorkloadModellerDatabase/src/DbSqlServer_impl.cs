@@ -178,7 +178,7 @@ namespace Talbenor.WorkloadModeller.Database
         //
         public override bool PopulateTable(TableType tableType, string TableName, System.Data.DataTable Dt)
         {
-            // This always returns false. Failures are reported only through lastError.
+            // This always returns false. Failures are kept in lastError and raised as a WmDb event.
             bool bRetVal = false;
 
             switch (tableType)
@@ -189,8 +189,8 @@ namespace Talbenor.WorkloadModeller.Database
                 case TableType.Recqs:
                     try
                     {
-                        // Insert errors are caught and stored in lastError instead of being
-                        // thrown.
+                        // Insert errors are caught, stored in lastError and raised as a WmDb
+                        // event instead of being thrown.
                         InsertTableRows(Dt, PrefixedTableName(tableType, TableName), false);
                     }
                     catch (System.Exception e)
