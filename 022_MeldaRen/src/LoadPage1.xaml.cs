@@ -60,14 +60,14 @@ namespace MeldaRen
 
                 bool dbOpen = false;
 
-                // DatabaseType chooses the route: "None" is a local SQLite file and
-                // "MicrosoftSqlServer" goes to the connect page. Any other value throws.
+                // DatabaseType chooses the route: "AccessDb" is a local SQLite file and
+                // "MSSqlServer" goes to the connect page. Any other value throws.
                 string selection =
                     ((ConfigListDatabaseItem)DatabaseListBox.SelectedItem).DatabaseType;
 
                 switch (selection)
                 {
-                    case "None":
+                    case "AccessDb":
                     {
                         // The last speed database path is used to choose the folder, and on open
                         // the file name, that the dialog starts in.
@@ -180,7 +180,7 @@ namespace MeldaRen
                         }
                     }
                         break;
-                    case "MicrosoftSqlServer":
+                    case "MSSqlServer":
                     {
                         if (NewDatabaseRadio.IsChecked == true)
                         {
