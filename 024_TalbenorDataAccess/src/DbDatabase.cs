@@ -23,10 +23,9 @@ namespace Talbenor.DataAccess
         /// </summary>
         public DbDatabase()
         {
-            // The lock object is static but is replaced on every construction, so two threads
-            // entering GetDBParameterString while another instance is being built can hold
-            // different lock objects.
-            m_dbParamsLock = new object();
+            // The lock object is static and made once, so every instance locks the same object.
+            if (m_dbParamsLock == null)
+                m_dbParamsLock = new object();
             // The provider metadata cache is created once and shared by all instances; later
             // constructors keep the entries already stored.
             if (m_dbParams == null)
@@ -364,21 +363,23 @@ namespace Talbenor.DataAccess
         public string GetDBParameterString(string Identifier, string provider, string connectionString)
         {
             string returnString = null;
-            // The check sits outside the lock, so two threads can both miss the cache and both
-            // call Add, and the second Add throws for the duplicate key.
-            if (!m_dbParams.ContainsKey(provider))
+            // The check, the Add and the read all sit inside the lock, so the cache is loaded once
+            // per provider and never read while another thread writes to it.
+            DataSourceInformation dsi;
+            lock (m_dbParamsLock)
             {
-                lock (m_dbParamsLock)
+                if (!m_dbParams.ContainsKey(provider))
                 {
                     DataSourceInformation dsi1 = GetDSI(connectionString, provider);
                     if (dsi1 != null)
                         m_dbParams.Add(provider, dsi1);
                 }
+                dsi = m_dbParams[provider];
             }
-            // If the metadata could not be loaded, no entry was added and this indexer throws
+            // If the metadata could not be loaded, no entry was added and the indexer above throws
             // KeyNotFoundException. A provider that reports no usable parameter names gets the
             // positional marker "?".
-            if (m_dbParams[provider].ParameterNameMaxLength < 1)
+            if (dsi.ParameterNameMaxLength < 1)
             {
                 returnString = "?";
             }
@@ -387,7 +388,7 @@ namespace Talbenor.DataAccess
                 // Only the first character of ParameterMarkerPattern is used as the prefix; for
                 // example a pattern beginning with "@" and Identifier "id" gives "@id". An empty
                 // pattern throws IndexOutOfRangeException.
-                returnString = string.Format("{0}{1}", ((DataSourceInformation)m_dbParams[provider]).ParameterMarkerPattern[0], Identifier);
+                returnString = string.Format("{0}{1}", dsi.ParameterMarkerPattern[0], Identifier);
             }
             return returnString;
         }
