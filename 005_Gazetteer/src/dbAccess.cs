@@ -288,27 +288,27 @@ namespace Gazetteer
         {
             string condition = null;
             string input = searchFor.Replace(" ", string.Empty);
-            if (input.Length <= 8 && !Regex.IsMatch(input, "[0-9]+"))
+            if (input.Length <= 8 && Regex.IsMatch(input, "[0-9]+"))
             {
                 if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
                 {
-                    Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
+                    Match match = Regex.Match(input, "[0-9][A-Z]{2}$");
                     StringBuilder stringBuilder = new StringBuilder();
-                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2)));
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index), input.Substring(match.Index)));
                     condition = stringBuilder.ToString();
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
                 {
-                    Match match = Regex.Match(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
+                    Match match = Regex.Match(input, "[0-9][A-Z]{2}$");
                     StringBuilder stringBuilder = new StringBuilder();
-                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1)));
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index), input.Substring(match.Index)));
                     condition = stringBuilder.ToString();
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$"))
                 {
-                    Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$");
+                    Match match = Regex.Match(input, "[0-9][A-Z]{2}$");
                     StringBuilder stringBuilder = new StringBuilder();
-                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2)));
+                    stringBuilder.Append(string.Format("{0} LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index), input.Substring(match.Index)));
                     condition = stringBuilder.ToString();
                 }
             }

@@ -303,59 +303,59 @@ namespace Gazetteer
                 upperFunction = this.databaseFunctionUpper;
             }
             string condition = null;
-            if (input.Length <= 8 && !Regex.IsMatch(input, "[0-9]+"))
+            if (input.Length <= 8 && Regex.IsMatch(input, "[0-9]+"))
             {
                 if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
                 {
-                    Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
+                    Match match = Regex.Match(input, "[0-9][A-Z]{2}$");
                     if (UpCaseSearchTerm)
                     {
-                        condition = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), this.databaseFunctionUpper);
+                        condition = string.Format("REPLACE({4}({0}), ' ', '') LIKE '{1}' OR {4}({0}) LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index), input.Substring(match.Index), this.databaseFunctionUpper);
                     }
                     else
                     {
                         StringBuilder stringBuilder = new StringBuilder();
                         if (hasSpecialCharacters)
                         {
-                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index + 2).ToUpper(), input.Substring(match.Index + 2, input.Length - match.Index - 2).ToUpper()));
+                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index).ToUpper(), input.Substring(match.Index).ToUpper()));
                         }
-                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), upperFunction));
+                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index), input.Substring(match.Index), upperFunction));
                         condition = stringBuilder.ToString();
                     }
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$"))
                 {
-                    Match match = Regex.Match(input, "^[A-Z]{2}[0-9]{1,2}[A-Z]{1}[0-9]{1}[A-Z]{2}$");
+                    Match match = Regex.Match(input, "[0-9][A-Z]{2}$");
                     if (UpCaseSearchTerm)
                     {
-                        condition = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1), this.databaseFunctionUpper);
+                        condition = string.Format("REPLACE({4}({0}), ' ', '') LIKE '{1}' OR {4}({0}) LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index), input.Substring(match.Index), this.databaseFunctionUpper);
                     }
                     else
                     {
                         StringBuilder stringBuilder = new StringBuilder();
                         if (hasSpecialCharacters)
                         {
-                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index + 1).ToUpper(), input.Substring(match.Index + 1, input.Length - match.Index - 1).ToUpper()));
+                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index).ToUpper(), input.Substring(match.Index).ToUpper()));
                         }
-                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 1), input.Substring(match.Index + 1, input.Length - match.Index - 1)));
+                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index), input.Substring(match.Index)));
                         condition = stringBuilder.ToString();
                     }
                 }
                 else if (Regex.IsMatch(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$"))
                 {
-                    Match match = Regex.Match(input, "^[A-Z]{1,2}[0-9]{1,2}[A-Z]{2}$");
+                    Match match = Regex.Match(input, "[0-9][A-Z]{2}$");
                     if (UpCaseSearchTerm)
                     {
-                        condition = string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2), upperFunction);
+                        condition = string.Format("REPLACE({4}({0}), ' ', '') LIKE '{1}' OR {4}({0}) LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index), input.Substring(match.Index), upperFunction);
                     }
                     else
                     {
                         StringBuilder stringBuilder = new StringBuilder();
                         if (hasSpecialCharacters)
                         {
-                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index + 2).ToUpper(), input.Substring(match.Index + 2, input.Length - match.Index - 2).ToUpper()));
+                            stringBuilder.Append(string.Format("REPLACE(UPPER({0}), ' ', '') LIKE '{1}' ESCAPE '{2}' OR UPPER({0}) LIKE '{3} {4}' ESCAPE '{2}' OR", defaultPostcodeField, input.ToUpper(), input.Substring(0, match.Index).ToUpper(), input.Substring(match.Index).ToUpper()));
                         }
-                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index + 2), input.Substring(match.Index + 2, input.Length - match.Index - 2)));
+                        stringBuilder.Append(string.Format("REPLACE({0}, ' ', '') LIKE '{1}' OR {0} LIKE '{2} {3}'", defaultPostcodeField, input, input.Substring(0, match.Index), input.Substring(match.Index)));
                         condition = stringBuilder.ToString();
                     }
                 }

@@ -122,12 +122,13 @@ public class SearchTests : IDisposable
         var oracle = new dbOracle("nowhere", "user", "pw");
         // Text with a special character is also looked for in capitals: the two are one condition.
         Assert.Equal("((street = 'SMITH-JONES' OR street = 'Smith-Jones'))", oracle.GetWhereClause(gaz, Criteria(("street", "Smith-Jones")), null, "Exact", false));
-        // Forced upper case: the postcode and the column are compared in capitals, spaces left out of the postcode.
-        Assert.Equal("((REPLACE(UPPER(postcode), ' ', '') = 'AB12CD' OR Upper(postcode) = 'AB1 2CD'))", oracle.GetWhereClause(gaz, Criteria(("postcode", "ab1 2cd")), null, "Exact", true));
+        // Forced upper case: the postcode and the column are compared in capitals, the postcode with and without its space.
+        Assert.Equal("((REPLACE(Upper(postcode), ' ', '') LIKE 'AB12CD' OR Upper(postcode) LIKE 'AB1 2CD' OR Upper(postcode) = 'AB1 2CD'))", oracle.GetWhereClause(gaz, Criteria(("postcode", "ab1 2cd")), null, "Exact", true));
+        // A postcode field is matched as a postcode, its space put before the last three characters, or by the search option.
+        Assert.Equal("((REPLACE(postcode, ' ', '') LIKE 'W1A0AX' OR postcode LIKE 'W1A 0AX' OR postcode LIKE 'W1A0AX%'))", oracle.GetWhereClause(gaz, Criteria(("postcode", "W1A0AX")), null, "Starts with", false));
+        Assert.Equal("((postcode LIKE 'AB12CD' OR postcode LIKE 'AB1 2CD' OR postcode LIKE 'AB1 2CD%'))", new dbAccess().GetWhereClause(gaz, Criteria(("postcode", "AB1 2CD")), null, "Starts with", false));
         foreach (Database db in new Database[] { oracle, new dbAccess() })
         {
-            // A postcode field is matched as a postcode or by the search option.
-            Assert.Equal("((postcode LIKE 'AB1 2CD' OR postcode LIKE 'AB1 2CD%'))", db.GetWhereClause(gaz, Criteria(("postcode", "AB1 2CD")), null, "Starts with", false));
             // Search all also looks in a postcode that is no search field, as one more alternative.
             Assert.Equal("(street LIKE 'High%' OR postcode LIKE 'High')", db.GetWhereClause(gaz, Criteria().Where(c => c.Field.Name == "street").ToList(), "High", "Starts with", false));
             Assert.Equal("(postcode LIKE 'High')", db.GetWhereClause(gaz, Criteria().Where(c => c.Field.IsInteger()).ToList(), "High", "Starts with", false));
