@@ -351,8 +351,9 @@ Partial Public Class FormSettings
 
         Next oMatch
 
-        ' A BINARY term adds one extra row with the fixed road toll item, after all parsed rows.
-        Dim oMatch1 As Match = Regex.Match(strExpression, "(\(BINARY(?= '0' =|))", RegexOptions.IgnoreCase)
+        ' The first BINARY '0' term adds one extra row with the fixed road toll item and its
+        ' quoted value, after all parsed rows.
+        Dim oMatch1 As Match = Regex.Match(strExpression, "(\(BINARY(?= '0' = '(?<value>.*?)'\)))", RegexOptions.IgnoreCase)
         If oMatch1.Success Then
 
             Dim oNewRow As New DataGridViewRow()

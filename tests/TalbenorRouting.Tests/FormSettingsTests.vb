@@ -101,6 +101,18 @@ Public Class FormSettingsTests
     End Sub
 
     <Fact>
+    Public Sub ABinaryZeroTermAddsTheRoadTollRowWithItsValue()
+        Dim host As Host = Start()
+        Dim tolls As RoutingExpression = AddLinkExpression(host, "Tolls", "$LINK_TOLL_EXPRESSION$ (BINARY '1' = '2') (BINARY '0' = '4')")
+        host.Document.Profile("r_EXPNAME") = tolls.FullName
+
+        Dim rows As String = Nothing
+        OpenSettings(host, Sub(form) rows = String.Join(",", form.LinkGrid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) r.Cells(0).Value & "=" & r.Cells(2).Value)))
+
+        Assert.Equal("Is a Road based toll from B to A.=4", rows)
+    End Sub
+
+    <Fact>
     Public Sub ABlankNameIsRefusedAndNothingIsSaved()
         Dim host As Host = Start()
         Dim tolls As RoutingExpression = AddLinkExpression(host, "Tolls", "(dgvLinkExpressions_Attribute A12') '5')")
