@@ -51,7 +51,8 @@ public class ResultsJobTests
                 Assert.Empty(windows.Errors);
                 Assert.Equal(new[] { "frmAttendance", "frmResults" }, windows.FormTypes);
                 Assert.Equal(5, ModellerUtilities.SpareCounter);
-                Assert.Equal("Workbook = 'Attendance2023", ModellerUtilities.ScratchText);
+                // The results form reads the chosen workbook as its batch twin (Attendance) passes it.
+                Assert.Equal("942362020Attendance2023", ModellerUtilities.ScratchText);
             }
 
             Assert.Equal(string.Empty, exported);

@@ -195,11 +195,11 @@ namespace WorkloadModeller
 			}
 			if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(workbookFilter.ToUpper(), "ALL", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
 			{
-				workbookFilter = "Workbook NOT LIKE 'Summary%'";
+				workbookFilter = EmbeddedStringLoader.GetString(942362110);
 			}
 			else
 			{
-				workbookFilter = "Workbook = '" + workbookFilter;
+				workbookFilter = EmbeddedStringLoader.GetString(942362020) + workbookFilter;
 			}
 			ModellerUtilities.ScratchText = workbookFilter;
 			if (NoFilterRadio().Checked)
