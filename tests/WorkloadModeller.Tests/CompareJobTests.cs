@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Data.SQLite;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
@@ -92,6 +93,28 @@ public class CompareJobTests
         {
             File.Delete(baseCase);
             File.Delete(option);
+        }
+    }
+
+    /// <summary>
+    /// Which pair of queries lists a comparison's resources follows the ATCR values of the base:
+    /// none at all reads as empty (the pair for "0"), and one value that is no form of zero as
+    /// something else.
+    /// </summary>
+    [Fact]
+    public void ResourceGroupsAreClassifiedByTheirAtcrValues()
+    {
+        using (var connection = new SQLiteConnection("Data Source=:memory:"))
+        {
+            connection.Open();
+            SQLiteCommand command = connection.CreateCommand();
+            command.CommandText = "CREATE TABLE V_VWC (ROOTUID INTEGER, ATCR TEXT)";
+            command.ExecuteNonQuery();
+            var workbook = new wmWorkbook();
+            Assert.Equal(0, Reach.Call(workbook, "ClassifyGroupCount", command, 0));
+            command.CommandText = "INSERT INTO V_VWC VALUES (0, 'Pumps')";
+            command.ExecuteNonQuery();
+            Assert.Equal(2, Reach.Call(workbook, "ClassifyGroupCount", command, 0));
         }
     }
 }

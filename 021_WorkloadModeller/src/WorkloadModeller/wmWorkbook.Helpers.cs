@@ -89,10 +89,9 @@ namespace WorkloadModeller
             const CompareOptions compareOptions = CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth;
             CompareInfo compareInfo = CultureInfo.CurrentCulture.CompareInfo;
 
-            // A single distinct value equal to "0" gives 0, and a single value equal to "ZERO"
-            // gives 1. Both comparisons ignore case, kana type and width. Any other single value,
-            // or no rows at all, falls through and gives -1.
-            if (distinctValues.Count == 1 && compareInfo.Compare( distinctValues[0], "0", compareOptions) == 0)
+            // No rows, or a single distinct value equal to "0", gives 0, and a single value equal
+            // to "ZERO" gives 1. Both comparisons ignore case, kana type and width.
+            if (distinctValues.Count == 0 || (distinctValues.Count == 1 && compareInfo.Compare( distinctValues[0], "0", compareOptions) == 0))
             {
                 return 0;
             }
@@ -100,8 +99,9 @@ namespace WorkloadModeller
             {
                 return 1;
             }
-            // Two or more distinct values give 2, even if every one of them is a form of zero.
-            if (distinctValues.Count > 1)
+            // Any other single value, or two or more distinct values, give 2, even if every one
+            // of them is a form of zero.
+            if (distinctValues.Count > 0)
             {
                 return 2;
             }
