@@ -205,9 +205,10 @@ internal static partial class AppUtilities {
                 return;
             }
         }
-        // Excel is started by its ProgId and gets a new workbook. It is only closed at the end of
-        // a completed run, so the early returns below leave that instance running.
-        workbook = ((Microsoft.Office.Interop.Excel.Application)Microsoft.VisualBasic.Interaction.CreateObject("Excel.Application")).Workbooks.Add(System.Type.Missing);
+        // Excel is started by its ProgId and gets a new workbook. It is only closed and quit at the
+        // end of a completed run, so the early returns below leave that instance running.
+        Microsoft.Office.Interop.Excel.Application excel = (Microsoft.Office.Interop.Excel.Application)Microsoft.VisualBasic.Interaction.CreateObject("Excel.Application");
+        workbook = excel.Workbooks.Add(System.Type.Missing);
         var secondRules = new System.Collections.Generic.List<ModellerUtilities.ResponseRule>();
         var firstRules = new System.Collections.Generic.List<ModellerUtilities.ResponseRule>();
         if (UseSecondLimit && !ModellerUtilities.LoadResponseRules(secondRules, EmbeddedStringLoader.GetString(942372177)))
@@ -930,6 +931,7 @@ internal static partial class AppUtilities {
                 DesktopBridge.SetProfileString(desktop, EmbeddedStringLoader.GetString(942357127), EmbeddedStringLoader.GetString(942357283));
             }
             workbook.Close(System.Type.Missing, System.Type.Missing, System.Type.Missing);
+            excel.Quit();
         }
         stopwatch.Stop();
         // The elapsed time is only shown when date labels are enabled.
