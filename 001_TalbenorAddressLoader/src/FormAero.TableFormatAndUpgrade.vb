@@ -346,6 +346,8 @@ Partial Public Class FormAero
             End Select
           Next 'Each update As columnUpdate
         Next 'fileNo
+      Else
+        result = False
       End If
     End If
 

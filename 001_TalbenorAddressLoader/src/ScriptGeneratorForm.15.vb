@@ -242,6 +242,8 @@ Partial Public NotInheritable Class ScriptGeneratorForm
                         End Select
                     Next
                 Next
+            Else
+                success = False
             End If
         End If
         If success Then

@@ -134,6 +134,20 @@ Public Class LoadTests
         Assert.Contains("Mapping successful", LastLog(work))
         Assert.Equal({"2010-03-12", "2011-05-06", "2009-01-02"}, Rows("SELECT la_start_date::text FROM versions_std ORDER BY uprn").Select(Function(r) r(0)))
         Assert.Equal(50.72, Scalar("SELECT latitude FROM versions_std WHERE uprn = 700000000002"))
+
+        ' Definitions that cannot be read (none stand beside this test process's entry program) fail the mapping.
+        Using form As FormAero = NewLoaderForm()
+            _log.LogfileFolder = NewFolder()
+            SetField(form, "_addressdata", Enums.addressBase.standard)
+            SetField(form, "_targetTableFormat", Enums.addressBase.standard_v2)
+            SetField(form, "_upgradeSqlToFormat", Enums.addressBase.standard_v2)
+            _gvRunFromCommandLine = True
+            Try
+                Assert.False(CBool(Invoke(form, "upgradeSqlColumns")))
+            Finally
+                _gvRunFromCommandLine = False
+            End Try
+        End Using
     End Sub
 
     <Fact>
