@@ -32,8 +32,10 @@ Public Class FormGridAlignment
         ' handler rescales the fields from indices to stored values.
         VerticalStyleCombo.SelectedIndex = varVerticalAlignment
 
-        'Set sample image.
-        PreviewBox.Image = GridImages.Images("Align" & CStr(varVerticalAlignment + varHorizontalAlignment))
+        'Set sample image. The images run left to right along the top row, then the middle and the
+        ' bottom rows, so the image is the horizontal index (half its stored value) plus three times
+        ' the vertical index (its stored value).
+        PreviewBox.Image = GridImages.Images(varHorizontalAlignment \ 2 + varVerticalAlignment)
 
     End Sub
     '=======================================================================
@@ -50,7 +52,7 @@ Public Class FormGridAlignment
         varHorizontalAlignment = HorizontalStyleCombo.SelectedIndex * 2
 
         'Set sample image.
-        PreviewBox.Image = GridImages.Images("Align" & CStr(varVerticalAlignment + varHorizontalAlignment))
+        PreviewBox.Image = GridImages.Images(varHorizontalAlignment \ 2 + varVerticalAlignment)
 
     End Sub
     '=======================================================================
@@ -60,7 +62,7 @@ Public Class FormGridAlignment
         varVerticalAlignment = VerticalStyleCombo.SelectedIndex * 3
 
         'Set sample image.
-        PreviewBox.Image = GridImages.Images("Align" & CStr(varVerticalAlignment + varHorizontalAlignment))
+        PreviewBox.Image = GridImages.Images(varHorizontalAlignment \ 2 + varVerticalAlignment)
 
     End Sub
     '=======================================================================

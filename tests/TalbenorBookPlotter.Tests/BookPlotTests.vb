@@ -115,6 +115,42 @@ Public Class BookPlotTests
         Assert.Equal({"Parcels"}, host.Document.Overlays.Select(Function(o) o.Name))
     End Sub
 
+    <Fact>
+    Public Sub GridAlignmentDialogPreviewsTheChosenAlignment()
+        Dim host As Host = Start(Map("{'overlays':[{'name':'Parcels','items':[{'type':'point','points':[[100,200]]}]}]}"))
+        host.Document.Selection.AddRange(host.Document.Overlays(0).Items)
+        host.Answers("GisNolCatalog$") = Function(a) "A4 Landscape"
+        Dim previews As New List(Of Drawing.Image)
+
+        Using boxes As New MessageBoxes(),
+              form As New FormBookPlotter(host.NewDesktop(), CType(host.Programs(0), BookPlotter)),
+              dialog As New WhenShown(Of FormGridAlignment)(
+                Sub(f)
+                    Dim preview As PictureBox = Field(Of PictureBox)(f, "PreviewBox")
+                    previews.Add(preview.Image)
+                    Field(Of ComboBox)(f, "HorizontalStyleCombo").SelectedIndex = 0
+                    Field(Of ComboBox)(f, "VerticalStyleCombo").SelectedIndex = 0
+                    previews.Add(preview.Image)
+                    Field(Of Button)(f, "OkButton").PerformClick()
+                End Sub)
+            form.Show()
+            Application.DoEvents()
+            Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
+            Field(Of RadioButton)(form, "PagePerItemOption").Checked = True
+            PressNext(wizard)
+            Field(Of ListView)(form, "PpiLayerList").Items(0).Checked = True
+            Field(Of RadioButton)(form, "SelectedItemsRadio").Checked = True
+            PressNext(wizard)
+            Assert.Same(Field(Of Object)(form, "PlotSettingsPage"), wizard.SelectedPage)
+            Field(Of Button)(form, "GridAlignmentButton").PerformClick()
+            Assert.True(dialog.Shown)
+        End Using
+
+        ' The preview shows an image when the dialog opens and after each choice.
+        Assert.Equal(2, previews.Count)
+        Assert.DoesNotContain(Nothing, previews)
+    End Sub
+
     ''' <summary>
     ''' Book Plot as in the first case, one page per selected point of Parcels exported as a PDF
     ''' page, without the merge; beforeFinish sets what a case adds before Finish. Returns the
