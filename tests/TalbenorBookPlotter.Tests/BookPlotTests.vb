@@ -116,7 +116,7 @@ Public Class BookPlotTests
     End Sub
 
     <Fact>
-    Public Sub GridAlignmentDialogPreviewsTheChosenAlignment()
+    Public Sub GridAlignmentDialogPreviewsAndKeepsTheChosenAlignment()
         Dim host As Host = Start(Map("{'overlays':[{'name':'Parcels','items':[{'type':'point','points':[[100,200]]}]}]}"))
         host.Document.Selection.AddRange(host.Document.Overlays(0).Items)
         host.Answers("GisNolCatalog$") = Function(a) "A4 Landscape"
@@ -144,6 +144,8 @@ Public Class BookPlotTests
             Assert.Same(Field(Of Object)(form, "PlotSettingsPage"), wizard.SelectedPage)
             Field(Of Button)(form, "GridAlignmentButton").PerformClick()
             Assert.True(dialog.Shown)
+            ' Left and Top, stored as 2 and 3: the page names that pair.
+            Assert.Equal(Id(-268140503), Field(Of Label)(form, "GridAlignmentLabel").Text)
         End Using
 
         ' The preview shows an image when the dialog opens and after each choice.
