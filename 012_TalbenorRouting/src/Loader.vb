@@ -415,10 +415,11 @@ Public Class Loader
             SetUpLocalNol(Sis)
 
             RoutingHelpers.DefaultProfileName = Sis.GetProfileStr(My.Resources.DefaultSettings_Location, My.Resources.InstallID)
-            ' Convert.ToInt32 throws on a non-numeric profile value, which lands in the Catch
-            ' below and clears both local NOL paths.
+            ' Convert.ToInt32 throws on a non-numeric time format, which lands in the Catch below
+            ' and clears both local NOL paths. The routing key also holds the routing choice, so a
+            ' non-numeric value there reads as 0, the unit's own default.
             RoutingHelpers.TimeFormatMode = Convert.ToInt32(Sis.GetProfileStr(My.Resources.DefaultSettings_TimeFormat, 1.ToString))
-            RoutingHelpers.DistanceUnitMode = Convert.ToInt32(Sis.GetProfileStr(My.Resources.DefaultSettings_Routing, 0.ToString))
+            Integer.TryParse(Sis.GetProfileStr(My.Resources.DefaultSettings_Routing, 0.ToString), RoutingHelpers.DistanceUnitMode)
         Catch
             AppDataLocalFolder = String.Empty
             LocalRoutingNol = String.Empty

@@ -65,6 +65,17 @@ Public Class RoutingToolsTests
     End Sub
 
     <Fact>
+    Public Sub ARoutingChoiceUnderTheRoutingKeyLeavesTheLocalNolInPlace()
+        Start()
+        Dim again As New Host(Path.Combine(s_bin, "map.json"))
+        again.Document.Profile("RoutingTools::Routing$") = "Bidirectional"
+        again.Load(GetType(Loader))
+
+        Assert.Equal(again.Document.Nols.Single().File, Loader.LocalRoutingNol)
+        Assert.Equal(0, RoutingHelpers.DistanceUnitMode)
+    End Sub
+
+    <Fact>
     Public Sub AllocateStraightRoutesPicksTwoPointsAndMeasuresBetweenThem()
         Dim host As Host = Start()
         host.Pick(100, 50)
