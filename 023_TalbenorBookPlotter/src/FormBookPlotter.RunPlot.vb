@@ -438,7 +438,9 @@ TIDY_UP:
                Catch Ex As Exception
 
                   MsgBox(Ex.Message, MsgBoxStyle.Exclamation, ResourceStrings.GetString(-268137616))
-                  Exit For
+                  ' As for a failed PDF, the page is tidied up before the remaining pages stop.
+                  stopAfterPage = True
+                  GoTo PAGE_DONE
 
                End Try
 
