@@ -101,10 +101,7 @@ namespace WorkloadModeller
             }
             // Any other single value, or two or more distinct values, give 2, even if every one
             // of them is a form of zero.
-            if (distinctValues.Count > 0)
-            {
-                return 2;
-            }
+            retCode = 2;
 
             return retCode;
         }
