@@ -133,14 +133,7 @@ Public Class BookPlotTests
                     previews.Add(preview.Image)
                     Field(Of Button)(f, "OkButton").PerformClick()
                 End Sub)
-            form.Show()
-            Application.DoEvents()
-            Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
-            Field(Of RadioButton)(form, "PagePerItemOption").Checked = True
-            PressNext(wizard)
-            Field(Of ListView)(form, "PpiLayerList").Items(0).Checked = True
-            Field(Of RadioButton)(form, "SelectedItemsRadio").Checked = True
-            PressNext(wizard)
+            Dim wizard As AeroWizard.WizardControl = ToPlotSettings(form)
             Assert.Same(Field(Of Object)(form, "PlotSettingsPage"), wizard.SelectedPage)
             Field(Of Button)(form, "GridAlignmentButton").PerformClick()
             Assert.True(dialog.Shown)
@@ -171,14 +164,7 @@ Public Class BookPlotTests
 
         Using boxes As New MessageBoxes(),
               form As New FormBookPlotter(host.NewDesktop(), CType(host.Programs(0), BookPlotter))
-            form.Show()
-            Application.DoEvents()
-            Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
-            Field(Of RadioButton)(form, "PagePerItemOption").Checked = True
-            PressNext(wizard)
-            Field(Of ListView)(form, "PpiLayerList").Items(0).Checked = True
-            Field(Of RadioButton)(form, "SelectedItemsRadio").Checked = True
-            PressNext(wizard)
+            Dim wizard As AeroWizard.WizardControl = ToPlotSettings(form)
             Field(Of ComboBox)(form, "PrintTemplateCombo").SelectedIndex = 0
             Field(Of ComboBox)(form, "PrintScaleCombo").Text = "1250"
             Field(Of ComboBox)(form, "PrintOverlapCombo").SelectedIndex = 0
@@ -191,5 +177,21 @@ Public Class BookPlotTests
             Assert.False(form.Visible)
             Return boxes.Texts
         End Using
+    End Function
+
+    ''' <summary>
+    ''' Shows the form and passes its first two pages: one page per item, the selected items of
+    ''' the first layer. Returns the wizard, now on the plot settings page.
+    ''' </summary>
+    Private Shared Function ToPlotSettings(form As FormBookPlotter) As AeroWizard.WizardControl
+        form.Show()
+        Application.DoEvents()
+        Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
+        Field(Of RadioButton)(form, "PagePerItemOption").Checked = True
+        PressNext(wizard)
+        Field(Of ListView)(form, "PpiLayerList").Items(0).Checked = True
+        Field(Of RadioButton)(form, "SelectedItemsRadio").Checked = True
+        PressNext(wizard)
+        Return wizard
     End Function
 End Class
