@@ -1323,13 +1323,13 @@ namespace Talbenor.WorkloadModeller.Database
             StringBuilder sb2 = new StringBuilder();
 
             sb1.AppendFormat("INSERT INTO [{0}].[dbo].[IncidentVehicleMapping] (VehicleClassId, OriginalIncidentType", Schema);
-            sb2.AppendFormat(") VALUES ({0}, '{1}'", GetVehicleClassPk(VehicleClass), EscapeLiteral(OriginalIncidentType));
+            sb2.AppendFormat(" VALUES ({0}, '{1}'", GetVehicleClassPk(VehicleClass), EscapeLiteral(OriginalIncidentType));
             //
             //  Optional data - only written if strings are present
             //
             if (string.IsNullOrWhiteSpace(MustAccompany) == false)
             {
-                sb1.Append(", MustAccompanyVehicle");
+                sb1.Append(", MustAccompanyVehicle, Qualifier, Para1");
 
                 // Naming the general-purpose class stores a null accompanying vehicle instead of a
                 // class key.
