@@ -140,6 +140,7 @@ namespace Talbenor.DataAccess
                 // typed Int32 with Size 4; RunProcedure later casts its Value to int.
                 param.DbType = DbType.Int32; //set param's return type
                 param.Direction = ParameterDirection.ReturnValue; //set param's direction to return value
+                param.ParameterName = "ReturnValue"; //the name RunProcedure reads the return code by
                 param.Size = 4; //set the size
                 param.SourceVersion = DataRowVersion.Default; //manually set the rows version
                 param.Value = null; //set the value to null
@@ -530,9 +531,7 @@ namespace Talbenor.DataAccess
             rowsAffected = 0;
             DbCommand command = BuildIntCommand(storedProcName, parameters, connection, false, provider);
             rowsAffected = command.ExecuteNonQuery();
-            // The return parameter is looked up by the name "ReturnValue", but
-            // CreateReturnParameter never sets ParameterName, so this lookup depends on the
-            // provider giving the parameter that name.
+            // CreateReturnParameter names the return parameter "ReturnValue".
             return (int)command.Parameters["ReturnValue"].Value;
         }
 
