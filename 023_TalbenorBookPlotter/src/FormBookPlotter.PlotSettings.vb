@@ -121,7 +121,8 @@ Partial Public Class FormBookPlotter
             _gisDesktop.SetProfileStr(ResourceStrings.GetString(-268127873), Me.PrintOverlapCombo.Text)
             BookPlotter.gvars.printOverlap = Me.PrintOverlapCombo.Text
 
-            If Me.PrintTemplateCombo.Text <> "" And Me.PrintOverlapCombo.Text <> "" And Me.PrintScaleCombo.Text <> "" Then
+            ' In extent option 2 the scale is hidden and not required.
+            If Me.PrintTemplateCombo.Text <> "" And Me.PrintOverlapCombo.Text <> "" And (Me.PrintScaleCombo.Text <> "" Or BookPlotter.gvars.extentOption = ExtentOption.UserDefinedGrid) Then
                 Me.PlotSettingsPage.AllowNext = True
             End If
         End If

@@ -146,6 +146,32 @@ Public Class BookPlotTests
         Assert.DoesNotContain(Nothing, previews)
     End Sub
 
+    <Fact>
+    Public Sub UserGridPlotSettingsNeedNoScale()
+        Dim host As Host = Start(Map("{'overlays':[{'name':'Parcels'}]}"))
+        ' A grid file chosen before, which the form takes up again.
+        host.Document.Profile(Id(-268127224)) = Path.GetTempFileName()
+        host.Answers("GisNolCatalog$") = Function(a) "A4 Landscape"
+        BookPlotter.gvars.overlapValues.Add(10)
+
+        Using boxes As New MessageBoxes(),
+              form As New FormBookPlotter(host.NewDesktop(), CType(host.Programs(0), BookPlotter))
+            form.Show()
+            Application.DoEvents()
+            Dim wizard As AeroWizard.WizardControl = Field(Of AeroWizard.WizardControl)(form, "WizardControl1")
+            ' Extent: the user grid; data layers: all pages.
+            Field(Of RadioButton)(form, "UserGridOption").Checked = True
+            PressNext(wizard)
+            PressNext(wizard)
+            ' The scale is hidden and empty; the overlap is picked last.
+            Assert.False(Field(Of ComboBox)(form, "PrintScaleCombo").Visible)
+            Field(Of ComboBox)(form, "PrintTemplateCombo").SelectedIndex = 0
+            Field(Of ComboBox)(form, "PrintOverlapCombo").SelectedIndex = 0
+            PressNext(wizard)
+            Assert.Same(Field(Of Object)(form, "OutputsPage"), wizard.SelectedPage)
+        End Using
+    End Sub
+
     ''' <summary>
     ''' Book Plot as in the first case, one page per selected point of Parcels exported as a PDF
     ''' page, without the merge; beforeFinish sets what a case adds before Finish. Returns the
