@@ -601,7 +601,9 @@ namespace Talbenor.DataAccess
             {
                 conn = GetDbConnection(connectionString, provider);
                 conn.Open();
-                dbRs = RunProcedure(conn, connectionString, storedProcName, parameters, provider);
+                // CloseConnection ties the private connection to the reader, so closing the
+                // returned DbResultSet also closes the connection opened here.
+                dbRs = new DbResultSet(BuildQueryCommand(storedProcName, parameters, conn, false).ExecuteReader(CommandBehavior.CloseConnection));
             }
             catch (Exception e)
             {
@@ -688,9 +690,7 @@ namespace Talbenor.DataAccess
 
                 data.Add(record);
             }
-            // Closing the result set closes the reader; for the connection-string overload of
-            // RunProcedure the connection remains open because that reader was not opened with
-            // CloseConnection.
+            // Closing the result set closes the reader and, with it, the connection it opened.
             rs.Close();
             return data;
         }

@@ -13,6 +13,7 @@ public class DataAccessTests
         public DataSet Query(string sql, IDataParameter[] parameters) => RunQuery(Pg, sql, parameters, "t", "Npgsql");
         public DataTable Table(string sql, IDataParameter[] parameters, out int rows, out int columns) => RunQuery(Pg, sql, parameters, out rows, out columns, "Npgsql");
         public DbResultSet Reader(string sql) => RunQuery(Pg, sql, new IDataParameter[0], "Npgsql");
+        public System.Collections.ArrayList Rows(string connectionString, string procedure, IDataParameter[] parameters) => RunProcedure(connectionString, procedure, parameters, new[] { procedure }, "Npgsql");
     }
 
     class NumberedException : DbException
@@ -31,6 +32,18 @@ public class DataAccessTests
         Assert.Equal(new object[] { 4, 5 }, new[] { set.Tables["t"].Rows[0][0], set.Tables["t"].Rows[1][0] });
         var table = db.Table($"SELECT x, x * 2 FROM generate_series(1, 5) x WHERE x > {name}", new IDataParameter[] { db.GetParameter("n", 2, "Npgsql") }, out var rows, out var columns);
         Assert.Equal((3, 2, (object)6), (rows, columns, table.Rows[0][1]));
+    }
+
+    [Fact]
+    public void ClosingAProcedureResultReleasesItsConnection()
+    {
+        var db = new PgDatabase();
+        var single = Pg + ";Maximum Pool Size=1;Timeout=2";
+        for (int i = 0; i < 2; i++)
+        {
+            var rows = db.Rows(single, "generate_series", new IDataParameter[] { db.GetParameter("", 1, "Npgsql"), db.GetParameter("", 3, "Npgsql") });
+            Assert.Equal(3, rows.Count);
+        }
     }
 
     [Fact]
