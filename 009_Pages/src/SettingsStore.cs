@@ -77,6 +77,7 @@ public sealed class SettingsStore
 			}
 			catch ( Exception )
 			{
+				throw;
 			}
 			finally
 			{

@@ -39,6 +39,12 @@ public class SettingsStoreTests
                 var command = new SQLiteCommand("select count(*) from settings where key = 'port'", connection);
                 Assert.Equal(1L, (long)command.ExecuteScalar());
             }
+
+            // a write that the database refuses is reported, not taken as saved
+            typeof(SettingsStore).GetField("connection", BindingFlags.NonPublic | BindingFlags.Instance)
+                .SetValue(store, new SQLiteConnection("Data Source=" + dbPath + ";Read Only=True"));
+            Assert.Throws<SQLiteException>(() => store.Write("host", "localhost"));
+            Assert.Equal("127.0.0.1", store.GetValue("host", string.Empty));
         }
         finally
         {
