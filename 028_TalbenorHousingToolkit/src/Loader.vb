@@ -394,8 +394,8 @@ Public Class Loader
         SIS.CreateListFromSelection("SIS|BZ|SelList")
         ' Only item 0 of the list is opened, so only that item is restyled.
         SIS.OpenList("SIS|BZ|SelList", 0)
-        SIS.SetStr(0, 0, "Pen", "BZ_EXTENT_PEN")
-        SIS.SetStr(0, 0, "Brush", "BZ_EXTENT_BRUSH")
+        SIS.SetStr(0, 0, "Pen", BOUNDARY_PEN)
+        SIS.SetStr(0, 0, "Brush", BOUNDARY_BRUSH)
         SIS.UpdateItem()
 
         SIS.DoCommand("SIS|GL|VIEWAXES")

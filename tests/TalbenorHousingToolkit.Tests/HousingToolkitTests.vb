@@ -150,8 +150,8 @@ Public Class HousingToolkitTests
             Assert.IsType(Of SchemaDialog)(w.Seen.Single())
         End Using
 
-        Assert.Equal("BZ_EXTENT_PEN", plot.Props("Pen"))
-        Assert.Equal("BZ_EXTENT_BRUSH", plot.Props("Brush"))
+        Assert.Equal(Loader.BOUNDARY_PEN, plot.Props("Pen"))
+        Assert.Equal(Loader.BOUNDARY_BRUSH, plot.Props("Brush"))
         Assert.Empty(host.Triggers)
     End Sub
 
