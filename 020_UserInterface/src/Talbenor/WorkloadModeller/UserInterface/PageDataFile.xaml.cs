@@ -77,10 +77,11 @@ namespace Talbenor.WorkloadModeller.UserInterface
                     primaryButton.Content = "Select Network Base";
                     break;
 
-                // Any other action is reported and the user is sent back.
+                // Any other action is reported and the user is sent back once the page is shown,
+                // as the page has no NavigationService while it is built.
                 default:
                     _ = AppHelpers.ShowMessage("Invalid Action", MessageBoxButton.OK, MessageBoxImage.Error);
-                    NavigationService.GoBack();
+                    Loaded += (sender, e) => NavigationService.GoBack();
                     break;
             }
         }
