@@ -31,7 +31,7 @@ namespace Talbenor.WorkloadModeller.Database
             System.Text.StringBuilder SQLStringLine1 = new System.Text.StringBuilder();
             System.Text.StringBuilder SQLStringLine2 = new System.Text.StringBuilder();
 
-            SQLStringLine1.AppendFormat("INSERT INTO [{0}]", Schema);
+            SQLStringLine1.AppendFormat("INSERT INTO [{0}].[NamedPeriod]", Schema);
             SQLStringLine2.AppendFormat("(Name");
 
             if (!String.IsNullOrWhiteSpace(Comment))
@@ -63,7 +63,7 @@ namespace Talbenor.WorkloadModeller.Database
             System.Text.StringBuilder SQLStringLine1 = new System.Text.StringBuilder();
             System.Text.StringBuilder SQLStringLine2 = new System.Text.StringBuilder();
 
-            SQLStringLine1.AppendFormat("INSERT INTO [{0}]", Schema);
+            SQLStringLine1.AppendFormat("INSERT INTO [{0}].[NamedPeriodElement]", Schema);
             SQLStringLine1.AppendFormat("([NamePk],[StartTime],[EndTime]");
             SQLStringLine2.AppendFormat(" VALUES ({0},{1},{2}", NamePk, StartTime - 2, EndTime - 2);
 
@@ -122,7 +122,7 @@ namespace Talbenor.WorkloadModeller.Database
             System.Text.StringBuilder SQLStringLine1 = new System.Text.StringBuilder();
             System.Text.StringBuilder SQLStringLine2 = new System.Text.StringBuilder();
 
-            SQLStringLine1.AppendFormat("INSERT INTO [{0}]", Schema);
+            SQLStringLine1.AppendFormat("INSERT INTO [{0}].[DeploymentRule]", Schema);
             SQLStringLine2.AppendFormat("(Name");
 
             if (!String.IsNullOrWhiteSpace(Comment))
@@ -161,7 +161,7 @@ namespace Talbenor.WorkloadModeller.Database
         {
             string Column1, Column2;
             SqlStringConstructInsert(NamePk, IncidentType, PropertyType, NamedPeriod, ApplianceClass, NumAppliances, out Column1, out Column2);
-            string SQLString = String.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", Schema, Column1, Column2);
+            string SQLString = String.Format("INSERT INTO [{0}].[DeployedStation] ({1}) VALUES ({2})", Schema, Column1, Column2);
 
             int NumRows;
             return ExecuteSingleSQL(SQLString, true, out NumRows);
@@ -270,7 +270,7 @@ namespace Talbenor.WorkloadModeller.Database
             System.Text.StringBuilder SqlStringLine1 = new System.Text.StringBuilder();
             System.Text.StringBuilder SqlStringLine2 = new System.Text.StringBuilder();
 
-            SqlStringLine1.AppendFormat("INSERT INTO [{0}](BaseId,OverBorder", Schema);
+            SqlStringLine1.AppendFormat("INSERT INTO [{0}].[Bases](BaseId,OverBorder", Schema);
 
             SqlStringLine2.AppendFormat(") VALUES ('{0}',", BaseId.Replace("'", "''"));
 

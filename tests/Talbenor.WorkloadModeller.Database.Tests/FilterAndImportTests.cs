@@ -134,5 +134,25 @@ namespace Talbenor.WorkloadModeller.Database.Tests
                 Assert.Equal(string.Empty, db.CreateFilteredView(desktop, string.Empty, true, "Filtered1"));
             }
         }
+
+        /// <summary>
+        /// Named periods, deployment rules and stations end at the connection; the statement each
+        /// tried is kept in ExceptionMessage, and names its table.
+        /// </summary>
+        [Fact]
+        public void NewRecordsAreWrittenToTheirTables()
+        {
+            DbSqlServer db = Unreachable(new List<string>());
+            Assert.Equal(-1, db.InsertNamedPeriodName("Summer", "June to August"));
+            Assert.Contains("INSERT INTO [dbo].[NamedPeriod](Name,Comment) VALUES ('Summer','June to August')", db.ExceptionMessage);
+            Assert.False(db.InsertNamedPeriodElement(3, 2.5, 2.75, "Mon", 1, 6, -1, 31, 8, -1));
+            Assert.Contains("INSERT INTO [dbo].[NamedPeriodElement]([NamePk],", db.ExceptionMessage);
+            Assert.Equal(-1, db.InsertDeploymentRuleName("Standard", null, null));
+            Assert.Contains("INSERT INTO [dbo].[DeploymentRule](Name) VALUES ('Standard')", db.ExceptionMessage);
+            Assert.False(db.InsertDeploymentRuleElement(4, "Fire", null, null, 2, 1));
+            Assert.Contains("INSERT INTO [dbo].[DeployedStation] ([NamePk],", db.ExceptionMessage);
+            Assert.False(db.InsertBaseRecord("S01", "North", false, 2, null, null, 100.0, 200.0));
+            Assert.Contains("INSERT INTO [dbo].[Bases](BaseId,OverBorder", db.ExceptionMessage);
+        }
     }
 }
