@@ -258,7 +258,12 @@ namespace MeldaRen
                     }
                     else
                     {
-                        // tag formatted file
+                        // tag formatted file; the optional tags start unset on each line, so a
+                        // skipped line leaves no status, callsign, bearing or time behind
+                        callsign = null;
+                        status = null;
+                        bearing = -1;
+                        dateTime = DateTime.MinValue;
                         Match m = Regex.Match(fileLine, _tagEastingPattern);
                         if (m.Success && double.TryParse(m.Groups["easting"].Value, out x))
                         {

@@ -262,7 +262,12 @@ namespace MeldaRen
           else
           {
             // In a pattern format, X, Y and speed must all match in that order, and each uses a
-            // named group. A line that fails any of them is skipped silently.
+            // named group. A line that fails any of them is skipped silently. The optional fields
+            // start unset on each line, so a skipped line leaves nothing behind.
+            callsign = null;
+            status = null;
+            bearing = -1.0;
+            dateTime = DateTime.MinValue;
             Match m = Regex.Match(line, _xRegex);
             if (m.Success)
             {
