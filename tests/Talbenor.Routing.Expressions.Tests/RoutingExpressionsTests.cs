@@ -234,6 +234,13 @@ public class RoutingExpressionsTests
         Assert.Equal(nol, sis.GetStr(2, 0, "$ncid"));
         Assert.Contains("Shrtname\\\\Mine\\\\Walk", File.ReadAllText(local));
         Assert.DoesNotContain(host.Document.Nols[1].Objects, o => o[1] == "Shrtname\\Mine\\Walk");
+
+        // a local NOL that is neither open nor a file: nothing is written to another one
+        string missing = Path.Combine(Path.GetTempPath(), "r13-" + Guid.NewGuid().ToString("N") + ".nol");
+        Assert.Throws<Exception>(() => new RoutingExpression { NodeName = "Mine", ExpressionName = "Run", Expression = "run" }.Save(sis, missing));
+        Assert.Throws<Exception>(() => RoutingExpression.Add3rdPartyFileName(sis, missing, "Breezometer", "/data/Air"));
+        Assert.DoesNotContain(host.Document.Nols.SelectMany(n => n.Objects), o => o[1] == "Shrtname\\Mine\\Run" || o[1] == "Shrtname\\Breezometer_Air");
+        Assert.Equal(nol, sis.GetStr(2, 0, "$ncid"));
     }
 
     [Fact]

@@ -72,6 +72,9 @@ namespace Talbenor.Routing {
             string ncidTemp = Sis.GetStr(2, 0, "$ncid");
             // now add the nol if needed - if it is not present
             int nolId = GetNolId(Sis, LocalRoutingNolName);
+            if (nolId < 0) {
+                throw (new Exception("The routing Nol cannot be found, so the expression was not saved"));
+            }
 
             // now add the data
             ExpressionData data = new ExpressionData(NodeName +@"\" + ExpressionName + @"\", Description, Expression, Units);
@@ -98,6 +101,9 @@ namespace Talbenor.Routing {
                 string ncidTemp = Sis.GetStr(2, 0, "$ncid");
                 // now add the nol if needed - if it is not present
                 int nolId = GetNolId(Sis, LocalRoutingNolName);
+                if (nolId < 0) {
+                    throw new Exception("The routing Nol cannot be found, so the 3rd party expression was not saved");
+                }
 
                 // load it here so if we are only adding the 3rd party expression (not calling .save) it works
                 ExpressionData data = new ExpressionData();
