@@ -108,18 +108,22 @@ public class DatabaseJobTests
     {
         string file = Reach.TempFile(".csv");
         File.WriteAllText(file, "1,2023-05-02 10:00,2023-05-02 11:00,400000,300000\n");
+        long[] numbers = null;
         try
         {
             Run run = Click(AddIn.LoadIncidents, form =>
             {
                 Reach.Get<TextBox>(form, "IncidentFilePath").Text = file;
                 Reach.Call(form, "IncidentLoadButton_Click", null, EventArgs.Empty);
+                numbers = new[] { 2023, 1999 }.Select(year => (long)Reach.Call(form, "BuildIncidentNumber", year, "123")).ToArray();
             });
 
             Assert.Equal(new[] { "frmLoadIncidentData" }, run.Forms);
             Assert.Equal("WM DB22: Table not programmed for", Assert.Single(run.Errors).Message);
             // The settings file beside the add-in names no field delimiter.
             Assert.Equal(new[] { "942401732" }, run.Messages);
+            // The default layout puts the year (less 2000, or 1900 before 2000) before the reference.
+            Assert.Equal(new[] { 2300000123L, 9900000123L }, numbers);
         }
         finally
         {

@@ -1062,9 +1062,9 @@ namespace WorkloadModeller
 					// and the result is shifted by 10^8. For example, year 2015 with reference 123
 					// gives 15 * 100000000 + 123 = 1500000123.
 					if (inYear >= 2000) {
-						intIdNum = ((inYear - 2000) * 100000000) + Convert.ToInt32(idNum);
+						intIdNum = ((inYear - 2000) * 100000000L) + Convert.ToInt32(idNum);
 					} else {
-						intIdNum = ((inYear - 1900) * 100000000) + Convert.ToInt32(idNum);
+						intIdNum = ((inYear - 1900) * 100000000L) + Convert.ToInt32(idNum);
 					}
 				} else if (string.Compare(userRegion, EmbeddedStringLoader.GetString(942353019), CultureInfo.CurrentCulture, CompareOptions.IgnoreCase | CompareOptions.IgnoreKanaType | CompareOptions.IgnoreWidth) == 0) {
 					// Full year times 10^6 plus the reference. For example, year 2015 with
