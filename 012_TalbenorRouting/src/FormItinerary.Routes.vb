@@ -269,8 +269,8 @@ Partial Public Class FormItinerary
                 ' always finishes.
                 If _cancelRequested Then Exit For
                 For iLocation3 = 0 To _locationPoints.Count - 1
-                    ' Reset for every pair so a failed or skipped measurement stores 0.0 rather
-                    ' than the previous pair's distance.
+                    ' Reset for every pair so a skipped measurement stores 0.0 rather than the
+                    ' previous pair's distance.
                     dDistance = 0.0
                     If iLocation2 <> iLocation3 Then
                         Try
@@ -278,12 +278,17 @@ Partial Public Class FormItinerary
                             ' (a, b) and (b, a) are separate entries and may differ.
                             dDistance = Gis.MeasureRoute(_locationPoints(iLocation2).locationX, _locationPoints(iLocation2).locationY, 0.0, _locationPoints(iLocation3).locationX, _locationPoints(iLocation3).locationY, 0.0, _expression, String.Empty, String.Empty, 0)
                         Catch
-                            'an error occured while attempting to compute the route
+                            'an error occured while attempting to compute the route so abort
+                            HeaderLabel.Image = IconResources.LogoError()
+                            LabelLocatorStyle.Text = String.Format(ResourceStrings.GetString(480906843), _locationPoints(iLocation2).locationName, ResourceStrings.GetString(480916221))
+                            bOK = False
+                            Exit For
                         End Try
                     End If
                     'add the inter-location distance to the array
                     _distanceMatrix(iLocation2, iLocation3) = dDistance
                 Next
+                If Not bOK Then Exit For
             Next
 
         Else

@@ -206,4 +206,31 @@ Public Class FormItineraryTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ALegThatCannotBeMeasuredStopsTheSearchAndKeepsTheSettings()
+        Dim host As Host = Start(schools:=True)
+        Dim form As FormItinerary = OpenAtListStops(host)
+        Try
+            form.WizardControl.NextPage()
+            ' The engine that measures leg by leg is named by a hidden string, read here as its id.
+            GetType(FormItinerary).GetField("_routingEngine", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(form, "480911889")
+            ' The second leg cannot be routed.
+            Dim legs As Integer = 0
+            host.Answers("GisMeasureRoute#") = Function(a)
+                                                   legs += 1
+                                                   If legs = 2 Then Throw New InvalidOperationException("No route")
+                                                   Return 10.0
+                                               End Function
+
+            form.buttonEditInstructionStyle.PerformClick()
+
+            Assert.Equal(2, legs)
+            Assert.Equal("480906843", form.LabelLocatorStyle.Text)
+            Assert.False(host.Document.Profile.ContainsKey("480914378"))
+            Assert.False(form.LabelItineraryHeaderValue.Visible)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
 End Class
