@@ -764,8 +764,10 @@ Partial Public Class FormAero
             Try
                 CreatePremiumInterfaceTable()
             Catch ex As Exception
-                ' Errors go to the log only, not to a message box.
+                ' The error is logged and shown, and the run no longer counts as in progress.
                 _log.Write(ex.Message)
+                MyMsgBox("Error creating interface table" & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, _appName)
+                _loadStatus = Enums.loadStatus.complete
             End Try
 
 

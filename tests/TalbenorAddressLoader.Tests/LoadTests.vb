@@ -110,6 +110,29 @@ Public Class LoadTests
         Assert.Equal({500000000001L, "12 HIGH STREET, ST THOMAS, EXETER, EX1 1AA", "12 HIGH STREET, EXETER, EX1 1AA", "E04003123", 7006, "POINT(292000 92000)"}, found(0))
         Assert.Equal({500000000002L, "ACME LTD, 1A FLAT, ROSE HOUSE, 14-16 HIGH STREET, ST THOMAS, EXETER, EX1 1AB", DBNull.Value, DBNull.Value, DBNull.Value, "POINT(292100 92100)"}, found(1))
         Assert.Equal(2L, Scalar("SELECT count(*) FROM prem2_interface WHERE lpiaddress_vector @@ to_tsquery('exeter')"))
+
+        ' Built now from the options dialog while no table definitions load: the failure is shown
+        ' and the run no longer counts as in progress, so Cancel closes the wizard.
+        Using form As FormAero = NewLoaderForm()
+            _log.LogfileFolder = NewFolder()
+            ' The dialog's confirmed Create raises the flag and closes; each message box is read and closed.
+            Dim messages As New List(Of String)
+            Dim answer As New Timer With {.Interval = 50}
+            AddHandler answer.Tick, Sub()
+                                        For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot form).ToList()
+                                            If TypeOf dialog Is FormInterfaceTableOptions Then FormAero.createIfaceTableNow = True Else messages.Add(CStr(GetField(dialog, "msgbox_text")))
+                                            dialog.Close()
+                                        Next
+                                    End Sub
+            answer.Start()
+            Try
+                Invoke(form, "ButtonCreatePremiumInterfaceTable_Click", Nothing, EventArgs.Empty)
+            Finally
+                answer.Dispose()
+            End Try
+            Assert.StartsWith("Error creating interface table", messages.Last())
+            Assert.Equal(Enums.loadStatus.complete, CType(GetField(form, "_loadStatus"), Enums.loadStatus))
+        End Using
     End Sub
 
     <Fact>
