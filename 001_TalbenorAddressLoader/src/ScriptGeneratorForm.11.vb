@@ -770,12 +770,14 @@ Partial Public NotInheritable Class ScriptGeneratorForm
             ' Lets the progress panel paint before the long run blocks the UI thread.
             Application.DoEvents()
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-            ' A failure is only logged; the cursor and Back button are still restored. Next stays
-            ' disabled after the run.
+            ' A failure is logged and shown, and the run no longer counts as in progress; the
+            ' cursor and Back button are still restored. Next stays disabled after the run.
             Try
                 RunMigration()
             Catch ex As Exception
                 Dialogs.Log.WriteError(ex.Message)
+                Dialogs.ShowMessageBox(ex.Message, MsgBoxStyle.Exclamation, _appTitle)
+                RunState = TableTypes.ExportMode.Completed
             End Try
             System.Windows.Forms.Cursor.Current = Cursors.Default
             RefreshState(False)
@@ -799,7 +801,7 @@ Partial Public NotInheritable Class ScriptGeneratorForm
         _licenseTier = RequestedEdition
 
         ' No filter list is passed, unlike in RefreshTableItems. The exception is caught in
-        ' OnRunClick and only logged.
+        ' OnRunClick, logged and shown.
         If Not LoadDefinitions(_licenseTier, _tables, Nothing) Then
             Throw New Exception(ResourceStrings.GetString(1018773896))
         End If
