@@ -117,4 +117,64 @@ public class CompareJobTests
             Assert.Equal(2, Reach.Call(workbook, "ClassifyGroupCount", command, 0));
         }
     }
+
+    /// <summary>
+    /// The rows of a targets workbook as the working database stores them: a row with no third
+    /// column goes to the base's locations, and each row with one is a scenario target, placed
+    /// after the locations when its fourth column starts with a plus and after the scenario
+    /// targets otherwise; with details on, an eighth column adds the attained percentage row.
+    /// </summary>
+    [Fact]
+    public void TargetRowsAreStoredWithTheirPlaces()
+    {
+        string file = Reach.TempFile(".xlsx"), store = Reach.TempFile(".sqlite");
+        using (var book = new XLWorkbook())
+        {
+            book.AddWorksheet("Matrix");
+            IXLWorksheet results = book.AddWorksheet("Results");
+            results.Cell(1, 1).InsertData(new[] {
+                new[] { "Key", "Team", "Scenario", "Place", "Category", "Sub", "Note", "Percent" },
+                new[] { "Pumps", "", "", "", "Dwelling", "", "", "" },
+                new[] { "Pumps", "1", "2", "+5", "Dwelling", "First", "", "" },
+                new[] { "Rescues", "1", "3", "7", "Rescue", "First", "", "80" } });
+            book.SaveAs(file);
+        }
+        var queries = typeof(wmWorkbook).Assembly.GetType("WorkloadModeller.Properties.Resources");
+        try
+        {
+            using (var connection = new SQLiteConnection("Data Source=" + store))
+            {
+                connection.Open();
+                SQLiteCommand command = connection.CreateCommand();
+                foreach (string query in new[] { "ComparsionsQuery1", "ComparsionsQuery2" })
+                {
+                    command.CommandText = "CREATE TABLE " + queries.GetProperty(query, System.Reflection.BindingFlags.Static | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public).GetValue(null);
+                    command.ExecuteNonQuery();
+                }
+            }
+            var workbook = new wmWorkbook(wmWorkbookType.AnalysisAttendanceByTargets, file);
+            foreach (string list in new[] { "BaseNames", "DistrictNames", "VehicleIds" })
+                Reach.Set(workbook, list, new List<string>());
+            Reach.Set(workbook, "includeDetails", true);
+            using (new UserErrors())
+            using (new Windows())
+                Assert.True((bool)Reach.Call(workbook, "ExportScenario", workbook, "Data Source=" + store, 0), Reach.Get<string>(workbook, "LastError"));
+            using (var connection = new SQLiteConnection("Data Source=" + store))
+            {
+                connection.Open();
+                SQLiteCommand command = connection.CreateCommand();
+                command.CommandText = "SELECT group_concat(ColumnOrder || ' ' || TargetName, ',') FROM (SELECT * FROM ScenarioOutputLocations WHERE TargetOrder = 0 ORDER BY ColumnOrder)";
+                Assert.Equal("3 Pumps,4 Rescues", command.ExecuteScalar());
+                // The attained percentage row takes the eighth column as its place.
+                command.CommandText = "SELECT MAX(ColumnOrder) FROM ScenarioOutputLocations";
+                Assert.Equal(80L, command.ExecuteScalar());
+            }
+        }
+        finally
+        {
+            SQLiteConnection.ClearAllPools();
+            File.Delete(file);
+            File.Delete(store);
+        }
+    }
 }

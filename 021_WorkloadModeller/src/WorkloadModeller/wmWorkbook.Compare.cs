@@ -391,12 +391,21 @@ namespace WorkloadModeller
                                 columnOrder = "(SELECT MAX(ColumnOrder) FROM OutputLocations) + 1";
                                 array[3] = array[3].Substring(1, array[3].Length - 1);
                             }
-                            StringBuilder stringBuilder = new StringBuilder("REPLACE     INTO { \r\n                    \"ScenarioOutputLocations\" (ColumnOrder,TargetOrder,TargetName,ColumnName,Scenario,Category,SubCategories,Attended,NotAttendable,NotAttended,TotalJobs,JobsAttendedPC,Team,Zone,Sector)\r\n                    VALUES ((CASE WHEN EXISTS(SELECT TargetName FROM ScenarioOutputLocations WHERE TargetName = '{1}' AND TargetOrder = {2}) THEN \r\n                        (SELECT ColumnOrder FROM ScenarioOutputLocations WHERE TargetName = '{1}' AND TargetOrder = {2}\r\n                        ) ELSE (");
+                            // A target already stored for this scenario keeps its column; a new one
+                            // follows the base's Attained Jobs column where there is one, and
+                            // otherwise goes where the placement above says.
+                            StringBuilder stringBuilder = new StringBuilder(string.Format("REPLACE     INTO \r\n                    \"ScenarioOutputLocations\" (ColumnOrder,TargetOrder,TargetName,ColumnName,Scenario,Category,SubCategories,Attended,NotAttendable,NotAttended,TotalJobs,JobsAttendedPC,Team,Zone,Sector)\r\n                    VALUES ((CASE WHEN EXISTS(SELECT TargetName FROM ScenarioOutputLocations WHERE TargetName = '{0}' AND TargetOrder = {1}) THEN \r\n                        (SELECT ColumnOrder FROM ScenarioOutputLocations WHERE TargetName = '{0}' AND TargetOrder = {1}\r\n                        ) ELSE COALESCE((", EscapeSqlText(array[0]), scenarioIndex));
                             if (this.includeDetails & !string.IsNullOrEmpty(array[7]))
                             {
                                 stringBuilder.Append("SELECT MIN(ColumnOrder) FROM ScenarioOutputLocations WHERE Scenario='Base' AND TargetName='Attained Jobs' AND TargetOrder =1");
                             }
-                            stringBuilder.AppendFormat("SELECT MAX(ColumnOrder) FROM ScenarioOutputLocations WHERE Scenario='Base' AND TargetName='Attained Jobs' AND TargetOrder =1\r\n                        ) + 1 END), {0}, '{1}', '{2}', '{3}', {4}, '{5}', '{6}', '{7}', {8}, {9}, {10}, {11}, {12}, '{13}', '{14}')", new object[]
+                            else
+                            {
+                                stringBuilder.Append("SELECT MAX(ColumnOrder) FROM ScenarioOutputLocations WHERE Scenario='Base' AND TargetName='Attained Jobs' AND TargetOrder =1");
+                            }
+                            // The CASE above is the row's ColumnOrder, so the sheet row number is not
+                            // among the values.
+                            stringBuilder.AppendFormat("\r\n                        ) + 1, {14}) END), '{1}', '{2}', '{3}', {4}, '{5}', '{6}', '{7}', {8}, {9}, {10}, {11}, {12}, '{13}', '')", new object[]
                             {
                             i,
                             scenarioIndex,
