@@ -508,16 +508,14 @@ internal static partial class AppUtilities {
                                         AppendMessage(messages, dayNames[day], hour, 1, classId, (int)recordCount, excessCount);
                                     }
                                 } else {
-                                    // Any route type not handled in either branch stops the run.
-                                    // The progress form is closed first, because this return skips
-                                    // the normal cleanup.
+                                    // Any route type not handled in either branch stops the run,
+                                    // through the normal cleanup, as a cancelled one.
                                     if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(routeType, EmbeddedStringLoader.GetString(942299816), System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) != 0
                                         && System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(routeType, EmbeddedStringLoader.GetString(942377532), System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) != 0
                                         && System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(routeType, EmbeddedStringLoader.GetString(942362173), System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) != 0) {
-                                        progressForm.Close();
-                                        progressForm = null;
                                         ShowAlert(EmbeddedStringLoader.GetString(942298391) + RouteMode, System.Windows.Forms.MessageBoxIcon.Hand);
-                                        return;
+                                        cancelled = true;
+                                        goto endOfRun;
                                     }
                                     results = BuildRouteResults(subView, RouteMode, classId, speed, ref recordCount, ref failures);
                                     // Failures are added after each call to BuildRouteResults,
@@ -736,7 +734,8 @@ internal static partial class AppUtilities {
                                             }
                                         } else {
                                             ShowAlert(EmbeddedStringLoader.GetString(942298834) + routeLabel, System.Windows.Forms.MessageBoxIcon.Hand);
-                                            return;
+                                            cancelled = true;
+                                            goto endOfRun;
                                         }
                                         // The duration passed on is end time minus start time from
                                         // the row.
@@ -822,7 +821,8 @@ internal static partial class AppUtilities {
                                 // Shift state and durations are reloaded after each class with
                                 // incidents, so the next class starts from refreshed shifts.
                                 if (!LoadAndValidateShifts(stationTable, Records, ref firstSelection, ref secondSelection)) {
-                                    return;
+                                    cancelled = true;
+                                    goto endOfRun;
                                 }
                                 GetShiftDuration(Entries, resourceTable);
                             }
@@ -881,8 +881,9 @@ internal static partial class AppUtilities {
                 break;
             }
         }
-        // Temporary tables are dropped and the layer filter is cleared on both normal completion
-        // and cancel.
+        // Temporary tables are dropped and the layer filter is cleared on normal completion, on
+        // cancel and when a check stops the run midway, which then ends as a cancelled one.
+        endOfRun:
         ModellerUtilities.Database.DropTable(workTable);
         if (!string.IsNullOrEmpty(limitTable))
         {
