@@ -24,6 +24,7 @@ public class ResultsJobTests
         database.TableNames.Add("Attendance2023");
         database.Tables[Select.IncidentExtents] = GivenDatabase.Table(new[] { "From", "To", "Count", "Filter", "Made" });
         string exported = null;
+        bool savedByItems = false;
         try
         {
             using (var errors = new UserErrors())
@@ -32,6 +33,7 @@ public class ResultsJobTests
                 if (form is frmAttendance attendance)
                 {
                     attendance.SelectionComboBox().SelectedItem = "Attendance2023";
+                    savedByItems = attendance.IncludeRadio().Checked;
                     attendance.IncludeRadio().Checked = true;
                     Reach.Call(attendance, "ConfirmButton_Click", null, EventArgs.Empty);
                     return;
@@ -47,7 +49,10 @@ public class ResultsJobTests
             }))
             {
                 Host host = AddIn.Start(database);
+                // The view option saved last time: by items.
+                host.Document.Profile["942360785"] = "items";
                 host.Click(AddIn.Attendance);
+                Assert.True(savedByItems);
                 Assert.Empty(windows.Errors);
                 Assert.Equal(new[] { "frmAttendance", "frmResults" }, windows.FormTypes);
                 Assert.Equal(5, ModellerUtilities.SpareCounter);

@@ -112,12 +112,12 @@ namespace WorkloadModeller
 			}
 			else if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(viewOption, "ITEMS", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
 			{
-				ExcludeRadio().Checked = true;
+				IncludeRadio().Checked = true;
 				optionsPanel.Enabled = true;
 			}
 			else if (System.Globalization.CultureInfo.CurrentCulture.CompareInfo.Compare(viewOption, "FEATURE", System.Globalization.CompareOptions.IgnoreCase | System.Globalization.CompareOptions.IgnoreKanaType | System.Globalization.CompareOptions.IgnoreWidth) == 0)
 			{
-				IncludeRadio().Checked = true;
+				ExcludeRadio().Checked = true;
 				optionsPanel.Enabled = true;
 			}
 			else
