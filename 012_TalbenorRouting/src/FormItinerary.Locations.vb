@@ -299,7 +299,8 @@ Partial Public Class FormItinerary
         'colour the selected node if the tree view is not focused
         If (e.State And TreeNodeStates.Selected) <> 0 And Not treeExpressions.Focused Then
 
-            e.Node.ForeColor = Color.Blue
+            ' A change of colour repaints the node, so it is set only when it differs.
+            If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
             e.DrawDefault = True
 
         Else

@@ -89,6 +89,33 @@ Public Class FormItineraryTests
     End Function
 
     <Fact>
+    Public Sub TheChosenExpressionIsDrawnOnceWhileTheTreeIsNotFocused()
+        Dim host As Host = Start()
+        host.Click("Itinerary")
+        Dim form As FormItinerary = Application.OpenForms.OfType(Of FormItinerary)().Last()
+        Try
+            Dim draws As Integer = 0
+            AddHandler form.treeExpressions.DrawNode, Sub(s, e)
+                                                           draws += 1
+                                                           ' Hiding the tree ends an endless repaint, so the test ends too.
+                                                           If draws = 1000 Then form.treeExpressions.Hide()
+                                                       End Sub
+            form.treeExpressions.SelectedNode = form.treeExpressions.Nodes(0)
+            form.comboSpatialFilter.Focus()
+            For i As Integer = 1 To 20
+                Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Next
+
+            Assert.False(form.treeExpressions.Focused)
+            Assert.InRange(draws, 1, 999)
+            Assert.Equal(Color.Blue, form.treeExpressions.Nodes(0).ForeColor)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub MapClicksOnTheStopsPageAddStopsToTheRouteOverlay()
         Dim host As Host = Start()
         Dim form As FormItinerary = OpenAtStops(host)
