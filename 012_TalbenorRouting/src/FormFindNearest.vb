@@ -74,8 +74,8 @@ Public Class FormFindNearest
         'Support for the multi-select colouring of TreeNodes.
         If (e.State And TreeNodeStates.Selected) <> 0 And Not TreeViewExpressions.Focused Then
             ' While the tree lacks focus, the selected node is kept blue to show it is still
-            ' selected.
-            e.Node.ForeColor = Color.Blue
+            ' selected. A change of colour repaints the node, so it is set only when it differs.
+            If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
             e.DrawDefault = True
         Else
             e.DrawDefault = True

@@ -243,7 +243,8 @@ Public Class FormMeasure
 
         'draw selected node in blue when focus lost
         If (e.State And TreeNodeStates.Selected) <> 0 And Not ExpressionTree.Focused Then
-            e.Node.ForeColor = System.Drawing.Color.Blue
+            ' A change of colour repaints the node, so it is set only when it differs.
+            If e.Node.ForeColor <> System.Drawing.Color.Blue Then e.Node.ForeColor = System.Drawing.Color.Blue
             e.DrawDefault = True
         Else
             e.DrawDefault = True

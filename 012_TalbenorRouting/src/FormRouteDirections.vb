@@ -159,7 +159,8 @@ Public Class FormRouteDirections
     ' When the tree is not focused, the selected node is given a blue fore colour. All other
     ' states use default drawing.
     If (e.State And TreeNodeStates.Selected) <> 0 And Not ExpressionTree.Focused Then
-      e.Node.ForeColor = Color.Blue
+      ' A change of colour repaints the node, so it is set only when it differs.
+      If e.Node.ForeColor <> Color.Blue Then e.Node.ForeColor = Color.Blue
       e.DrawDefault = True
     Else
       e.DrawDefault = True

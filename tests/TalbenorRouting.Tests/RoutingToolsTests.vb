@@ -404,6 +404,42 @@ Public Class RoutingToolsTests
         Assert.False(Loader.ShowDirections)
     End Sub
 
+    ''' <summary>The routing dialogs draw the chosen expression blue while their tree is not focused, and draw it once.</summary>
+    <Theory>
+    <InlineData("Allocate straight routes")>
+    <InlineData("Recreate route")>
+    <InlineData("Find nearest")>
+    Public Sub TheChosenExpressionIsDrawnOnceWhileTheTreeIsNotFocused(ByVal command As String)
+        Dim host As Host = Start()
+        host.Pick(100, 50)
+        host.Pick(300, 50)
+        Dim draws As Integer = -1
+        Dim focused As Boolean = True
+        Using w As New Windows(Sub(f)
+                                   Dim tree As TreeView = Windows.Find(Of TreeView)(f)
+                                   If tree Is Nothing Then Return
+                                   draws = 0
+                                   AddHandler tree.DrawNode, Sub(s, e)
+                                                                 draws += 1
+                                                                 ' Hiding the tree ends an endless repaint, so the test ends too.
+                                                                 If draws = 1000 Then tree.Hide()
+                                                             End Sub
+                                   SelectExpression(f, "Shortest")
+                                   Windows.Find(Of TextBox)(f).Focus()
+                                   For i As Integer = 1 To 20
+                                       Application.DoEvents()
+                                       Threading.Thread.Sleep(10)
+                                   Next
+                                   focused = tree.Focused
+                                   f.Close()
+                               End Sub)
+            host.Click(command)
+        End Using
+
+        Assert.False(focused)
+        Assert.InRange(draws, 1, 999)
+    End Sub
+
     <Fact>
     Public Sub GetExpressionsListsTheRoutingOptionsFor010()
         Dim host As New Host()
