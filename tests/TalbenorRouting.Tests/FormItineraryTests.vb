@@ -214,44 +214,35 @@ Public Class FormItineraryTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub AFailedMultiRouteStopsTheSearchAndKeepsTheSettings()
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub AFailedRouteStopsTheSearchAndKeepsTheSettings(legByLeg As Boolean)
         Dim host As Host = Start(schools:=True)
         Dim form As FormItinerary = OpenAtListStops(host)
         Try
             form.WizardControl.NextPage()
-            host.Answers("GisMultiRoute$") = Function(a) "no route"
-
-            form.buttonEditInstructionStyle.PerformClick()
-
-            Assert.Single(Calls(host, "Request GisMultiRoute$"))
-            Assert.Equal("480906843", form.LabelLocatorStyle.Text)
-            Assert.False(host.Document.Profile.ContainsKey("480914378"))
-            Assert.False(form.LabelItineraryHeaderValue.Visible)
-        Finally
-            form.Close()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub ALegThatCannotBeMeasuredStopsTheSearchAndKeepsTheSettings()
-        Dim host As Host = Start(schools:=True)
-        Dim form As FormItinerary = OpenAtListStops(host)
-        Try
-            form.WizardControl.NextPage()
-            ' The engine that measures leg by leg is named by a hidden string, read here as its id.
-            GetType(FormItinerary).GetField("_routingEngine", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(form, "480911889")
-            ' The second leg cannot be routed.
             Dim legs As Integer = 0
-            host.Answers("GisMeasureRoute#") = Function(a)
-                                                   legs += 1
-                                                   If legs = 2 Then Throw New InvalidOperationException("No route")
-                                                   Return 10.0
-                                               End Function
+            If legByLeg Then
+                ' The engine that measures leg by leg is named by a hidden string, read here as its id.
+                GetType(FormItinerary).GetField("_routingEngine", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(form, "480911889")
+                ' The second leg cannot be routed.
+                host.Answers("GisMeasureRoute#") = Function(a)
+                                                       legs += 1
+                                                       If legs = 2 Then Throw New InvalidOperationException("No route")
+                                                       Return 10.0
+                                                   End Function
+            Else
+                host.Answers("GisMultiRoute$") = Function(a) "no route"
+            End If
 
             form.buttonEditInstructionStyle.PerformClick()
 
-            Assert.Equal(2, legs)
+            If legByLeg Then
+                Assert.Equal(2, legs)
+            Else
+                Assert.Single(Calls(host, "Request GisMultiRoute$"))
+            End If
             Assert.Equal("480906843", form.LabelLocatorStyle.Text)
             Assert.False(host.Document.Profile.ContainsKey("480914378"))
             Assert.False(form.LabelItineraryHeaderValue.Visible)
