@@ -206,7 +206,8 @@ internal static partial class AppUtilities {
             }
         }
         // Excel is started by its ProgId and gets a new workbook. It is only closed and quit at the
-        // end of a completed run, so the early returns below leave that instance running.
+        // end of the run, which a cancel or a check that stops the run midway also reaches; the
+        // returns before the hour loop leave that instance running.
         Microsoft.Office.Interop.Excel.Application excel = (Microsoft.Office.Interop.Excel.Application)Microsoft.VisualBasic.Interaction.CreateObject("Excel.Application");
         workbook = excel.Workbooks.Add(System.Type.Missing);
         var secondRules = new System.Collections.Generic.List<ModellerUtilities.ResponseRule>();
