@@ -848,9 +848,8 @@ namespace riskModeller
 
             if (dataGridViewAttributeRisk.Columns[e.ColumnIndex].Name == "RelativeValue")
             {
-                // GetPrimitiveType works on the cell's stored value, so this depends on
-                // EditingControlShowing having already limited what can be entered.
-                Type type = dataGridViewAttributeRisk[e.ColumnIndex, e.RowIndex].Value.GetPrimitiveType();
+                // The typed value is checked, before it is stored in the cell.
+                Type type = e.FormattedValue.GetPrimitiveType();
                 if (!type.IsNumericType())
                 {
                     e.Cancel = true;
@@ -865,7 +864,7 @@ namespace riskModeller
 
             if (dataGridViewItemDataTests.Columns[e.ColumnIndex].Name.Contains("RelativeValue"))
             {
-                Type type = dataGridViewItemDataTests[e.ColumnIndex, e.RowIndex].Value.GetPrimitiveType();
+                Type type = e.FormattedValue.GetPrimitiveType();
                 if (!type.IsNumericType())
                 {
                     e.Cancel = true;
