@@ -557,8 +557,8 @@ namespace Talbenor.DataAccess
         }
 
         /// <summary>
-        /// The cast to long works only when the provider returns a boxed Int64; an Int32 or decimal
-        /// result, or a null or DBNull result, throws InvalidCastException.
+        /// Any numeric result is converted to long; a null result gives 0 and a DBNull result throws
+        /// InvalidCastException.
         /// </summary>
         protected long RunScalarQuery(DbConnection connection, string query, IDataParameter[] parameters)
         {
@@ -572,7 +572,7 @@ namespace Talbenor.DataAccess
             DbCommand command = BuildIntCommand(query, parameters, connection);
 
             //execute the query
-            return (long) command.ExecuteScalar();
+            return Convert.ToInt64(command.ExecuteScalar());
         }
 
         protected void RunQuery(DbConnection connection, string query, IDataParameter[] parameters, out int rowsAffected, string provider)

@@ -12,6 +12,7 @@ public class DataAccessTests
     {
         public DataSet Query(string sql, IDataParameter[] parameters) => RunQuery(Pg, sql, parameters, "t", "Npgsql");
         public DataTable Table(string sql, IDataParameter[] parameters, out int rows, out int columns) => RunQuery(Pg, sql, parameters, out rows, out columns, "Npgsql");
+        public long Count(string sql) { using (var conn = GetDbConnection(Pg, "Npgsql")) return RunScalarQuery(conn, sql, null); }
         public DbResultSet Reader(string sql) => RunQuery(Pg, sql, new IDataParameter[0], "Npgsql");
         public System.Collections.ArrayList Rows(string connectionString, string procedure, IDataParameter[] parameters) => RunProcedure(connectionString, procedure, parameters, new[] { procedure }, "Npgsql");
     }
@@ -32,6 +33,7 @@ public class DataAccessTests
         Assert.Equal(new object[] { 4, 5 }, new[] { set.Tables["t"].Rows[0][0], set.Tables["t"].Rows[1][0] });
         var table = db.Table($"SELECT x, x * 2 FROM generate_series(1, 5) x WHERE x > {name}", new IDataParameter[] { db.GetParameter("n", 2, "Npgsql") }, out var rows, out var columns);
         Assert.Equal((3, 2, (object)6), (rows, columns, table.Rows[0][1]));
+        Assert.Equal(2L, db.Count("SELECT count(*)::int FROM generate_series(1, 2)"));
     }
 
     [Fact]
