@@ -91,11 +91,12 @@ public sealed partial class DatabaseInstaller
 	/// <summary> Creates a new DataAdapter </summary>
 	public DataAdapter CreateDataAdapter() => new NpgsqlDataAdapter();
 
-	/// <summary> Executes the query and returns the result </summary>
+	/// <summary> Executes the query and returns the result (For errors, returns null and sets LastError) </summary>
 	private DataTable ExecuteQuery(string sql)
 	{
 		DataTable dataTable = new DataTable();
 		DbCommand dbCommand = null;
+		LastError = null;
 		try
 		{
 			dbCommand = connection.CreateCommand();
@@ -111,6 +112,7 @@ public sealed partial class DatabaseInstaller
 		catch (Exception ex)
 		{
 			dataTable = null;
+			LastError = ex.Message;
 			if (logger is not null)
 			{
 				logger.Write(ex.Message);
@@ -136,6 +138,7 @@ public sealed partial class DatabaseInstaller
 				}
 				MessageBox.Show(ex.Message, applicationName, MessageBoxButton.OK, MessageBoxImage.Hand);
 				dataTable = null;
+				LastError = ex.Message;
 			}
 			finally
 			{
@@ -1041,7 +1044,15 @@ public sealed partial class DatabaseInstaller
 		bool firstColumn;
 		string result = null;
 		List<string> controlColumns = GetColumnNames(controlSchema, controlTable);
+		if (LastError != null)
+		{
+			return LastError;
+		}
 		List<string> tableColumns = GetColumnNames(schema, table);
+		if (LastError != null)
+		{
+			return LastError;
+		}
 		
 		sb = new StringBuilder();
 		sb.AppendFormat(StringResolver.LookupString(778005354), schema, table);
@@ -1174,9 +1185,13 @@ public sealed partial class DatabaseInstaller
 		stringBuilder.Append(string.Format(StringResolver.LookupString(778008399), schemaName));
 		stringBuilder.Append(string.Format(StringResolver.LookupString(778008429), tableName));
 		stringBuilder.Append(StringResolver.LookupString(778008333));
-		foreach (DataRow dataRow in ExecuteQuery(stringBuilder.ToString()).Rows)
+		DataTable dataTable = ExecuteQuery(stringBuilder.ToString());
+		if (dataTable != null)
 		{
-			list.Add(dataRow[0].ToString());
+			foreach (DataRow dataRow in dataTable.Rows)
+			{
+				list.Add(dataRow[0].ToString());
+			}
 		}
 		  
 		return list;
