@@ -464,9 +464,8 @@ internal static partial class AppUtilities {
                                     int selectedCount = CountSelected(overlayId);
                                     // When more stations are selected than units are available,
                                     // the surplus names are taken out of the filter in the order
-                                    // of nameView. Names that fail IsNameAvailable are skipped.
-                                    // The loop has no bound on position and relies on enough names
-                                    // passing that check.
+                                    // of nameView. Names that fail IsNameAvailable are skipped,
+                                    // and the loop stops at the end of nameView when too few pass.
                                     if (availableCount < selectedCount) {
                                         AppendMessage(messages, dayNames[day], hour, 2, classId, selectedCount, 0);
                                         var nameView = new System.Data.DataView(BuildCountTable(LoadNameTable(overlayId)));
@@ -474,7 +473,7 @@ internal static partial class AppUtilities {
                                         int toRemove = selectedCount - availableCount;
                                         int removed = 0;
                                         int position = 0;
-                                        while (removed < toRemove) {
+                                        while (removed < toRemove && position < nameView.Count) {
                                             string name = System.Convert.ToString(nameView[position].Row[0]);
                                             if (IsNameAvailable(name, classId)) {
                                                 RemoveAttribute(ref filter, name, FieldName);
