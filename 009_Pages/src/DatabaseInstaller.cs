@@ -1204,7 +1204,12 @@ public sealed partial class DatabaseInstaller
 		stringBuilder.AppendFormat(StringResolver.LookupString(778008365), archiveSchema, archiveTable);
 		stringBuilder.AppendFormat(StringResolver.LookupString(778006725), schema.ToUpper());
 		stringBuilder.AppendFormat(StringResolver.LookupString(778006685), table.ToUpper());
-		string dataObject = adminInstaller.ExecuteQuery(stringBuilder.ToString()).Rows[0][0].ToString();
+		DataTable dataTable = adminInstaller.ExecuteQuery(stringBuilder.ToString());
+		if (dataTable == null || dataTable.Rows.Count == 0)
+		{
+			return adminInstaller.LastError ?? string.Format("No archive entry for [{0}].[{1}]", schema, table);
+		}
+		string dataObject = dataTable.Rows[0][0].ToString();
 		stringBuilder.Clear();
 		stringBuilder.AppendFormat(StringResolver.LookupString(778006706), dataObject, schema, table);
 		ExecuteNonQuery(stringBuilder.ToString(), true);
