@@ -528,12 +528,13 @@ internal static partial class AppUtilities {
                                     int stationTotal = countTable.Rows.Count;
                                     // Surplus stations are turned off by setting their slot to 0,
                                     // and the routes are rebuilt. Because of that, results only
-                                    // reflect stations that still have units.
+                                    // reflect stations that still have units. The search ends at
+                                    // the last row of countView when too few names are free.
                                     if (availableCount < stationTotal) {
                                         int toRemove = stationTotal - availableCount;
                                         int removed = 0;
                                         int position = 0;
-                                        while (removed < toRemove) {
+                                        while (removed < toRemove && position < countView.Count) {
                                             string name = System.Convert.ToString(countView[position].Row[0]);
                                             if (IsNameAvailable(name, classId)) {
                                                 SetStationSlot(name, classId, 0);
