@@ -160,7 +160,7 @@ namespace MeldaRen
         /// <returns>A reference to the DataTable that has been created from an SQL statement.</returns>
         public override DataTable GetData()
         {
-            string sql = "";
+            string sql = "SELECT * FROM " + SchemaAndTable;
 
             return GetDataTable(sql);
         }

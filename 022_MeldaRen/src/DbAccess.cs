@@ -150,11 +150,11 @@ namespace MeldaRen
         }
 
         /// <summary>
-        /// Runs an empty command text. The result depends on how the provider handles that.
+        /// Reads every row of the AVLS data table.
         /// </summary>
         public override DataTable GetData()
         {
-            return GetDataTable(string.Empty);
+            return GetDataTable(string.Format("select * from {0}", SchemaAndTable));
         }
 
         /// <summary>

@@ -415,7 +415,7 @@ namespace MeldaRen
 
 		public override DataTable GetData()
 		{
-			return GetDataTable(string.Empty);
+			return GetDataTable(string.Format("SELECT * FROM [{0}].[{1}]", SqlName(Schema), SqlName(TableName)));
 		}
 
 		/// <summary>
