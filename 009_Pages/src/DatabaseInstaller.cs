@@ -1017,7 +1017,7 @@ public sealed partial class DatabaseInstaller
 		stringBuilder.AppendFormat(StringResolver.LookupString(778005485), schema.ToUpper());
 		stringBuilder.AppendFormat(StringResolver.LookupString(778005378), table.ToUpper());
 		DataTable dataTable = ExecuteQuery(stringBuilder.ToString());
-		if (dataTable != null)
+		if (dataTable != null && dataTable.Rows.Count > 0)
 		{
 			result = (string)dataTable.Rows[0][0];
 		}
@@ -1031,7 +1031,7 @@ public sealed partial class DatabaseInstaller
 		stringBuilder.AppendFormat(StringResolver.LookupString(778005485), schema.ToUpper());
 		stringBuilder.AppendFormat(StringResolver.LookupString(778005378), table.ToUpper());
 		DataTable dataTable = ExecuteQuery(stringBuilder.ToString());
-		if (dataTable != null)
+		if (dataTable != null && dataTable.Rows.Count > 0)
 		{
 			result = (int)dataTable.Rows[0][0];
 		}
