@@ -58,13 +58,12 @@ namespace Gazetteer
             return true;
         }
 
+        /// <summary>
+        /// Tables and views of every owner but SYS and SYSTEM: owner, then name
+        /// </summary>
         internal override string BuildTableListQuery()
         {
-            StringBuilder stringBuilder = new StringBuilder("REPLACE(");
-            stringBuilder.Append("(");
-            stringBuilder.Append(",'{1}'");
-            stringBuilder.Append("'),' '))");
-            return stringBuilder.ToString();
+            return "SELECT OWNER AS \"Owner\", TABLE_NAME AS \"Table Name\" FROM ALL_CATALOG WHERE TABLE_TYPE IN ('TABLE', 'VIEW') AND OWNER NOT IN ('SYS', 'SYSTEM') ORDER BY 1, 2";
         }
 
         internal override string BuildColumnQuery(string defaultPostcodeField, string searchFor)

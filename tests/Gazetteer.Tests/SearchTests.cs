@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Linq;
+using System.Reflection;
 using Gazetteer;
 using Npgsql;
 using Xunit;
@@ -133,6 +134,15 @@ public class SearchTests : IDisposable
             Assert.Equal("(street LIKE 'High%' OR postcode LIKE 'High')", db.GetWhereClause(gaz, Criteria().Where(c => c.Field.Name == "street").ToList(), "High", "Starts with", false));
             Assert.Equal("(postcode LIKE 'High')", db.GetWhereClause(gaz, Criteria().Where(c => c.Field.IsInteger()).ToList(), "High", "Starts with", false));
         }
+    }
+
+    [Fact]
+    public void OracleListsItsTablesAndViews()
+    {
+        var oracle = new dbOracle("nowhere", "user", "pw");
+        Func<string, object[], string> build = (name, args) => (string)typeof(dbOracle).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(oracle, args);
+        // The wizard's table page: owner and name of each table and view, Oracle's own schemas left out.
+        Assert.Equal("SELECT OWNER AS \"Owner\", TABLE_NAME AS \"Table Name\" FROM ALL_CATALOG WHERE TABLE_TYPE IN ('TABLE', 'VIEW') AND OWNER NOT IN ('SYS', 'SYSTEM') ORDER BY 1, 2", build("BuildTableListQuery", null));
     }
 
     [Fact]
