@@ -524,7 +524,7 @@ namespace MeldaRen
 				columnsstr.Append ( ",[orgindatabearing]" );
 				valuesstr.Append ( string.Format ( ", {0}", bearing ) );
 			}
-			if ( dateStamp >= DateTime.MinValue )
+			if ( dateStamp > DateTime.MinValue )
 			{
 				columnsstr.Append ( ",[datetimestamp],[speedrecordtime]" );
 				valuesstr.Append ( string.Format ( ", '{0}', '2999-12-31 00:00:00.000'", dateStamp ) );
