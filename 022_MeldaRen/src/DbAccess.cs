@@ -411,7 +411,7 @@ namespace MeldaRen
                 parameters.Add(new OleDbParameter("@BEARING", OleDbType.Double) { Value = bearing });
             }
 
-            if (dateStamp >= DateTime.MinValue)
+            if (dateStamp > DateTime.MinValue)
             {
                 sql.Append(",[TIME]");
                 values.Append(",? ");
