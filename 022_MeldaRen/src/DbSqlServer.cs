@@ -510,8 +510,9 @@ namespace MeldaRen
 			bool success = false;
 
 			StringBuilder columnsstr = new StringBuilder ( string.Format("INSERT INTO [{0}].[{1}] ([orgindatex],[orgindatey],[orgindatatype],[orgindataid]" ,SqlName(Schema),SqlName(tablename) ) );
-			StringBuilder valuesstr = new StringBuilder ( string.Format ( "	VALUES ({0}, {1}, {2}, '{3}'",
-													x, y, speed, SqlText(toid) ) );
+			// The geometry is built from the same x and y as the plain columns, with SRID 27700.
+			StringBuilder valuesstr = new StringBuilder ( string.Format ( "	VALUES ({0}, {1}, {2}, '{3}', PointFromText('POINT({4} {5})', 27700)",
+													x, y, speed, SqlText(toid), x.ToString(), y.ToString() ) );
 
 			if ( ! string.IsNullOrEmpty ( callsign ) )
 			{
