@@ -66,9 +66,18 @@ namespace Gazetteer
             return "SELECT OWNER AS \"Owner\", TABLE_NAME AS \"Table Name\" FROM ALL_CATALOG WHERE TABLE_TYPE IN ('TABLE', 'VIEW') AND OWNER NOT IN ('SYS', 'SYSTEM') ORDER BY 1, 2";
         }
 
-        internal override string BuildColumnQuery(string defaultPostcodeField, string searchFor)
+        /// <summary>
+        /// Column names with their types named as the GazetteerField type checks read them (text as
+        /// varchar, whole numbers as int, other numbers as float). Oracle binds :p0, :p1 in order.
+        /// </summary>
+        internal override string BuildColumnQuery(string schemaName, string tableName)
         {
-            return string.Format("REPLACE({0} , ' ', '') = '{1}'", defaultPostcodeField, searchFor);
+            string sql = "SELECT COLUMN_NAME, CASE WHEN DATA_TYPE LIKE '%CHAR%' THEN 'varchar' WHEN DATA_TYPE = 'NUMBER' AND DATA_SCALE = 0 THEN 'int' WHEN DATA_TYPE IN ('NUMBER', 'FLOAT', 'BINARY_FLOAT', 'BINARY_DOUBLE') THEN 'float' WHEN DATA_TYPE = 'SDO_GEOMETRY' THEN 'geometry' ELSE DATA_TYPE END FROM ALL_TAB_COLUMNS WHERE TABLE_NAME = " + Parameter(tableName).Replace('@', ':');
+            if (!string.IsNullOrWhiteSpace(schemaName))
+            {
+                sql += " AND OWNER = " + Parameter(schemaName).Replace('@', ':');
+            }
+            return sql + " ORDER BY COLUMN_ID";
         }
 
         private void InitialiseOnlineProcessing()

@@ -137,12 +137,15 @@ public class SearchTests : IDisposable
     }
 
     [Fact]
-    public void OracleListsItsTablesAndViews()
+    public void OracleListsItsTablesAndTheColumnsOfTheChosenOne()
     {
         var oracle = new dbOracle("nowhere", "user", "pw");
         Func<string, object[], string> build = (name, args) => (string)typeof(dbOracle).GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(oracle, args);
         // The wizard's table page: owner and name of each table and view, Oracle's own schemas left out.
         Assert.Equal("SELECT OWNER AS \"Owner\", TABLE_NAME AS \"Table Name\" FROM ALL_CATALOG WHERE TABLE_TYPE IN ('TABLE', 'VIEW') AND OWNER NOT IN ('SYS', 'SYSTEM') ORDER BY 1, 2", build("BuildTableListQuery", null));
+        // Its columns, table and owner bound in order, with types named as the field checks read them.
+        Assert.Equal("SELECT COLUMN_NAME, CASE WHEN DATA_TYPE LIKE '%CHAR%' THEN 'varchar' WHEN DATA_TYPE = 'NUMBER' AND DATA_SCALE = 0 THEN 'int' WHEN DATA_TYPE IN ('NUMBER', 'FLOAT', 'BINARY_FLOAT', 'BINARY_DOUBLE') THEN 'float' WHEN DATA_TYPE = 'SDO_GEOMETRY' THEN 'geometry' ELSE DATA_TYPE END FROM ALL_TAB_COLUMNS WHERE TABLE_NAME = :p0 AND OWNER = :p1 ORDER BY COLUMN_ID", build("BuildColumnQuery", new object[] { "GAZ", "ADDRESSES" }));
+        Assert.Equal(new object[] { "ADDRESSES", "GAZ" }, (List<object>)typeof(Database).GetField("_parameters", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(oracle));
     }
 
     [Fact]
