@@ -418,9 +418,15 @@ Partial Public Class FormItinerary
         ' Exporting directions also requires a report file, so reportFile is never Nothing when
         ' _exportActive is used in ProcessRoute.
         _exportActive = (OptionAllCheck.Checked) And (ShortestRouteCheck.Checked)
-        ' On success the list is emptied and the form closes. On failure the desktop is released
-        ' and the wizard stays on this page.
-        If (ProcessRoute(desktop)) Then
+        ' On success the list is emptied and the form closes. On failure, or an error that stops
+        ' the run, the desktop is released and the wizard stays on this page.
+        Dim bRouted As Boolean = False
+        Try
+            bRouted = ProcessRoute(desktop)
+        Catch ex As Exception
+            MessageBox.Show(RoutingHelpers.DefaultCatalog, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End Try
+        If (bRouted) Then
             If (_listCount > 1) Then
                 RoutingHelpers.ClearListSafely(desktop, _listName)
             End If

@@ -173,6 +173,34 @@ Public Class FormItineraryTests
     End Sub
 
     <Fact>
+    Public Sub FinishingThatStopsOnAnErrorShowsItReleasesTheMapAndKeepsThePage()
+        Dim host As Host = Start()
+        Dim form As FormItinerary = OpenAtStops(host)
+        Try
+            Using w As New Windows()
+                ClickMap(host, 150, 80)
+                ClickMap(host, 200, 90)
+                form.WizardControl.NextPage()
+                form.AvoidTollsCheck.Checked = True
+                form.ShortestRouteCheck.Checked = False
+                ' A stop whose easting does not read as a number.
+                form.dataGridViewStops.Rows(0).Cells("480903182").Value = "east"
+                Dim first As Integer = host.Calls.Count
+
+                form.WizardControl.NextPage()
+
+                Dim calls As List(Of String) = host.Calls.Skip(first).ToList()
+                Assert.Single(calls, Function(c) c.StartsWith("Takeover"))
+                Assert.Single(calls, Function(c) c.StartsWith("Release"))
+                Assert.Equal({"480924550"}, w.Messages)
+                Assert.Same(form.WizardPageStyle, form.WizardControl.SelectedPage)
+            End Using
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StopsComeFromTheSelectedItemsOfTheChosenOverlay()
         Dim host As Host = Start(schools:=True)
         Dim form As FormItinerary = OpenAtListStops(host)
