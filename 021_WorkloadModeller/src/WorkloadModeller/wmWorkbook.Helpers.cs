@@ -60,12 +60,10 @@ namespace WorkloadModeller
         private int ClassifyGroupCount(SQLiteCommand conn, int scenarioID)
         {
             //return code
-            //-1     Fail
             // 0     Empty
             // 1     All Zero's
             // 2     Something else
 
-            int retCode = -1;
 
             conn.CommandText = string.Format(resWMResxLocalisations.wmWorkbook_GetATCRStatus_Select_Distinct_ATCR_From_V_VWC_WHERE_ROOTUID__0_, scenarioID);
             List<string> distinctValues = new List<string>();
@@ -101,9 +99,7 @@ namespace WorkloadModeller
             }
             // Any other single value, or two or more distinct values, give 2, even if every one
             // of them is a form of zero.
-            retCode = 2;
-
-            return retCode;
+            return 2;
         }
 
         private sealed class ReportEntry
